@@ -1,0 +1,7 @@
+Imports ZalsaDex.PublicUnits
+
+<Serializable()> Partial Public Class ClsBaseplate
+    Inherits ClsSupportBase
+    Implements IUserInput, IStackWeight, IWindArea, IInputEcho
+
+End Class

@@ -1,0 +1,14 @@
+Imports System.Windows.Controls
+
+Public Interface IGridImageSelectionItem
+    Property GridSelectItem As GridSelectImageSettings
+End Interface
+
+''' <summary>
+''' Save and reset take no arguments, so implementers hold the selection state.
+''' </summary>
+Public Interface IGridImageSelectionItems(Of T)
+    Sub SaveSelectGrid()
+    Sub ResetSelectGrid()
+
+End Interface

@@ -1,0 +1,13 @@
+Partial Module PublicConst
+
+    ''' <summary>
+    ''' Enum values run 0 to 4 in declaration order; reordering changes them.
+    ''' </summary>
+    Enum JointTags
+        COG
+        LiftPoint
+        LoadPoint
+        CranePoint
+        CraneRestraint
+    End Enum
+End Module

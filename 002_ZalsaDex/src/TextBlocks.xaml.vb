@@ -1,0 +1,2 @@
+Partial Class TextBlocks
+End Class

@@ -1,0 +1,3 @@
+Partial Public Class UCEyeshot3D
+
+End Class

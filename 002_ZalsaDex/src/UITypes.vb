@@ -1,0 +1,28 @@
+Partial Module PublicConst
+    ''' <summary>
+    ''' Values follow declaration order starting at 0; inserting a member renumbers those after it.
+    ''' </summary>
+    Enum UITypes
+        [Double]
+        DoubleU
+        [Single]
+        SingleU
+        Scientific
+        ScientificU
+        [Integer]
+        IntegerU
+        [String]
+        StringD
+        StringDU
+        StringI
+        StringIU
+        StringCenter
+        Title
+        Description
+        CheckBox
+        DropDown
+        Button
+
+    End Enum
+
+End Module

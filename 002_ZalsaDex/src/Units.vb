@@ -1,0 +1,7 @@
+''' <summary>
+''' Declares no members, so instances carry no state.
+''' </summary>
+<Serializable>
+Public Class Units
+
+End Class
