@@ -3,7 +3,7 @@ Imports System.Windows
 Imports System.Windows.Media
 Imports Eyeshot
 Imports ZalsaDex.Overlap_Dwgs
-Imports MigraDoc.Rendering
+Imports MigraDocCore.Rendering
 Imports Eyeshot.Control
 
 ''' <summary>

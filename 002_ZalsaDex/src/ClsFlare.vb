@@ -4,8 +4,8 @@ Imports devDept.Eyeshot.Translators
 Imports devDept.Geometry
 Imports devDept.Graphics
 
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.Rendering
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.Rendering
 
 <Serializable>
 Public Class ClsFlare

@@ -1,7 +1,7 @@
 Imports System.Text
 Imports System.Windows
 Imports System.Windows.Controls
-Imports MigraDoc.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel
 Imports PLUSManaged
 Imports ssvLibrary
 

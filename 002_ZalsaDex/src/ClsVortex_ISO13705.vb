@@ -1,5 +1,5 @@
 Imports System.Windows.Media
-Imports PdfSharp.Pdf.Security
+Imports PdfSharpCore.Pdf.Security
 Imports System.Windows
 Imports ZalsaDex.PublicUnits
 Imports ZalsaDex.Reports.Add

@@ -6,8 +6,8 @@ Imports Color = System.Windows.Media.Color
 Imports Colors = System.Windows.Media.Colors
 Imports ClosedXML.Excel
 Imports ZalsaDex.General
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.DocumentObjectModel.Tables
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel.Tables
 
 <Serializable()>
 Public MustInherit Class ReportItem
@@ -259,8 +259,8 @@ Public MustInherit Class ReportItem
     Protected Sub AddLink(ByVal para As Paragraph, ByVal link As String, ByVal text As String)
         Dim link_text As FormattedText = MakeFormattedText(text)
         link_text.Underline = Underline.Single
-        link_text.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
-        Dim link_item As MigraDoc.DocumentObjectModel.Hyperlink = para.AddHyperlink(link, HyperlinkType.Url)
+        link_text.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+        Dim link_item As MigraDocCore.DocumentObjectModel.Hyperlink = para.AddHyperlink(link, HyperlinkType.Url)
         link_item.Add(link_text)
     End Sub
 
@@ -465,8 +465,8 @@ Public MustInherit Class ReportItem
         Return para
     End Function
 
-    Protected Function PDFColor(ByVal originalColor As Color) As MigraDoc.DocumentObjectModel.Color
-        Dim targetColor = New MigraDoc.DocumentObjectModel.Color(originalColor.A, originalColor.R, originalColor.G, originalColor.B)
+    Protected Function PDFColor(ByVal originalColor As Color) As MigraDocCore.DocumentObjectModel.Color
+        Dim targetColor = New MigraDocCore.DocumentObjectModel.Color(originalColor.A, originalColor.R, originalColor.G, originalColor.B)
         Return targetColor
     End Function
 

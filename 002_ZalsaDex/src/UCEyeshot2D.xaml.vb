@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Documents
 Imports System.Windows.Media
 Imports devDept.Eyeshot
-Imports MigraDoc.Rendering
+Imports MigraDocCore.Rendering
 
 <Serializable>
 Public Class UCEyeshot2D

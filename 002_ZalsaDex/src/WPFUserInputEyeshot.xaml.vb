@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Data
 Imports ZalsaDex.Utils
-Imports MigraDoc.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel
 Imports Ookii.Dialogs.Wpf
 Imports System.Windows.Media.Effects
 

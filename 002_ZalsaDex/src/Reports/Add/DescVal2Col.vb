@@ -1,6 +1,6 @@
 Imports ClosedXML.Excel
-Imports MigraDoc.DocumentObjectModel
-Imports MigraDoc.DocumentObjectModel.Tables
+Imports MigraDocCore.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel.Tables
 Imports System.Text
 Imports System.Windows
 Imports System.Windows.Controls

@@ -1,4 +1,4 @@
-Imports MigraDoc.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel
 Imports System.Text
 Namespace Reports.Add
 

@@ -1,5 +1,5 @@
 Imports ClosedXML.Excel
-Imports MigraDoc.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel
 Imports System.Text
 Imports System.Windows.Controls
 Namespace Reports.Add

@@ -1,5 +1,5 @@
 Imports ClosedXML.Excel
-Imports MigraDoc.DocumentObjectModel
+Imports MigraDocCore.DocumentObjectModel
 
 Namespace Reports.Add
 <Serializable> Public Class Video
