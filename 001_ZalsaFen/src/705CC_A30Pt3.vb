@@ -380,7 +380,7 @@ End Class
 
 	Protected Overrides Sub ProcessDoubleFaced(SolidSign As ClsSolidSign,
 																		 ByRef Cf_AB As Double,
-																		 Optional Output As ClsOutput_Collection = Nothing)
+																		 Output As ClsOutput_Collection)
 		' Cf_AB is left exactly as the caller passed it.
 		Exit Sub 'A705 Code doesn't specify anything about solid signs double faced
 	End Sub

@@ -29,7 +29,7 @@ Public Class A722_CC_Ch30Pt3
 	Public Overrides Function CC_Image() As System.Drawing.Image
 		' Any roof type other than Troughed or Pitched, including Open Monoslope, falls through to
 		' the first image.
-		Select Case CurrentRoofType.RoofTypeName
+		Select Case ActiveBuilding.CurrentRoofType.RoofTypeName
 			Case "Troughed"
 				Return My.Resources.A710_Fig30_8_3
 			Case "Pitched"

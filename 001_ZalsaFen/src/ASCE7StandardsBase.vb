@@ -233,7 +233,7 @@ Public MustInherit Class ASCE7StandardsBase
     ''' offset by the building bottom for buildings, or by RefElevs.Base_Dist for other structures,
     ''' and a zero value falls back to the height above grade.
     ''' </summary>
-    Public Overridable Function Kz(useKh As Boolean, specialExposureBCriteria As Boolean, Optional Z_AboveBldgBottom As Double = 0, Optional OverrideRefKzTable As String = "") As Parameter Implements IWindStandard.Kz
+    Public Overridable Function Kz(Optional useKh As Boolean = False, Optional specialExposureBCriteria As Boolean = False, Optional Z_AboveBldgBottom As Double = 0, Optional OverrideRefKzTable As String = "") As Parameter Implements IWindStandard.Kz
         'note there are used locally in the Kz function but are used else where i.e. Exposure().
 
         Dim KzSymbol = If(useKh, Html.Subscript("h", "grade"), Html.Subscript("z", "grade"))
@@ -1090,7 +1090,7 @@ Public MustInherit Class ASCE7StandardsBase
         End Get
     End Property
 
-    Public Property Building As ClsBuilding
+    Public Property Building As ClsBuilding Implements IWindStandard.Building
         Get
             ' This picks the first structure whose type is exactly ClsBuilding, or exactly
             ' ClsRoofPavers when Roof Pavers is current; derived types do not match. First throws
@@ -1112,7 +1112,7 @@ Public MustInherit Class ASCE7StandardsBase
         End Set
     End Property
 
-    Public ReadOnly Property ActiveBuilding As ClsBuilding
+    Public ReadOnly Property ActiveBuilding As ClsBuilding Implements IWindStandard.ActiveBuilding
         Get
             ' This uses the building tied to the current C&C location when there is one, otherwise
             ' Building.
@@ -1674,11 +1674,11 @@ Public MustInherit Class ASCE7StandardsBase
 
 #Region " Velocity Pressures"
 
-    Public Function Qh(IsCh28 As Boolean) As Parameter Implements IWindStandard.Qh
+    Public Function Qh(Optional IsCh28 As Boolean = False) As Parameter Implements IWindStandard.Qh
         Return Qz(True, 0, IsCh28)
     End Function
 
-    Public Function Qh1(IsCh28 As Boolean) As Parameter Implements IWindStandard.Qh1
+    Public Function Qh1(Optional IsCh28 As Boolean = False) As Parameter Implements IWindStandard.Qh1
         Return Qz1(True, 0, IsCh28)
     End Function
 
@@ -1692,7 +1692,7 @@ Public MustInherit Class ASCE7StandardsBase
     ''' V=115, LF 1.0 gives about 24.5 psf; with ASD (LF 0.6) it is about 14.7 psf. Kd is always
     ''' taken in its C&amp;C form here.
     ''' </summary>
-    Public Overridable Function Qz(useQh As Boolean, elev As Double, specialExposureBCriteria As Boolean, Optional qzvar As String = "") As Parameter Implements IWindStandard.Qz
+    Public Overridable Function Qz(Optional useQh As Boolean = False, Optional elev As Double = 0, Optional specialExposureBCriteria As Boolean = False, Optional qzvar As String = "") As Parameter Implements IWindStandard.Qz
         If ASCE?.Standard.UseTornadoLoads Then Return QzT(useQh, elev, qzvar)
 
         ' The label is "h" also when the elevation is zero within 0.01, matching the fallback to
@@ -1842,7 +1842,7 @@ Public MustInherit Class ASCE7StandardsBase
     ''' The defaults are 8 psf on roofs and 16 psf on walls, times LF, so ASD gives 4.8 and 9.6. A
     ''' user override is returned as entered in psf, without LF and for roof and wall alike.
     ''' </summary>
-    Public Overridable Function MinimumPressure(IsRoof As Boolean) As Double Implements IWindStandard.MinimumPressure
+    Public Overridable Function MinimumPressure(Optional IsRoof As Boolean = False) As Double Implements IWindStandard.MinimumPressure
         If Not ASCE.Settings.OverridePmin Then
             Return If(IsRoof, 8, 16) * LF()
         Else
@@ -1949,7 +1949,7 @@ Public MustInherit Class ASCE7StandardsBase
         Return New Parameter(qzParam * ASCE.Standard.G().Value * Cf * Af * ColumnSym, Fstr, $"Wind {If(IsBlank(Afstr), "Pressure", "Force")}: {qzParam}•G•{CfstrI}{cfPpt}{AfstrI}{ColumnMult}{ColumnSym}  {ReferencType.Subscript}", Unit.Force.Lb_N)
     End Function
 
-    Private Function ForceOther_Interface(Elev As Double, Cf As Double, Af As Double, IsSolidSign As Boolean, Optional Fstr As String = "F", Optional Cfstr As String = Nothing, Optional Afstr As String = Nothing, Optional ColumnQty As Parameter = Nothing) As Parameter Implements IWindStandard.ForceOther
+    Private Function ForceOther_Interface(Elev As Double, Cf As Double, Af As Double, Optional IsSolidSign As Boolean = False, Optional Fstr As String = "F", Optional Cfstr As String = Nothing, Optional Afstr As String = Nothing, Optional ColumnQty As Parameter = Nothing) As Parameter Implements IWindStandard.ForceOther
         Return ForceOther(Elev, Cf, Af, IsSolidSign, Fstr, Cfstr, Afstr, ColumnQty)
     End Function
 

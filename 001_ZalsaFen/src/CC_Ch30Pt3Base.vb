@@ -56,7 +56,7 @@ Imports ZalsaDex
         End If
     End Function
 
-    Public Overridable ReadOnly Property qi(ByVal NegativeGCPi As Boolean) As Units.WindPress
+    Public Overridable ReadOnly Property qi(ByVal NegativeGCPi As Boolean) As Units.WindPress Implements ICC_HiRise.qi
         Get
             ' Only partially enclosed buildings under positive internal pressure switch to qzi at
             ' the internal height. Every other case uses qh.

@@ -20,6 +20,10 @@ Imports ZalsaDex.XMLResources
     End Function
     Public MustOverride Function ReductionFactor(ByVal PressureSubscript As String, ByVal Zone As String, ByVal Area As Units.Area, ByVal IsUplift As Boolean) As Units.Dimensionless Implements ICC_HiRiseSimplified.ReductionFactor
     Public MustOverride Function ReductionFactorLetter(ByVal PressureSubscript As String, ByVal Zone As String, ByVal IsUplift As Boolean) As Units.String Implements ICC_HiRiseSimplified.ReductionFactorLetter
+    Protected MustOverride Function CalculatePressures(Zone As String, Optional Ht As Double = 0) As List(Of Double)
+    Private Function ICC_HiRiseSimplified_CalculatePressures(Zone As String, Optional Ht As Double = 0) As List(Of Double) Implements ICC_HiRiseSimplified.CalculatePressures
+        Return CalculatePressures(Zone, Ht)
+    End Function
     Public Overrides Function SpecialNotesIEntry() As IEnumerable(Of IEntry)
         Dim SpecialNotes As New List(Of IEntry)
         With SpecialNotes

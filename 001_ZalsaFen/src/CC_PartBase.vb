@@ -67,7 +67,7 @@ Imports ZalsaDex
     End Function
 
     Protected Overridable Function h02() As Units.Length
-        Dim _by As New Units.Length(Me, MainMenu.CommonSymbol.h02, "Zone 3 Parameter")
+        Dim _by As New Units.Length(Me, "0.2h", "Zone 3 Parameter")
         ' Example: a 40 ft building height gives 0.2 × 40 = 8 ft.
         _by.SetDefaultValue = Units.Length.From.Feet(0.2 * Building.Ht())
         _by.SetDefaultFeetMeters = True
@@ -75,7 +75,7 @@ Imports ZalsaDex
     End Function
 
     Protected Overridable Function h06() As Units.Length
-        Dim _by As New Units.Length(Me, MainMenu.CommonSymbol.h06, "Zone 1 & 2 Parameter")
+        Dim _by As New Units.Length(Me, "0.6h", "Zone 1 & 2 Parameter")
         ' Example: a 40 ft building height gives 0.6 × 40 = 24 ft.
         _by.SetDefaultValue = Units.Length.From.Feet(0.6 * Building.Ht())
         _by.SetDefaultFeetMeters = True

@@ -54,6 +54,11 @@ Partial Public Class ClsASCE7
         End Get
     End Property
     Private Shared ReadOnly Property MWFRSConversionDict As Dictionary(Of String, List(Of String))
+    Property BuildingFloor As ClsBuilding
+    Property BuildingEnd1 As ClsBuilding
+    Property BuildingEnd2 As ClsBuilding
+    Property BuildingNegY As ClsBuilding
+    Property BuildingPosY As ClsBuilding
 
     Public Sub New()
         BuildingFloor = New ClsBuilding With {.RoofType = "Floor"}

@@ -154,7 +154,7 @@ Public Class ClsASCE7_05 : Inherits ASCE7StandardsBase
     ''' given, in psf; otherwise 10 psf times the load factor, for example 10 psf under ASD or 16
     ''' psf under strength design.
     ''' </summary>
-    Public Overrides Function MinimumPressure(IsRoof As Boolean) As Double
+    Public Overrides Function MinimumPressure(Optional IsRoof As Boolean = False) As Double
         If MainMenuGlobal.ASCE.Settings.OverridePmin Then
             Return MainMenuGlobal.ASCE.Settings.Pmin.Psf
         Else

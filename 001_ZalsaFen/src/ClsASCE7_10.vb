@@ -58,7 +58,7 @@ Public Class ClsASCE7_10 : Inherits ASCE7StandardsBase
 #End Region
 
     End Sub
-    Public Overrides Function Qz(useQh As Boolean, elev As Double, specialExposureBCriteria As Boolean, Optional qzvar As String = "") As Parameter
+    Public Overrides Function Qz(Optional useQh As Boolean = False, Optional elev As Double = 0, Optional specialExposureBCriteria As Boolean = False, Optional qzvar As String = "") As Parameter
         ' An elevation within 0.01 of zero is labelled q_h rather than q_z.
         Dim hz = If(useQh Or elev.IsMatch(0, 0.01), "h", "z")
         Dim var = If(qzvar.IsBlank(), Html.Subscript("q", hz), qzvar)

@@ -116,7 +116,7 @@ Public Class ClsASCE7_16
 
     End Sub
 
-    Public Overrides Function Qz(ByVal useQh As Boolean, ByVal elev As Double, ByVal specialExposureBCriteria As Boolean, Optional ByVal qzvar As String = "") As Parameter
+    Public Overrides Function Qz(Optional ByVal useQh As Boolean = False, Optional ByVal elev As Double = 0, Optional ByVal specialExposureBCriteria As Boolean = False, Optional ByVal qzvar As String = "") As Parameter
 
         ' The "h" subscript is used when useQh is set or the elevation is within 0.01 of zero, so
         ' a zero elevation is reported as the roof-height pressure.

@@ -126,7 +126,7 @@ Public Class ClsASCE7_22
     ''' With tornado loads on, this returns the tornado exposure coefficient, so
     ''' specialExposureBCriteria and OverrideRefKzTable are ignored on that path.
     ''' </summary>
-    Public Overrides Function Kz(ByVal useKh As Boolean, ByVal specialExposureBCriteria As Boolean, Optional Z_AboveBldgBottom As Double = 0, Optional OverrideRefKzTable As String = "") As Parameter
+    Public Overrides Function Kz(Optional ByVal useKh As Boolean = False, Optional ByVal specialExposureBCriteria As Boolean = False, Optional Z_AboveBldgBottom As Double = 0, Optional OverrideRefKzTable As String = "") As Parameter
         If UseTornadoLoads Then
             Return Kztor(useKh, Z_AboveBldgBottom)
         Else
@@ -188,7 +188,7 @@ Public Class ClsASCE7_22
     ''' With tornado loads on, this hands off to QzT, which uses VT and the tornado exposure
     ''' coefficient instead of V and Kz.
     ''' </summary>
-    Public Overrides Function Qz(useQh As Boolean, elev As Double, specialExposureBCriteria As Boolean, Optional qzvar As String = "") As Parameter
+    Public Overrides Function Qz(Optional useQh As Boolean = False, Optional elev As Double = 0, Optional specialExposureBCriteria As Boolean = False, Optional qzvar As String = "") As Parameter
 
         If UseTornadoLoads Then
             Return QzT(useQh, elev, qzvar)

@@ -12,7 +12,8 @@ Public Class ClsArched
     <NonSerialized> Public Shadows WithEvents HUI As UIEntry
 
 #Region " Property Entrys "
-    Public Overrides ReadOnly Property Elevated As Boolean
+    Public Property SlopeOverride As Double
+    Public ReadOnly Property Elevated As Boolean
         Get
             Return Eht > 0
         End Get

@@ -238,7 +238,7 @@ Public Class ClsCC
 
     Public ReadOnly Property qid As WindPress
         Get
-            Dim qh_parameter = Part3?.qh(True)
+            Dim qh_parameter = Part3?.qi(True)
             If MainMenuGlobal.ASCE IsNot Nothing Then
                 Dim tempVal = New WindPress(Me, qh_parameter.Parameter, qh_parameter.Description, Nothing, PublicConst.Sign.None, NameOf(qid)) With {.SetDefaultPsfKPa = True}
                 tempVal.SetDefaultValue = WindPress.From.Psf(qh_parameter.Value)
@@ -252,7 +252,7 @@ Public Class ClsCC
     Public ReadOnly Property qiu As WindPress
         Get
             Try
-                Dim qh_parameter = Part3?.qh(False)
+                Dim qh_parameter = Part3?.qi(False)
                 If MainMenuGlobal.ASCE IsNot Nothing Then
                     Dim tempVal = New WindPress(Me, qh_parameter.Parameter, qh_parameter.Description, Nothing, PublicConst.Sign.None, NameOf(qiu))
                     tempVal.SetDefaultPsfKPa = True

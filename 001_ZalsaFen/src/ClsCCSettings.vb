@@ -506,7 +506,7 @@ Public Class ClsCCSettings
         WPFOutput.ViewHelp("Components & Cladding Help", Help)
     End Sub
 
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements INotification.Help
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim WriteData As New ClsOutput_Collection
 

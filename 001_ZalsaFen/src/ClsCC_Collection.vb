@@ -75,6 +75,7 @@ Public Class ClsCC_Collection
     End Sub
 
     Public Property CCLocation As String 'Is the name shown on report
+    Public Property Building As ClsBuilding
 
     Private ReadOnly Property Part1 As ICC_LowRise
         Get

@@ -34,7 +34,7 @@ Public Class ClsChimney
     End Sub
 
 #Region "All the properties of the class"
-    Public Property ElevTop As Double Implements IElevationRange.ElevTop
+    Public Property ElevTop As Double Implements IElevationRange.TopElev
         Set(value As Double)
             _ElevTop = value
             Validate()

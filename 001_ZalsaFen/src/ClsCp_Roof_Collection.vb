@@ -51,11 +51,11 @@ Imports ZalsaDex
         Return Override_GCPi
     End Function
 
-    Public Overloads Sub Add_Norm(ByVal Var As String, ByVal Description As String, ByVal Dist_Start As Double, ByVal Dist_End As Double, ByVal Cp_Min As Double,
-                                  ByVal Cp_Max As Double, ByVal Panels As ClsPanel_Collection, Optional ByVal Override_GCPI As Object = Nothing, Optional ByVal Location As String = "",
+    Public Overloads Sub Add_Norm(ByVal Var As String, ByVal Description As String, ByVal x0 As Double, ByVal x1 As Double, ByVal Cp0 As Double,
+                                  ByVal Cp01 As Double, ByVal Panels As ClsPanel_Collection, Optional ByVal GCpi As Object = Nothing, Optional ByVal Location As String = "",
                                   Optional ByVal _BasisNA As Boolean = False)
         Dim NewCp As New ClsCp_Roof
-        NewCp.SetAll_NormToRidge(Var, Description, Dist_Start, Dist_End, Cp_Min, Cp_Max, Panels.Clone, FixGCPi(Override_GCPI), Location)
+        NewCp.SetAll_NormToRidge(Var, Description, x0, x1, Cp0, Cp01, Panels.Clone, FixGCPi(GCpi), Location)
         NewCp.BasisNA = _BasisNA
         Me.Add(NewCp)
     End Sub
@@ -66,6 +66,9 @@ Imports ZalsaDex
     Public Overloads Sub Add(ByVal Inst As ClsCp_Roof, ByVal Override_GCPI As Object)
         Inst.Override_GCPI = FixGCPi(Override_GCPI)
         Me.Add(Inst)
+    End Sub
+    Public Overloads Sub Add(ByVal Cp_Col As ClsCp_Roof_Collection)
+        AddRange(Cp_Col)
     End Sub
     ''' <summary>
     ''' Entries are added by reference, and each gets the same override written onto it.

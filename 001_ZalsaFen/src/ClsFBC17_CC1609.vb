@@ -347,6 +347,25 @@ Public Class ClsFBC17_CC1609
 	Public Function GetFigure(zone As String) As CCFigureBase Implements ICC_FBC17.GetFigure
 		Return Nothing
 	End Function
+	''' <summary>
+	''' Section 1609 has no figures, notes, warnings or overhang pressures of its own.
+	''' </summary>
+	Public Function GetFigureResults(zone As String) As IEnumerable(Of String) Implements ICC_FBC17.GetFigureResults
+		Return New List(Of String)
+	End Function
+	Public ReadOnly Property AppurtenanceFigures As CC_PartFigureBase Implements ICC_FBC17.AppurtenanceFigures
+	Public Function Figure() As String Implements ICC_FBC17.Figure
+		Return ""
+	End Function
+	Public Function GetWarnings() As ClsWarning_Collection Implements ICC_FBC17.GetWarnings
+		Return New ClsWarning_Collection
+	End Function
+	Public Function SpecialNotesIEntry() As IEnumerable(Of IEntry) Implements ICC_FBC17.SpecialNotesIEntry
+		Return New List(Of IEntry)
+	End Function
+	Public Function PressureOverhang(CC As ClsCC, IsUplift As Boolean) As WindPress Implements ICC_FBC17.PressureOverhang
+		Return New WindPress
+	End Function
 End Class
 
 Public Module CCFBC17

@@ -132,7 +132,7 @@ Imports UIEntry = ZalsaDex.UIEntry
         ' This replaces the property's default of True.
         ShowOverhang = False
         Overhangs = New ClsOverhang_Collection("Flat")
-        WidthSlopeTypeSelected = WidthTypes.Eht_Rht
+        WidthSlopeTypeSelected = WidthSlopeType.Eht_Rht
 
         Slope_Validation = False
         RHt_Validation = False

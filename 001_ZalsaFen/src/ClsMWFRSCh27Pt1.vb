@@ -371,7 +371,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                     End If
                     ' A one-panel collection, so each dome panel keeps its own Cp.
                     Dim _Panels As New ClsPanel_Collection From {p}
-                    RoofCpCol.Add_Norm(Var:=Var, Desc:=Desc, x1:=0, x2:=0, Cp_Min:=Cp_Dome, Cp_Max:=Cp_Dome, Panels:=_Panels)
+                    RoofCpCol.Add_Norm(Var:=Var, Description:=Desc, x0:=0, x1:=0, Cp0:=Cp_Dome, Cp01:=Cp_Dome, Panels:=_Panels)
                 Next
             Case Else
                 For Each Panel As ClsPanel In Panels
@@ -870,9 +870,9 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
         Dim empty_col As New ClsPanel_Collection
         Dim CpCol As New ClsCp_Roof_Collection(Wind_Direction)
 
-        CpCol.Add_Norm(Var:="Cp_A", Desc:="Cp at Roof Point A (Windward Point)", x1:=0, x2:=0, Cp_Min:=MWFRSDomed.Calc_Cp_A(), Cp_Max:=MWFRSDomed.Calc_Cp_A(), Panels:=empty_col)
-        CpCol.Add_Norm(Var:="Cp_B", Desc:="Cp at Roof Point B (Center Point)", x1:=0, x2:=0, Cp_Min:=MWFRSDomed.Calc_Cp_B(), Cp_Max:=MWFRSDomed.Calc_Cp_B(), Panels:=empty_col)
-        CpCol.Add_Norm(Var:="Cp_C", Desc:="Cp at Roof Point C (Leeward Point)", x1:=0, x2:=0, Cp_Min:=MWFRSDomed.Calc_Cp_C(), Cp_Max:=MWFRSDomed.Calc_Cp_C(), Panels:=empty_col)
+        CpCol.Add_Norm(Var:="Cp_A", Description:="Cp at Roof Point A (Windward Point)", x0:=0, x1:=0, Cp0:=MWFRSDomed.Calc_Cp_A(), Cp01:=MWFRSDomed.Calc_Cp_A(), Panels:=empty_col)
+        CpCol.Add_Norm(Var:="Cp_B", Description:="Cp at Roof Point B (Center Point)", x0:=0, x1:=0, Cp0:=MWFRSDomed.Calc_Cp_B(), Cp01:=MWFRSDomed.Calc_Cp_B(), Panels:=empty_col)
+        CpCol.Add_Norm(Var:="Cp_C", Description:="Cp at Roof Point C (Leeward Point)", x0:=0, x1:=0, Cp0:=MWFRSDomed.Calc_Cp_C(), Cp01:=MWFRSDomed.Calc_Cp_C(), Panels:=empty_col)
         Return CpCol
     End Function
 #End Region
@@ -1295,12 +1295,12 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
 
                 List_qi.Add(If(LoadCase = -1, qin().Value, qip().Value))
                 List_z.Add(Elev)
-                List_Kz.Add(ASCE.Standard.Kz(SuppressOutputs:=False, OverrideKzParam:=False, z:=Elev).Value)
+                List_Kz.Add(ASCE.Standard.Kz(False, False, Elev).Value)
                 List_Kzt.Add(ASCE.Standard.Kzt(Elev).Value)
                 Dim kvTParam As Parameter = ASCE?.Standard.KvT(False, False, False, False, False)
                 ' When KvT returns Nothing, this row adds no Kvt value.
                 If kvTParam IsNot Nothing Then List_Kvt.Add(kvTParam.Value)
-                List_qz.Add(ASCE.Standard.Qz(SuppressOutputs:=False, z:=Elev).Value)
+                List_qz.Add(ASCE.Standard.Qz(False, Elev).Value)
                 List_Parapet.Add(If(IsParapet, "*", ""))
                 Dim GCpiLoad As Parameter = ASCE?.Standard.GCpi(NegativeGCPi:=LoadCase = -1)
                 List_GCPi.Add(If(IsParapet, "Parapet", $"{GCpiLoad.Value:+0.##;-0.##;0}"))
@@ -1372,7 +1372,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                 End If
             Next
         Next
-        Dim Kz As Parameter = ASCE.Standard.Kz(SuppressOutputs:=False, OverrideKzParam:=False, z:=0)
+        Dim Kz As Parameter = ASCE.Standard.Kz(False, False, 0)
         Dim Qz0 As Parameter = ASCE.Standard.Qz(False, ASCE.Standard.Ht())
         Dim Kzt0 As Parameter = ASCE.Standard.Kzt(ASCE.Standard.Ht)
         ' The positive GCpi parameter heads the column for both passes, so its sign wording is

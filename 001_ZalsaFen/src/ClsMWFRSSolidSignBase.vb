@@ -604,4 +604,6 @@ Imports System.Windows.Media
 
     End Function
 
+    Protected MustOverride Sub ProcessDoubleFaced(SolidSign As ClsSolidSign, ByRef Cf_AB As Double, Output As ClsOutput_Collection)
+    Protected MustOverride Function CaseB_eccentricity(SolidSign As ClsSolidSign, Optional Output As ClsOutput_Collection = Nothing) As Double
 End Class

@@ -239,6 +239,13 @@ Public Class ClsModel3D
     End Sub
 
     ''' <summary>
+    ''' The wind arrow: a shaft of diameter Dia and a cone of length ConeLen, ArrLen + EnclosLen long in all.
+    ''' </summary>
+    Private Function CreateArrow(Origin As Point3D, Direction As Vector3D, Dia As Double, ArrLen As Double, ConeLen As Double, EnclosLen As Double) As Mesh
+        Return Mesh.CreateArrow(Origin, Direction, Dia / 2, ArrLen + EnclosLen - ConeLen, Dia, ConeLen, 16, natureType.ColorSmooth, edgeStyleType.Sharp)
+    End Function
+
+    ''' <summary>
     ''' Adds an item to the Output Reports
     ''' </summary>
     ''' <param name="Output"></param>

@@ -59,7 +59,7 @@ Public Class ClsOpenMonoslope
 	Protected Overrides Function ColumnHeight(Y As Double) As Object
 		' Height runs linearly from RHt at Y = -L/2 to Eht at Y = +L/2; L 40, RHt 20, Eht 12 gives
 		' 16 at Y 0.
-		Return Interpolate_LinLin(-CHG_Parameter.L.Feet / 2, Y, CHG_Parameter.L.Feet / 2, RHt, Eht) - 0 * ColumnWidth.Feet * 0.5 * Math.Tan(Slope.Radians)
+		Return Interpolate_LinLin(-L.Feet / 2, Y, L.Feet / 2, RHt, Eht) - 0 * ColumnWidth.Feet * 0.5 * Math.Tan(Slope.Radians)
 	End Function
 
 End Class

@@ -35,7 +35,7 @@ Public Class ClsOpenPitched
 	Protected Overrides Function ColumnHeight(Y As Double) As Object
 		' Mirrored about the ridge at Y 0. The top drops by half the column width times
 		' tan(slope); a 1 ft column at 30 degrees loses 0.29 ft.
-		Return Interpolate_LinLin(CHG_Parameter.L.Feet / 2, Math.Abs(Y), 0, Eht, RHt) - ColumnWidth.Feet * 0.5 * Math.Tan(Slope.Radians)
+		Return Interpolate_LinLin(L.Feet / 2, Math.Abs(Y), 0, Eht, RHt) - ColumnWidth.Feet * 0.5 * Math.Tan(Slope.Radians)
 	End Function
 
 End Class

@@ -27,11 +27,11 @@ Public Class ClsOpenSign
 	''' The sign is treated as a plane for every WindDirection. Its width normal to the wind is B,
 	''' and its width parallel to the wind is a fixed 1.
 	''' </summary>
-	Public Overrides Function WidthNormalToWind(WindDirection As String) As Double
+	Public Overrides Function B_WidthNormToWind(WindDirection As String) As Double
 		Return B.Feet.Value
 	End Function
 
-	Public Overrides Function WidthParToWind(WindDirection As String) As Double
+	Public Overrides Function L_WidthParToWind(WindDirection As String) As Double
 		Return 1
 	End Function
 

@@ -55,7 +55,7 @@ Public Class ClsOpenTroughed
 	Protected Overrides Function ColumnHeight(Y As Double) As Object
 		' Eht at Y 0 rising to RHt at |Y| = L/2, then lowered by half the column width times
 		' tan(slope).
-		Return Interpolate_LinLin(CHG_Parameter.L.Feet / 2, Math.Abs(Y), 0, RHt, Eht) - ColumnWidth.Feet * 0.5 * Math.Tan(Slope.Radians)
+		Return Interpolate_LinLin(L.Feet / 2, Math.Abs(Y), 0, RHt, Eht) - ColumnWidth.Feet * 0.5 * Math.Tan(Slope.Radians)
 	End Function
 
 End Class

@@ -43,7 +43,7 @@ Public Class ClsRoofEquip
     ''' When the wind blows normal to the ridge, the face it strikes runs along the ridge, so the
     ''' width it sees is L. Any other direction string falls through to W.
     ''' </summary>
-    Public Overrides Function WidthNormalToWind(WindDirection As String) As Double
+    Public Overrides Function B_WidthNormToWind(WindDirection As String) As Double
         If WindDirection.In("Normal to Ridge") Then
             Return L.Feet.Value
         Else
@@ -51,10 +51,10 @@ Public Class ClsRoofEquip
         End If
     End Function
     ''' <summary>
-    ''' This is the mirror of WidthNormalToWind. The width along the wind is whichever plan
+    ''' This is the mirror of B_WidthNormToWind. The width along the wind is whichever plan
     ''' dimension that function did not return.
     ''' </summary>
-    Public Overrides Function WidthParToWind(WindDirection As String) As Double
+    Public Overrides Function L_WidthParToWind(WindDirection As String) As Double
         If WindDirection.In("Normal to Ridge") Then
             Return W.Feet.Value
         Else

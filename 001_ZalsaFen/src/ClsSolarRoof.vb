@@ -54,10 +54,10 @@ Imports ZalsaFen.MainMenuGlobal
 
 	Public Property Xstart As Units.Length
 	Public Property Ystart As Units.Length
-	Public Overrides Function WidthNormalToWind(WindDirection As String) As Double
+	Public Overrides Function B_WidthNormToWind(WindDirection As String) As Double
 		Return Building.B_WidthNormToWind(WindDirection)
 	End Function
-	Public Overrides Function WidthParToWind(WindDirection As String) As Double
+	Public Overrides Function L_WidthParToWind(WindDirection As String) As Double
 		Return Building.L_WidthParToWind(WindDirection)
 	End Function
 

@@ -223,12 +223,12 @@ Public Class ClsSolidSign
         End Get
     End Property
 
-    Public Overrides Function WidthNormalToWind(windDirection As String) As Double
+    Public Overrides Function B_WidthNormToWind(windDirection As String) As Double
         ' B is returned for every wind direction, and the direction argument is ignored.
         Return B.Feet.Value
     End Function
 
-    Public Overrides Function WidthParToWind(WindDirection As String) As Double
+    Public Overrides Function L_WidthParToWind(WindDirection As String) As Double
         ' The width parallel to the wind is never less than 1 ft, so Lr = 0 yields 1.
         Return Math.Max(1.0, Lr.Feet.Value)
     End Function

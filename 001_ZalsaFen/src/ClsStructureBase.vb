@@ -50,7 +50,7 @@ Public MustInherit Class ClsStructureBase
     Public MustOverride Function Ht(Optional Output As ZalsaDex.ClsOutput_Collection = Nothing) As Double Implements IStructureBase.Ht
 
     'IUserInput
-    Public MustOverride ReadOnly Property UserInput() As IEnumerable(Of ZalsaDex.IEntry) Implements ZalsaDex.IUserInput.UserInput
+    Public MustOverride ReadOnly Property UIEntries() As IEnumerable(Of ZalsaDex.IEntry) Implements ZalsaDex.IUserInput.UserInput
     'IUserInput
     Public MustOverride ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ZalsaDex.ClsOutput_Collection Implements ZalsaDex.IUserInput.Help
 

@@ -39,7 +39,7 @@ Public Class ClsTower
 
     'Elevation
     Private _Elev_Bot As Double
-    Property ElevBot() As Double Implements ZalsaDex.IElevationRange.BotElev
+    Property ElevBot() As Double Implements ZalsaDex.IElevationRange.ElevBot
         Get
             Return _Elev_Bot
         End Get

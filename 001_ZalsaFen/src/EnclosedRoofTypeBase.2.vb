@@ -13,7 +13,6 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 	Implements IRoofTypeBase, ZalsaDex.IUserInput
 
 #Region "Panels"
-	Public MustOverride Function Panels() As ClsPanel_Collection Implements IRoofTypeBase.Panels
 	Public Overridable Function WallPanels(Panels1 As ClsPanel_Collection, WindDirection As String, Zmax As Double, Zmin As Double, IsParapet As Boolean, IsSubStruc As Boolean) As ClsWallPanels Implements IRoofTypeBase.WallPanels
 		Dim WallPanels1 As New ClsWallPanels
 		' A parapet takes precedence over a substructure when both flags are set.
@@ -372,6 +371,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
 	Public Property RAmanUI As UIEntry
 
+	Private GCPi As String
 	Public Property GCPiOverride As Units.Boolean Implements IRoofTypeBase.GCPiOverride
 	Private _GCPiMan As Double
 

@@ -221,7 +221,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         ' Visible only when IsElevated is True. The default units are set by name here, not
         ' through SetDefaultFeetMeters.
         Helev = New Length(Me, Html.Subscript("H", "elev"), "Elevated Structure Height", "The height of the elevated structure. For example, if the floor of the building is 10 ft above grade then enter a value of 10 ft.", PropertyName:=NameOf(Helev)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated,
-                                                                                                                                                                                                                                                                 .BaseOverride = NameOf(HelevValue),
+                                                                                                                                                                                                                                                                 .BaseOverride = NameOf(Helev_Value),
                                                                                                                                                                                                                                 .SetDefaultImperial = "Feet",
                                                                                                                                                                                                                                 .SetDefaultMetric = "Meters"}
 

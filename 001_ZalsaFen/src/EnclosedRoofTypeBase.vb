@@ -11,7 +11,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
     Implements IUserInput
 
 #Region "General Properties"
-    Public MustOverride ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+    Public MustOverride ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UserInput
     Public MustOverride ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
     Protected _KeyDiagram As String
     Public ReadOnly Property KeyDiagram As Windows.Media.ImageSource Implements IRoofTypeBase.KeyDiagram
@@ -265,6 +265,10 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         If NegY Then _slopeNegYVal = SlopeCalc(EHtNegY.Feet, WNegY)
         If PosY Then _slopePosYVal = SlopeCalc(EHtPosY.Feet, WPosY)
+    End Sub
+    Private Sub W_BaseOverrideSet(x As EnclosedRoofTypeBase, Value As Double)
+        W.NativeValue = Value
+        SlopeUpdate()
     End Sub
     Public Property SlopePosY As Units.Angular
     Public Property PitchPosY As Units.Angular

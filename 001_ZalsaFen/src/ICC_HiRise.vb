@@ -7,5 +7,6 @@ Public Interface ICC_HiRise
 
     'Functions
     Function Pressure(CC As ClsCC, IsUplift As Boolean, IsFloor As Boolean) As WindPress
+    ReadOnly Property qi(NegativeGCPi As Boolean) As WindPress
 
 End Interface

@@ -22,4 +22,5 @@ Public Interface ICC_HiRiseSimplified
     Function Pressure(PressureSubscript As String, Zone As String, Area As Units.Area, IsUplift As Boolean, IsParapet As Boolean, Optional PressureVariable As String = Nothing) As WindPress
     Function Ptable(PressureSubscript As String, Zone As String, Area As Units.Area, IsUplift As Boolean, IsParapet As Boolean) As WindPress
     Function FOH(Zone As String) As Units.Dimensionless
+    Function CalculatePressures(Zone As String, Optional Ht As Double = 0) As List(Of Double)
 End Interface

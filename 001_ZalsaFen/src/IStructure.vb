@@ -4,7 +4,7 @@ Imports ZalsaDex.Units
 ''' A structure that also provides panels, input echo, file I/O and its elevation list.
 ''' </summary>
 Public Interface IStructure
-    Inherits IStructureBase
+    Inherits IStructureBase, IUserInput, IUserControl
     'Properties & Functions
 
     'Common Input, Output & Files

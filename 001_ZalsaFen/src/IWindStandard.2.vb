@@ -35,7 +35,7 @@ Public Interface IWindStandard
     ''' An HtOverride of 0 is the default argument.
     ''' </summary>
     Function Calc_a(Optional HtOverride As Double = 0) As Entries
-    Function MinimumPressure(IsRoof As Boolean) As Double
+    Function MinimumPressure(Optional IsRoof As Boolean = False) As Double
     Function Calc_Const() As Parameter
     Function Calc_I(Optional Output As ClsOutput_Collection = Nothing) As Double
     Function TopographicCalculations() As ClsOutput_Collection
@@ -65,13 +65,13 @@ Public Interface IWindStandard
     ''' </summary>
     Function Kd(Optional IsCC As Boolean = True, Optional Zone As String = "") As Parameter
     Function Ke() As Parameter
-    Function Qh(IsCh28 As Boolean) As Parameter
-    Function Qh1(IsCh28 As Boolean) As Parameter
+    Function Qh(Optional IsCh28 As Boolean = False) As Parameter
+    Function Qh1(Optional IsCh28 As Boolean = False) As Parameter
     ''' <summary>
     ''' Takes the same arguments as Qz1. This one returns a Parameter, and Qz1 returns a bare
     ''' WindPress.
     ''' </summary>
-    Function Qz(useQh As Boolean, elev As Double, specialExposureBCriteria As Boolean, Optional qzvar As String = "") As Parameter
+    Function Qz(Optional useQh As Boolean = False, Optional elev As Double = 0, Optional specialExposureBCriteria As Boolean = False, Optional qzvar As String = "") As Parameter
     Function Qz1(useQh As Boolean, elev As Double, specialExposureBCriteria As Boolean, Optional qzvar As String = "") As WindPress
     Function Qp(IsCh28 As Boolean) As Parameter
     Function Qi_neg() As Parameter
@@ -110,9 +110,9 @@ Public Interface IWindStandard
                            Optional IsParapet As Boolean = False,
                            Optional ByRef ParameterCol As Entries = Nothing) As ClsOutput_Collection
     ''' <summary>
-    ''' useKh and specialExposureBCriteria are required. Z_AboveBldgBottom defaults to 0.
+    ''' useKh and specialExposureBCriteria default to False. Z_AboveBldgBottom defaults to 0.
     ''' </summary>
-    Function Kz(useKh As Boolean, specialExposureBCriteria As Boolean, Optional Z_AboveBldgBottom As Double = 0, Optional RefKzTable As String = "") As Parameter
+    Function Kz(Optional useKh As Boolean = False, Optional specialExposureBCriteria As Boolean = False, Optional Z_AboveBldgBottom As Double = 0, Optional RefKzTable As String = "") As Parameter
     Function Kzt(z_struc As Double) As Parameter
     Function U() As Double
     Function K1Value() As Double
@@ -146,13 +146,15 @@ Public Interface IWindStandard
     ''' Bracketed because Structure is a Visual Basic keyword.
     ''' </summary>
     ReadOnly Property [Structure] As IStructure
+    Property Building As ClsBuilding
+    ReadOnly Property ActiveBuilding As ClsBuilding
     Property CCAnalysis As ICCAnalysis
     Property CCSettings As ClsCCSettings
     ''' <summary>
     ''' The label strings and ColumnQty are optional and default to Nothing, except Fstr, which
     ''' defaults to "F".
     ''' </summary>
-    Function ForceOther(Elev As Double, Cf As Double, Af As Double, IsSolidSign As Boolean,
+    Function ForceOther(Elev As Double, Cf As Double, Af As Double, Optional IsSolidSign As Boolean = False,
                         Optional Fstr As String = "F",
                         Optional Cfstr As String = Nothing,
                         Optional Afstr As String = Nothing,

@@ -9,6 +9,7 @@ Partial Public Class A722_MWFRS_SolarGround
     ''' </summary>
     Private ReadOnly FigStatic As A722_MWFRS_Fig29_4_10
     Private ReadOnly FigDynamic As A722_MWFRS_Fig29_4_11
+    Private ReadOnly SolarGround As ClsSolarGround
 
     Public Sub New(_SolarGround As ClsSolarGround)
         SolarGround = _SolarGround

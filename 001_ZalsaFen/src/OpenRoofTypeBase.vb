@@ -79,6 +79,10 @@ Partial Public MustInherit Class OpenRoofTypeBase
         End Set
     End Property
     Private _H As Double = 20
+    Public Function Ht(Optional Output As ClsOutput_Collection = Nothing) As Double Implements IRoofTypeBase.Ht
+        Output?.Add("h", "Mean Roof Height", H, "ENGLISH", PublicUnits.Unit.Length.Ft_m_3places)
+        Return H
+    End Function
     Public Property HUI As New UIEntry(Me, NameOf(H), PublicConst.UITypes.TextBox, Unit.Length.Ft_m_3places, "H", "Mean Roof Height from Grade to Mid-Elevation of Roof", NameOf(HUI)) _
         With {.Col0Color = Brushes.LightCoral, .Description = "Mean Roof Height", .SetEnable = Function(x As OpenRoofTypeBase) x.HtEntry = "Mean"}
 

@@ -19,6 +19,7 @@ Public Structure StructureTypes
 End Structure
 
 Public Enum WidthSlopeType
+    Eht_Rht = 0
     Gabled = 1
     Monoslope = 2
     Mansard = 3

@@ -11,11 +11,11 @@ Public Class RiskType
     ''' <summary>
     ''' Gets or sets the name.
     ''' </summary>
-    Public Property Name As String Implements IGridImageSelectionItem.Name
+    Public Property Name As String
     ''' <summary>
     ''' Gets or sets the tool tip.
     ''' </summary>
-    Public Property ToolTip As String Implements IGridImageSelectionItem.ToolTip
+    Public Property ToolTip As String
     ''' <summary>
     ''' Each subclass constructor builds this from its own Name and ToolTip. It supplies the text,
     ''' tooltip and image of the selectable tile.

@@ -305,7 +305,7 @@ Public MustInherit Class CC_Anal_Base
             }
             ' The overhang note is left out for Ch 30 Pt 4.
             If CCType.NotIn("Ch 30 Pt 4") Then
-                If ASCE?.Building?.Overhangs IsNot Nothing AndAlso ASCE.Building.Overhangs.Is_Overhang And ASCE.CCSettings.CCSummaryOH Then AL.Add(New Parameter($"{Overhang.Section}", $"Overhang pressures calculated per {Overhang.Section}"))
+                If ASCE?.Building?.Overhangs IsNot Nothing AndAlso ASCE.Building.Overhangs.Is_Overhang And ASCE.CCSettings.CCSummaryOH Then AL.Add(New Parameter($"{ZalsaDex.Ref.Ch30.Overhang.Section}", $"Overhang pressures calculated per {ZalsaDex.Ref.Ch30.Overhang.Section}"))
             End If
             Select Case CCBasis
                 Case CCBases.LowRise : AL.AddRange(CCLowRise.SpecialNotesIEntry)

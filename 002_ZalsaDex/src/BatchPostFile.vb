@@ -373,7 +373,7 @@ Public Class BatchPostFile
             Return {ExcludedDuplicatesUI, ExcludedUniquesUI, ExcludedInputsUI, ExcludedOutputsUI, Percentage, Difference, RefreshAllUI, SummaryReportUI, HidePassing, CheckOldUI}
         End Get
     End Property
-    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Excluded Keywords", "Excluded Keywords", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

@@ -40,7 +40,7 @@ Public Class BatchPostKeyEntryCol
     End Sub
 
     Private _FailQty As Integer = -1
-    Public ReadOnly Property FailQty() As Integer Implements IUserInputs.FailQty
+    Public ReadOnly Property FailQty() As Integer
         Get
             _FailQty = -1
             If _FailQty = -1 Then
@@ -72,7 +72,7 @@ Public Class BatchPostKeyEntryCol
     End Sub
 
     Private _ResultsSummary As String = Nothing
-    Public ReadOnly Property ResultsSummary As String Implements IUserInputs.ResultsSummary
+    Public ReadOnly Property ResultsSummary As String
         Get
 
             '-----Get Pass/Fail summary

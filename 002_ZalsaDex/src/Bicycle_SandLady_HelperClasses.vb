@@ -1,7 +1,6 @@
 Imports Devdept.Eyeshot.Entities
 
-<Serializable>
-Public Class ClsGuyLug
+Partial Public Class ClsGuyLug
     Inherits ZalsaDex.StackAttachDiscrete
     Implements IUserInput
 

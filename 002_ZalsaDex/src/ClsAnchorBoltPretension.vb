@@ -92,12 +92,12 @@ Public Class ClsAnchorBoltPretension
 		End Get
 	End Property
 
-	Public ReadOnly Property InputEcho As ClsOutput_Collection Implements IOutputBuilder.InputEcho
+	Public ReadOnly Property InputEcho As ClsOutput_Collection
 		Get
 			Return InputEchoBuilder.Standard(Me, Header:="Anchor Bolt Pretension:")
 		End Get
 	End Property
-	Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IOutputBuilder.Help
+	Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
 		Get
 			Dim output As New ClsOutput_Collection
 

@@ -1,6 +1,5 @@
-Imports Units
+Imports ZalsaDex.Units
 
-<Serializable>
 Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput, IStackWeight, IWindArea, IInputEcho

@@ -7,7 +7,6 @@ Imports ZalsaDex.Units.Length
 Imports ZalsaDex.Units.Stress
 Imports System.ComponentModel
 
-<Serializable>
 Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput

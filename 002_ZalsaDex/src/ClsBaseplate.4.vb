@@ -1,4 +1,4 @@
-<Serializable()> Partial Public Class ClsBaseplate
+Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput, IStackWeight, IWindArea, IInputEcho
 

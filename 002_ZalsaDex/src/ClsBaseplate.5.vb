@@ -4,7 +4,6 @@ Imports devDept.Geometry
 Imports ZalsaDex.ClsConst
 Imports ZalsaDex.PublicUnits.Unit.Length
 
-<Serializable>
 Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput

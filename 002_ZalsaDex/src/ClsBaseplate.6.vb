@@ -3,7 +3,7 @@ Imports devDept.Eyeshot
 Imports devDept.Eyeshot.Entities
 Imports devDept.Geometry
 
-<Serializable> Partial Public Class ClsBaseplate : Inherits ClsSupportBase : Implements IUserInput, IStackWeight, IWindArea, IInputEcho
+Partial Public Class ClsBaseplate : Inherits ClsSupportBase : Implements IUserInput, IStackWeight, IWindArea, IInputEcho
 
 
 #Region "EyeShot Drawings"

@@ -3,7 +3,7 @@ Imports ZalsaDex.Units.Length
 Imports ZalsaDex.Reports.Add
 Imports ZalsaDex.Units.TypeOfLengthUnit
 
-<Serializable> Partial Public Class ClsBaseplate
+Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput, IStackWeight, IWindArea, IInputEcho
 

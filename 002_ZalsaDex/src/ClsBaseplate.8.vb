@@ -1,6 +1,6 @@
 Imports ZalsaDex.PublicUnits
 
-<Serializable()> Partial Public Class ClsBaseplate
+Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput, IStackWeight, IWindArea, IInputEcho
 

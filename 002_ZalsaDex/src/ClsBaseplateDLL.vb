@@ -1,7 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Media
 
-<Serializable>
 Partial Public Class ClsBaseplate
     Inherits ClsSupportBase
     Implements IUserInput

@@ -233,7 +233,7 @@ Imports System.Windows
         End Get
     End Property
 
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, $"Bolt Material Lookup", $"Bolt Material Lookup", "",
                 $"This is a lookup tool that allows the user to select a bolt material from the Valretro database.  If the material does not exist in the database, then the user can find a 'similar' material and then select the option to 'Manually Specify Material' and enter the material description and properties manually.",

@@ -218,6 +218,26 @@ Public Class ClsBreach
 #Region "Vertical and Circumferential Stiffeners"
     Public Property VStiff As Stiffener
     Public Property CStiff As Stiffener
+    Public Property Index As Integer
+    Public Property VStiff_Dist_Beside_Opening As Units.Length
+    Public Property VStiff_Ext_Above_Opening As Units.Length
+    Public Property VStiff_Ext_Below_Opening As Units.Length
+    Public Property CStiff_Above_Opening As Units.Length
+    Public Property CStiff_Below_Opening As Units.Length
+    Public Property ASD As Units.Boolean
+    Private TOCLevel, LoadNum As Integer
+    Private Config As ClsConfig
+    Private Worst_Cases As ClsWorstCase_Collection
+    Private ReadOnly Property VerticalStiffDescription As String
+        Get
+            Return VStiff.TitlePrefix
+        End Get
+    End Property
+    Private ReadOnly Property CircumferentialStiffDescription As String
+        Get
+            Return CStiff.TitlePrefix
+        End Get
+    End Property
     ''' <summary>
     ''' For a FLAT ring, the carry check uses a clone switched to Custom: the flat bar plus an
     ''' effective shell strip above and below the ring. The strip above is 8·Tc. The strip below is

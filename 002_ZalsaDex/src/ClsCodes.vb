@@ -850,7 +850,7 @@ Partial Public Class ClsCodes
   ''' Uses new, unconfigured instances of each code class, so the help covers every code regardless
   ''' of the current selection and leaves this instance's inputs untouched.
   ''' </summary>
-  Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+  Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
     Get
       Dim Out As New ClsOutput_Collection
       Out.AddHdr(TOCLevel, "Design Standards", "Design Standards", , , HeaderTextHorizontalAlignment)

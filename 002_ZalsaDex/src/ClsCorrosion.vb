@@ -182,7 +182,7 @@ Public Class ClsCorrosion : Inherits WPFNotificationsBaseRiser : Implements IUse
     ''' <summary>
     ''' Get the help for the inputs
     ''' </summary>
-    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Corrosion Allowance", "Corrosion Allowance", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

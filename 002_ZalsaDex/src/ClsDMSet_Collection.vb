@@ -47,7 +47,7 @@ Public Class ClsDMSet_Collection
         RaisePropertyChanged("SaveToolTips")
 
     End Sub
-    Sub FileIO(ByVal prefix As String) Implements IUserInputs.FileIO
+    Sub FileIO(ByVal prefix As String)
         ValretroFileIO.FileIOCollection(Me, prefix & "_Deadmen_", "Count", "_", 0)
     End Sub
 

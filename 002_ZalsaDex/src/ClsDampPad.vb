@@ -79,7 +79,7 @@ Partial Public Class ClsDampPad
             Return {Pad_ThkUI, Wash_ThkUI, Level_ThkUI}
         End Get
     End Property
-    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim HelpText As New ClsOutput_Collection
             HelpText.AddLineMulti("A damping pad is a special damping element that is placed under the baseplate, and then there is a damping washer placed under each steel washer.  These two damping elements work in conjunction to dissipate energy in the stack and increase inherent structural damping.  Valretro Sells damping pads, and the typical thickness used is 1 in [25 mm] for both the damping pad and the damping washer.")

@@ -134,7 +134,7 @@ Public Class ClsDeadman : Inherits WPFNotificationsBaseRiser
 
     End Sub
 
-    Public ReadOnly Property UserInput As IEnumerable(Of PLUSMaterials.IEntry) Implements IUserInput.UserInput
+    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return {ElevationUI, RadiusUI, OrientationUI, SpringsUI}
         End Get

@@ -91,7 +91,7 @@ Public Class ClsDefl_Criteria
 #End Region
 
 #Region "Help"
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Deflection Criteria", "Deflection Criteria", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

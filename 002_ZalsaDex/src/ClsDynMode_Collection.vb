@@ -1,6 +1,6 @@
 Imports devDept.Eyeshot.Translators
 Imports System.Windows
-Imports PublicUnits
+Imports ZalsaDex.PublicUnits
 
 ''' <summary>
 ''' Modes of a structure, possibly across several configurations, with the lookups and the

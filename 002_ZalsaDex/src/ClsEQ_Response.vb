@@ -1,4 +1,4 @@
-Imports PublicUnits
+Imports ZalsaDex.PublicUnits
 Imports ExtensionsLibrary
 Imports MonitorAndCreateDocs
 
@@ -52,7 +52,7 @@ Public Class ClsEQ_Response
     Public Property AccelerationUI As UIEntry = New UIEntry(Me, NameOf(Acceleration), PublicConst.UITypes.DoubleU, Unit.Acceleration.Gs, "Acceleration", "Enter the acceleration that is associated with the period.  The units of acceleration are a fractional g force, where a value of 1 would correspond to 1 g where the full gravity load is acting horizontally.", NameOf(AccelerationUI))
 
 
-    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return {PeriodUI, AccelerationUI}
 

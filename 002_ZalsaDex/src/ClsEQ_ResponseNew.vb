@@ -1,7 +1,7 @@
 <Serializable> Public Class ClsEQ_ResponseNew : Inherits EQBase
   Implements IUserInput
   Implements ISeismicStandard
-  Public Property EQResponse As String Implements IUserInput.Summary
+  Public Property EQResponse As String
     Get
       ' For example, three entries give "3 Entries", and an empty list gives "0 Entries".
       If EQResponseList.HasItems Then Return $"{EQResponseList.Count} Entries" Else Return "0 Entries"
@@ -13,14 +13,14 @@
     End Set
   End Property
 
-  Public Property EQResponseUI As UIButton Implements IUserInput.UIForEdit
+  Public Property EQResponseUI As UIButton
   Sub EQResponseClick()
     WPFUserInputDG.Edit(EQResponseList, "Response Spectrum", 950, 450)
     ' This re-validates after the grid edit, so errors reflect the edited entries.
     Validate()
   End Sub
-  Public Property Title As String Implements IUserInput.SummaryHeader
-  Public Property TitleUI As UIEntry Implements IUserInput.HeaderForEdit
+  Public Property Title As String
+  Public Property TitleUI As UIEntry
   Public Property EQResponseList As ClsEQ_Response_Collection
   Private _VerticalAccel As Double
   Public Overridable Property VerticalAccel As Double

@@ -12,8 +12,8 @@ Public Class ClsEQ_Response_Collection
     Property SeismicLoads As New ClsMembJointLoad_Collection
     Property SeismicLoadsVertical As New ClsMembJointLoad_Collection
 
-    Public Property Fac_Live As Double Implements IUserInputs.Fac_Live 'If Live Loads are Included with Damping Response Spectrum, this factor should be >0.0
-    Public Property Fac_Oper As Double Implements IUserInputs.Fac_Oper 'Does Not Apply to Seismic Loads
+    Public Property Fac_Live As Double 'If Live Loads are Included with Damping Response Spectrum, this factor should be >0.0
+    Public Property Fac_Oper As Double 'Does Not Apply to Seismic Loads
     Public Property VerticalAccel As Double 'as fraction of gravity
 
 

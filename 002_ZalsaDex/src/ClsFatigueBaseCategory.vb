@@ -7,7 +7,7 @@ Imports System.Windows
 ''' </summary>
 <Serializable> Public Class ClsCICINDCategory_Collection
     Inherits WPFNotificationsCollectionBase(Of ClsCICINDCategory)
-    Implements IUserInputs
+    Implements IUserInputs, IOutputCollection
     Sub New()
         ' The list may not be left empty.
         OneItemRequired = True
@@ -15,7 +15,7 @@ Imports System.Windows
     ''' <summary>
     ''' Help text comes from a fresh entry, so it never depends on the rows in the list.
     ''' </summary>
-    Public Overloads ReadOnly Property HelpOutput As ClsOutput_Collection Implements IUserInputs.HelpOutput
+    Public Overloads ReadOnly Property HelpOutput As ClsOutput_Collection
         Get
             Dim Entry As New ClsCICINDCategory
             Return Entry.HelpOutput
@@ -144,7 +144,7 @@ End Class
             Return New IEntry() {ElevUI, CategoryUI}
         End Get
     End Property
-    Public ReadOnly Property HelpOutput As ClsOutput_Collection Implements IHelp.HelpOutput
+    Public ReadOnly Property HelpOutput As ClsOutput_Collection
         Get
             With New ClsFatigue_CICIND10
                 Dim help As New ClsOutput_Collection
@@ -155,7 +155,7 @@ End Class
             End With
         End Get
     End Property
-    Public Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
+    Public Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             With New ClsFatigue_CICIND10
                 Return HelpBuilders.HelpBuilder.Standard(UserInput, "  Fatigue Code:  CICIND Fatigue Category", "CICIND Fatigue Category", "", "", HelpOutput, TOCLevel, HeaderTextHorizontalAlignment)

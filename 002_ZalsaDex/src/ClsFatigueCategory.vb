@@ -6,11 +6,11 @@ Imports System.Windows
 ''' </summary>
 <Serializable> Public Class ClsFatigueCategory_Collection
     Inherits WPFNotificationsCollectionBase(Of ClsFatigueCategory)
-    Implements IUserInputs
+    Implements IUserInputs, IOutputCollection
     ''' <summary>
     ''' Help text comes from a fresh entry, so it never depends on the rows in the list.
     ''' </summary>
-    Public ReadOnly Property HelpOutput As ClsOutput_Collection Implements IUserInputs.HelpOutput
+    Public ReadOnly Property HelpOutput As ClsOutput_Collection
         Get
             Dim Entry As New ClsFatigueCategory
             Return Entry.HelpOutput
@@ -142,7 +142,7 @@ End Class
             Return New IEntry() {ElevationUI, CategoryUI}
         End Get
     End Property
-    Public ReadOnly Property HelpOutput As ClsOutput_Collection Implements IHelp.HelpOutput
+    Public ReadOnly Property HelpOutput As ClsOutput_Collection
         Get
             With New ClsFatigue_Euro
                 Dim help As New ClsOutput_Collection
@@ -154,7 +154,7 @@ End Class
             End With
         End Get
     End Property
-    Public Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
+    Public Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Euro Fatigue Category", "Euro Fatigue Category", "", "The fatigue category is an indication of the fatigue strength of the regions of the stack that are used to determine the fatigue life of the stack.", HelpOutput, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

@@ -25,7 +25,7 @@ Public Class ClsFatigue_AISC36010
         End Set
     End Property
     Private _Elevation As Double
-    Public Property ElevUI As UIEntry Implements IElevation.ElevUI
+    Public Property ElevUI As UIEntry
 
     'AISC 360-10 CATEGORY DROPDOWN
     Public ReadOnly Property CategoryList As List(Of String)
@@ -289,7 +289,7 @@ Public Class ClsFatigue_AISC36010
     '=========================================================================================================================================================================
     '   CLONE, FILE IO
     '=========================================================================================================================================================================
-    Public Function Clone() As ClsFatigue_AISC36010 Implements IElevation.Clone
+    Public Function Clone() As ClsFatigue_AISC36010
         Dim Cln As New ClsFatigue_AISC36010
         Cln.Elevation = Elevation
         ' Category is copied before Cf and Fth, so the copied values replace the ones set by the

@@ -53,7 +53,7 @@ Public Class ClsFatigue_AISC36010_Collection
 
 
 #Region " Help "
-    ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             ' Help text comes from a fresh default item, so it does not depend on the entered
             ' data.

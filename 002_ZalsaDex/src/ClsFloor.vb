@@ -314,7 +314,7 @@ Public Class ClsFloor
         Set(value As Double)
         End Set
     End Property
-    Public Overrides Property ElevUI As UIEntry Implements IElevationEntities.ElevUI
+    Public Overrides Property ElevUI As UIEntry
 
     ''' <summary>
     ''' Vertical extent below Elevation, in feet. With a 10 ft ID: a flat plate at 5° drops 10·tan
@@ -1004,7 +1004,7 @@ Public Class ClsFloor
     Public Overrides Function Edit() As Boolean
         Return WPFUserInputEyeshot.Edit(Me, "Stack Floor", 0.35, 1500, 950, "Parameters", "Description", "Value", "Units", True, True, True, True, True)
     End Function
-    Public Overrides ReadOnly Property ElevationEntities As ElevationEntities Implements IElevationEntities.ElevationEntities
+    Public Overrides ReadOnly Property ElevationEntities As ElevationEntities Implements IElevationEntities.Entities
         Get
             If Not FloorType.IsEqual("None") Then
                 Return New ElevationEntities From {New ElevationEntity(Elevation, "Floor", "Elevation Floor")}

@@ -98,7 +98,7 @@ Public Class ClsGenAttachConc
         ValidateParent()
         DisableValidation = False
     End Sub
-    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
             ' AreaTotal is the wind field entered here; the per-length Area is left out because it
             ' is only derived. The same list feeds the help text below.

@@ -96,7 +96,7 @@ Public Class ClsGenAttachUni
         ValidateParent()
         DisableValidation = False
     End Sub
-    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
             ' AreaTotal follows Area because it is computed from it. The same list feeds the help
             ' text below.

@@ -1,7 +1,7 @@
 Imports MathNet.Numerics
 Imports devDept.Eyeshot.Translators
 
-<Serializable()> Partial Public Class ClsGuyLug : Inherits StackAttachDiscrete : Implements IUserInput
+Partial Public Class ClsGuyLug : Inherits StackAttachDiscrete : Implements IUserInput
 
 #Region "Entities Sub for Guy Lug Attachment"
 

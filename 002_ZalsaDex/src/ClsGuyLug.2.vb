@@ -7,16 +7,12 @@ Imports ZalsaDex.clsFyFu
 Imports ZalsaDex.Elev_Supt
 Imports ZalsaDex.PublicUnits
 
-<Serializable()> Partial Public Class ClsGuyLug
+Partial Public Class ClsGuyLug
     Inherits StackAttachDiscrete
     Implements IUserInput
 
-    Public Sub New()
-        MyBase.New()
-    End Sub
 
-
-    Public ReadOnly Property RadiusCtrStackToHole(StackOD As Double) As Double Implements IUserInput.RadiusCtrStackToHole
+    Public ReadOnly Property RadiusCtrStackToHole(StackOD As Double) As Double
         Get
 
             ' Lug sizes are in inches and are divided by 12, so StackOD is expected in feet.

@@ -6,7 +6,6 @@ Imports devDept.Eyeshot.Entities
 Imports System.Windows
 Imports ZalsaDex.Utility.Entry
 
-<Serializable>
 Partial Public Class ClsGuyLug
     Inherits StackAttachDiscrete
     Implements IUserInput
@@ -24,14 +23,6 @@ Partial Public Class ClsGuyLug
     Public Chg_Viewport_DrawPart As New ClsEntityChange_Collection
 
 #Region "Input"
-    Property GuyLugType As String 'Type of Lug Configuration
-        Get
-            Return _GuyLugType
-        End Get
-        Set(value As String)
-            _GuyLugType = value
-        End Set
-    End Property
     ''' <summary>
     ''' The default "None" hides every field on this screen except the type selector.
     ''' </summary>
@@ -51,7 +42,6 @@ Partial Public Class ClsGuyLug
     ''' </summary>
     Public Property GuyLugTypeUi As UIDropDown = New UIDropDown(Me, "GuyLugType", "Type", "Select the Type of Guy Lug.  A 'Single' is a guy lug with a single stiffening ring at the top and Double is a ring with stiffening rings above and below the lug.  Generally if the loads are high, or the shell diameter is large and thickness small, then the double is more common.  If you do not intend to use stiffening rings, or in the case of the single guy lug a reinforcement band, then select the style of lug you want and then enter zero for the components you don't want (i.e. Stiffening ring).  When you perform the analysis you will then be able to determine if you can make the design work with the removed components by looking at the stress results. ", "GuyLugTypeUi") With {.Description = "Guy Lug Type", .BindItemSource = "GuyLugTypeList"}
 
-    Property GuyType As String 'Type of Cable - Strand or Rope
     Public Property GuyTypeUi As UIString = New UIString(Me, "GuyType", "GuyType", "Type of guy wire being used, 'Rope' (Wire Rope) or 'Strand' (Structural Bridge Strand).  The spelter dimensions are different for a 'Rope' than they are for 'Strand'", "GuyTypeUi") With {.Description = "Type of Guy Wire", .SetVisibility = Function(x) x.GuyLugType <> "None"}
 
     ''' <summary>
@@ -85,15 +75,6 @@ Partial Public Class ClsGuyLug
     Public Property JawDepth As New Length(Me, "JawDepth", "Hardware Jaw Depth", "The jaw depth of the hardware attached to the guy lug, which is used to check the lug radius to make sure there is clearance.", Sign.UnSigned, "JawDepth") With {.SetEnable = Function(x) x.HardwareOverride, .SetVisibility = Function(x) x.GuyHardware?.StackTermination <> "Custom" AndAlso x.GuyLugType <> "None", .Col0Color = ColorHardware, .BaseOverride = "JawDepthBaseValue"}
 
     Public StandardText As String = "Standard"
-    Public Sub GetStandard()
-        ' Only Yes loads the standard dimensions. No and Cancel both leave the current values as
-        ' they are. The prompt shows the guy wire diameter that GuyWireDia reads from the parent
-        ' guy set.
-        Dim standard As Boolean = MessageBox.Show(MainWin, $"Are you sure you want to get the standard dimensions for the {GuyLugType} guy lug with a {Homogenous.NumberToLengthString(GuyWireDia.Value_Inch, DimensionSystem.US, B16_11_in, Unit.Length.From((1 + B16_11_in)).EnterUnit, 4, True)} guy wire?", "Get Standard Dimensions", MessageBoxButton.YesNoCancel) = MessageBoxResult.Yes
-        ' Runs only after the user confirms. The current lug dimensions are not kept once the user
-        ' answers Yes.
-        If standard = True Then Me.DefaultsS
-    End Sub
     ''' <summary>
     ''' Shown only for "Single" or "Double". The same test gates the settings button and the shared
     ''' lug dimensions.
@@ -101,18 +82,6 @@ Partial Public Class ClsGuyLug
     Public Property StandardUI As UIButton = New UIButton(Me, "StandardText", "Standard", "Load the standard values for the lug dimensions based upon the guy wire type and guy wire diameter.  These are just standard dimensions that may need modifications based upon the stresses that are calculated.", "StandardUI") With {.ClickMethod = AddressOf GetStandard, .Description = "Click Button to Retrieve Standard Dimensions", .SetVisibility = Function(x) x.GuyLugType.In({"Single", "Double"})}
 
     Public GuySettingsBtn As String = "Settings"
-    Public Sub GuySettingsBtnMethod()
-        Try
-            ' Any failure while building or showing the settings dialog is caught here, so the
-            ' dialog simply does not appear.
-            Dim win2 As New winSettings(Parents.FindOwnerWindow(Me), Me.CheckGuyLug.GuySettings, "Guy Wire Settings")
-            win2.ShowDialog()
-        Catch ex As Exception
-            ' Only the stack trace is logged. The exception message is not recorded and nothing is
-            ' shown to the user.
-            EventLogErrors.AddCatchWOccured(ex.StackTrace)
-        End Try
-    End Sub
     Public Property GuySettingsBtnUI As UIButton = New UIButton(Me, "GuySettingsBtn", "Settings", "Settings used for checking guy wires and hardware.  The parameters used in the dimensional checks to make sure the hardware will fit on the guy lug are included in this form.", "GuySettingsBtnUI") With {.ClickMethod = AddressOf GuySettingsBtnMethod, .Description = "Click Button to Retrieve Settings", .SetVisibility = Function(x) x.GuyLugType.In({"Single", "Double"})}
 
     ''' <summary>

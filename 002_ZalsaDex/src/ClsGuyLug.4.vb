@@ -5,7 +5,6 @@ Imports System.Xml.Serialization
 ''' <summary>
 ''' Define the User Input Data to define an individual Guy Lug. 
 '''</summary>
-<Serializable>
 Partial Public Class ClsGuyLug : Inherits StackAttachDiscrete : Implements IUserInput
 
     Private Sub Defaults()
@@ -16,7 +15,6 @@ Partial Public Class ClsGuyLug : Inherits StackAttachDiscrete : Implements IUser
     End Sub
 
 #Region "Properties & Fields - Non-Serialized"
-    <XmlIgnore> <Browsable(False)> Public Property Fuw As New US_KSI(105.300, 70.000, False)
 
     Public Overrides Sub FileIO(prefix As String)
         ' The suffix keeps these keys apart from those of other attachments sharing the same

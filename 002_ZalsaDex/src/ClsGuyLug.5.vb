@@ -10,7 +10,6 @@ Imports ZalsaDex.PublicUnits
 Imports ZalsaDex.PublicUnits.Unit
 
 
-<Serializable()>
 Partial Public Class ClsGuyLug
     Inherits StackAttachDiscrete
     Implements IUserInput

@@ -5,7 +5,7 @@ Imports System.Windows.TextWrapping
 Imports System.Windows.FontStyle
 Imports devDept.Geometry
 
-<Serializable()> Partial Public Class ClsGuyLug
+Partial Public Class ClsGuyLug
     Inherits StackAttachDiscrete
     Implements IUserInput
 

@@ -3,7 +3,7 @@ Imports System.Windows.Media
 Imports ZalsaDex.General
 Imports ZalsaDex.PublicUnits
 
-<Serializable()> Partial Public Class ClsGuyLug
+Partial Public Class ClsGuyLug
     Inherits StackAttachDiscrete
     Implements IUserInput
 

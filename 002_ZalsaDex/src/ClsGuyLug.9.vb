@@ -5,7 +5,6 @@ Imports devDept.Geometry
 ''' <summary>
 ''' Guy Lug
 ''' </summary>
-<Serializable>
 Partial Public Class ClsGuyLug
     Inherits StackAttachDiscrete
     Implements IUserInput

@@ -1,6 +1,6 @@
 Imports System.Math
 Imports System.Windows
-Imports HelpBuilders
+Imports ZalsaDex.HelpBuilders
 Imports Ookii.Dialogs.Wpf
 
 <Serializable>
@@ -15,9 +15,7 @@ Partial Public Class ClsGuyLug
         End Get
     End Property
 
-    Private Property Chg_Viewport As ClsEntityChange_Collection
 
-    Public Property Chg_Viewport_DrawPart As ClsEntityChange_Collection
 
     Public Property IsDisableGuyLug As Boolean
 
@@ -33,11 +31,6 @@ Partial Public Class ClsGuyLug
     End Property
 
 
-    Public ReadOnly Property GuyLugTypeList As IEnumerable(Of String)
-        Get
-            Return {"None", "Single", "Double"}
-        End Get
-    End Property
 
     Public Property GuyLugType As String
         Set(value As String)
@@ -50,7 +43,6 @@ Partial Public Class ClsGuyLug
         End Get
     End Property
 
-    Public Property GuyLugTypeUi As UIDropDown
 
     Public ReadOnly Property Single_Visibility() As Visibility
         Get
@@ -79,14 +71,10 @@ Partial Public Class ClsGuyLug
         End Get
     End Property
 
-    Public Property GuyTypeUi As UIString
 
 
-    Public Overrides Property ElevUI As UIEntry
 
-    Public Property GuyWireDia As Units.Length
 
-    Public Property HardwareOverride As Units.Boolean
 
     Dim _PinDiaBaseValue As Double
 
@@ -108,7 +96,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property PinDia As Units.Length
 
     Dim _JawWidthBaseValue As Double
 
@@ -125,7 +112,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property JawWidth As Units.Length
 
     Dim _JawDepthBaseValue As Double
 
@@ -142,14 +128,12 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property JawDepth As Units.Length
 
 
 #End Region
 
 #Region "Standard Values"
 
-    Public Property StandardText As String
 
     Private Sub GetStandard()
         ' Only Yes overwrites. No, Cancel or closing the box leave every value as it is.
@@ -159,13 +143,11 @@ Partial Public Class ClsGuyLug
         End If
     End Sub
 
-    Public Property StandardUI As UIButton
 
 #End Region
 
 #Region "Guywire System Settings"
 
-    Public Property GuySettingsBtn As String
 
     Private Sub GuySettingsBtnMethod()
         ' Validate runs only when the editor reports the edit was accepted.
@@ -174,15 +156,12 @@ Partial Public Class ClsGuyLug
         End If
     End Sub
 
-    Public Property GuySettingsBtnUI As UIButton
 
 #End Region
 
 #Region "Dimensions"
 
-    Public Property LugHt_H As Units.Length
 
-    Public Property DistStiffToHole_Hl As Units.Length
 
     Private Property RadiusDouble As Double
     Private Property RadiusSingle As Double
@@ -215,7 +194,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property Radius_R As Units.Length
 
     Private Property LugThkSingle As Double
     Private Property LugThkDouble As Double
@@ -239,7 +217,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property LugThkUi As UIEntry
 
     Private Property HoleDiaDouble As Double
     Private Property HoleDiaSingle As Double
@@ -265,7 +242,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property HoleDiaUi As UIEntry
 
 
     Private Property CheekThk As Double
@@ -282,7 +258,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property CheekThkUi As UIEntry
 
     Private Property CheekOdDouble As Double
     Private Property CheekOdSingle As Double
@@ -314,7 +289,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property CheekODUi As UIEntry
 
     Private Property StiffDepth As Double
 
@@ -330,7 +304,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property StiffDepthUi As UIEntry
 
     Private Property StiffThk As Double
 
@@ -344,7 +317,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property StiffThkTsUi As UIEntry
 
     Private Property WeldSingle As Double
     Private Property WeldDouble As Double
@@ -364,7 +336,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property WeldUi As UIEntry
 
     Private Property RadialDistToHole As Double
 
@@ -385,7 +356,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property RadialDistToHoleUi As UIEntry
 
     Private Property DistTopToHole As Double
 
@@ -401,7 +371,6 @@ Partial Public Class ClsGuyLug
             RaisePropertyChanged("CheekThk_Tp")
         End Set
     End Property
-    Public Property DistTopToHole_D As Units.Length
 
     Private Property StiffThkRt As Double
 
@@ -416,7 +385,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property StiffThkRtUi As UIEntry
 
     Private Property BandThk As Double
     Public Property BandThk_Rt1() As Double
@@ -430,7 +398,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property BandThkUi As UIEntry
 
     Private Property BandExt As Double
     Public Property BandExt_Rs() As Double
@@ -443,7 +410,6 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property BandExtUi As UIEntry
 
 #End Region
 
@@ -464,14 +430,11 @@ Partial Public Class ClsGuyLug
         End Set
     End Property
 
-    Public Property MaterialList As List(Of Object)
 
-    Public Property MaterialUi As UIDropDown
 
 #End Region
 
 
-    Public Property Fuw As Units.Stress
 
 
     Private Property GuySet As ClsGuySet
@@ -496,7 +459,6 @@ Partial Public Class ClsGuyLug
         End Get
     End Property
 
-    Public Property GuysPerSet As Double
 
 
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)

@@ -35,7 +35,7 @@ Partial Public Class ClsGuySet_Collection
     End Sub
 
 
-    Public Sub FileIO(prefix As String) Implements IUserInputs.FileIO
+    Public Sub FileIO(prefix As String)
 
         Dim GuySet_Num As Integer = 0
 

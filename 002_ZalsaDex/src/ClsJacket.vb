@@ -1,4 +1,4 @@
-Imports ValretroFileIO
+Imports ZalsaDex.ValretroFileIO
 Imports devDept.Eyeshot
 
 <Serializable> Public Class ClsJacket

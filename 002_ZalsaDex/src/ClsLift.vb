@@ -197,7 +197,7 @@ Partial Public Class ClsLift : Inherits WPFNotificationsBaseRiser : Implements I
 
         End Get
     End Property
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IHaveHelp.Help
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim AllHelp As New ClsOutput_Collection 'this is what will be returned. The main purpose of this function
             '... is to construct this object.

@@ -303,7 +303,7 @@ End Class
             Return {ElevationUI}
         End Get
     End Property
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements ICanHaveHelp.Help
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilder.Standard(UserInput, "Liner Guide", "Liner Guide Support", "", "The elevations were lateral support is provided for the liner from the structural shell (Windshield)", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
@@ -332,7 +332,7 @@ End Class
 <Serializable> Public Class LinerGuideCollection
     Inherits WPFNotificationsCollectionBase(Of LinerGuide)
     Implements IUserInputs
-    Public ReadOnly Property ButtonText As String Implements IUserInputs.ButtonText
+    Public ReadOnly Property ButtonText As String
         Get
             Select Case Count
                 Case Is = 0

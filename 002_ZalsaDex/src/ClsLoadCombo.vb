@@ -530,7 +530,7 @@ Imports MathNet.Numerics.LinearAlgebra.Double
     ''' Builds the help text: the general notes first, then the generation, stress basis, save and
     ''' load sections. HelpBuilder adds the UserInput entries, each with its own description.
     ''' </summary>
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim Details As New ClsOutput_Collection
 

@@ -322,7 +322,7 @@ Public Class ClsMaterial
     End Property
 
 
-    Public ReadOnly Property InputEcho As ClsOutput_Collection Implements IUserInput.InputEcho
+    Public ReadOnly Property InputEcho As ClsOutput_Collection
         Get
             Dim Ech = New ClsOutput_Collection
             If [Override] Then

@@ -416,7 +416,7 @@ Public Class ClsNozzle
 #End Region
 
 #Region " UIEntries "
-    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
             ' Liners show a button for the per-riser orientations. A single nozzle shows its one
             ' angle.

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports devDept.Graphics
-Imports ValretroFileIO
+Imports ZalsaDex.ValretroFileIO
 Imports devDept.Geometry
 Imports devDept.Eyeshot.Entities
 Imports ZalsaDex.General

@@ -72,7 +72,7 @@ Imports ZalsaDex.Ref
 	''' Help for Orography
 	''' </summary>
 	Public ReadOnly Property Help(Optional TOCLevel As Integer = 0,
-								  Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+								  Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
 		Get
 			Dim RetHelp As New ClsOutput_Collection
 			RetHelp.AddLineMulti("Per EN 1991-1-4 the orography factor shall be taken as 1.0 unless otherwise specified in Section 4.3.3.", , , , , 105)

@@ -86,7 +86,7 @@ Public Class ClsPlateWasher
             Return {WasherTypeUI, Thickness, Diameter, Width, Length, HoleDia}
         End Get
     End Property
-    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim output As New ClsOutput_Collection
             output.AddLineMulti("A plate washer is used to spread the load from the head of the bolt over the bearing surface of the baseplate.  Since the washer hole can be slid over the bolt easily, the hole diameter is typically just slightly larger than the bolt diameter.  Typically the plate washers are rectangular, but in some special cases they are round.  Rectangular generally works better on a double anchor bolt chair because the length can be made wide enough so that the washer carries the load to each gusset.  ")

@@ -1,9 +1,9 @@
 Imports ZalsaDex.Ref
 Imports devDept.Geometry
-Imports ValretroFileIO
-Imports PublicConst
-Imports Units
-Imports PublicUnits
+Imports ZalsaDex.ValretroFileIO
+Imports ZalsaDex.PublicConst
+Imports ZalsaDex.Units
+Imports ZalsaDex.PublicUnits
 Imports ZalsaDex.ValretroFunctions
 Imports ZalsaDex.Extensions
 ''' <summary>

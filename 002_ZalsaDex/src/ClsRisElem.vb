@@ -1,7 +1,7 @@
 Imports MathNet.Numerics
 Imports ZalsaDex.Parents
-Imports PublicConst
-Imports PublicUnits.Unit
+Imports ZalsaDex.PublicConst
+Imports ZalsaDex.PublicUnits.Unit
 Imports ZalsaDex.Units
 Imports devDept.Serialization
 

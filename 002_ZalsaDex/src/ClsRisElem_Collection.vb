@@ -30,7 +30,7 @@
         End Get
     End Property
 
-    Public ReadOnly Property StackComponent As String Implements IStackWeight.StackComponent
+    Public ReadOnly Property StackComponent As String
         Get
             Return "Stack"
         End Get

@@ -428,7 +428,7 @@ Public Class ClsRisMatl
         End Get
     End Property
     Public ReadOnly Property Help(Optional TOCLevel As Integer = 0,
-                          Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+                          Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim OutputCol As New ClsOutput_Collection
             OutputCol.AddLineMulti("This form is used to enter the material for the stack.  Start at the top of the stack, and then work down.  The material at each level is assume to be the same from the elevation specified until the next material change or base is reached.  For example, entering the material:" & Environment.NewLine & Environment.NewLine & "100 ft   A-36" & Environment.NewLine & "50 ft   A-516-70" & Environment.NewLine & Environment.NewLine & "this will indicate that the A-36 material extends from 100 to 50, and then A-516-70 from 50 to the bottom of the stack.", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular, 105)

@@ -148,7 +148,7 @@ Public Class ClsSettings_Guy
         End If
     End Sub
 
-    Public ReadOnly Property InputEcho As ClsOutput_Collection Implements ICanHasInputEcho.InputEcho
+    Public ReadOnly Property InputEcho As ClsOutput_Collection
         Get
             ' Header     
             Dim myOutput As New ClsOutput_Collection

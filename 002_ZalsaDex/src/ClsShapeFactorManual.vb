@@ -9,7 +9,7 @@ Public Class ClsShapeFactorManual
     Private _Elevation As Double
     Private _RiserShapeFactor As Double
 
-    Public ReadOnly Property ElevationEnable As Boolean Implements IElevation.ElevationEnable
+    Public ReadOnly Property ElevationEnable As Boolean
         Get
             ' The first entry in the list cannot have its elevation edited.
             Return Not (Parent?.IndexOf(Me) = 0)
@@ -28,7 +28,7 @@ Public Class ClsShapeFactorManual
             Validate()
         End Set
     End Property
-    Public Property ElevationUI As UIEntry Implements IElevation.ElevationUI
+    Public Property ElevationUI As UIEntry
 
     Public Property RiserShapeFactor As Double
         Get
@@ -46,7 +46,7 @@ Public Class ClsShapeFactorManual
             Return {ElevationUI, RiserShapeFactorUI}
         End Get
     End Property
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = Nothing, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = Nothing, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(New ClsVerStiffManualOrientation, "Shape Factor Inputs", "Shape Factor Inputs", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

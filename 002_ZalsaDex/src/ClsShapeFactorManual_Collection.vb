@@ -20,7 +20,7 @@ Public Class ClsShapeFactorManual_Collection
         RaisePropertyChanged("SaveToolTips")
     End Sub
 
-    Public Sub FileIO(prefix As String) Implements IUserInputs.FileIO
+    Public Sub FileIO(prefix As String)
         If ValretroFileIO.ReadOrWrite = "READ" Then
             ' Clearing also drops the default item added by the constructor, so a count of 0
             ' leaves the collection empty.

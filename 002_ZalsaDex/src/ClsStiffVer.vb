@@ -2,12 +2,12 @@ Imports devDept.Eyeshot
 Imports devDept.Eyeshot.Entities
 Imports devDept.Geometry
 Imports Eyeshot_Extension
-Imports HelpBuilders
-Imports General
-Imports ValretroFileIO
-Imports Eyeshot_Methods
+Imports ZalsaDex.HelpBuilders
+Imports ZalsaDex.General
+Imports ZalsaDex.ValretroFileIO
+Imports ZalsaDex.Eyeshot_Methods
 Imports System.Windows
-Imports Extensions
+Imports ZalsaDex.Extensions
 Imports PublicFunctions
 Imports PublicFunctions.Angle
 Imports PublicFunctions.Area
@@ -35,7 +35,7 @@ Partial Public Class ClsStiffVer
 
 #Region "Stiffener"
 
-    Public ReadOnly Property Stiffener_Desc() As String Implements IUserInput.Text
+    Public ReadOnly Property Stiffener_Desc() As String
         Get
             Return Stiff_Ring_Desc()
         End Get
@@ -141,7 +141,7 @@ Partial Public Class ClsStiffVer
     Public Property Shape_FacUI As UIEntry
 
 
-    Public ReadOnly Property AsymmetricEnabled As Boolean Implements IUserInput.Enabled
+    Public ReadOnly Property AsymmetricEnabled As Boolean
         Get
             Return Asymmetric
         End Get

@@ -57,7 +57,7 @@ Public Class ClsStress_AISC360_16
     ''' <summary>
     ''' Combinations and their description lines are added in the order wind, seismic, then vortex.
     ''' </summary>
-    Public Overloads Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean)
+    Public Overloads Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         'Table 2.3-2 ASD Combos for ASCE 7-05
         Dim CallsUsed As Boolean = True
         Dim Factors As New ClsLoadFac_Collection

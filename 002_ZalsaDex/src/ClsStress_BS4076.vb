@@ -511,7 +511,7 @@ Public Class ClsStress_BS4076
 
 #End Region
 #Region " LoadCombinations "
-    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean)
+    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         Dim LF As Double = 1.0            'Stress Factors to be deviced
         Dim LFs As ClsLoadFac_Collection
         Dim DisclaimerWarning As Boolean = False

@@ -159,7 +159,7 @@ Public Class ClsStress_CICIND10
     ''' is set on. Seismic combinations are added only when Code_Seismic is not "Code_Seismic_None".
     ''' </summary>
     Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, IsGuyed As Boolean,
-                                   IsHot As Boolean)
+                                   IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         'Determine the load factors based on Stress Std settings
         Dim Factors As ClsLoadFac_Collection
         Dim AddDisclaimer As Boolean = False

@@ -120,6 +120,9 @@ Partial Public Class ClsStress_Euro
 #End Region
 
 #Region "Properties"
+    Private _Fab_Class As String
+    Private TT_Class, TT_Flg As String
+    Public Aq, Lpq, Lqo, Cxb, D, Thk, rm, L, Fyk, We, Ls, [My], Fy, M, V, Sact, Sreqd, Qs, Cq, W, Kw, Qw_max, Qeq, SqRcr, Lq, FxEN, FxEM, FxEd, FqEd, Xq, SqRk, SqRd, Cx, SxRcr, Xx, SxRk, SxRd, SxEd, SxEM, Kx, Kq, Ki, Dwk, Ax, Lx, Lpx, Lxo, Cqs As Parameter
     Public Property Title As String
     Public Property TitleUI As UIEntry
     Public Property Fab_Class As String
@@ -211,7 +214,7 @@ Partial Public Class ClsStress_Euro
         UseMatlReductionFactor.All.LineIO(prefix & NameOf(UseMatlReductionFactor), False)
         UseYieldReduction.All.LineIO(prefix & NameOf(UseYieldReduction), False)
     End Sub
-    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, IsGuyed As Boolean, IsHot As Boolean)
+    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, IsGuyed As Boolean, IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         Dim addEC As Boolean = True
         Dim LoadFacs As ClsLoadFac_Collection
         ' The same acceptance value of 1.1 is passed to every combination built here.

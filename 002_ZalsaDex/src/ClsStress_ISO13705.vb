@@ -802,7 +802,7 @@ Imports System.Windows.Media
     ''' Builds the wind combinations and, unless seismic is "Code_Seismic_None", the seismic
     ''' combinations. The stress factor Fac1 is 1 in every branch.
     ''' </summary>
-    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, IsGuyed As Boolean, IsHot As Boolean)
+    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, IsGuyed As Boolean, IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         Dim LFactors As New ClsLoadFac_Collection
         Dim Convert As Boolean = False
         Combos.ASD = True

@@ -640,7 +640,7 @@ Imports PLUSManaged
     ''' This sets the combination collection to ASD and automatic, then adds the wind combinations
     ''' and, when a seismic code is chosen, the seismic combinations.
     ''' </summary>
-    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean)
+    Public Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         Dim ShowDisclaimer As Boolean = True
         Dim LF As ClsLoadFac_Collection
         Dim Gamma_1776 As Double, Gamma_Balanced As Double, SF_Seismic As Double

@@ -327,7 +327,7 @@ Public Class ClsStress_STS16
 
 #Region "Create Standard Load Combinations"
 
-    Public Overridable Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean)
+    Public Overridable Sub StdLoadCombinations(ByRef Combos As ClsLoadCombo_Collection, ByVal IsGuyed As Boolean, ByVal IsHot As Boolean) Implements IStressStandard.StdLoadCombinations
         Dim IsASD As Boolean = True
 
         'For guyed stacks wind loads come in as ultimate

@@ -25,7 +25,7 @@ Public Class ClsSupport
             Validate()
         End Set
     End Property
-    Public Property ElevationUI As UIEntry = New UIEntry(Me, NameOf(Elevation), PublicConst.UITypes.DoubleU, Unit.Elevation.Flex3, "Elevation", "The elevation where the support is located.  Normally, if the stack is supported at the base of the stack then this would be zero. ", NameOf(ElevationUI)) Implements IElevation.ElevationUI
+    Public Property ElevationUI As UIEntry = New UIEntry(Me, NameOf(Elevation), PublicConst.UITypes.DoubleU, Unit.Elevation.Flex3, "Elevation", "The elevation where the support is located.  Normally, if the stack is supported at the base of the stack then this would be zero. ", NameOf(ElevationUI))
 #End Region
 
 #Region "Support Type"

@@ -254,7 +254,7 @@ Public Class ClsSupportChair
     End Property
 #End Region
 #Region "Help"
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim HelpOut As New ClsOutput_Collection
             Dim Mid As New ClsOutput_Collection

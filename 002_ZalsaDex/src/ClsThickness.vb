@@ -25,7 +25,7 @@ Imports ZalsaDex.Stack
             End Set
         End Property
         Private _Elevation As Double
-        Public Overloads Property ElevationUI As UIEntry Implements IElevation.ElevationUI
+        Public Overloads Property ElevationUI As UIEntry
         Public Property Thickness As Double
             Get
                 Return _Thickness

@@ -55,7 +55,7 @@ Imports System.Windows
     ''' All pressure formulas use this speed, so an ultimate entry always goes through the ASD
     ''' conversion first.
     ''' </summary>
-    Public Function Vparam() As Parameter
+    Public Function Vparam() As Parameter Implements IStackWindASCE.Vparam
         Return If(EnteredUltimateWindSpeed, Vasd, Vult)
     End Function
 
@@ -281,11 +281,11 @@ Imports System.Windows
         Return Exposures.CurrentItem.Btri
     End Function
 
-    Public Overridable Function Amean() As Parameter
+    Public Overridable Function Amean() As Parameter Implements IStackWindASCE.Amean
         Return Exposures.CurrentItem.Amean
     End Function
 
-    Public Overridable Function Bmean() As Parameter
+    Public Overridable Function Bmean() As Parameter Implements IStackWindASCE.Bmean
         Return Exposures.CurrentItem.Bmean
     End Function
 
@@ -316,7 +316,7 @@ Imports System.Windows
 #End Region
     Public Overrides ReadOnly Property Basis As ClsWindConversion
         Get
-            Return New ClsWindConversion("ASCE 7-05", Vasd, 3.0, 50.0)
+            Return New ClsWindConversion("ASCE 7-05", Vasd, 3.0, 50.0, True)
         End Get
     End Property
 
@@ -369,8 +369,8 @@ Imports System.Windows
     ''' The new instance runs Defaults, so Exposures is rebuilt and the selection is re-applied
     ''' through the Exposure setter.
     ''' </summary>
-    Public Function Clone() As ClsWind_ASCE705
-        Dim NewW As New ClsWind_ASCE705
+    Public Function Clone() As ClsWind_ASCE705 Implements IStackWindASCE.Clone
+        Dim NewW As ClsWind_ASCE705 = Activator.CreateInstance(Me.GetType)
         With NewW
             .V = V
             .Exposure = Exposure
@@ -407,7 +407,7 @@ Imports System.Windows
     End Sub
 #End Region
 
-    Public Overridable Function ImportanceFactor() As Parameter
+    Public Overridable Function ImportanceFactor() As Parameter Implements IStackWindASCE.ImportanceFactor
         Dim result As Double
         If Category = "I" Then
             If EnteredUltimateWindSpeed Then
@@ -626,7 +626,7 @@ Imports System.Windows
         End If
     End Function
 
-    Public Overridable Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
+    Public Overridable Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
         ' STS_Basis is recomputed on every call. It is True only for an STS design standard whose
         ' model has at most one restraint.
         STS_Basis = (Codes.Code_Standard.ToLower.Contains("code_std_sts") AndAlso Not FEA.Restraints.Count > 1) ' Make sure there is only one restraint before we use the STS basis
@@ -935,6 +935,13 @@ Imports System.Windows
         End If
     End Sub
 
+    ''' <summary>
+    ''' Edition named in the combination descriptions, e.g. "ASCE 7-05", taken from the Header.
+    ''' </summary>
+    Protected Function Edition() As String
+        Return Header.Replace("Wind", "").Trim
+    End Function
+
     Public Overridable Sub StdSeismicCombinations(ByRef Combos As ClsLoadCombo_Collection, Stress_ASD As Boolean, SF As Single, IsGuyed As Boolean)
         If Codes.Code_Seismic = "Code_Seismic_None" Then Exit Sub
         Dim LoadFacs As ClsLoadFac_Collection
@@ -943,12 +950,12 @@ Imports System.Windows
                 ' SF is passed by value, so dividing by 1.5 affects only these seismic
                 ' combinations. Example: SF = 1.33 becomes 0.887.
                 SF = SF / 1.5
-                Combos.Description.Add("  Since ASCE 7-05 is based upon Strength loads for seismic and the seismic criteria selected")
+                Combos.Description.Add($"  Since {Edition()} is based upon Strength loads for seismic and the seismic criteria selected")
                 Combos.Description.Add("  uses ASD loads, we adjust the Stress Factor by dividing it by 1.5.  SF = " & Format(SF, "#.###"))
             Case Else
         End Select
         If Stress_ASD Then
-            Combos.Description.Add("  Based upon ASCE 7-05 for ASD Loads (Sec 2.4)")
+            Combos.Description.Add($"  Based upon {Edition()} for ASD Loads (Sec 2.4)")
             LoadFacs = New ClsLoadFac_Collection
             LoadFacs.AddDead(1.0)
             LoadFacs.AddSeismic(0.7)
@@ -971,7 +978,7 @@ Imports System.Windows
             Combos.AddGuyorSelf("0.6*D+0.7*(Eh-Ev)", True, False, SF, LoadFacs, IsGuyed)
 
         Else
-            Combos.Description.Add("  Based upon ASCE 7-05 for Strength Loads (Sec 2.3)")
+            Combos.Description.Add($"  Based upon {Edition()} for Strength Loads (Sec 2.3)")
             LoadFacs = New ClsLoadFac_Collection
             LoadFacs.AddDead(1.2)
             LoadFacs.AddLive(1.0)

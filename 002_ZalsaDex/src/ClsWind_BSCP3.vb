@@ -698,7 +698,7 @@ Public Class ClsWind_BSCP3
                                     _FEA As ClsRisFEA,
                                     Lined As Boolean,
                                     Dummy As Boolean,
-                                    _DynMode As ClsDynMode) As ClsOutput_Collection
+                                    _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
         Dim Output As New ClsOutput_Collection
         Riser = _Riser
         ' Fac_BS4076 comes from the vortex routine only when the BS 4076 vortex code is

@@ -232,7 +232,7 @@ End Class
         ValidateElevation("Elevation", Elevation, Header)
         ValidateParent()
     End Sub
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput,
                                                      "Wind Code: Manual Pressures ",

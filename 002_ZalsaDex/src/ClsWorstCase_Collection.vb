@@ -498,7 +498,7 @@ Imports ZalsaDex.Reports.Add
     Next
   End Function
 
-  Public Sub CheckOut(ComponentDescription As String, Checkouts As ClsCheckOutput_Collection) Implements IUserInputs.CheckOut
+  Public Sub CheckOut(ComponentDescription As String, Checkouts As ClsCheckOutput_Collection)
     For Each IWC As ClsWorstCase In Me
       ' Without a component description the key starts at the check description, for example
       ' "Weld|Load" instead of "Nozzle|Weld|Load".

@@ -11,7 +11,7 @@ Partial Public MustInherit Class EQBase
     End Sub
     Public Property CodeDesc As String = "" Implements IEQStandardBase.CodeDesc
     Public Overridable Property SeismicLoads As ClsMembJointLoad_Collection = New ClsMembJointLoad_Collection Implements IEQStandardBase.SeismicLoads
-    Public Property Code_Seismic As String
+    Public Property Code_Seismic As String Implements IEQStandardBase.Code_Seismic
     Public ReadOnly Property DampCriteria As ClsDamp_Criteria
         Get
             ' Returns Nothing when no stack system exists.
@@ -25,8 +25,14 @@ Partial Public MustInherit Class EQBase
     ''' The tooltip asks for a factor between 0 and 1. For example, 0.25 on a live load of 40 counts
     ''' 10 as seismic mass.
     ''' </summary>
-    Public Overridable Property Fac_Live As New Units.Dimensionless(Me, Html.Subscript("F", "live"), "Factor to apply to Live loads to be treated as Mass", TT_Fac_Live, PublicConst.Sign.UnSigned, NameOf(EQBase.Fac_Live))
-    Public Overridable Property Fac_Oper As New Units.Dimensionless(Me, Html.Subscript("F", "oper"), "Factor to apply to operating loads to be treated as Masses", TT_Fac_Oper, PublicConst.Sign.UnSigned, NameOf(EQBase.Fac_Oper))
+    Public Overridable Property Fac_Live As New Units.Dimensionless(Me, Html.Subscript("F", "live"), "Factor to apply to Live loads to be treated as Mass", TT_Fac_Live, PublicConst.Sign.UnSigned, NameOf(EQBase.Fac_Live)) Implements IEQStandardBase.Fac_Live
+    Public Overridable Property Fac_Oper As New Units.Dimensionless(Me, Html.Subscript("F", "oper"), "Factor to apply to operating loads to be treated as Masses", TT_Fac_Oper, PublicConst.Sign.UnSigned, NameOf(EQBase.Fac_Oper)) Implements IEQStandardBase.Fac_Oper
+    Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+        Get
+            Return UIEntries
+        End Get
+    End Property
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
     Public Overridable Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IEQStandardBase.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)

@@ -1,4 +1,4 @@
-Imports PublicUnits
+Imports ZalsaDex.PublicUnits
 
 ''' <summary>
 ''' The NBCC2020 Standard
@@ -120,7 +120,7 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
         End Get
     End Property
 
-    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
             Return {TitleUI, NBCCWebsiteUI, SA_02, SA_05, SA_10, SA_20, SA_50, SA_100, IEUI, SiteClassUI, RdUI, RoUI, Fac_Live, Fac_Oper}
         End Get

@@ -57,7 +57,7 @@ Partial Public Class EditValues
             End Set
         End Property
 
-        Public Property ToolTip As String Implements IUserInput.ToolTip 'Required for IUserInput
+        Public Property ToolTip As String
             Get
                 Return _ToolTip
             End Get
@@ -92,7 +92,7 @@ Partial Public Class EditValues
             End Get
         End Property
 
-        Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+        Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
             Get
                 Return Nothing
             End Get

@@ -135,7 +135,7 @@ Public Class ClsExtLoad
         IEntryHelper.RaisePropertyChangedAll(Me)
     End Sub
 
-    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
             ' Used for editing and help. UIEntries1 is the same list plus MbaseUI, and it supplies
             ' the input echo columns.

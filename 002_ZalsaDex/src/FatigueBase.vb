@@ -4,7 +4,7 @@ Imports System.Windows
     Inherits CodeBase
     Implements IFatigueStandardBase, IUserInput
     Public Property CodeDesc As String Implements IFatigueStandardBase.CodeDesc
-    Public Property Code_Fatigue As String
+    Public Property Code_Fatigue As String Implements IFatigueStandardBase.Code_Fatigue
     Public Overridable Property DynMode As New ClsDynMode Implements IFatigueStandardBase.DynMode
     ''' <summary>
     ''' Design life in years, 20 by default. Setting it runs Validate.
@@ -55,12 +55,18 @@ Imports System.Windows
             .TyrsLife = TyrsLife
         End With
     End Sub
-    Public Overridable Overloads ReadOnly Property InputEcho As ClsOutput_Collection Implements IInputEcho.InputEcho
+    Public Overridable Overloads ReadOnly Property InputEcho As ClsOutput_Collection Implements IFatigueStandardBase.InputEcho
         Get
             Return InputEchoBuilder.Standard(Me, 1, "Fatigue Criteria", $"Fatigue Criteria:  {DescriptionLong}", "", "", False, Nothing, 12, HTMLFontStyle.Bold, False)
         End Get
     End Property
-    Public Overridable Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
+    Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+        Get
+            Return UIEntries
+        End Get
+    End Property
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
+    Public Overridable Overloads ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Fatigue Code: " & DescriptionShort, "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
@@ -80,7 +86,7 @@ Imports System.Windows
     ''' Keeps the given riser name, analysis, loads, vortex mode and worst-stress list on this
     ''' object for later use.
     ''' </summary>
-    Public Sub UpdateSupportingInfo(_RiserName As String, _FEA As ClsRisFEA, _PrimaryLoads As ClsLoadPrimary_Collection, _DynMode_Vortex As ClsDynMode, ByRef _WorstRisStresses As ClsWorstRisStress_Collection)
+    Public Sub UpdateSupportingInfo(_RiserName As String, _FEA As ClsRisFEA, _PrimaryLoads As ClsLoadPrimary_Collection, _DynMode_Vortex As ClsDynMode, ByRef _WorstRisStresses As ClsWorstRisStress_Collection) Implements IFatigueStandardBase.UpdateSupportingInfo
         FEA = _FEA
         RiserName = _RiserName
         PrimaryLoads = _PrimaryLoads

@@ -60,7 +60,7 @@ Public Class ClsFieldWeld
         ValidateParent()
     End Sub
 
-    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return {Me.ElevUI}
         End Get

@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic.ApplicationServices
 Imports System.Threading.Tasks
-Imports Valretro_ApplicationInfo
+Imports ZalsaDex.Valretro_ApplicationInfo
 Public Module GlobalInfo
     Public Sub AppInfoSetup()
         Call AppSetup(System.Reflection.Assembly.GetExecutingAssembly)

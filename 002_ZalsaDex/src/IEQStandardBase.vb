@@ -4,6 +4,9 @@
 Public Interface IEQStandardBase
     Inherits IUserInput
     Property CodeDesc As String
+    Property Code_Seismic As String
+    Property Fac_Live As Units.Dimensionless
+    Property Fac_Oper As Units.Dimensionless
     Property SeismicLoads As ClsMembJointLoad_Collection
     ReadOnly Property DescriptionShort As String
     ReadOnly Property DescriptionLong As String

@@ -12,6 +12,8 @@ End Interface
 Public Interface IStackWindStandardBase
     Inherits IUserInput
     Property CodeDesc As String
+    Property Code_Wind As String
+    ReadOnly Property DescriptionShort As String
     ReadOnly Property DescriptionLong As String
     ReadOnly Property DescriptionBasis As String
 
@@ -29,5 +31,8 @@ Public Interface IStackWindStandardBase
     Function WindLoadsOutput(FEA As ClsRisFEA) As ClsOutput_Collection
     Function WindLoadsStaticOutput(FEA As ClsRisFEA) As ClsOutput_Collection
     Property FEA As ClsRisFEA
+    Property RisElems As ClsRisElem_Collection
+    Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0, Optional WindElev_ft As Double = 0) As Parameter
+    Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
 
 End Interface

@@ -16,6 +16,10 @@ Public Interface IVortexStandardBase
     ''' </summary>
     Sub ClearBackingFields()
     Property CodeDesc As String
+    Property Code_Vortex As String
+    Property Disable_Vortex As Units.Boolean
+    Property ShowAllCases As Units.Boolean
+    Function GetNCycles() As Parameter
     ReadOnly Property DescriptionShort As String
     ReadOnly Property DescriptionLong As String
     ReadOnly Property DescriptionBasis As String
@@ -34,6 +38,9 @@ Public Interface IVortexStandardBase
     Function StaticLoadsOutput() As ClsOutput_Collection
     Function FatigueLoadsOutput() As ClsOutput_Collection
     Function AlongLoadsOutput() As ClsOutput_Collection
+    ReadOnly Property StaticLoadsPrimary As ClsLoadPrimary
+    ReadOnly Property FatigueLoadsPrimary As ClsLoadPrimary
+    ReadOnly Property AlongLoadsPrimary As ClsLoadPrimary
     Function StiffeningRingDynamic(_TOCLevel As Integer) As OutputResult
     Property FEA As ClsRisFEA
     ''' <summary>

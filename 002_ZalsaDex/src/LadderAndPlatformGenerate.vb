@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Media
 Imports ZalsaDex.HelpBuilders
-Imports PublicUnits
+Imports ZalsaDex.PublicUnits
 
 ''' <summary>
 ''' Inputs for placing a ladder and rest platforms; each property change revalidates all of them.

@@ -274,7 +274,7 @@ Partial Module Module_Flanges
                 .AddDatatables(My.Resources.ANSI_B16_47_Series_B_150, "ANSI B16.47 Series B 150# Flange", LookupColumnName, 0)
             End With
         End Sub
-        Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+        Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
             Get
                 Dim a As New ClsOutput_Collection
                 With a

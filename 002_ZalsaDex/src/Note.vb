@@ -14,13 +14,13 @@ Imports System.Environment
         NoteLine = Note
     End Sub
     Public Property NoteLine As String
-    Public Property NoteLineUI As UIString Implements IUserInput.UI
+    Public Property NoteLineUI As UIString
     Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return {NoteLineUI}
         End Get
     End Property
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Note", "Note", "", "Note", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

@@ -3,7 +3,7 @@ Imports System.Windows.Data
 Imports System.Windows.Media
 Imports Microsoft.VisualBasic.CompilerServices
 Imports ZalsaDex.Reports
-Imports PublicUnits
+Imports ZalsaDex.PublicUnits
 
 ''' <summary>
 ''' A named Double with description, unit and native unit system. Comparison, arithmetic and Boolean

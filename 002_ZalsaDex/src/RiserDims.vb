@@ -197,7 +197,7 @@ Public Module RiserDims
 
 #Region " Help "
 
-        Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+        Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
             Get
                 Dim O As New ClsOutput_Collection
                 'Introduction------------------------------------------------------------------------------------------

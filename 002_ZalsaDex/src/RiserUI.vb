@@ -871,7 +871,7 @@ Public Class RiserUI : Inherits WPFNotificationsBase : Implements IUserInput
     End Property
 
     Public ReadOnly Property Help(Optional TOCLevel As Integer = 0,
-                                  Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+                                  Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return New ClsOutput_Collection 'get help
         End Get

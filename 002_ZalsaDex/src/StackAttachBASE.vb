@@ -8,6 +8,11 @@ Public MustInherit Class StackAttachBase
     Implements ValretroFileIO.IFileIO
     Implements IWindArea
     Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+        Get
+            Return UIEntries
+        End Get
+    End Property
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
     Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return New ClsOutput_Collection

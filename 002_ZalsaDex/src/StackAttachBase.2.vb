@@ -27,7 +27,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     ''' <summary>
     ''' Returns the component notation
     ''' </summary>
-    Public ReadOnly Property StackComponent As String Implements IStackWeight.StackComponent
+    Public ReadOnly Property StackComponent As String
         Get
             Return Me.Header
         End Get
@@ -43,7 +43,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     End Function
 
 
-    Public Function LoadTypesUsed() As IEnumerable(Of String) Implements IStackWeight.LoadTypesUsed
+    Public Function LoadTypesUsed() As IEnumerable(Of String)
         Return Me.Select(Function(x) x.LoadType).Distinct()
     End Function
 
@@ -60,7 +60,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     Protected Property LoadType As String = "Dead"
 
 
-    Protected Overridable Function Weight() As Double Implements IStackWeight.Weight
+    Protected Overridable Function Weight() As Double
         Return TableLoadType.Sum(Function(x) x.Weight.Lb)
     End Function
 
@@ -85,7 +85,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     ''' This is the weighted mean elevation: a summed WtCOG of 3000 over a Weight of 200 gives 15. A
     ''' zero total returns 0 so that no division by zero occurs.
     ''' </summary>
-    Protected Overridable Function COG() As Double Implements IStackWeight.COG
+    Protected Overridable Function COG() As Double
         Dim totalWeight As Double = Me.Weight()
         If Not totalWeight.IsZero() Then
             Return TableLoadType().Sum(Function(x) x.WtCOG) / totalWeight
@@ -105,7 +105,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
 
     End Function
 
-    Protected Overridable Function MemberJointLoads() As ClsRisMembJointLoad_Collection Implements IStackWeight.MemberJointLoads
+    Protected Overridable Function MemberJointLoads() As ClsRisMembJointLoad_Collection
 
         Dim loads As New ClsRisMembJointLoad_Collection
 
@@ -144,7 +144,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
 	''' <summary>
 	''' The dynamic loads are the same as the static dead loads unless a subclass overrides this.
 	''' </summary>
-	Protected Overridable Function MemberJointLoadsDynamic() As ClsRisMembJointLoad_Collection Implements IStackWeight.MemberJointLoadsDynamic
+	Protected Overridable Function MemberJointLoadsDynamic() As ClsRisMembJointLoad_Collection
 		Return MemberJointLoads()
 	End Function
 
@@ -182,7 +182,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     End Function
 
 
-	Protected Overridable Function OutputWeightTable(TOCLevel As Integer) As ClsOutput_Collection Implements IStackWeight.OutputWeightTable
+	Protected Overridable Function OutputWeightTable(TOCLevel As Integer) As ClsOutput_Collection
 
         ' Rows with zero weight are left out of the table, but the COG and Weight totals are still
         ' taken over all items of the current load type.
@@ -269,7 +269,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     End Function
 
 
-    Public Overridable Function WeightDetails(TOCLevel As Integer) As WeightDetails Implements IStackWeight.WeightDetails
+    Public Overridable Function WeightDetails(TOCLevel As Integer) As WeightDetails
         Return New WeightDetails(LoadType, StackComponent, Weight, COG(), MemberJointLoads(), OutputWeightTable(TOCLevel), MemberJointLoadsDynamic())
     End Function
 

@@ -2,6 +2,6 @@ Imports ZalsaDex.Extensions
 ''' <summary>
 ''' Adds no members, so all stored data comes from ShapeProperties.
 ''' </summary>
-<Serializable()> Public Class Stiffener : Inherits Module_StrucShapes.ShapeProperties : Implements IUserInput
+Partial Public Class Stiffener : Inherits Module_StrucShapes.ShapeProperties : Implements IUserInput
 
 End Class

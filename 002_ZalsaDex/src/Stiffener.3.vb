@@ -3,7 +3,6 @@ Imports ZalsaDex.Module_StrucShapes
 Imports ZalsaDex.WPFMgmt
 Imports ZalsaDex.Units
 
-<Serializable()>
 Partial Public Class Stiffener
     Inherits ShapeProperties
     Implements IUserInput

@@ -8,18 +8,12 @@ Imports ZalsaDex.Units
 ''' <summary>
 ''' Defines the Stiffener Class Object (variables and methods)
 ''' </summary>
-<Serializable>
 Partial Public Class Stiffener
     Inherits ShapeProperties
     Implements IUserInput
 
 #Region "User Entry List"
 #Region "Shape Variables"
-    ''' <summary>
-    ''' A read-only auto property can only be assigned in a constructor, so the summary UI setting
-    ''' is fixed once the object is built.
-    ''' </summary>
-    Public ReadOnly Property UseSummaryUI As Boolean Implements IUserInput.UseSummaryUI
 
     ''' <summary>
     ''' Builds a stiffener that always starts as a custom shape, whatever the first entry in
@@ -54,12 +48,7 @@ Partial Public Class Stiffener
 #Region "Stiffener Parameters"
 
 #Region "Stiffener Type"
-    Private Property TitlePrefix As String = Nothing
 
-    ''' <summary>
-    ''' List of the types of stiffeners that the application can handle
-    ''' </summary>
-    Public Property StiffTypeList As String() = New String() {"None", "Flat Bar(s)", "Structural Shape", "Custom"} Implements IUserInput.StiffTypeList
 
     ''' <summary>
     ''' Stays visible but is disabled for "LugAttachment", so a lug attachment cannot change its
@@ -158,7 +147,7 @@ Partial Public Class Stiffener
     ''' <summary>
     ''' Created with the object and never replaced. The constructor fills its RectangleCol.
     ''' </summary>
-    ReadOnly Property StiffenerCustomCol As New StiffenerCustomCol Implements IUserInput.StiffenerCustomCol
+    ReadOnly Property StiffenerCustomCol As New StiffenerCustomCol
 
 
 #End Region 'Custom Button
@@ -177,13 +166,6 @@ Partial Public Class Stiffener
 
 #End Region 'Custom Shape
 
-    ''' <summary>
-    ''' To store the user selected material type
-    ''' </summary>
-    <Category("Material")>
-    <Description("Select the Material which the stiffener is fabricated from")>
-    <DisplayName("Material Type")>
-    Property Material() As String = MaterialList.FirstOrDefault Implements IUserInput.Material
 
     ''' <summary>
     ''' Hidden for "LugAttachment" and for type "None". It tests the application with &lt;&gt;
@@ -197,6 +179,7 @@ Partial Public Class Stiffener
 
 #Region "Flat Bars"
 
+    <HeaderAttribute("Flat Bar Stiffener Parameters")>
     <Category("Flat Bars")>
     <Description("Enter the thickness of the flat bar stiffener.  If specifying a stiffening ring, the thickness would be the dimension of the flat bar that is in the vertical direction.  If
     specifying a Vertical Stiffener the thickness is the dimension of the flat bar that is Tangent to the cylindrical shell.")>
@@ -222,7 +205,7 @@ Partial Public Class Stiffener
     <DisplayName("Quantity of Flat Bars")>
     Public Overrides Property FlatQty() As New Units.Integer(Me, Html.Subscript("F", "Q"), "Quantity of Flat Bars", "Enter the quantity of flat bars.", PublicConst.Sign.Signed, "FlatQty") With {
         .SetVisibility = Function(x As Stiffener) x.StiffType = "Flat Bar(s)" AndAlso x.FlatQtyValid,
-        .BaseOverrideGet = AddressOf GetFlatQty}
+        .BaseOverrideGet = AddressOf FQGet}
 
 
     <Category("Flat Bars")>
@@ -291,14 +274,6 @@ Partial Public Class Stiffener
     Public Property IsInside As New Units.Boolean(Me, "Inside", "Is Stiffener Inside Cylinder", "Check if the stiffener is inside of the cylindrical shell, and uncheck if it is outside. Typically stiffeners are on the outside, but in some rare instances they may be inside.", "IsInside") With {
         .SetVisibility = Function(x As Stiffener) Not x.StiffType.In("None") AndAlso x.StiffenerApplication.In("Stiffening Ring", "Vertical Stiffener")}
 
-    ''' <summary>
-    ''' Option to select if the Shell Width considered on the Stiffener should be overwritten.
-    ''' </summary>
-    <Category("Shell Width")>
-    <DisplayName("Is Shell Width Overridden?")>
-    <Description(ShellWidthOverrideTT)>
-    Public Property ShellWidthOverride As New Units.Boolean(Me, "WidthOverride", "Shell Width Override", ShellWidthOverrideTT, "ShellWidthOverride") With {
-        .SetVisibility = AddressOf ShellWidthOverrideVis}
 
     ''' <summary>
     ''' Shell width to be used in calculation of section properties.

@@ -5,66 +5,9 @@ Imports ZalsaDex.PublicConst
 Imports ZalsaDex.PublicUnits
 #End Region
 
-<Serializable()>
 Partial Public Class Stiffener
     Inherits Module_StrucShapes.ShapeProperties
     Implements IUserInput
-
-#Region "Properties"
-
-    Public Overloads Property TitlePrefix As String = Nothing
-#End Region
-
-#Region "Member Variables"
-
-    Private WithEvents ChgViewport As New ClsEntityChange_Collection
-    Private ReadOnly _StiffTypeList() As String = {"None", "Flat Bar(s)", "Structural Shape", "Custom"}
-    <XmlIgnore()>
-    Public ReadOnly Property StiffTypeUI As UIDropDown
-
-    Public Overloads ReadOnly Property CountryUI As UIDropDown
-    Public Overloads ReadOnly Property ShapeUI As UIDropDown
-    Public Overloads ReadOnly Property SizeUI As UIDropDown
-    Public Overloads ReadOnly Property ConfigUI As UIDropDown
-
-    Public ReadOnly Property DimensionsButtonUI As UIButton
-    <XmlIgnore()>
-    Public ReadOnly Property CustomDescriptionUI As UIString
-    <XmlIgnore()>
-    Public ReadOnly Property CustomButtonUI As UIButton
-
-    Public Shadows ReadOnly Property StiffenerCustomCol As New StiffenerCustomCol
-    Public Overloads ReadOnly Property CustomShapeUI As UIDropDown
-#End Region
-
-#Region "Material"
-
-    Public Overloads ReadOnly Property MaterialUI As UIDropDown
-
-#End Region
-
-    <XmlIgnore()>
-    Public ReadOnly Property br As Units.Length
-
-    <XmlIgnore>
-    Public ReadOnly Property Temperature As Units.Temperature
-
-
-    Public Overloads ReadOnly Property CA As Units.Length
-
-
-    Public Overloads ReadOnly Property Elevations As New StiffeningRingElevations
-    <XmlIgnore()>
-    Public ReadOnly Property ElevationsButtonUI As UIButton
-
-    Public Overloads ReadOnly Property IsInside As Units.Boolean
-
-    ' _new section for override of shell width
-    Public Overloads ReadOnly Property ShellWidthOverride As Units.Boolean
-    Public ReadOnly Property ShellWidthUI As UIEntry
-
-
-    Public Overloads ReadOnly Property DescriptionUI As UIButton
 
 #Region "New"
 

@@ -13,7 +13,6 @@ Imports ZalsaDex.Module_StrucShapes
 Imports ZalsaDex.PublicFunc
 
 
-<Serializable>
 Partial Public Class Stiffener
 	Inherits ShapeProperties
 	Implements IUserInput

@@ -2,7 +2,6 @@ Imports System.Reflection
 Imports ClosedXML.Excel
 
 
-<Serializable>
 Partial Public Class Stiffener
     Inherits Module_StrucShapes.ShapeProperties
     Implements IUserInput
@@ -38,7 +37,6 @@ Partial Public Class Stiffener
             _TitlePrefix = value
         End Set
     End Property
-    Public Property ChgViewport As ClsEntityChange_Collection
 
 
 #End Region
@@ -61,7 +59,6 @@ Partial Public Class Stiffener
 
 #Region " Stiffener Type "
 
-    Public ReadOnly Property StiffTypeList() As IEnumerable(Of String)
 
     Public Overridable Property StiffType() As String
         Get
@@ -73,12 +70,10 @@ Partial Public Class Stiffener
         End Set
     End Property
 
-    Public Property StiffTypeUI As UIDropDown
 
 #End Region
 #Region " Country "
 
-    Public Property CountryUI As UIDropDown
 
 #End Region
 #Region " Shape "
@@ -107,7 +102,6 @@ Partial Public Class Stiffener
             Validate()
         End Set
     End Property
-    Public Property ShapeUI As UIDropDown
 
 #End Region
 #Region " Size "
@@ -130,7 +124,6 @@ Partial Public Class Stiffener
             Validate()
         End Set
     End Property
-    Public Property SizeUI As UIDropDown
 
 #End Region
 #Region " Configuration "
@@ -151,7 +144,6 @@ Partial Public Class Stiffener
             Validate()
         End Set
     End Property
-    Public Property ConfigUI As UIDropDown
 
 #End Region
 
@@ -199,7 +191,6 @@ Partial Public Class Stiffener
             Return $"{Size} {$"Dimensions"}"
         End Get
     End Property
-    Public Property DimensionsButtonUI As UIButton
     Private Sub DimensionsButtonClick()
         ' The dialog edits a new collection built from the current rectangles, so changes made
         ' there do not reach StiffenerCustomCol.
@@ -222,7 +213,6 @@ Partial Public Class Stiffener
         End Set
     End Property
 
-    Public Property CustomDescriptionUI As UIString
 
 #Region " Custom "
 
@@ -231,13 +221,11 @@ Partial Public Class Stiffener
             Return StiffenerCustomCol.ButtonText
         End Get
     End Property
-    Public Property CustomButtonUI As UIButton
     Private Sub CustomButtonClick()
         If WPFStiffenerCustom.Edit(StiffenerCustomCol, "Custom Stiffener", 500, 450, True) Then Validate()
         Validate()
     End Sub
 
-    Public Property StiffenerCustomCol As StiffenerCustomCol
 
     Public Property CustomShape As String
         Get
@@ -254,7 +242,6 @@ Partial Public Class Stiffener
             Return {"FLAT", "ANGLE", "CHANNEL", "IBEAM", "TEE"}
         End Get
     End Property
-    Public Property CustomShapeUI As UIDropDown
 
 #End Region
 #Region " Material "
@@ -290,13 +277,10 @@ Partial Public Class Stiffener
             Return MaterialPropertiesMaster.List_All
         End Get
     End Property
-    Public Property MaterialUI As UIDropDown
 
 #End Region
 #Region " Flat Bar "
 
-    Public Overrides Property FlatThk As Units.Length
-    Public Overrides Property FlatDepth As Units.Length
 
     Private ReadOnly Property FlatQtyValid As Boolean
         Get
@@ -305,34 +289,27 @@ Partial Public Class Stiffener
             Return StiffenerApplication.In("Stiffening Ring", "Breach Circumferential Stiffener")
         End Get
     End Property
-    Public Overrides Property FlatQty As Units.[Integer]
-    Public Overrides Property FlatSpacing As Units.Length
 
-    Protected ReadOnly Property br As Units.Length
 #End Region
 
 #Region " Temperature "
 
-    Public Property Temperature As Units.Temperature
 
 #End Region
 #Region " CA "
 
-    Public Property CA As Units.Length
 
 #End Region
 
 
 #Region " Elevations "
 
-    Public Property Elevations As StiffeningRingElevations
 
     Public ReadOnly Property ElevationsButtonText() As String
         Get
             Return Elevations.ElevationsButtonText
         End Get
     End Property
-    Public Property ElevationsButtonUI As UIButton
     Private Sub ElevationsButtonsClick()
         Elevations.Elevations.ShowUC = True
 
@@ -351,7 +328,6 @@ Partial Public Class Stiffener
         End Set
     End Property
 
-    Public Property IsInside As Units.[Boolean]
 #End Region
 #Region " Shell Width Override "
     Public ReadOnly Property ShellWidthOverrideTT As String
@@ -369,7 +345,6 @@ Partial Public Class Stiffener
                                            "The effective width is only applicable when there are stiffening rings, it is not applicable when there are vertical stiffeners.")
         End Get
     End Property
-    Public Property ShellWidthOverride As Units.[Boolean]
     Public Property ShellWidth As Double
         Get
             Return _ShellWidth
@@ -379,7 +354,6 @@ Partial Public Class Stiffener
             Validate()
         End Set
     End Property
-    Public Property ShellWidthUI As UIEntry
 #End Region
 
 
@@ -406,7 +380,6 @@ Partial Public Class Stiffener
 
         End Get
     End Property
-    Public Property DescriptionUI As UIButton
     Private Sub StiffenerDescriptionClick()
         ' Summary mode is switched off so the dialog shows the full input list. It is switched
         ' back on afterwards for the compact view.
@@ -415,13 +388,12 @@ Partial Public Class Stiffener
         UseSummaryUI = True
     End Sub
 
-    Public Property UseSummaryUI As Boolean
 
 #End Region
 
 #Region " UI "
 
-    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements ILookUpAndCopyAndPasteValues.UserInput
+    Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
 
 
         Get
@@ -434,7 +406,7 @@ Partial Public Class Stiffener
         End Get
     End Property
 
-    Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements ILookUpAndCopyAndPasteValues.Help
+    Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
 
             Dim Out As New ClsOutput_Collection

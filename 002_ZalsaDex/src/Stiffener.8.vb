@@ -3,7 +3,7 @@ Imports devDept.Geometry
 Imports MathNet.Numerics.Interpolation
 Imports ZalsaDex.ValretroEquipDLL
 
-<Serializable> Partial Public Class Stiffener
+Partial Public Class Stiffener
     Inherits Module_StrucShapes.ShapeProperties
     Implements IUserInput
 
@@ -156,7 +156,7 @@ Imports ZalsaDex.ValretroEquipDLL
     End If
   End Sub
 
-  Public Sub Entities2D(ByRef vpd As devDept.Eyeshot.Control.Design) Implements IUserInput.Entities2D
+  Public Sub Entities2D(ByRef vpd As devDept.Eyeshot.Control.Design)
     Try
       '########################################################################################
       '             Initialization of Entities2D

@@ -1,4 +1,3 @@
-<Serializable>
 Partial Public Class Stiffener
     Inherits ShapeProperties
     Implements IUserInput

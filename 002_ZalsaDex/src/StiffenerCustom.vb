@@ -33,7 +33,7 @@ Public Class StiffenerCustom
     End Sub
 
     Public Property EnableEdit As Boolean = True
-    Public Property Description As String Implements IUserInput.Description
+    Public Property Description As String
         Get
             Return _Description
         End Get
@@ -46,7 +46,7 @@ Public Class StiffenerCustom
     Public Property DescriptionUI As UIString = New UIString(Me, "Description", "Description", "Enter a description of the element.", "DescriptionUI") With {
         .Description = "Description of Element",
         .SetEnable = Function(x As StiffenerCustom) x.EnableEdit,
-        .SetVisibility = Function(x As StiffenerCustom) True} Implements IUserInput.DescriptionUI
+        .SetVisibility = Function(x As StiffenerCustom) True}
 
     Public Property Dx As Double
         Get
@@ -92,7 +92,7 @@ Public Class StiffenerCustom
     Public Property XcUI As UIEntry = New UIEntry(Me, "Xc", PublicConst.UITypes.Double, PublicUnits.Unit.Length.In_mm, String.Format("X Dist{0}to Centroid", Environment.NewLine), "Distance from the origin to the centroid of the element in the X direction. The Distance to lower left corner is automatically updated when Xc is modified.", "XcUI") With {
         .Description = "Centroid X Distance",
         .SetEnable = Function(x As StiffenerCustom) x.EnableEdit,
-        .SetVisibility = Function(x As StiffenerCustom) True} Implements IUserInput.XcUI
+        .SetVisibility = Function(x As StiffenerCustom) True}
     Dim _Xc As Double
     Public Property Yc As Double
         Get
@@ -106,7 +106,7 @@ Public Class StiffenerCustom
     Public Property YcUI As UIEntry = New UIEntry(Me, "Yc", PublicConst.UITypes.Double, PublicUnits.Unit.Length.In_mm, String.Format("Y Dist{0}to Centroid", Environment.NewLine), "Distance from the origin to the centroid of the element in the Y direction. The Distance to lower left corner is automatically updated when Yc is modified.", "YcUI") With {
         .Description = "Centroid Y Distance",
         .SetEnable = Function(x As StiffenerCustom) x.EnableEdit,
-        .SetVisibility = Function(x As StiffenerCustom) True} Implements IUserInput.YcUI
+        .SetVisibility = Function(x As StiffenerCustom) True}
     Dim _yc As Double
 
     ''' <summary>
@@ -157,7 +157,7 @@ Public Class StiffenerCustom
         End Get
     End Property
 
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim output As New ClsOutput_Collection
             output.AddLineMulti("This window is used to model a unique custom shape that is being used as a stiffener. The stiffener is mounted to a plate, " &

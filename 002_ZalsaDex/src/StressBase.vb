@@ -21,10 +21,10 @@ Partial Public MustInherit Class StressBase
     End Sub
 
 #Region "Description & Code"
-    Public Property Code_Stress As String
+    Public Property Code_Stress As String Implements IStressStandardBase.Code_Stress
 
     Public Property CodeDesc As String Implements IStressStandardBase.CodeDesc
-    Public ReadOnly Property IsDetailedOutput As New Units.Boolean(Me, "Dtl", "Include Detailed Output for all Components", "By Default the components (Cone, Structural Flange, Baseplate, etc...) are only checked for the worst case loading. By checking this option the user will see the calculations for all loaded cases, not just the worst case.", "IsDetailedOutput")
+    Public ReadOnly Property IsDetailedOutput As New Units.Boolean(Me, "Dtl", "Include Detailed Output for all Components", "By Default the components (Cone, Structural Flange, Baseplate, etc...) are only checked for the worst case loading. By checking this option the user will see the calculations for all loaded cases, not just the worst case.", "IsDetailedOutput") Implements IStressStandardBase.IsDetailedOutput
     Public ReadOnly Property DescriptionShort As String Implements IStressStandardBase.DescriptionShort
         Get
             Dim row As DataRow
@@ -70,6 +70,12 @@ Partial Public MustInherit Class StressBase
             Return InputEchoBuilder.Standard(Me, 1, "Stress Criteria", $"Stress Criteria:  {Me.DescriptionLong}", "", "", False, Nothing, 12.0F, General.HTMLFontStyle.Bold, False)
         End Get
     End Property
+    Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+        Get
+            Return UIEntries
+        End Get
+    End Property
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
     Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(Me.UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
@@ -132,7 +138,7 @@ Partial Public MustInherit Class StressBase
         End Set
     End Property
 
-    Public Overridable Property DisableFlangeMaxBoltSpacing As New Units.Boolean(Me, Html.Subscript("Dis", "BS"), "", "", "DisableFlangeMaxBoltSpacing")
+    Public Overridable Property DisableFlangeMaxBoltSpacing As New Units.Boolean(Me, Html.Subscript("Dis", "BS"), "", "", "DisableFlangeMaxBoltSpacing") Implements IStressStandardBase.DisableFlangeMaxBoltSpacing
 #End Region
 
 
@@ -194,7 +200,7 @@ Partial Public MustInherit Class StressBase
     ''' reflects whichever method ran last; calls on one instance must not interleave. An override
     ''' of 0 means "keep the current factor", so zero itself cannot be passed as an override.
     ''' </summary>
-    Public Function StressFactor(Optional OverrideStressFac As Double = 0) As Units.Dimensionless
+    Public Function StressFactor(Optional OverrideStressFac As Double = 0) As Units.Dimensionless Implements IStressStandardBase.StressFactor
         If OverrideStressFac <> 0 Then _stressFactor = OverrideStressFac
         Dim SF As Double
         Dim param As String
@@ -256,7 +262,7 @@ Partial Public MustInherit Class StressBase
             Return New Units.Stress(Me, Parameter, $"Allowable Bolt Tensile Stress: (LRFD) {Phi()}•0.75•{Fu}{Me.StressFactor(0).Parameter}", Nothing, PublicConst.Sign.Signed, "BoltTensionAllow") With {.SetDefaultValue = Units.Stress.From.PSI(BoltUltimateTensilePsi * Phi().Places3 * 0.75 * Me.StressFactor.Places3)}
         End If
     End Function
-    Public Overridable Function BoltCombinedTensionShearAllow(BoltUltimateTensilePsi As Double, ActualShearStressPSI As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fntp", Optional ParameterShear As String = "frv") As Units.Stress
+    Public Overridable Function BoltCombinedTensionShearAllow(BoltUltimateTensilePsi As Double, ActualShearStressPSI As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fntp", Optional ParameterShear As String = "frv") As Units.Stress Implements IStressStandardBase.BoltCombinedTensionShearAllow
         Fu.PSI.Value = BoltUltimateTensilePsi
         _stressFactor = StressFac
         Parameter = If(Parameter = "Fntp", Html.Subscript("F", "nt") & "'", Parameter)
@@ -280,7 +286,7 @@ Partial Public MustInherit Class StressBase
             Return Fplp
         End If
     End Function
-    Public Overridable Function BoltShearAllow(BoltUltimateTensilePsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fv") As Units.Stress
+    Public Overridable Function BoltShearAllow(BoltUltimateTensilePsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fv") As Units.Stress Implements IStressStandardBase.BoltShearAllow
         Fu.PSI.Value = BoltUltimateTensilePsi
         _stressFactor = StressFac
         Parameter = If(Parameter = "Fv", Html.Subscript("F", "v"), Parameter)
@@ -299,7 +305,7 @@ Partial Public MustInherit Class StressBase
 #End Region
 
 #Region "Plates"
-    Public Overridable Function PlateWeakBendingAllow(PlateYieldStressPsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fbwp") As Units.Stress
+    Public Overridable Function PlateWeakBendingAllow(PlateYieldStressPsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fbwp") As Units.Stress Implements IStressStandardBase.PlateWeakBendingAllow
         _stressFactor = StressFac
         Parameter = If(Parameter = "Fbwp", Html.Subscript("F", "bwp"), Parameter)
         If ASD Then
@@ -314,7 +320,7 @@ Partial Public MustInherit Class StressBase
             Return Fnt
         End If
     End Function
-    Public Overridable Function PlateStrongBendingAllow(PlateYieldStressPsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fbsp") As Units.Stress
+    Public Overridable Function PlateStrongBendingAllow(PlateYieldStressPsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Fbsp") As Units.Stress Implements IStressStandardBase.PlateStrongBendingAllow
         _stressFactor = StressFac
         Parameter = If(Parameter = "Fbsp", Html.Subscript("F", "bsp"), Parameter)
         If ASD Then
@@ -331,7 +337,7 @@ Partial Public MustInherit Class StressBase
 #End Region
 
 #Region "Weld"
-    Public Overridable Function FilletWeldAllow(WeldUltimateStressPsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Sw", Optional ParameterUltStress As String = "Fuw") As Units.Stress
+    Public Overridable Function FilletWeldAllow(WeldUltimateStressPsi As Double, ASD As Boolean, StressFac As Double, Optional Parameter As String = "Sw", Optional ParameterUltStress As String = "Fuw") As Units.Stress Implements IStressStandardBase.FilletWeldAllow
         _stressFactor = StressFac
         Parameter = If(Parameter = "Sw", Html.Subscript("S", "w"), Parameter)
         ParameterUltStress = If(ParameterUltStress = "Fuw", Html.Subscript("F", "uw"), ParameterUltStress)
@@ -375,7 +381,7 @@ Partial Public MustInherit Class StressBase
                                           _ComboLoads As ClsLoadCombo_Collection,
                                           _WindPress As List(Of Double),
                                           _TreatConesAsStiffeners As Boolean,
-                                          ByRef _WorstRisStresses As ClsWorstRisStress_Collection)
+                                          ByRef _WorstRisStresses As ClsWorstRisStress_Collection) Implements IStressStandardBase.UpdateSupportingInfo
 
         ' These members store the riser context for the code checks. _TreatConesAsStiffeners is
         ' not stored here.

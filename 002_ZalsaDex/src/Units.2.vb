@@ -1,5 +1,5 @@
 Imports System.Runtime.CompilerServices
-<Serializable> Partial Public Class Units
+Partial Public Class Units
     ''' <summary>
     ''' Native unit ft/s². Each CommonUnit factor is how many native units one display unit holds.
     ''' </summary>

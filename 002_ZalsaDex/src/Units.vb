@@ -2,6 +2,6 @@
 ''' Declares no members, so instances carry no state.
 ''' </summary>
 <Serializable>
-Public Class Units
+Partial Public Class Units
 
 End Class

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports Valretro_ApplicationInfo
+Imports ZalsaDex.Valretro_ApplicationInfo
 
 Public Module ValretroLog
     Private ReadOnly Property ValretroLogFolderPath As String = AppInfo.AppPath & "\Log\"

@@ -101,6 +101,11 @@ Public Module Valretro_ApplicationInfo
                 End Try
             End Get
         End Property
+        Default Public ReadOnly Property Item(file As String) As String
+            Get
+                Return AppPath(file)
+            End Get
+        End Property
         Public Property ProductID As Integer
         Public Property ProductOptionIDs As New ProdOptionID
 

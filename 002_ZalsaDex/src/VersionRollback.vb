@@ -6,7 +6,7 @@ Imports System.Windows.Media
 Imports System.Windows.Media.Imaging
 Imports System.Windows
 Imports System.Media
-Imports Valretro_ApplicationInfo
+Imports ZalsaDex.Valretro_ApplicationInfo
 
 Public Class VersionRollback
     Inherits MenuItem

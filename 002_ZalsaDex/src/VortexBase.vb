@@ -93,7 +93,7 @@ Public MustInherit Class VortexBase
     End Property
     Public Overridable Property Vcrit As Double Implements IVortexStandardBase.Vcrit
 
-    Public Property Code_Vortex As String
+    Public Property Code_Vortex As String Implements IVortexStandardBase.Code_Vortex
 
     Public Overridable Sub ClearBackingFields() Implements IVortexStandardBase.ClearBackingFields
 
@@ -102,7 +102,7 @@ Public MustInherit Class VortexBase
     ''' <summary>
     ''' The default reports 0 cycles with a note; standards that define cycle counts override this.
     ''' </summary>
-    Public Overridable Function GetNCycles() As Parameter
+    Public Overridable Function GetNCycles() As Parameter Implements IVortexStandardBase.GetNCycles
         Dim Notes As New ClsOutput_Collection
         Notes.AddLine("Number Of cycles calculations are not defined for this standard", Media.Colors.Blue, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
         Return New Parameter("N", "Num Cycles:", 0, Unit.Scientific.Places3, "NONE") With {.OutputPre = Notes}
@@ -232,7 +232,7 @@ Public MustInherit Class VortexBase
     Private tt_Disable_Vortex As String
     Private _DoverValue As Double
 
-    Public Property Disable_Vortex As Units.Boolean
+    Public Property Disable_Vortex As Units.Boolean Implements IVortexStandardBase.Disable_Vortex
 
     Protected ReadOnly Property IsDiameterOverride As Boolean
         Get
@@ -288,7 +288,7 @@ Public MustInherit Class VortexBase
         ' An empty collection yields an empty output with no section header.
         Return If(StaticLoads.Count > 0, StaticLoads.Output(TOCLevel, FEA, 0, "Static Loads Applied", "Vortex Shedding Static Loads Applied to Model", ""), New ClsOutput_Collection)
     End Function
-    Public ReadOnly Overridable Property StaticLoadsPrimary As ClsLoadPrimary
+    Public ReadOnly Overridable Property StaticLoadsPrimary As ClsLoadPrimary Implements IVortexStandardBase.StaticLoadsPrimary
         Get
             ' Static and fatigue loads share the (0,0,1) direction, while along-wind loads use
             ' (1,0,0), so the two groups act along different axes.
@@ -299,7 +299,7 @@ Public MustInherit Class VortexBase
     Public Overridable Function FatigueLoadsOutput() As ClsOutput_Collection Implements IVortexStandardBase.FatigueLoadsOutput
         Return If(FatigueLoads.Count > 0, FatigueLoads.Output(TOCLevel, FEA, 0, "Fatigue Loads Applied", "Vortex Shedding Fatigue Loads Applied to Model", ""), New ClsOutput_Collection)
     End Function
-    Public ReadOnly Property FatigueLoadsPrimary As ClsLoadPrimary
+    Public ReadOnly Property FatigueLoadsPrimary As ClsLoadPrimary Implements IVortexStandardBase.FatigueLoadsPrimary
         Get
             Return New ClsLoadPrimary("Vortex Fatigue", "VF", "Vortex Fatigue", FEA.Create_Load_Vector(FatigueLoads, Direction_Vector(0, 0, 1), 1))
         End Get
@@ -310,7 +310,7 @@ Public MustInherit Class VortexBase
         ' Along-wind loads are reported one TOC level deeper than static and fatigue loads.
         Return If(AlongLoads.Count > 0, AlongLoads.Output(TOCLevel + 1, FEA, 0, "Along Wind Loads Applied to Model", "Along Wind Loads Applied to the Model (Wind Speed = Vcr)", ""), New ClsOutput_Collection)
     End Function
-    Public ReadOnly Property AlongLoadsPrimary As ClsLoadPrimary
+    Public ReadOnly Property AlongLoadsPrimary As ClsLoadPrimary Implements IVortexStandardBase.AlongLoadsPrimary
         Get
             Return New ClsLoadPrimary("Vortex Along", "VA", "Vortex Along", FEA.Create_Load_Vector(AlongLoads, Direction_Vector(1, 0, 0), 1))
         End Get
@@ -334,11 +334,17 @@ Public MustInherit Class VortexBase
         End Get
     End Property
     Protected Property TOCLevel As Integer
-    Public Property ShowAllCases As Units.Boolean
+    Public Property ShowAllCases As Units.Boolean Implements IVortexStandardBase.ShowAllCases
 
     ''' <summary>
     ''' The TOCLevel parameter shadows the property of the same name.
     ''' </summary>
+    Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+        Get
+            Return UIEntries
+        End Get
+    End Property
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
     Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)

@@ -9,7 +9,6 @@ Imports MathNet.Numerics.LinearAlgebra
 ''' <summary>
 ''' CICIND 2010 Model Code for Steel Chimneys.
 ''' </summary>
-<Serializable>
 Partial Public Class Vortex_CICIND10
     Inherits VortexBase
     Implements IVortexStandard

@@ -1,6 +1,5 @@
 Imports MathNet.Numerics.LinearAlgebra.[Double]
 Imports System.Math
-<Serializable>
 Partial Public Class Vortex_CICIND10
     Inherits VortexBase
     Implements IVortexStandard

@@ -13,7 +13,6 @@ Imports ZalsaDex.Reports.Add
 '''    Yn_10y = cyclic deflection caused by in-line alinging vortices
 ''' </summary>
 ''' <remarks></remarks>
-<Serializable>
 Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexStandard
 
 #Region "CICIND10 Commentary"

@@ -2,7 +2,6 @@ Imports ZalsaDex.ValretroFunctions
 Imports System.Math
 Imports MathNet.Numerics.LinearAlgebra.[Double]
 
-<Serializable>
 Partial Public Class Vortex_CICIND10
     Inherits VortexBase
     Implements IVortexStandard

@@ -1,4 +1,3 @@
-<Serializable>
 Partial Public Class Vortex_CICIND10
     Inherits VortexBase
     Implements IVortexStandard

@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls.Primitives
 Imports System.Windows.Media
-Imports Eyeshot_Methods
+Imports ZalsaDex.Eyeshot_Methods
 
 Partial Public Class WPFBackground
 

@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports Valretro_ApplicationInfo
+Imports ZalsaDex.Valretro_ApplicationInfo
 
 Public Class WPFError
 

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
-Imports Valretro_ApplicationInfo
+Imports ZalsaDex.Valretro_ApplicationInfo
 Partial Public Class WPFValretroStackWiz
 
     Private Property ValretroStackFile As String = ""

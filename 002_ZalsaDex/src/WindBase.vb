@@ -5,7 +5,7 @@ Partial Public MustInherit Class WindBase
 
     Property CodeDesc As String Implements IStackWindStandardBase.CodeDesc
 
-    Property Code_Wind As String
+    Property Code_Wind As String Implements IStackWindStandardBase.Code_Wind
 
     Property WindLoads As New ClsMembJointLoad_Collection Implements IStackWindStandardBase.WindLoads
     Property WindLoadsStatic As ClsMembJointLoad_Collection Implements IStackWindStandardBase.WindLoadsStatic
@@ -31,7 +31,7 @@ Partial Public MustInherit Class WindBase
     ''' This reads through to FEA. A set is dropped when FEA or its RisElems is Nothing. The empty
     ''' collection a get returns in that case is not stored, so items added to it are lost.
     ''' </summary>
-    <Extensions.NoClone()> Property RisElems As ClsRisElem_Collection
+    <Extensions.NoClone()> Property RisElems As ClsRisElem_Collection Implements IStackWindStandardBase.RisElems
         Set(value As ClsRisElem_Collection)
             If FEA?.RisElems IsNot Nothing Then FEA.RisElems = value
         End Set
@@ -39,6 +39,10 @@ Partial Public MustInherit Class WindBase
             Return If(FEA?.RisElems, New ClsRisElem_Collection())
         End Get
     End Property
+
+    MustOverride ReadOnly Property Basis As ClsWindConversion Implements IStackWindStandardBase.Basis
+
+    MustOverride Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0, Optional WindElev_ft As Double = 0) As Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
 
     Sub CloneBase(ByRef NewClone As WindBase)
 
@@ -65,7 +69,7 @@ Partial Public MustInherit Class WindBase
 
     End Sub
 
-    Overloads ReadOnly Property DescriptionShort As String
+    Overloads ReadOnly Property DescriptionShort As String Implements IStackWindStandardBase.DescriptionShort
         Get
             ' Empty when no code is set. Otherwise it reads the matching row of the Wind table.
             Return If(Code_Wind Is Nothing, "", XMLData.GetRow("Wind", "Codes", Code_Wind)("Short_Description"))
@@ -90,7 +94,13 @@ Partial Public MustInherit Class WindBase
         End Get
     End Property
 
-    Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+        Get
+            Return UIEntries
+        End Get
+    End Property
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
+    Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

@@ -44,7 +44,7 @@ Public Class ClsWind_Manual_Collection
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.Code_Wind"/>
     <Extensions.NoClone>
-    Public Property Code_Wind As String
+    Public Property Code_Wind As String Implements IStackWindStandardBase.Code_Wind
 
     ''' <summary>
     ''' FEA Model and load cases
@@ -120,7 +120,7 @@ Public Class ClsWind_Manual_Collection
 #Region "Methods - Codes"
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.DescriptionShort"/>
-    Public ReadOnly Property DescriptionShort As String
+    Public ReadOnly Property DescriptionShort As String Implements IStackWindStandardBase.DescriptionShort
         Get
             ' Each description is read fresh from the XML data on every access, keyed by
             ' Code_Wind.
@@ -207,7 +207,7 @@ Public Class ClsWind_Manual_Collection
     ''' With no FEA or element list, the getter returns a new empty collection so callers can
     ''' iterate. The setter then discards the value.
     ''' </summary>
-    Public Property RisElems As ClsRisElem_Collection
+    Public Property RisElems As ClsRisElem_Collection Implements IStackWindStandardBase.RisElems
         Get
             If FEA Is Nothing OrElse FEA.RisElems Is Nothing Then Return New ClsRisElem_Collection
             Return FEA.RisElems
@@ -245,7 +245,7 @@ Public Class ClsWind_Manual_Collection
     End Sub
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.ShapeFactorCylinder"/>
-    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As General.Parameter
+    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As General.Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
         ' OD is converted to inches before the comparison. An OD of 0.5 ft (6 in) gives 1.2
         ' and 1.0 ft (12 in) gives 0.7. OverallHt_ft and WindElev_ft do not affect the result.
         Dim Shape_factor As Double = If(OD_ft * 12 >= 6.625, 0.7, 1.2)
@@ -253,7 +253,7 @@ Public Class ClsWind_Manual_Collection
     End Function
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.Calc_Wind_Press"/>
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
+    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
         Dim Out As New ClsOutput_Collection
 
         ' FEA must be stored before the element loop, which reads FEA.RisElems and
@@ -513,7 +513,7 @@ Public Class ClsWind_ManualNew
     End Sub
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.RisElems"/>
-    Public Property RisElems As ClsRisElem_Collection
+    Public Property RisElems As ClsRisElem_Collection Implements IStackWindStandardBase.RisElems
         Get
             If FEA Is Nothing OrElse FEA.RisElems Is Nothing Then Return New ClsRisElem_Collection
             Return FEA.RisElems
@@ -537,7 +537,7 @@ Public Class ClsWind_ManualNew
         End Set
     End Property
 
-    Public Property Code_Wind As String
+    Public Property Code_Wind As String Implements IStackWindStandardBase.Code_Wind
         Get
             Return WindManualList.Code_Wind
         End Get
@@ -623,7 +623,7 @@ Public Class ClsWind_ManualNew
         End Get
     End Property
 
-    Public ReadOnly Property DescriptionShort As String
+    Public ReadOnly Property DescriptionShort As String Implements IStackWindStandardBase.DescriptionShort
         Get
             Return WindManualList.DescriptionShort
         End Get
@@ -748,7 +748,7 @@ Public Class ClsWind_ManualNew
         Call WindManualList.FileIO(prefix)
     End Sub
 
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, feaModel As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, DynMode As ClsDynMode) As ClsOutput_Collection
+    Public Function Calc_Wind_Press(_Riser As ClsRiser, feaModel As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
         Return WindManualList.Calc_Wind_Press(_Riser, feaModel, IsLined, Dummy, DynMode)
     End Function
 
@@ -758,7 +758,7 @@ Public Class ClsWind_ManualNew
     End Function
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.ShapeFactorCylinder"/>
-    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As General.Parameter
+    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As General.Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
         ' Only OD is passed, because the factor does not depend on height or elevation.
         Return WindManualList.ShapeFactorCylinder(OD_ft)
     End Function

@@ -555,7 +555,7 @@ Public Class UnmanagedLicense
                 ClearLicenseInfo()
 
             ElseIf LastError.ExtendedErrorNumber = 5019 Then
-                ExpiredLicense()
+                SecurityMessages.ExpiredLicense()
                 ClearLicenseInfo()
 
             ElseIf LastError.ExtendedErrorNumber = 5006 Then
@@ -582,7 +582,7 @@ Public Class UnmanagedLicense
             Else
                 ValretroLogAppend($"Activate License Failed: Error({LastError.ErrorNumber}:{LastError.ExtendedErrorNumber}) = {LastError.ErrorString}", False)
                 PostSingleData($"Activation Failed {LastError.ErrorNumber}:{LastError.ExtendedErrorNumber}:{LastError.ErrorString}")
-                UnkownError(LastError)
+                SecurityMessages.UnkownError(LastError)
                 ClearLicenseInfo()
             End If
         Catch ex As Exception

@@ -1,0 +1,3 @@
+Public Interface IElevation
+    Property Elevation As Double
+End Interface

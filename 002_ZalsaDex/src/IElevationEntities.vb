@@ -1,0 +1,3 @@
+Public Interface IElevationEntities
+    ReadOnly Property Entities As ElevationEntities
+End Interface

@@ -1,0 +1,78 @@
+Imports System.Data
+Imports System.Resources
+Imports ZalsaDex
+
+' Reads the shipped ASCE 7 tables from ZalsaFen's own resources through the parsers the jobs use,
+' and checks interpolated values against the published figures.
+Public Class ResourceTests
+
+    Private Shared ReadOnly Res As New ResourceManager("ZalsaFen.Resources", GetType(ZalsaFen.ClsMWFRSCh28Pt2).Assembly)
+
+    Private Shared Function Xml(name As String) As String
+        Return Res.GetString(name)
+    End Function
+
+    <Fact>
+    Public Sub MWFRSConversion_KeepsEachBasisInTheSameColumnAcrossStandards()
+        ' ClsASCE7's shared constructor reads the table this way; ConvertMWFRS relies on column order.
+        Dim x As New XMLReadMultipleFiles()
+        x.AddDatatables(Xml("MWFRSConversion"), "Methods", Nothing, 0)
+        Assert.Equal("Analytical Low-Rise", x.GetField("Methods", "Standard", "ASCE 7-05", Nothing, "EnvelopeLowRise"))
+        Assert.Equal("Ch 28 Pt 1", x.GetField("Methods", "Standard", "ASCE 7-16", Nothing, "EnvelopeLowRise"))
+        Dim dt = x.DataSet_Data.Tables("Methods")
+        Dim keys = dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList()
+        Assert.Equal(keys.Count, keys.Distinct().Count())
+        Assert.Contains("FBC 2023", keys)
+    End Sub
+
+    <Fact>
+    Public Sub Ch28Pt1_GCpf_InterpolatesByRoofAngle()
+        ' ASCE 7-10 Fig 28.4-1, case A zone 1: 0.40 at 5 deg, 0.53 at 20 deg -> 0.465 at 12.5 deg.
+        Dim ds = XMLResources.GetDataSet(Xml("A710_Fig28_4_1"))
+        Assert.Equal(0.465, ValretroFunctions.Interpolate(ds.Tables("LoadCaseA"), "RoofAngle", "Surf1", 12.5), 3)
+        ' Case B zone 2E applies at every angle: -1.07.
+        Assert.Equal(-1.07, ValretroFunctions.Interpolate(ds.Tables("LoadCaseB"), "RoofAngle", "Surf2E", 30), 3)
+        ' ASCE 7-05 Fig 6-10 end-zone 1E at 90 deg is 0.68.
+        Dim ds05 = XMLResources.GetDataSet(Xml("A705_Fig6_101"))
+        Assert.Equal(0.68, ValretroFunctions.Interpolate(ds05.Tables("LoadCaseA"), "RoofAngle", "Surf1E", 90), 3)
+    End Sub
+
+    <Fact>
+    Public Sub Ch28Pt2_Ps30_TablesFollowZoneOrderAndSpeedRows()
+        Dim sim As New ZalsaFen.ClsMWFRSCh28Pt2(Xml("A710_Fig28_6_11"), New List(Of Double) From {200, 110, 115, 120, 130, 140, 150, 160, 180})
+        Assert.Equal(10, sim.XMLData.Tables.Count)
+        ' ASCE 7-10 Fig 28.6-1, 110 mph, 0-5 deg: zone A 19.2 psf, zone C 12.7 psf.
+        Assert.Equal(19.2, CDbl(sim.XMLData.Tables(0).Rows(0)(0)), 1)
+        Assert.Equal(12.7, CDbl(sim.XMLData.Tables(2).Rows(0)(0)), 1)
+        ' ASCE 7-05 Fig 6-2, 90 mph: zone A 12.8 (0-5 deg), 14.5 (10 deg), 14.4 (30-45 deg).
+        Dim s05 = XMLResources.GetDataSet(Xml("A705_Fig6_21"))
+        Assert.Equal(12.8, CDbl(s05.Tables(0).Rows(1)(0)), 1)
+        Assert.Equal(14.5, CDbl(s05.Tables(0).Rows(1)(1)), 1)
+        Assert.Equal(14.4, CDbl(s05.Tables(0).Rows(1)(6)), 1)
+    End Sub
+
+    <Fact>
+    Public Sub Ch30Pt2_NetPressure_DoubleInterpolatesAreaAndSpeed()
+        ' ASCE 7-05 Fig 6-3, 90 mph, roof 0-7 deg, zone 1, 10 sq ft: +5.9 / -14.6 psf.
+        Dim dt = XMLResources.GetTable(Xml("A705_Fig6_3"), "Calc_Press")
+        Dim rows = New DataView(dt, "Slope_Min = '0' AND Zone = '1'", "", DataViewRowState.CurrentRows).ToTable()
+        Dim speeds = {85, 90, 100, 105, 110, 120, 125, 130, 140, 145, 150, 170}
+        Assert.Equal(5.9, ValretroFunctions.DoubleInterpolate(rows, "Area", 10, "Max-", 90, speeds), 1)
+        Assert.Equal(-14.6, ValretroFunctions.DoubleInterpolate(rows, "Area", 10, "Min-", 90, speeds), 1)
+        ' Areas below the first row read the 10 sq ft row.
+        Assert.Equal(-14.6, ValretroFunctions.DoubleInterpolate(rows, "Area", 4, "Min-", 90, speeds), 1)
+        ' Wall zone 4 at 10 sq ft: +14.6 / -15.8 psf.
+        Dim walls = New DataView(dt, "Zone = '4'", "", DataViewRowState.CurrentRows).ToTable()
+        Assert.Equal(-15.8, ValretroFunctions.DoubleInterpolate(walls, "Area", 10, "Min-", 90, speeds), 1)
+    End Sub
+
+    <Fact>
+    Public Sub Ch30_HeightExposureFactor_InterpolatesOnHeight()
+        ' ASCE 7-16 Fig 30.4-1 adjustment factor: Exposure C at 30 ft is 1.40, Exposure B at 15 ft 0.82.
+        Dim dt = XMLResources.GetTable(Xml("A716_Table30_6_2_Lambda"), "Row")
+        Assert.Equal(1.4, ValretroFunctions.Interpolate(dt, "h", "C", 30), 3)
+        Assert.Equal(0.82, ValretroFunctions.Interpolate(dt, "h", "B", 10), 3)
+        Assert.Equal(1.72, ValretroFunctions.Interpolate(dt, "h", "D", 37.5), 3)
+    End Sub
+
+End Class
