@@ -91,7 +91,7 @@ End Class
  Return {"1", "2", "3"}
  End Function
 
- Public Overrides Function CC_Image() As Drawing.Image
+ Public Overrides Function CC_Image() As System.Drawing.Image
  ' Only Troughed and Pitched are named. Open Monoslope, and any other roof type, falls through to
  ' the last image.
  Select Case MainMenuGlobal.ASCE.Standard.Building.CurrentRoofType.RoofTypeName

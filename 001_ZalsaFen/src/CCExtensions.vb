@@ -2,6 +2,7 @@ Public Module CCExtensions
     ''' <summary>
     ''' Check if the string code contains "H", internally used for overhangs
     ''' </summary>
+    <Runtime.CompilerServices.Extension>
     Public Function IsOverhang(ByVal Zone As String) As Boolean
         Return If(Zone Is Nothing, False, Zone.ToUpper().Contains("H"))
     End Function
@@ -9,6 +10,7 @@ Public Module CCExtensions
     ''' <summary>
     ''' Parapet zones
     ''' </summary>
+    <Runtime.CompilerServices.Extension>
     Public Function IsParapet(ByVal Zone As String) As Boolean
         Return If(Zone Is Nothing, False, Zone.Contains("P"))
     End Function
@@ -16,6 +18,7 @@ Public Module CCExtensions
     ''' <summary>
     ''' To display zones on a windward wall by order 1'|1|2, where "1'" has lower position that "1"
     ''' </summary>
+    <Runtime.CompilerServices.Extension>
     Public Function Reorder1PrimeBefore1(ByVal ZoneList As Generic.List(Of String)) As Generic.List(Of String)
 
         Dim IndexOf1 As Integer = ZoneList.IndexOf("1")

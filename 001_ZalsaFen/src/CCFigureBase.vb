@@ -288,8 +288,8 @@ Public Class CCFigureBase
     Protected ReadOnly Property IsLowRiseFlatRoof As Boolean
         Get
             ' Every condition must hold: the standard is not ASCE 7-05 or 7-10, the basis is
-            ' Normal, the slope is at most 7° within 0.01, and the roof is Flat or Gabled.
-            Return MainMenuGlobal.ASCE?.StandardName.NotIn({"ASCE 7-05", "ASCE 7-10"}) AndAlso MainMenuGlobal.ASCE?.CCSettings?.CCBasis.In({CCBases.Normal}) AndAlso MainMenuGlobal.ASCE?.Building?.Slope_Deg().IsLessThanOrEqual(7, 0.01) AndAlso MainMenuGlobal.ASCE.Building.CurrentRoofType.RoofTypeName.In({"Flat", "Gabled"})
+            ' LowRise, the slope is at most 7° within 0.01, and the roof is Flat or Gabled.
+            Return MainMenuGlobal.ASCE?.StandardName.NotIn({"ASCE 7-05", "ASCE 7-10"}) AndAlso MainMenuGlobal.ASCE?.CCSettings?.CCBasis.In({CCBases.LowRise}) AndAlso MainMenuGlobal.ASCE?.Building?.Slope_Deg().IsLessThanOrEqual(7, 0.01) AndAlso MainMenuGlobal.ASCE.Building.CurrentRoofType.RoofTypeName.In({"Flat", "Gabled"})
         End Get
     End Property
 

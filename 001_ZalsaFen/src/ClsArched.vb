@@ -401,34 +401,34 @@ Public Class ClsArched
         If Eht > 0 Then 'do not create walls if area is 0
             ' With a zero eave height the rectangular walls have no area and are skipped. The arch
             ' end walls below are added in every case.
-            Output.Add_Wall_Rect(Var:="Wall_-Y", x0:=W.Feet.Value / 2, x1:=L.Feet.Value / 2, y0:=L.Feet.Value / 2, y1:=Eht, z:=0)
-            Output.Add_Wall_Rect(Var:="Wall_+Y", x0:=W.Feet.Value / 2, x1:=L.Feet.Value / 2, y0:=L.Feet.Value / 2, y1:=Eht, z:=0)
+            Output.Add_Wall_Rect("Wall_-Y", W.Feet.Value / 2, L.Feet.Value / 2, L.Feet.Value / 2, Eht, 0)
+            Output.Add_Wall_Rect("Wall_+Y", W.Feet.Value / 2, L.Feet.Value / 2, L.Feet.Value / 2, Eht, 0)
 
             'create +/-X walls
-            Output.Add_Wall_Rect(Var:="Wall_-X", x0:=L.Feet.Value / 2, x1:=W.Feet.Value / 2, y0:=W.Feet.Value / 2, y1:=Eht, z:=0)
-            Output.Add_Wall_Rect(Var:="Wall_+X", x0:=L.Feet.Value / 2, x1:=W.Feet.Value / 2, y0:=W.Feet.Value / 2, y1:=Eht, z:=0)
+            Output.Add_Wall_Rect("Wall_-X", L.Feet.Value / 2, W.Feet.Value / 2, W.Feet.Value / 2, Eht, 0)
+            Output.Add_Wall_Rect("Wall_+X", L.Feet.Value / 2, W.Feet.Value / 2, W.Feet.Value / 2, Eht, 0)
 
         End If
 
         ' These reuse the Wall_+X and Wall_-X names so the arched gable area goes with the
         ' matching end walls.
-        Output.Add_Arch_Wall(Var:="Wall_+X", y0:=L.Feet.Value / 2, Width:=W.Feet.Value, R:=R, Eht:=Eht)
-        Output.Add_Arch_Wall(Var:="Wall_-X", y0:=L.Feet.Value / 2, Width:=W.Feet.Value, R:=R, Eht:=Eht)
+        Output.Add_Arch_Wall("Wall_+X", L.Feet.Value / 2, W.Feet.Value, R, Eht)
+        Output.Add_Arch_Wall("Wall_-X", L.Feet.Value / 2, W.Feet.Value, R, Eht)
 
         'create roof
-        Output.Arched_Roof(Var:="Roof", Width:=W.Feet.Value, R:=R, yStart:=-L.Feet.Value / 2, yEnd:=L.Feet.Value / 2, Eht:=Eht)
+        Output.Arched_Roof("Roof", W.Feet.Value, R, -L.Feet.Value / 2, L.Feet.Value / 2, Eht)
 
         'create Overhangs including Eave & Ridge
         If Overhangs.NegX.OverhangType <> "None" Then
             If Eht > 0 Then 'do not create overhangs if area is 0
                 ' yEnd lies beyond the building end, so the overhang extends the arch outward by
                 ' the overhang width.
-                Output.Arched_Roof(Var:="OH_-X", Width:=W.Feet.Value, R:=R, yStart:=-L.Feet.Value / 2, yEnd:=-L.Feet.Value / 2 - Overhangs.NegX.Width, Eht:=Eht)
+                Output.Arched_Roof("OH_-X", W.Feet.Value, R, -L.Feet.Value / 2, -L.Feet.Value / 2 - Overhangs.NegX.Width, Eht)
             End If
         End If
         If Overhangs.PosX.OverhangType <> "None" Then
             If Eht > 0 Then 'do not create overhangs if area is 0
-                Output.Arched_Roof(Var:="OH_+X", Width:=W.Feet.Value, R:=R, yStart:=L.Feet.Value / 2, yEnd:=L.Feet.Value / 2 + Overhangs.PosX.Width, Eht:=Eht)
+                Output.Arched_Roof("OH_+X", W.Feet.Value, R, L.Feet.Value / 2, L.Feet.Value / 2 + Overhangs.PosX.Width, Eht)
             End If
         End If
 
@@ -439,7 +439,7 @@ Public Class ClsArched
             ' the full roof length.
             If SlopeValue < 90 Then
                 If Eht > 0 Then
-                    Output.Add_Overhang_EaveRidge(Overhangs:=Overhangs, Var:="OH_-Y", z:=Eht, Angle:=SlopeValue, Width:=W.Feet.Value, Length:=L.Feet.Value + Overhangs.PosX.Width + Overhangs.NegX.Width, Dblslope:=True)
+                    Output.Add_Overhang_EaveRidge(Overhangs, "OH_-Y", Eht, SlopeValue, W.Feet.Value, L.Feet.Value + Overhangs.PosX.Width + Overhangs.NegX.Width, True)
                 End If
             End If
         End If
@@ -447,7 +447,7 @@ Public Class ClsArched
         If Overhangs.PosY.OverhangType <> "None" Then
             If SlopeValue < 90 Then
                 If Eht > 0 Then
-                    Output.Add_Overhang_EaveRidge(Overhangs:=Overhangs, Var:="OH_+Y", z:=Eht, Angle:=SlopeValue, Width:=W.Feet.Value, Length:=L.Feet.Value + Overhangs.PosX.Width + Overhangs.NegX.Width, Dblslope:=True)
+                    Output.Add_Overhang_EaveRidge(Overhangs, "OH_+Y", Eht, SlopeValue, W.Feet.Value, L.Feet.Value + Overhangs.PosX.Width + Overhangs.NegX.Width, True)
                 End If
             End If
         End If

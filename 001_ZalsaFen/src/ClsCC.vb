@@ -892,7 +892,7 @@ Public Class ClsCC
         Get
             ' A stored zone missing from ZoneList reads back as "None", which Validate reports as
             ' an error. Unit tests bypass the check.
-            If GlobalInfo.UnitTestingActive OrElse [In](_Zone, ZoneList) Then Return _Zone
+            If ZalsaDex.GlobalInfo.UnitTestingActive OrElse [In](_Zone, ZoneList) Then Return _Zone
             Return "None"
         End Get
         Set(value As String)

@@ -1346,27 +1346,27 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                     ' below.
                     Dim ee As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels.Clone, Wind_Direction, EleV_Windward, NextElev, False)
                     Dim pp As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels.Clone, Wind_Direction, Elev, NextElev, True)
-                    ee.Leeward.Create_Elements("Leeward Wall", Pleewall:=PLWallpos.Value, Pleewall_Neg:=PLWallneg.Value, Pmin:=0, windDirection:=Wind_Direction, windElems:=windElems)
-                    ee.Side.Create_Elements("Side Wall", Pleewall:=PSWallpos.Value, Pleewall_Neg:=PSWallneg.Value, Pmin:=0, windDirection:=Wind_Direction, windElems:=windElems)
+                    ee.Leeward.Create_Elements("Leeward Wall", PLWallpos.Value, PLWallneg.Value, 0, Wind_Direction, windElems)
+                    ee.Side.Create_Elements("Side Wall", PSWallpos.Value, PSWallneg.Value, 0, Wind_Direction, windElems)
                     ' Only windward walls and parapets take the standard's minimum pressure;
                     ' leeward and side elements pass 0.
-                    ee.Windward.Create_Elements("Windward Wall", Pleewall:=Pwallpos.Value, Pleewall_Neg:=Pwallneg.Value, Pmin:=ASCE.Standard.MinimumPressure, windDirection:=Wind_Direction, windElems:=windElems)
+                    ee.Windward.Create_Elements("Windward Wall", Pwallpos.Value, Pwallneg.Value, ASCE.Standard.MinimumPressure, Wind_Direction, windElems)
                     If IsSubStructure() Then
                         Dim ststruc As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels, Wind_Direction, EleV_Windward, NextElev, False, True)
-                        ststruc.Leeward.Create_Elements("Leeward SubStruc", Pleewall:=PLWallpos.Value, Pleewall_Neg:=PLWallneg.Value, Pmin:=0, windDirection:=Wind_Direction, windElems:=windElems)
-                        ststruc.Side.Create_Elements("Side SubStruc", Pleewall:=PSWallpos.Value, Pleewall_Neg:=PSWallneg.Value, Pmin:=0, windDirection:=Wind_Direction, windElems:=windElems)
-                        ststruc.Windward.Create_Elements("Windward SubStruc", Pleewall:=Pwallpos.Value, Pleewall_Neg:=Pwallneg.Value, Pmin:=ASCE.Standard.MinimumPressure, windDirection:=Wind_Direction, windElems:=windElems)
+                        ststruc.Leeward.Create_Elements("Leeward SubStruc", PLWallpos.Value, PLWallneg.Value, 0, Wind_Direction, windElems)
+                        ststruc.Side.Create_Elements("Side SubStruc", PSWallpos.Value, PSWallneg.Value, 0, Wind_Direction, windElems)
+                        ststruc.Windward.Create_Elements("Windward SubStruc", Pwallpos.Value, Pwallneg.Value, ASCE.Standard.MinimumPressure, Wind_Direction, windElems)
                     End If
                     'Add Parapet to Geometry
                     If Building?.IsParapet Then
                         If Parapet.InParapetRegion_WW(Elev, Building, Wind_Direction) Then
-                            pp.Windward.Create_Elements("Windward Parapet", Pleewall:=Pwallpos.Value, Pleewall_Neg:=Pwallneg.Value, Pmin:=ASCE.Standard.MinimumPressure, windDirection:=Wind_Direction, windElems:=windElems)
+                            pp.Windward.Create_Elements("Windward Parapet", Pwallpos.Value, Pwallneg.Value, ASCE.Standard.MinimumPressure, Wind_Direction, windElems)
                         End If
                         If Parapet.InParapetRegion_LW(Elev, Building, Wind_Direction) Then
                             ' Side parapet elements get zero pressure, matching the zeroed
                             ' side-parapet coefficient in Pwall.
-                            pp.Side.Create_Elements("Side Parapet", Pleewall:=0, Pleewall_Neg:=0, Pmin:=ASCE.Standard.MinimumPressure, windDirection:=Wind_Direction, windElems:=windElems)
-                            pp.Leeward.Create_Elements("Leeward Parapet", Pleewall:=PLWallpos.Value, Pleewall_Neg:=PLWallneg.Value, Pmin:=ASCE.Standard.MinimumPressure, windDirection:=Wind_Direction, windElems:=windElems)
+                            pp.Side.Create_Elements("Side Parapet", 0, 0, ASCE.Standard.MinimumPressure, Wind_Direction, windElems)
+                            pp.Leeward.Create_Elements("Leeward Parapet", PLWallpos.Value, PLWallneg.Value, ASCE.Standard.MinimumPressure, Wind_Direction, windElems)
                         End If
                     End If
                 End If
@@ -1386,29 +1386,29 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                                                 $"Wall {ASCE.Standard.WindLoadType} Press {TitleDesc.Brackets}",
                                                 $"Wall {ASCE.Standard.WindLoadType} Pressures {TitleDesc.Brackets}",
                                                 Functions_ZalsaFen.LoadFac_String(LF))
-        tbl.Cols.AddCol(Var:="Elev", Symbol:="", units:=PublicUnits.Unit.Elevation.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_z)
+        tbl.Cols.AddCol(Header1:="Elev", Header2:="", Unit_Sys:=PublicUnits.Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_z)
         If Building.RoofType = "Monoslope" Then
-            tbl.Cols.AddCol(Var:=GCpi.Parameter, Symbol:="Windward", units:=PublicUnits.Unit.None.Places2, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_GCPi)
-            tbl.Cols.AddCol(Var:=GCpi.Parameter, Symbol:="Leeward", units:=PublicUnits.Unit.None.Places2, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_GCPi_LW)
+            tbl.Cols.AddCol(Header1:=GCpi.Parameter, Header2:="Windward", Unit_Sys:=PublicUnits.Unit.None.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_GCPi)
+            tbl.Cols.AddCol(Header1:=GCpi.Parameter, Header2:="Leeward", Unit_Sys:=PublicUnits.Unit.None.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_GCPi_LW)
         Else
-            tbl.Cols.AddCol(Var:=GCpi.Parameter, Symbol:="", units:=PublicUnits.Unit.None.Places2, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_GCPi)
+            tbl.Cols.AddCol(Header1:=GCpi.Parameter, Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_GCPi)
         End If
-        tbl.Cols.AddCol(Var:=Html.Subscript("q", "i"), Symbol:="", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_qi)
-        tbl.Cols.AddCol(Var:=Kz.Parameter, Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Kz)
+        tbl.Cols.AddCol(Header1:=Html.Subscript("q", "i"), Header2:="", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_qi)
+        tbl.Cols.AddCol(Header1:=Kz.Parameter, Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Kz)
         If Not ASCE.Standard.UseTornadoLoads Then
-            tbl.Cols.AddCol(Var:=Kzt0.Parameter, Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Kzt)
+            tbl.Cols.AddCol(Header1:=Kzt0.Parameter, Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Kzt)
         Else
-            tbl.Cols.AddCol(Var:=ASCE.Standard.KvT(False, False, False, False, False).Parameter, Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Kvt)
+            tbl.Cols.AddCol(Header1:=ASCE.Standard.KvT(False, False, False, False, False).Parameter, Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Kvt)
         End If
-        tbl.Cols.AddCol(Var:=Qz0.Parameter, Symbol:="", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_qz)
+        tbl.Cols.AddCol(Header1:=Qz0.Parameter, Header2:="", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_qz)
 
         tbl.Cols.AddDivider(List_Press_WW.Count)
-        tbl.Cols.AddCol(Var:="Windward", Symbol:="Press", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Press_WW)
-        tbl.Cols.AddCol(Var:="Leeward", Symbol:="Press", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Press_LW)
-        tbl.Cols.AddCol(Var:="Side", Symbol:="Press", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Press_SW)
-        tbl.Cols.AddCol(Var:="Total", Symbol:="Press", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Press_Tot)
+        tbl.Cols.AddCol(Header1:="Windward", Header2:="Press", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Press_WW)
+        tbl.Cols.AddCol(Header1:="Leeward", Header2:="Press", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Press_LW)
+        tbl.Cols.AddCol(Header1:="Side", Header2:="Press", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Press_SW)
+        tbl.Cols.AddCol(Header1:="Total", Header2:="Press", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Press_Tot)
         tbl.Cols.AddDivider(List_Press_WW.Count)
-        tbl.Cols.AddCol(Var:="Minimum", Symbol:="Pressure*", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=List_Press_Tot_Min)
+        tbl.Cols.AddCol(Header1:="Minimum", Header2:="Pressure*", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Press_Tot_Min)
 
         'Notes
         Dim qi_neg As Parameter = ASCE.Standard.Qi_neg
@@ -1480,9 +1480,9 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
         End Select
         ' Arched roof tables get no reduction parameter.
         If Building.RoofType = "Arched" Then
-            Output.Add(Roof_Cp.Generate_Press_Table(HeaderRowCount:=2, RoofLoc:="Roof", windElems:=windElems, WindDir:=TitleDesc, ReductionParam:=Nothing))
+            Output.Add(Roof_Cp.Generate_Press_Table(2, "Roof", windElems, TitleDesc, Nothing))
         Else
-            Output.Add(Roof_Cp.Generate_Press_Table(HeaderRowCount:=2, RoofLoc:="Roof", windElems:=windElems, WindDir:=TitleDesc, ReductionParam:=Red))
+            Output.Add(Roof_Cp.Generate_Press_Table(2, "Roof", windElems, TitleDesc, Red))
         End If
         Return Output
     End Function
@@ -1619,17 +1619,17 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                                                                 $"Pressure On Cylindrical Walls - {TitleDesc}",
                                                                 Functions_ZalsaFen.LoadFac_String(LF))
 
-            tbl.Cols.AddCol(Var:="Elev", Symbol:="", units:=PublicUnits.Unit.Elevation.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=Elv)
-            tbl.Cols.AddCol(Var:="Kz", Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=Kz)
-            tbl.Cols.AddCol(Var:="Kzt", Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=KzT)
-            tbl.Cols.AddCol(Var:="qz", Symbol:="", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=qz)
-            tbl.Cols.AddCol(Var:="h/D", Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=hD)
-            tbl.Cols.AddCol(Var:="Dqz", Symbol:="", units:=PublicUnits.Unit.None.Places2, HeaderRowCount:=2, BlankRowCount:=1, Data:=DQZ)
-            tbl.Cols.AddCol(Var:="Cf", Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=Cf)
-            tbl.Cols.AddCol(Var:="Cf", Symbol:="", units:=PublicUnits.Unit.None.Places3, HeaderRowCount:=2, BlankRowCount:=1, Data:=Cf)
-            tbl.Cols.AddCol(Var:="Af", Symbol:="", units:=PublicUnits.Unit.Area.Ft_m_2place, HeaderRowCount:=2, BlankRowCount:=1, Data:=AF)
-            tbl.Cols.AddCol(Var:="Force", Symbol:="", units:=PublicUnits.Unit.Force.Lb_N, HeaderRowCount:=1, BlankRowCount:=1, Data:=ForceRes)
-            tbl.Cols.AddCol(Var:="Eff", Symbol:="Press", units:=PublicUnits.Unit.WindPress.Psf_KPa, HeaderRowCount:=2, BlankRowCount:=1, Data:=EffPress)
+            tbl.Cols.AddCol(Header1:="Elev", Header2:="", Unit_Sys:=PublicUnits.Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Elv)
+            tbl.Cols.AddCol(Header1:="Kz", Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Kz)
+            tbl.Cols.AddCol(Header1:="Kzt", Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=KzT)
+            tbl.Cols.AddCol(Header1:="qz", Header2:="", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=qz)
+            tbl.Cols.AddCol(Header1:="h/D", Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=hD)
+            tbl.Cols.AddCol(Header1:="Dqz", Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=DQZ)
+            tbl.Cols.AddCol(Header1:="Cf", Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Cf)
+            tbl.Cols.AddCol(Header1:="Cf", Header2:="", Unit_Sys:=PublicUnits.Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Cf)
+            tbl.Cols.AddCol(Header1:="Af", Header2:="", Unit_Sys:=PublicUnits.Unit.Area.Ft_m_2place, Justify_Num:=2, Justify_Hdr:=1, Rows:=AF)
+            tbl.Cols.AddCol(Header1:="Force", Header2:="", Unit_Sys:=PublicUnits.Unit.Force.Lb_N, Justify_Num:=1, Justify_Hdr:=1, Rows:=ForceRes)
+            tbl.Cols.AddCol(Header1:="Eff", Header2:="Press", Unit_Sys:=PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Justify_Hdr:=1, Rows:=EffPress)
             tbl.Notes.AddLine({"  Notes Wall Pressures"})
             tbl.Notes.AddLine({"  Kz       = Velocity Press Exp Coeff        Kzt      = Topographical Factor"})
             tbl.Notes.AddLine({"  Af       = D * Ht                          Force    = qz*G*Cf*Af          "})
@@ -1647,10 +1647,10 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
         Dim cp_roofcol As ClsCp_Roof_Collection = Generate_Cp_DomeRoof_Table()
 
         'RoofSlopes
-        Output.Add(cp_roofcol.Generate_Press_Table(HeaderRowCount:=2, RoofLoc:="Roof", windElems:=domeElems, WindDir:=TitleDesc, ReductionParam:=Nothing))
+        Output.Add(cp_roofcol.Generate_Press_Table(2, "Roof", domeElems, TitleDesc, Nothing))
 
         ' Figure 27.4-5 for main wind force resisting system in buildings with θ > 10°
-        Roof_Cp.Generate_Press_Table(HeaderRowCount:=1, RoofLoc:="Roof", windElems:=windElems, WindDir:=TitleDesc, ReductionParam:=Nothing)
+        Roof_Cp.Generate_Press_Table(1, "Roof", windElems, TitleDesc, Nothing)
 
         If Wind_Direction = "Parallel to Ridge" Then
             Output.Add(ASCE.Standard.CalcTransverseFrame(Wind_Direction))

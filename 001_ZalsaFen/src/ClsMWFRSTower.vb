@@ -223,13 +223,13 @@ Public Class ClsMWFRSTower
 
         Dim Table_Part_1 As New ClsTableData(Me, 0, $"MWFRS Tower {ASCE.Standard.WindLoadType} Loads", $"MWFRS Trussed Tower {ASCE.Standard.WindLoadType} Pressures per {Ref.Ch29.Tower.Figure}", ASCE.Standard.LoadFac_String)
         With Table_Part_1
-            .Cols.AddCol("Top", "Elev", PublicUnits.Unit.Length.Ft_m_3places, HorizJustValue:=2, ItemsCol:=List_TopElev)
-            .Cols.AddCol("Bot", "Elev", PublicUnits.Unit.Length.Ft_m_3places, HorizJustValue:=2, ItemsCol:=List_BotElev)
-            .Cols.AddCol("Top", "Width", PublicUnits.Unit.Length.Ft_m_3places, HorizJustValue:=2, ItemsCol:=List_Top_Width)
-            .Cols.AddCol("Bot", "Width", PublicUnits.Unit.Length.Ft_m_3places, HorizJustValue:=2, ItemsCol:=List_Bot_Width)
-            .Cols.AddCol("Geometry", "", PublicUnits.Unit.String, HorizJustValue:=2, ItemsCol:=List_Geometry)
-            .Cols.AddCol("Shape", "", PublicUnits.Unit.String, HorizJustValue:=2, ItemsCol:=List_Shape)
-            .Cols.AddCol("e", "", PublicUnits.Unit.None.Places2, HorizJustValue:=2, ItemsCol:=List_e)
+            .Cols.AddCol("Top", "Elev", PublicUnits.Unit.Length.Ft_m_3places, Justify_Num:=2, Rows:=List_TopElev)
+            .Cols.AddCol("Bot", "Elev", PublicUnits.Unit.Length.Ft_m_3places, Justify_Num:=2, Rows:=List_BotElev)
+            .Cols.AddCol("Top", "Width", PublicUnits.Unit.Length.Ft_m_3places, Justify_Num:=2, Rows:=List_Top_Width)
+            .Cols.AddCol("Bot", "Width", PublicUnits.Unit.Length.Ft_m_3places, Justify_Num:=2, Rows:=List_Bot_Width)
+            .Cols.AddCol("Geometry", "", PublicUnits.Unit.String, Justify_Num:=2, Rows:=List_Geometry)
+            .Cols.AddCol("Shape", "", PublicUnits.Unit.String, Justify_Num:=2, Rows:=List_Shape)
+            .Cols.AddCol("e", "", PublicUnits.Unit.None.Places2, Justify_Num:=2, Rows:=List_e)
             .Cols.AddDouble("Ag", "", PublicUnits.Unit.Area.Ft_m_2place, List_Ag)
             .Cols.AddDouble("Af", "", PublicUnits.Unit.Area.Ft_m_2place, List_Af)
 
@@ -249,18 +249,18 @@ Public Class ClsMWFRSTower
 
         Dim Table_Part_2 As New ClsTableData(Me, 1, $"MWFRS Tower {ASCE.Standard.WindLoadType} Forces")
         With Table_Part_2
-            .Cols.AddCol("Top", "Elev", PublicUnits.Unit.Length.Ft_m_3places, HorizJustValue:=2, ItemsCol:=List_TopElev)
-            .Cols.AddCol("Bot", "Elev", PublicUnits.Unit.Length.Ft_m_3places, HorizJustValue:=2, ItemsCol:=List_BotElev)
-            .Cols.AddCol("G", "", PublicUnits.Unit.None.Places3, HorizJustValue:=2, ItemsCol:=List_Gz)
-            .Cols.AddCol("Kz", "", PublicUnits.Unit.None.Places3, HorizJustValue:=2, ItemsCol:=List_Kz)
-            .Cols.AddCol("qz", "", PublicUnits.Unit.WindPress.Psf_KPa, HorizJustValue:=2, ItemsCol:=List_Qz)
-            .Cols.AddCol("Cf", "", PublicUnits.Unit.None.Places3, HorizJustValue:=2, ItemsCol:=List_Cf)
+            .Cols.AddCol("Top", "Elev", PublicUnits.Unit.Length.Ft_m_3places, Justify_Num:=2, Rows:=List_TopElev)
+            .Cols.AddCol("Bot", "Elev", PublicUnits.Unit.Length.Ft_m_3places, Justify_Num:=2, Rows:=List_BotElev)
+            .Cols.AddCol("G", "", PublicUnits.Unit.None.Places3, Justify_Num:=2, Rows:=List_Gz)
+            .Cols.AddCol("Kz", "", PublicUnits.Unit.None.Places3, Justify_Num:=2, Rows:=List_Kz)
+            .Cols.AddCol("qz", "", PublicUnits.Unit.WindPress.Psf_KPa, Justify_Num:=2, Rows:=List_Qz)
+            .Cols.AddCol("Cf", "", PublicUnits.Unit.None.Places3, Justify_Num:=2, Rows:=List_Cf)
             ' The Cr column and the Cd/Fd columns appear only when the collection reports round or
             ' square towers. The lists themselves are always filled.
-            If Tower_Col.IsRound Then .Cols.AddCol("Cr", "", PublicUnits.Unit.None.Places3, HorizJustValue:=2, ItemsCol:=List_Round_Fac)
+            If Tower_Col.IsRound Then .Cols.AddCol("Cr", "", PublicUnits.Unit.None.Places3, Justify_Num:=2, Rows:=List_Round_Fac)
             .Cols.AddDouble("Fn", "Normal", PublicUnits.Unit.Force.Lb_N, List_Fn_N)
             If Tower_Col.IsSquare Then
-                .Cols.AddCol("Cd", "", PublicUnits.Unit.None.Places3, HorizJustValue:=2, ItemsCol:=List_Square_Diag_Fac)
+                .Cols.AddCol("Cd", "", PublicUnits.Unit.None.Places3, Justify_Num:=2, Rows:=List_Square_Diag_Fac)
                 .Cols.AddDouble("Fd", "Diag", PublicUnits.Unit.Force.Lb_N, List_Fd_N)
 
                 ASCE.Standard.CheckOut.AddLists($"{ASCE.Standard.Tornado}Cd", Geo, List_Square_Diag_Fac)

@@ -586,7 +586,7 @@ Imports ZalsaDex
         .SetVisibility = Function(x As ClsSettings) CBool(x.ShowOptions)}
     Public Sub SelectedTopographyClick()
         Dim Topo1 As WPFTopoMenu = New WPFTopoMenu
-        Topo1.LaunchForm(Topographic)
+        Topo1.LaunchForm(Topographic, HelpStd(0, SelectedTopographyUI))
         Validate()
     End Sub
     Private ReadOnly TT_SD As Object = String.Format("Is this a Simple Diaphragm Building?  By checking this box you are indicating that the building is a simple diaphragm building, which is one of the conditions required to use the Envelope procedure and other simplified methods.{0}Simple Diaphragm Building - A building in which both windward and leeward wind loads are transmitted by roof and vertically spanning wall assemblies, through continuous floor and roof diaphragms, to the Main Wind-Force Resisting (MWFRS) system.", Environment.NewLine)

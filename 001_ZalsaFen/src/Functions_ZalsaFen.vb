@@ -238,11 +238,13 @@ Module Functions_ZalsaFen
     ''' Compares each panel's MWFRSComponent with names like those ToMWFRSComponent returns. The
     ''' result is a new collection.
     ''' </summary>
+    <Runtime.CompilerServices.Extension>
     Public Function NotIn(Panels As ClsPanel_Collection, ExcludedMWFRSComponents As IEnumerable(Of String)) As ClsPanel_Collection
 
         Return New ClsPanel_Collection(Panels.Where(Function(x) x.MWFRSComponent.NotIn(ExcludedMWFRSComponents)))
 
     End Function
+    <Runtime.CompilerServices.Extension>
     Public Function [In](Panels As ClsPanel_Collection, IncludedMWFRSComponents As IEnumerable(Of String)) As ClsPanel_Collection
 
         Return New ClsPanel_Collection(Panels.Where(Function(x) x.MWFRSComponent.In(IncludedMWFRSComponents)))

@@ -7,6 +7,7 @@ Public Module CCZonesModule
   ''' <summary>
   ''' The first entry whose zone list holds the name wins, and Nothing is returned when none does.
   ''' </summary>
+  <Runtime.CompilerServices.Extension>
   Function GetZone(Zones As List(Of CCZones), Zone As String) As CCZones
     Return Zones.FirstOrDefault(Function(x) x.Zones.Contains(Zone))
   End Function

@@ -238,7 +238,7 @@ Public Class MainWindow
     Private Sub MainWindow_ContentRendered(sender As Object, e As EventArgs) Handles Me.ContentRendered
         ' Revision history is shown when the running version is newer than the stored setting.
         If Valretro_ApplicationInfo.AppInfo.CurrentVersion > Val(Settings.Value("ValretroLibraryGeneral", "ShowRevisionVersion")) Then
-            ViewRevisions(WindVersionHistory.GetVersionHistory)
+            ViewRevisions(WindVersionHistory.GetVersionHistory(0))
         End If
     End Sub
 
@@ -308,20 +308,6 @@ Public Class MainWindow
 
     Private Sub MenuFileExit_Click(sender As Object, e As RoutedEventArgs) Handles MenuFileExit.Click
         Close()
-    End Sub
-
-    Private Sub WindMainWindow_Closing(sender As Object, e As CancelEventArgs) Handles WindMainWindow.Closing
-        Try
-            ' Cancelling the exit prompt keeps the window open. The window size is saved only for
-            ' a confirmed close.
-            If Not ConfirmExit(AddressOf SaveFile) Then
-                e.Cancel = True
-                Exit Sub
-            End If
-            WindowSizeSave(Me, "MainWindow")
-        Catch ex As Exception
-            ShowMessage(ex)
-        End Try
     End Sub
 
     Private Sub EyeshotPanelShowOutputGraphics_Checked(sender As Object, e As RoutedEventArgs) Handles EyeshotPanelShowOutputGraphics.Checked,
@@ -461,7 +447,7 @@ Public Class MainWindow
         CheckForUpdates(True)
     End Sub
     Private Sub MenuHelpRevisionHistory_Click(sender As Object, e As RoutedEventArgs) Handles MenuHelpRevisionHistory.Click
-        ViewRevisions(WindVersionHistory.GetVersionHistory)
+        ViewRevisions(WindVersionHistory.GetVersionHistory(0))
     End Sub
     Private Sub MenuHelpAbout_Click(sender As Object, e As RoutedEventArgs) Handles MenuHelpAbout.Click
         DirectCast(New WPFAbout, Window).ShowDialog()
@@ -631,6 +617,8 @@ Public Class MainWindow
 #End Region
     Private Sub MainWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Try
+            ' Cancelling the exit prompt keeps the window open. The window size is saved only for
+            ' a confirmed close.
             If Not ConfirmExit(AddressOf SaveFile) Then
                 e.Cancel = True
                 Exit Sub

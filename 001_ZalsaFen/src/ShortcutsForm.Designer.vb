@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class ShortcutsForm
     Inherits System.Windows.Forms.Form

@@ -236,7 +236,7 @@ Public Class WPFModel3D
     End Function
 
     Private Sub PrintDocument(sender As Object, e As EventArgs)
-        PrintPreview.OpenFixedDelegate(AddressOf PrintCurrentDocument, Window.GetWindow(Me))
+        PrintPreview.OpenFixedDelegate(AddressOf PrintCurrentDocument, Windows.Window.GetWindow(Me))
     End Sub
     Private Function PrintCurrentDocument() As FixedDocument
         Dim FixPage As FixedPage

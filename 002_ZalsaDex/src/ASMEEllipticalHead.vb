@@ -1,5 +1,10 @@
 <Serializable>
 Partial Public Class ASMEEllipticalHead
+    Private D As Units.Length
+    Private E As Units.Dimensionless
+    Private Sa As Parameter
+    Private P As Units.Stress
+    Private CA As Units.Length
     Public Sub New(_D_ft As Units.Length, _E As Units.Dimensionless, _Sa As Parameter, _P As Units.Stress, _CA As Units.Length)
         D = _D_ft
         E = _E

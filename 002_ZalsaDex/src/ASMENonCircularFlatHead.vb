@@ -1,5 +1,9 @@
 <Serializable>
 Partial Public Class ASMENonCircularFlatHead
+    Private SpanShort, SpanLong, Tshell, CA As Units.Length
+    Private Efloor As Units.Dimensionless
+    Private SaFloor, SaShell As Parameter
+    Private PressureShell, PressureFloor As Units.Stress
 
     '        ASME                |       THIS CLASS     |
     ' _____________________________________________________________________________________________                               

@@ -4,6 +4,17 @@ Partial Public Class BatchPostFileEntry
     Implements IUserInput
 
     Public Property OldFile As IO.FileInfo
+    Public Property NewFile As IO.FileInfo
+    Public Property OldVersionNumber As String
+    Public Property NewVersionNumber As String
+    Public Property OldInputUniques As BatchPostKey
+    Public Property NewInputUniques As BatchPostKey
+    Public Property OldCheckOutUniques As BatchPostKey
+    Public Property NewCheckOutUniques As BatchPostKey
+    Public Property OldDuplicates As BatchPostKey
+    Public Property NewDuplicates As BatchPostKey
+    Public Property InputComparisons As BatchPostKey
+    Public Property OutputComparisons As BatchPostKey
     ''' <summary>
     ''' Empty when NewFile is Nothing, so window titles built from it still work on a row without
     ''' files.

@@ -136,7 +136,7 @@ Public Module BatchTools
                 Directory.CreateDirectory(ProcessedDirectory)
                 Directory.CreateDirectory(FailedDirectory)
 
-                Threading.Thread.Sleep(250)
+                System.Threading.Thread.Sleep(250)
 
                 Directory.CreateDirectory(FailedDirectory & "\Output")
                 Directory.CreateDirectory(ProcessedDirectory & "\Output")

@@ -1416,7 +1416,7 @@ Public Class ClsBreach
         Catch ex As Exception
             'Not rethrown, because during a re-size operation it may not have geometry
             ValretroLog.ValretroLogAppend($"ClsBreach:Entities Error: {vbCrLf}{ex.Message}", False)
-            If Valretro_ApplicationInfo.IsValretroMasterUser Then Diagnostics.Debugger.Break()
+            If Valretro_ApplicationInfo.IsValretroMasterUser Then System.Diagnostics.Debugger.Break()
         End Try
         ' The origin shift applies even after an error, to whatever entities were built.
         If Adjust IsNot Nothing Then Adjust.TranslateOrigin(EList)

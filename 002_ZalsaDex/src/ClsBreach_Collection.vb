@@ -196,9 +196,9 @@ Public Class ClsBreach_Collection
             Result = If(MaxRatioBreach.HasItems AndAlso MaxRatioBreach.Max > 1, "FAIL", "PASS")
 
             If LiftAnal Then
-                NewOutput.AddHdr(TOCLevel, $"{RiserName()}Breach Analysis, Lift Angle = {FEA.Config.RiserAngle} Deg", $"{RiserName()}Breach Analysis, Angle = {FEA.Config.RiserAngle} Deg", "", Result, System.Windows.HorizontalAlignment.Left, HTMLFontStyle:=General.HTMLFontStyle.BoldUnderline)
+                NewOutput.AddHdr(TOCLevel, $"{RiserName()}Breach Analysis, Lift Angle = {FEA.Config.RiserAngle} Deg", $"{RiserName()}Breach Analysis, Angle = {FEA.Config.RiserAngle} Deg", "", Result, System.Windows.HorizontalAlignment.Left, DefaultHTMLFontStyle:=General.HTMLFontStyle.BoldUnderline)
             Else
-                NewOutput.AddHdr(TOCLevel, $"{RiserName()}Breach Analysis", $"{RiserName()}Breach Analysis", "", Result, System.Windows.HorizontalAlignment.Left, HTMLFontStyle:=General.HTMLFontStyle.BoldUnderline)
+                NewOutput.AddHdr(TOCLevel, $"{RiserName()}Breach Analysis", $"{RiserName()}Breach Analysis", "", Result, System.Windows.HorizontalAlignment.Left, DefaultHTMLFontStyle:=General.HTMLFontStyle.BoldUnderline)
             End If
 
             NewOutput.AddBlank() ' Adds a blank to space out from the table
@@ -287,7 +287,7 @@ Public Class ClsBreach_Collection
                         ' BreachOut's. Only the dotted calls go to BreachOut.
                         If IsBreachOverlapping(Breach) AndAlso Count > 1 Then
                             .AddBlank()
-                            .AddLineMulti("Warning: This Breach is near other openings. Interaction effects are not considered.", HTMLFontColor:=System.Windows.Media.Colors.Red, HorizontalCell:=System.Windows.HorizontalAlignment.Left, HTMLFontSize:=12, HTMLFontStyle:=General.HTMLFontStyle.Regular)
+                            .AddLineMulti("Warning: This Breach is near other openings. Interaction effects are not considered.", HTMLFontColor:=System.Windows.Media.Colors.Red, Align:=System.Windows.HorizontalAlignment.Left, HTMLFontSize:=12, HTMLFontStyle:=General.HTMLFontStyle.Regular)
                             .AddBlank()
                         End If
                     End With

@@ -1120,7 +1120,7 @@ Partial Public Class ClsCodes
     ' and the enclosure zeroing. The user value is therefore returned even at elevations the
     ' enclosure check below would set to zero.
     If Shape_Factors.Override_Riser Then
-      Return New Parameter(Subscript("C", "f"), "User Specified Shape Factor on Cylinder", Shape_Factors.Find_Riser_Shape_Fac(ElevTop), Units.Unit.None.Places3, "ENGLISH")
+      Return New Parameter(Subscript("C", "f"), "User Specified Shape Factor on Cylinder", Shape_Factors.Find_Riser_Shape_Fac(ElevTop), PublicUnits.Unit.None.Places3, "ENGLISH")
     End If
 
     ' RisElems is set on the active wind standard before its ShapeFactorCylinder call; keep these
@@ -1203,15 +1203,15 @@ Partial Public Class ClsCodes
     If LiftAnal Then
       Out.AddLine("Lifting Criteria:", PublicConst.ColorHdr)
       Out.AddBlank()
-      Out.Add("Impact", "Impact Factor", Lift.ImpactFac, "ENGLISH", Units.Unit.None.Places2)
-      Out.Add("Lift_El", "Elevation of Lifting Point", Lift.LiftUpr, "ENGLISH", Units.Unit.Elevation.Places3)
-      Out.Add("UprOff", "Longitudinal Offset for Lifting Lug point from Lift Elev to Lift Eye", Lift.UprLongOffset, "ENGLISH", Units.Unit.Length.Ft_m_3places)
-      Out.Add("Tail_El", "Elevation of Tailing Point", Lift.LiftLwr, "ENGLISH", Units.Unit.Elevation.Places3)
-      Out.Add("LwrOff", "Radial Offset for Tailing Lug point from Ctr Line to Tail Pt", Lift.LwrRadOffset, "ENGLISH", Units.Unit.Length.Ft_m_3places)
+      Out.Add("Impact", "Impact Factor", Lift.ImpactFac, "ENGLISH", PublicUnits.Unit.None.Places2)
+      Out.Add("Lift_El", "Elevation of Lifting Point", Lift.LiftUpr, "ENGLISH", PublicUnits.Unit.Elevation.Places3)
+      Out.Add("UprOff", "Longitudinal Offset for Lifting Lug point from Lift Elev to Lift Eye", Lift.UprLongOffset, "ENGLISH", PublicUnits.Unit.Length.Ft_m_3places)
+      Out.Add("Tail_El", "Elevation of Tailing Point", Lift.LiftLwr, "ENGLISH", PublicUnits.Unit.Elevation.Places3)
+      Out.Add("LwrOff", "Radial Offset for Tailing Lug point from Ctr Line to Tail Pt", Lift.LwrRadOffset, "ENGLISH", PublicUnits.Unit.Length.Ft_m_3places)
 
-      Out.Add("SF", "Stress Factor of Safety", Lift.StressFac, "ENGLISH", Units.Unit.None.Places3)
-      Out.Add("Defl_Beam", "Deflection Limit between Lifting Points:  L / ", Lift.DeflBeam, "ENGLISH", Units.Unit.None.Places1)
-      Out.Add("Defl_Cant", "Deflection Limit for Cantilevers:         L / ", Lift.DeflCant, "ENGLISH", Units.Unit.None.Places1)
+      Out.Add("SF", "Stress Factor of Safety", Lift.StressFac, "ENGLISH", PublicUnits.Unit.None.Places3)
+      Out.Add("Defl_Beam", "Deflection Limit between Lifting Points:  L / ", Lift.DeflBeam, "ENGLISH", PublicUnits.Unit.None.Places1)
+      Out.Add("Defl_Cant", "Deflection Limit for Cantilevers:         L / ", Lift.DeflCant, "ENGLISH", PublicUnits.Unit.None.Places1)
 
       Out.Add(Lift.UseImpact)
 

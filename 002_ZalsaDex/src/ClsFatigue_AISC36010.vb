@@ -333,11 +333,11 @@ Public Class ClsFatigue_AISC36010
             Dim Output As New ClsOutput_Collection
             Output.AddLineMulti("Enter the fatigue category or categories for the stack.  Only one category could be specified for the entire stack, in which case you would enter the elevation as the top of the stack." &
                 "  If you want to specify multiple categories for the stack, then start at the top and then work down.  A category is assumed to apply from the elevation entered down until the next elevation specified." &
-                "  Detail about the categories can be found in an exceprt taken from the AISC manual, which is linked below.", NoIndent:=105)
+                "  Detail about the categories can be found in an exceprt taken from the AISC manual, which is linked below.", TextIndent:=105)
             Output.AddBlank()
             Output.AddURL("", "https://docs.example/downloads/reference/AISC_360_10_Table_A_3_1.pdf", "AISC Reference for Fatigue Categories")
             Output.AddBlank()
-            Output.AddLineMulti("In the case of Catgories C' and C'', pleae refer to the following image for the additional inputs required:", NoIndent:=105)
+            Output.AddLineMulti("In the case of Catgories C' and C'', pleae refer to the following image for the additional inputs required:", TextIndent:=105)
             Output.AddBlank()
             Output.AddImage("AISC_360_10_Fatigue_Diagram", 350)
             Output.AddBlank()

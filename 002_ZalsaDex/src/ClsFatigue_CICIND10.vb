@@ -1,6 +1,11 @@
 <Serializable>
 Public Class ClsFatigue_CICIND10
     Inherits FatigueBase
+    Private Const Nwo As Double = 5000000
+    Private Const AInt As Integer = 100
+    Private Rows, Cols As Integer
+    Private Full_Mz_Val As Double
+    Private Full_Mz, Full_San, Full_Syn, Full_a As MathNet.Numerics.LinearAlgebra.Double.DenseMatrix
     Implements IFatigueStandard
 
     Private _Partial_SF_Fatigue As Double
@@ -700,15 +705,15 @@ Public Class ClsFatigue_CICIND10
                                                     $"{title1}Fatigue Analysis Summary",
                                                     $"Partial Safety Factor = {Partial_SF_Fatigue}")
 
-            tableSummary.Cols.AddCol(Z.Parameter, unitstag:=Unit.Elevation.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Zelevs), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            tableSummary.Cols.AddCol(Category1.Parameter, unitstag:=Unit.None.Places0, sigs:=1, ncolspan:=1, data:=List_Clone(FatCat_List), ReadOnlyInput:="NONE", ReadOnlyOutput:="NONE")
-            tableSummary.Cols.AddCol(Fyt.Parameter, unitstag:=Unit.Stress.Ksi_Mpa.Places2, sigs:=2, ncolspan:=1, data:=List_Clone(Fyt_list), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            tableSummary.Cols.AddCol(Un.Parameter, unitstag:=Unit.None.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Un_list), ReadOnlyInput:="NONE", ReadOnlyOutput:="NONE")
-            tableSummary.Cols.AddCol(D.Parameter, unitstag:=Unit.Elevation.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(D_list), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            tableSummary.Cols.AddCol(M.Parameter, unitstag:=Unit.Weight.LbPerFt_KgPerm, sigs:=2, ncolspan:=1, data:=List_Clone(MM_list), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            tableSummary.Cols.AddCol(MomI.Parameter, "m^4", unitstag:=Unit.Scientific.Places2, sigs:=2, ncolspan:=1, data:=List_Clone(I_List), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            tableSummary.Cols.AddCol(San.Parameter, unitstag:=Unit.Stress.Ksi_Mpa.Places2, sigs:=2, ncolspan:=1, data:=fSan, ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            tableSummary.Cols.AddCol(Mn.Parameter, unitstag:=Unit.Unity.Places3, sigs:=2, ncolspan:=1, data:=Fat_Mn_Lst, ReadOnlyInput:="NONE", ReadOnlyOutput:="NONE")
+            tableSummary.Cols.AddCol(Z.Parameter, Unit_Sys:=Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Zelevs), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            tableSummary.Cols.AddCol(Category1.Parameter, Unit_Sys:=Unit.None.Places0, Justify_Num:=1, Justify_Hdr:=1, Rows:=List_Clone(FatCat_List), _Unit_Input:="NONE", _Unit_Output:="NONE")
+            tableSummary.Cols.AddCol(Fyt.Parameter, Unit_Sys:=Unit.Stress.Ksi_Mpa.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Fyt_list), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            tableSummary.Cols.AddCol(Un.Parameter, Unit_Sys:=Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Un_list), _Unit_Input:="NONE", _Unit_Output:="NONE")
+            tableSummary.Cols.AddCol(D.Parameter, Unit_Sys:=Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(D_list), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            tableSummary.Cols.AddCol(M.Parameter, Unit_Sys:=Unit.Weight.LbPerFt_KgPerm, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(MM_list), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            tableSummary.Cols.AddCol(MomI.Parameter, "m^4", Unit_Sys:=Unit.Scientific.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(I_List), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            tableSummary.Cols.AddCol(San.Parameter, Unit_Sys:=Unit.Stress.Ksi_Mpa.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=fSan, _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            tableSummary.Cols.AddCol(Mn.Parameter, Unit_Sys:=Unit.Unity.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Fat_Mn_Lst, _Unit_Input:="NONE", _Unit_Output:="NONE")
 
             tableSummary.Notes.Add2Col(Z, Fyt, Un, D, M, MomI, San, Mn)
             tableSummary.Notes.AddLine($"{Category1.Parameter}: {Category1.Description}")
@@ -757,14 +762,14 @@ Public Class ClsFatigue_CICIND10
                                                        $"{RiserName}Fatigue Analysis Parameters")
 
 
-            TableParameters.Cols.AddCol(Z.Parameter, unitstag:=Unit.Elevation.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Zelevs), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            TableParameters.Cols.AddCol(Z.Parameter, unitstag:=Unit.Elevation.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Zelevs), ReadOnlyInput:="METRIC", ReadOnlyOutput:="ENGLISH")
-            TableParameters.Cols.AddCol(Category1.Parameter, unitstag:=Unit.None.Places0, sigs:=2, ncolspan:=1, data:=FatCat_List, ReadOnlyInput:="NONE", ReadOnlyOutput:="NONE")
-            TableParameters.Cols.AddCol(Fyt.Parameter, unitstag:=Unit.Stress.Ksi_Mpa.Places2, sigs:=2, ncolspan:=1, data:=Fyt_list, ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            TableParameters.Cols.AddCol(Un.Parameter, unitstag:=Unit.None.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Un_list), ReadOnlyInput:="NONE", ReadOnlyOutput:="NONE")
-            TableParameters.Cols.AddCol(D.Parameter, unitstag:=Unit.Length.Ft_m_3places, sigs:=2, ncolspan:=1, data:=List_Clone(D_list), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            TableParameters.Cols.AddCol(M.Parameter, unitstag:=Unit.Weight.LbPerFt_KgPerm, sigs:=2, ncolspan:=1, data:=List_Clone(MM_list), ReadOnlyInput:="METRIC", ReadOnlyOutput:="METRIC")
-            TableParameters.Cols.AddCol(MomI.Parameter, Html.Superscript("m", "4"), unitstag:=Unit.Scientific.Places2, sigs:=2, ncolspan:=1, data:=List_Clone(I_List), ReadOnlyInput:="METRIC", ReadOnlyOutput:=UnitsGlobal)
+            TableParameters.Cols.AddCol(Z.Parameter, Unit_Sys:=Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Zelevs), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            TableParameters.Cols.AddCol(Z.Parameter, Unit_Sys:=Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Zelevs), _Unit_Input:="METRIC", _Unit_Output:="ENGLISH")
+            TableParameters.Cols.AddCol(Category1.Parameter, Unit_Sys:=Unit.None.Places0, Justify_Num:=2, Justify_Hdr:=1, Rows:=FatCat_List, _Unit_Input:="NONE", _Unit_Output:="NONE")
+            TableParameters.Cols.AddCol(Fyt.Parameter, Unit_Sys:=Unit.Stress.Ksi_Mpa.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=Fyt_list, _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            TableParameters.Cols.AddCol(Un.Parameter, Unit_Sys:=Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Un_list), _Unit_Input:="NONE", _Unit_Output:="NONE")
+            TableParameters.Cols.AddCol(D.Parameter, Unit_Sys:=Unit.Length.Ft_m_3places, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(D_list), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            TableParameters.Cols.AddCol(M.Parameter, Unit_Sys:=Unit.Weight.LbPerFt_KgPerm, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(MM_list), _Unit_Input:="METRIC", _Unit_Output:="METRIC")
+            TableParameters.Cols.AddCol(MomI.Parameter, Html.Superscript("m", "4"), Unit_Sys:=Unit.Scientific.Places2, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(I_List), _Unit_Input:="METRIC", _Unit_Output:=UnitsGlobal)
 
             TableParameters.Notes.Add2Col(Z, Fyt, Un, D, M, MomI, San, Mn)
             TableParameters.Notes.AddLine($"{Category1.Parameter}: {Category1.Description}")
@@ -781,7 +786,7 @@ Public Class ClsFatigue_CICIND10
             TableStDev = Nothing
 
             Dim TableSan = New Reports.Add.ClsTableData(Me, TOCLevel, $"{RiserName}Std Deviation Stress (San)", $"{RiserName}San (MPa): Standard deviation of stress (Eqn C4.8)")
-            TableSan.Cols.AddCol("z", unitstag:=Unit.Elevation.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Zelevs_ft))
+            TableSan.Cols.AddCol("z", Unit_Sys:=Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Zelevs_ft))
             For i As Integer = 0 To Cols - 1
                 Dim kk = Format(Vortex.Full_F(0, i), "0.00")
                 Dim values = MatrixColumnToList(Full_San, i)
@@ -793,7 +798,7 @@ Public Class ClsFatigue_CICIND10
             TableSan = Nothing
 
             Dim TableMz = New Reports.Add.ClsTableData(Me, TOCLevel, $"{RiserName}Miner Number (Mn)", $"{RiserName}Mn: Partial Palmgren-Miner Sum for Mode {DynMode.ModeNum} (Eqn C4.7)", $"Partial Safety Factor = {Partial_SF_Fatigue}")
-            TableMz.Cols.AddCol("z", unitstag:=Unit.Elevation.Places3, sigs:=2, ncolspan:=1, data:=List_Clone(Zelevs_ft))
+            TableMz.Cols.AddCol("z", Unit_Sys:=Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=List_Clone(Zelevs_ft))
             For i As Integer = 0 To Cols - 1
                 Dim kk = Format(Vortex.Full_F(0, i), "0.00")
                 Dim values = MatrixColumnToList(Full_Mz, i)

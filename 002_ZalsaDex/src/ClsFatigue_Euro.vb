@@ -1,5 +1,7 @@
 <Serializable>
 Partial Public Class ClsFatigue_Euro : Inherits FatigueBase : Implements IFatigueStandard
+    Private GMf_TT As String
+    Private MParam, SParam, DSE2Param, DScParam, RatioParam As Parameter
 
     Public Property Title As String
     Public Property TitleUI As UIEntry
@@ -85,7 +87,7 @@ Partial Public Class ClsFatigue_Euro : Inherits FatigueBase : Implements IFatigu
 
         FatCat_Col = New ClsFatigueCategory_Collection
 
-        Code_Fatigue = NameOf(Code_Fatigue_Euro)
+        Code_Fatigue = Code.Fatigue.EURO
         Header = "Fatigue Euro"
         Title = Header
 

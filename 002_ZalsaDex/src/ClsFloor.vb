@@ -647,7 +647,7 @@ Public Class ClsFloor
     ''' standalone view gets dimension text and the surrounding shell, and skips the
     ''' reference-elevation shift.
     ''' </summary>
-    <Diagnostics.DebuggerStepThrough>
+    <System.Diagnostics.DebuggerStepThrough>
     Public Async Sub ModelBuild(Eyeshot3D As UCEyeshot3D, Optional ByVal UpdateTextArrowSliders As Boolean = True) Implements IModelBuild.ModelBuild
         Try
             ValretroLog.ValretroLogAppend("Start Panels.Model3d Method.", False)

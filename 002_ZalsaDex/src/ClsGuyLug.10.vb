@@ -32,7 +32,7 @@ Partial Public Class ClsGuyLug : Inherits StackAttachDiscrete : Implements IUser
 
             ' OD and AnchDist are in feet, while the plain Double dimensions are inches divided by
             ' 12.
-            Dim OD As Units.CommonUnit = FindOD(Me.Elevation).Feet
+            Dim OD As CommonUnit = FindOD(Me.Elevation).Feet
 
             Dim OD_Rad As Double = OD / 2
 

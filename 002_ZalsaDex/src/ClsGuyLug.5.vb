@@ -72,7 +72,7 @@ Partial Public Class ClsGuyLug
                                            Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(Pu.Kips * sin_theta.Degrees), .SetDefaultKipKN = True}
             Dim Hh As New Units.Force(Me, Symbol:=Html.Subscript("H", "h"), Description:=$"Horizontal Load: {Pu}•{cos_theta}",
                                            Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(Pu.Kips * cos_theta.Degrees), .SetDefaultKipKN = True}
-            GuyLugText.AddLine("Loads:", HTMLFontStyle:=HTMLFontStyle.Bold)
+            GuyLugText.AddLine("Loads:", FontStyle:=HTMLFontStyle.Bold)
             GuyLugText.AddEntries2Col({Pu, theta, Hh, Hv})
             GuyLugText.AddBlank()
 
@@ -104,7 +104,7 @@ Partial Public Class ClsGuyLug
             Dim Fw As New Units.Stress(Me, Symbol:=Html.Subscript("F", "w"), Description:=$"Allow Weld stress: {If(ASD, "0.3", "0.45")}•{Me.Fuw}",
                                            Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.3, 0.45) * Me.Fuw.KSI)}
 
-            GuyLugText.AddLine($"Material Properties: ({Material} @ {Temperature.SendStrToForm(Temp, GlobalVars.UnitsGlobal, True)})", HTMLFontStyle:=HTMLFontStyle.Bold)
+            GuyLugText.AddLine($"Material Properties: ({Material} @ {Temperature.SendStrToForm(Temp, GlobalVars.UnitsGlobal, True)})", FontStyle:=HTMLFontStyle.Bold)
             GuyLugText.AddEntries2Col({Fy, Me.Fuw, Fu, Fv, Fb, Fbr, Fw})
             ' A material defaulted from the stack always matches here, so the warning only
             ' appears for an explicitly chosen different material.
@@ -144,7 +144,7 @@ Partial Public Class ClsGuyLug
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Hole_Min.Inches / HoleClearTxt.Inches)}
                 Dim RRMax_GuyLugTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "max"), Description:=$"Maximum Clearance: {HoleClearTxt}/{HClearMaxGuyLugTxt}",
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(HoleClearTxt.Inches / guySettings.Hole_Max.Inches)}
-                GuyLugText.AddLine("Check Clearance between " & GuySet.GuyHardware.StackTermination & " Pin and Hole:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                GuyLugText.AddLine("Check Clearance between " & GuySet.GuyHardware.StackTermination & " Pin and Hole:", FontStyle:=HTMLFontStyle.Bold)
                 GuyLugText.AddEntries2Col({PinDiaTxt, HoleDiaTxt, HoleClearTxt, HClearMinGuyLugTxt, HClearMaxGuyLugTxt, RRMin_GuyLugTxt, RRMax_GuyLugTxt})
                 ' The clamp comes after the ratios are computed and printed. So only the
                 ' worst-case entries below see 0.001 in in place of a zero or negative
@@ -166,14 +166,14 @@ Partial Public Class ClsGuyLug
                 Dim RRMin_InsideTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "min"), Description:=$"Minimum Clearance: {ClearInMinTxt}/{ClearInTxt}",
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Inside_Clearance.Inches / ClearInTxt.Inches)}
 
-                GuyLugText.AddLine("Check Inside Clearance between " & GuySet.GuyHardware.StackTermination & " Clevis Jaw Crotch and Lug Radius:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                GuyLugText.AddLine("Check Inside Clearance between " & GuySet.GuyHardware.StackTermination & " Clevis Jaw Crotch and Lug Radius:", FontStyle:=HTMLFontStyle.Bold)
                 GuyLugText.AddEntries2Col({Radius_R, CrotchTxt, ClearInTxt, ClearInMinTxt, RRMin_InsideTxt})
 
                 GuyLugText.AddBlank()
                 worstcase.AddMinDim("Crotch Clearance", ClearInTxt.Inches, guySettings.Inside_Clearance.Inches, Unit.Length.In_mm, 1)
 
                 'Check Jaw Width for Clearance
-                GuyLugText.AddLine("Check " & GuySet.GuyHardware.StackTermination & " Clevis Jaw Width for Clearance:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                GuyLugText.AddLine("Check " & GuySet.GuyHardware.StackTermination & " Clevis Jaw Width for Clearance:", FontStyle:=HTMLFontStyle.Bold)
                 ' Example: Bt 1.0 in + 2 × 0.5 in = 2.0 in.
                 Dim TotalLugThkTxt As New Units.Length(Me, Symbol:=Html.Subscript("T", "tot"), Description:=$"Total Lug Thickness:  {Bt}+2•{Pt}",
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(Bt().Inches + 2 * Me.Pt.Inches)}
@@ -198,7 +198,7 @@ Partial Public Class ClsGuyLug
                 GuyLugText.AddBlank()
 
                 'Check Bearing Stress on Pin in Cable Clip
-                GuyLugText.AddLine("Bearing Stress:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                GuyLugText.AddLine("Bearing Stress:", FontStyle:=HTMLFontStyle.Bold)
                 ' Example: Pu 20 kips / (1.0 in × 2.0 in) = 10 ksi. Against ASD Fbr = Fy = 36
                 ' ksi, UR = 0.278.
                 Dim fbrPinGuyLug As New Units.Stress(Me, Symbol:=Html.Subscript("f", "br"), Description:=$"Bearing: {Pu}/[{PinDiaTxt}•({Bt}+2•{Pt})]",
@@ -220,7 +220,7 @@ Partial Public Class ClsGuyLug
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(Pu.Kips / (2 * Asguylug.SquareInches))}
                 Dim RRfvguylug As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "fs"), Description:=$"Unity Ratio:  {fvGuyLugTxt}/{Fv}",
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(fvGuyLugTxt.KSI / Fv.KSI)}
-                GuyLugText.AddLine("Shear Tearout:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                GuyLugText.AddLine("Shear Tearout:", FontStyle:=HTMLFontStyle.Bold)
                 GuyLugText.AddEntries2Col({Asguylug, fvGuyLugTxt, RRfvguylug})
                 GuyLugText.AddBlank()
 
@@ -234,7 +234,7 @@ Partial Public Class ClsGuyLug
                     Dim RRpub As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "cap"), Description:=$"Turnbuckle Capacity: {Pu}/{Pub}",
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(Pu.Kips / Pub.Kips)}
 
-                    GuyLugText.AddLine("Turnbuckle Capacity:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                    GuyLugText.AddLine("Turnbuckle Capacity:", FontStyle:=HTMLFontStyle.Bold)
                     GuyLugText.AddEntries2Col({Pu, Pub, RRpub})
                     worstcase.AddMinCap(GuySet.GuyHardware.Adj & " Min Capacity", Pu.Kips, Pub.Kips, Unit.Force.Kip_KN, 1)
                     GuyLugText.AddBlank()
@@ -249,7 +249,7 @@ Partial Public Class ClsGuyLug
                     Dim RRPus As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "cap"), Description:=$"Check Shackle Capacity: {Pu}/{Pus}",
                                                Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(Pu.Kips / Pus.Kips)}
 
-                    GuyLugText.AddLine("Shackle Capacity:", HTMLFontStyle:=HTMLFontStyle.Bold)
+                    GuyLugText.AddLine("Shackle Capacity:", FontStyle:=HTMLFontStyle.Bold)
                     GuyLugText.AddEntries2Col({Pu, Pus, RRPus})
 
                     worstcase.AddMinCap("Shackle Min Capacity", Pu.Kips, Pus.Kips, Unit.Force.Kip_KN, 1)

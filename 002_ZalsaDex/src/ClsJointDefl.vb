@@ -179,12 +179,12 @@ End Class
     Private _DeflectionLimitOverride As Units.Length
 
     Public Sub New()
-        _Dx = New Units.Length(Me, Html.Subscript("δ", "x"), "Deflection in X Direction",, Units.Common.PublicConst.Sign.Signed, "Dx")
-        _Dy = New Units.Length(Me, Html.Subscript("δ", "y"), "Deflection in Y Direction",, Units.Common.PublicConst.Sign.Signed, "Dy")
-        _Dz = New Units.Length(Me, Html.Subscript("δ", "z"), "Deflection in Z Direction",, Units.Common.PublicConst.Sign.Signed, "Dz")
-        _Rx = New Units.Angular(Me, Html.Subscript("θ", "x"), "Rotation about X Direction",, Units.Common.PublicConst.Sign.Signed, "Rx") With {.SetDefaultRadians = True}
-        _Ry = New Units.Angular(Me, Html.Subscript("θ", "y"), "Rotation about Y Direction",, Units.Common.PublicConst.Sign.Signed, "Ry") With {.SetDefaultRadians = True}
-        _Rz = New Units.Angular(Me, Html.Subscript("θ", "z"), "Rotation about Z Direction",, Units.Common.PublicConst.Sign.Signed, "Rz") With {.SetDefaultRadians = True}
+        _Dx = New Units.Length(Me, Html.Subscript("δ", "x"), "Deflection in X Direction",, PublicConst.Sign.Signed, "Dx")
+        _Dy = New Units.Length(Me, Html.Subscript("δ", "y"), "Deflection in Y Direction",, PublicConst.Sign.Signed, "Dy")
+        _Dz = New Units.Length(Me, Html.Subscript("δ", "z"), "Deflection in Z Direction",, PublicConst.Sign.Signed, "Dz")
+        _Rx = New Units.Angular(Me, Html.Subscript("θ", "x"), "Rotation about X Direction",, PublicConst.Sign.Signed, "Rx") With {.SetDefaultRadians = True}
+        _Ry = New Units.Angular(Me, Html.Subscript("θ", "y"), "Rotation about Y Direction",, PublicConst.Sign.Signed, "Ry") With {.SetDefaultRadians = True}
+        _Rz = New Units.Angular(Me, Html.Subscript("θ", "z"), "Rotation about Z Direction",, PublicConst.Sign.Signed, "Rz") With {.SetDefaultRadians = True}
         DescriptionUI = New UIEntry(Me, "Description", UITypes.String, Unit.String, "Description", "", "DescriptionUI")
         DeflectionLimitOverride = Nothing
         ResultUI = New UIEntry(Me, "Result", UITypes.String, Unit.String, "Result", "", "ResultUI") With {.Justify = Valretro.HorizontalAlignment.Right}
@@ -194,12 +194,12 @@ End Class
     ''' Translations are given in inches and rotations in radians.
     ''' </summary>
     Public Sub New(_Joint As ClsJoint, _LoadNum As Integer, _LoadDescription As String, _DxInch As Double, _DyInch As Double, _DzInch As Double, _RxRads As Double, _RyRads As Double, _RzRads As Double)
-        _Dx = New Units.Length(Me, Html.Subscript("δ", "x"), "Deflection in X Direction",, Units.Common.PublicConst.Sign.Signed, "Dx")
-        _Dy = New Units.Length(Me, Html.Subscript("δ", "y"), "Deflection in Y Direction",, Units.Common.PublicConst.Sign.Signed, "Dy")
-        _Dz = New Units.Length(Me, Html.Subscript("δ", "z"), "Deflection in Z Direction",, Units.Common.PublicConst.Sign.Signed, "Dz")
-        _Rx = New Units.Angular(Me, Html.Subscript("θ", "x"), "Rotation about X Direction",, Units.Common.PublicConst.Sign.Signed, "Rx") With {.SetDefaultRadians = True}
-        _Ry = New Units.Angular(Me, Html.Subscript("θ", "y"), "Rotation about Y Direction",, Units.Common.PublicConst.Sign.Signed, "Ry") With {.SetDefaultRadians = True}
-        _Rz = New Units.Angular(Me, Html.Subscript("θ", "z"), "Rotation about Z Direction",, Units.Common.PublicConst.Sign.Signed, "Rz") With {.SetDefaultRadians = True}
+        _Dx = New Units.Length(Me, Html.Subscript("δ", "x"), "Deflection in X Direction",, PublicConst.Sign.Signed, "Dx")
+        _Dy = New Units.Length(Me, Html.Subscript("δ", "y"), "Deflection in Y Direction",, PublicConst.Sign.Signed, "Dy")
+        _Dz = New Units.Length(Me, Html.Subscript("δ", "z"), "Deflection in Z Direction",, PublicConst.Sign.Signed, "Dz")
+        _Rx = New Units.Angular(Me, Html.Subscript("θ", "x"), "Rotation about X Direction",, PublicConst.Sign.Signed, "Rx") With {.SetDefaultRadians = True}
+        _Ry = New Units.Angular(Me, Html.Subscript("θ", "y"), "Rotation about Y Direction",, PublicConst.Sign.Signed, "Ry") With {.SetDefaultRadians = True}
+        _Rz = New Units.Angular(Me, Html.Subscript("θ", "z"), "Rotation about Z Direction",, PublicConst.Sign.Signed, "Rz") With {.SetDefaultRadians = True}
         DescriptionUI = New UIEntry(Me, "Description", UITypes.String, Unit.String, "Description", "", "DescriptionUI")
         DeflectionLimitOverride = Nothing
         ResultUI = New UIEntry(Me, "Result", UITypes.String, Unit.String, "Result", "", "ResultUI") With {.Justify = Valretro.HorizontalAlignment.Right}
@@ -230,9 +230,9 @@ End Class
                 ' Under lift the resultant includes Y: Dx 3, Dy 0, Dz 4 gives 5. Otherwise Y
                 ' is left out and only X and Z are combined.
                 If liftActive Then
-                    _Dres = New Units.Length(Me, Html.Subscript("δ", "res"), String.Format("Resultant Deflection: ({0}+{1}+{2}){3}", Dx.Squared, Dy.Squared, Dz.Squared, "".SquareRoot), Nothing, Units.Common.PublicConst.Sign.Signed, "Dres") With {.BaseOverrideGet = Function() (Dx.Inches ^ 2 + Dy.Inches ^ 2 + Dz.Inches ^ 2) ^ 0.5}
+                    _Dres = New Units.Length(Me, Html.Subscript("δ", "res"), String.Format("Resultant Deflection: ({0}+{1}+{2}){3}", Dx.Squared, Dy.Squared, Dz.Squared, "".SquareRoot), Nothing, PublicConst.Sign.Signed, "Dres") With {.BaseOverrideGet = Function() (Dx.Inches ^ 2 + Dy.Inches ^ 2 + Dz.Inches ^ 2) ^ 0.5}
                 Else
-                    _Dres = New Units.Length(Me, Html.Subscript("δ", "res"), String.Format("Resultant Deflection: ({0}+{1}){2}", Dx.Squared, Dz.Squared, "".SquareRoot), Nothing, Units.Common.PublicConst.Sign.Signed, "Dres") With {.BaseOverrideGet = Function() (Dx.Value ^ 2 + Dz.Value ^ 2) ^ 0.5}
+                    _Dres = New Units.Length(Me, Html.Subscript("δ", "res"), String.Format("Resultant Deflection: ({0}+{1}){2}", Dx.Squared, Dz.Squared, "".SquareRoot), Nothing, PublicConst.Sign.Signed, "Dres") With {.BaseOverrideGet = Function() (Dx.Value ^ 2 + Dz.Value ^ 2) ^ 0.5}
                 End If
             End If
             Return _Dres
@@ -275,7 +275,7 @@ End Class
             Else
                 urValue = Dres.Inches / dlim.Inches
             End If
-            Return New Units.Unity(Me, Html.Subscript("UR", "δ"), String.Format("Unity Ratio: {0}/{1}", Dres, DeflectionLimit), Nothing, Units.Common.PublicConst.Sign.Signed, "Ratio") With {.BaseOverrideGet = Function() urValue}
+            Return New Units.Unity(Me, Html.Subscript("UR", "δ"), String.Format("Unity Ratio: {0}/{1}", Dres, DeflectionLimit), Nothing, PublicConst.Sign.Signed, "Ratio") With {.BaseOverrideGet = Function() urValue}
         End Get
     End Property
 
@@ -407,7 +407,7 @@ End Class
         Dim L1 As New List(Of Units.Length)
         ' One limit is produced per returned value, and each value is in inches.
         For Each x In Vals
-            L1.Add(New Units.Length(Me, Html.Subscript("δ", "limit"), "Deflection Limit",, Units.Common.PublicConst.Sign.Signed, "DeflectionLimits") With {.SetDefaultValue = Units.Length.From.Inches(x)})
+            L1.Add(New Units.Length(Me, Html.Subscript("δ", "limit"), "Deflection Limit",, PublicConst.Sign.Signed, "DeflectionLimits") With {.SetDefaultValue = Units.Length.From.Inches(x)})
         Next
         Return L1
     End Function

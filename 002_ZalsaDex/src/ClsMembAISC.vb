@@ -12,6 +12,9 @@ Imports ZalsaDex.Units
 <Serializable>
 Public Class ClsMembAISC
     Inherits Stiffener
+    Public Property Pr As Force
+    Public Property Mrs As Moment
+    Public Property Mrw As Moment
     Private Property K As Dimensionless
     Private Property L As Length
     Private Property Lb As Length

@@ -135,7 +135,7 @@ Public Class ClsOutput_Collection
         Return ProcessedEntries
     End Function
 
-    Public Sub AddLine(Desc As String, Optional _Colors As Windows.Media.Color = Nothing, Optional _Align As HorizontalAlignment = HorizontalAlignment.Left, Optional _TextSize As Double = 12, Optional _TextStyle As General.HTMLFontStyle = General.HTMLFontStyle.Regular)
+    Public Sub AddLine(Desc As String, Optional _Colors As Windows.Media.Color = Nothing, Optional HorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Left, Optional _TextSize As Double = 12, Optional FontStyle As General.HTMLFontStyle = General.HTMLFontStyle.Regular)
 
         ' Blank text adds nothing; use AddBlank for spacing.
         If IsBlank(Desc) Then Exit Sub
@@ -145,12 +145,12 @@ Public Class ClsOutput_Collection
         ' An unset color falls back to black, so passing the default Color value explicitly also
         ' gives black.
         output.TextColor = If(_Colors = Nothing, System.Windows.Media.Colors.Black, _Colors)
-        output.Alignment = _Align
+        output.Alignment = HorizontalAlignment
         output.TextSize = _TextSize
-        output.TextStyle = _TextStyle
+        output.TextStyle = FontStyle
         MyBase.Add(output)
     End Sub
-    Public Sub AddLineMulti(Desc As String, Optional _Colors As Windows.Media.Color = Nothing, Optional _Align As HorizontalAlignment = HorizontalAlignment.Left, Optional _TextSize As Double = 12, Optional _TextStyle As General.HTMLFontStyle = General.HTMLFontStyle.Regular, Optional _MaxCharPerLine As Integer = 105)
+    Public Sub AddLineMulti(Desc As String, Optional HTMLFontColor As Windows.Media.Color = Nothing, Optional Align As HorizontalAlignment = HorizontalAlignment.Left, Optional HTMLFontSize As Double = 12, Optional HTMLFontStyle As General.HTMLFontStyle = General.HTMLFontStyle.Regular, Optional TextIndent As Integer = 105)
         Dim lines() = Desc.Split(Environment.NewLine)
         For Each line In lines
             line = line.Replace(ControlChars.Lf, "")
@@ -159,7 +159,7 @@ Public Class ClsOutput_Collection
             If IsBlank(line) Then
                 AddBlank()
             Else
-                AddLineMulti2(line, _Colors, _Align, _TextSize, _TextStyle, _MaxCharPerLine)
+                AddLineMulti2(line, HTMLFontColor, Align, HTMLFontSize, HTMLFontStyle, TextIndent)
             End If
         Next
     End Sub
@@ -255,7 +255,7 @@ Public Class ClsOutput_Collection
         MyBase.Add(New Video With {.Description = URLLink, .ImageName = URLLink})
     End Sub
 
-    Public Sub AddHdr(_TOCLevel As Integer, _TOCentry As String, Optional _Title1 As String = Nothing, Optional _Title2 As String = "", Optional _Result As String = "NEUTRAL", Optional _Align As HorizontalAlignment = HorizontalAlignment.Center, Optional _Colors As Windows.Media.Color = Nothing, Optional _Size As Double = 12, Optional _Style As General.HTMLFontStyle = General.HTMLFontStyle.Bold)
+    Public Sub AddHdr(_TOCLevel As Integer, _TOCentry As String, Optional _Title1 As String = Nothing, Optional _Title2 As String = "", Optional _Result As String = "NEUTRAL", Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center, Optional _Colors As Windows.Media.Color = Nothing, Optional DefaultFontSize As Double = 12, Optional DefaultHTMLFontStyle As General.HTMLFontStyle = General.HTMLFontStyle.Bold)
         Dim Output As New Header
         Output.TOCLevel = _TOCLevel
         Output.TOCentry = _TOCentry
@@ -263,10 +263,10 @@ Public Class ClsOutput_Collection
         Output.Description = If(_Title1, _TOCentry)
         Output.Description2 = _Title2
         Output.Result = _Result
-        Output.Alignment = _Align
+        Output.Alignment = HeaderTextHorizontalAlignment
         Output.TextColor = If(_Colors = Nothing, System.Windows.Media.Colors.Blue, _Colors)
-        Output.TextSize = _Size
-        Output.TextStyle = _Style
+        Output.TextSize = DefaultFontSize
+        Output.TextStyle = DefaultHTMLFontStyle
         Add(Output)
     End Sub
     Public Sub AddTable(_Table As ClsTableData, Optional addBlankLine As Boolean = True)
@@ -341,7 +341,7 @@ Public Class ClsOutput_Collection
     End Sub
 
     Public Sub AddReportHeader(line2 As String)
-        AddHdr(0, "Project Information", Valretro_ApplicationInfo.AppInfo.OutputHeader, line2, _Colors:=System.Windows.Media.Colors.Crimson, _Size:=20)
+        AddHdr(0, "Project Information", Valretro_ApplicationInfo.AppInfo.OutputHeader, line2, _Colors:=System.Windows.Media.Colors.Crimson, DefaultFontSize:=20)
         Dim companyInfo As String = $"Developed by Valretro Enterprises Inc., <a href=""Http://www.mecaenterprises.com"">www.mecaenterprises.com</a>, Copyright &copy; {Now.Year}"
         AddLine(companyInfo, System.Windows.Media.Colors.Orange, HorizontalAlignment.Center, 14, General.HTMLFontStyle.Bold)
 

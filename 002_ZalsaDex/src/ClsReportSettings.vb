@@ -48,7 +48,7 @@ Public Class ClsReportSettings : Inherits WPFNotificationsBase : Implements IUse
                     If HeaderImagePath.FileExists Then File.Delete(HeaderImagePath)
                     ' Any chosen format (BMP, JPG, GIF, PNG) is re-encoded as PNG to match the
                     ' fixed file name.
-                    bm.Save(HeaderImagePath, Drawing.Imaging.ImageFormat.Png)
+                    bm.Save(HeaderImagePath, System.Drawing.Imaging.ImageFormat.Png)
                     MasterReportSettings.ReportInfo.ReportHeaderImage.Value = HeaderImagePath
                 End If
                 dlg = Nothing
@@ -84,7 +84,7 @@ Public Class ClsReportSettings : Inherits WPFNotificationsBase : Implements IUse
                 If dlg.ShowDialog Then
                     Dim bm As New Bitmap(dlg.FileName)
                     If FooterImagePath.FileExists Then File.Delete(FooterImagePath)
-                    bm.Save(FooterImagePath, Drawing.Imaging.ImageFormat.Png)
+                    bm.Save(FooterImagePath, System.Drawing.Imaging.ImageFormat.Png)
                     MasterReportSettings.ReportInfo.ReportFooterImage.Value = FooterImagePath
                 End If
                 dlg = Nothing

@@ -6,6 +6,12 @@ Imports System.Windows.Media
 <Serializable> Partial Public Class ClsSolver_BY
 
     Private ReadOnly SupportType As String
+    Private Moment As Units.Moment
+    Private Vertical, Pallow As Units.Force
+    Private Nbolt As Units.[Integer]
+    Private Abolt, Aroot As Units.Area
+    Private BCD, OD, ID As Units.Length
+    Private Esteel, Econc, Fcallow As Units.Stress
     Private ReadOnly Property KList As New List(Of Double) From {0, 0.05, 0.1, 0.15, 0.2, 0.25, 0.3, 0.35, 0.4, 0.45, 0.5, 0.55, 0.6, 0.65, 0.7, 0.75, 0.8, 0.85, 0.9, 0.95, 1}
     Private ReadOnly Property CcList As New List(Of Double) From {0, 0.6, 0.852, 1.049, 1.218, 1.37, 1.51, 1.64, 1.765, 1.884, 2.0, 2.113, 2.224, 2.33, 2.442, 2.551, 2.661, 2.772, 2.887, 3.008, 3.142}
     ''' <summary>

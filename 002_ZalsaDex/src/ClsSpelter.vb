@@ -26,13 +26,13 @@ Public Class ClsSpelter
     Property Closed_K_Thk() As Double
     Property Closed_L_Hole_Depth() As Double
     Shared Sub New()
-        Table = GetTable(My.Resources.Spelter, "Spelter")
+        Table = XMLResources.GetTable(My.Resources.Spelter, "Spelter")
         Try
             For Each r As DataRow In Table.Rows
             Next
 
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
 
@@ -124,7 +124,7 @@ Public Class ClsSpelter
                 Me.Closed_L_Hole_Depth = Val(r(0)("Closed_L_Hole_Depth"))
             End If
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
 

@@ -711,11 +711,11 @@ Partial Public Class ClsStrucFlange
     Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
         Get
             With New ClsOutput_Collection
-                .AddLineMulti("This form is used when a stack body flange is being used to splice the stack cylinders, rather than a weld.  A weld is considered the most structurally sound way to connect two cylinders; however, there are many instances where a bolted flange splice is more desirable.  The flare is designed using the following basis:", HorizontalAlignment:=HorizontalAlignment.Left, TextWidth:=105)
+                .AddLineMulti("This form is used when a stack body flange is being used to splice the stack cylinders, rather than a weld.  A weld is considered the most structurally sound way to connect two cylinders; however, there are many instances where a bolted flange splice is more desirable.  The flare is designed using the following basis:", Align:=HorizontalAlignment.Left, TextIndent:=105)
                 .AddBlank()
                 .AddURL("", "https://support.example/a/solutions/articles/43000498351", "Structural Flange Design Basis", HorizontalAlignment:=HorizontalAlignment.Left)
                 .AddBlank()
-                .AddLineMulti("There are two types of flanges that can be specified, either with or without gussets.", HorizontalAlignment:=HorizontalAlignment.Left, TextWidth:=105)
+                .AddLineMulti("There are two types of flanges that can be specified, either with or without gussets.", Align:=HorizontalAlignment.Left, TextIndent:=105)
                 .AddBlank()
                 .AddLine("Structural Flange Without Gusset", Colors.Blue, HorizontalAlignment:=HorizontalAlignment.Left)
                 .AddImage("SF_Side", 350, HorizontalAlignment.Center)
@@ -723,7 +723,7 @@ Partial Public Class ClsStrucFlange
                 .AddLine("Structural Flange With Gussets", Colors.Blue, HorizontalAlignment:=HorizontalAlignment.Left)
                 .AddImage("SF_Side_Gus", 350, HorizontalAlignment.Center)
                 .AddBlank()
-                .AddLineMulti("A 'Standard' option exists, where the user can select to use standard dimensions of a plate flange (Valretro Standard Recommended Dimensions) or some common ANSI flange standards.  If an ANSI flange standard is used, the software approximates those dimensions and treats it as a structural plate flange, since the software can not fully analyze an ANSI flange.", HorizontalAlignment:=HorizontalAlignment.Left, TextWidth:=105)
+                .AddLineMulti("A 'Standard' option exists, where the user can select to use standard dimensions of a plate flange (Valretro Standard Recommended Dimensions) or some common ANSI flange standards.  If an ANSI flange standard is used, the software approximates those dimensions and treats it as a structural plate flange, since the software can not fully analyze an ANSI flange.", Align:=HorizontalAlignment.Left, TextIndent:=105)
                 .AddBlank()
                 .Add(HelpBuilders.HelpBuilder.Standard(UIEntries, "Structural Flanges", "Structural Flanges Help", "", "", .With, TOCLevel, HeaderTextHorizontalAlignment))
                 .AddBlank()

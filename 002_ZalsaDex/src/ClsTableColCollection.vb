@@ -166,8 +166,9 @@ Public Class ClsTableColCollection
         AddCol(Header1, Header2, Unit_Sys, Justify_Num, Justify_Hdr, Rows, "ENGLISH", GlobalVars.UnitsGlobal)
     End Sub
 
-    Public Sub AddCol(Header1 As String, Header2 As String, Unit_Sys As ClsUnit, Justify_Num As Integer, Justify_Hdr As Integer,
-                      Rows As List(Of Object), _Unit_Input As String, _Unit_Output As String)
+    Public Sub AddCol(Header1 As String, Optional Header2 As String = "", Optional Unit_Sys As ClsUnit = Nothing, Optional Justify_Num As Integer = 2, Optional Justify_Hdr As Integer = 1,
+                      Optional Rows As List(Of Object) = Nothing, Optional _Unit_Input As String = "ENGLISH", Optional _Unit_Output As String = Nothing)
+        If _Unit_Output Is Nothing Then _Unit_Output = GlobalVars.UnitsGlobal
         MyBase.Add(New ClsTableCol(Header1, Header2, Unit_Sys, Justify_Num, Justify_Hdr, Rows, _Unit_Input, _Unit_Output, $"{Header1}{Environment.NewLine}{Header2}"))
     End Sub
 

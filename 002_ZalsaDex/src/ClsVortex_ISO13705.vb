@@ -280,16 +280,16 @@ Imports ZalsaDex.Reports.Add
 
         Dim O1 = New ClsTableData(Me, TOCLevel, $"{RiserName}Ovalling Vibration per ISO 13705", "Summary of Ovalling Vibration per ISO 13705 Para H.5.8", "If vco < Vzm then Stiffening Rings Required")
 
-        O1.Cols.AddCol("Elev", "Top", Unit.Elevation.Places3, thick:=2, wide:=1, thelist:=Elev_T)
-        O1.Cols.AddCol("Elev", "Bot", Unit.Elevation.Places3, thick:=2, wide:=1, thelist:=Elev_B)
+        O1.Cols.AddCol("Elev", "Top", Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Elev_T)
+        O1.Cols.AddCol("Elev", "Bot", Unit.Elevation.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=Elev_B)
 
-        O1.Cols.AddCol("D", "", Unit.Length.In_mm, thick:=2, wide:=1, thelist:=OD)
-        O1.Cols.AddCol("t", "", Unit.Length.In_mm, thick:=2, wide:=1, thelist:=thick)
-        O1.Cols.AddCol("S", "", Unit.None.Places3, thick:=2, wide:=1, thelist:=S)
-        O1.Cols.AddCol("fr", "", Unit.Dynamic.Hz, thick:=2, wide:=1, thelist:=fr)
-        O1.Cols.AddCol("vco", "", Unit.Velocity.FtPers_mPers, thick:=2, wide:=1, thelist:=vco)
-        O1.Cols.AddCol("Vzm", "", Unit.Velocity.FtPers_mPers, thick:=2, wide:=1, thelist:=VzM)
-        O1.Cols.AddCol("Rings", "Reqd?", Unit.String, thick:=1, wide:=1, thelist:=Rings)
+        O1.Cols.AddCol("D", "", Unit.Length.In_mm, Justify_Num:=2, Justify_Hdr:=1, Rows:=OD)
+        O1.Cols.AddCol("t", "", Unit.Length.In_mm, Justify_Num:=2, Justify_Hdr:=1, Rows:=thick)
+        O1.Cols.AddCol("S", "", Unit.None.Places3, Justify_Num:=2, Justify_Hdr:=1, Rows:=S)
+        O1.Cols.AddCol("fr", "", Unit.Dynamic.Hz, Justify_Num:=2, Justify_Hdr:=1, Rows:=fr)
+        O1.Cols.AddCol("vco", "", Unit.Velocity.FtPers_mPers, Justify_Num:=2, Justify_Hdr:=1, Rows:=vco)
+        O1.Cols.AddCol("Vzm", "", Unit.Velocity.FtPers_mPers, Justify_Num:=2, Justify_Hdr:=1, Rows:=VzM)
+        O1.Cols.AddCol("Rings", "Reqd?", Unit.String, Justify_Num:=1, Justify_Hdr:=1, Rows:=Rings)
 
         O1.Notes.AddLine({"D  = Outer Diameter     t = Thickness         S  = Strouhal Number"})
         O1.Notes.AddLine({"fr = Natural Frequency for Ovalling: 0.126 * t * E^0.5 / D^2  {Eqn H.26} "})
@@ -381,7 +381,7 @@ Imports ZalsaDex.Reports.Add
 
                 O2.Cols.AddDouble("Elev", "", Unit.Elevation.Places3, L_Top)
                 O2.Cols.AddInteger(L_Stiff, "Stiff", "Num")
-                O2.Cols.AddCol("Stiff", "Type", Unit.String, thick:=1, wide:=1, thelist:=Stiffid)
+                O2.Cols.AddCol("Stiff", "Type", Unit.String, Justify_Num:=1, Justify_Hdr:=1, Rows:=Stiffid)
                 O2.Cols.AddDouble("D", "", Unit.Length.Ft_m_3places, D_O)
                 O2.Cols.AddDouble("t", "", Unit.Length.In_mm, t)
                 O2.Cols.AddDouble("S", "", Unit.None.Places3, S_Strouh)

@@ -626,7 +626,7 @@ Imports System.Windows
         End If
     End Function
 
-    Public Overridable Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
         ' STS_Basis is recomputed on every call. It is True only for an STS design standard whose
         ' model has at most one restraint.
         STS_Basis = (Codes.Code_Standard.ToLower.Contains("code_std_sts") AndAlso Not FEA.Restraints.Count > 1) ' Make sure there is only one restraint before we use the STS basis

@@ -341,7 +341,7 @@ Partial Public Class ClsWind_BS6399
     ''' uniform load and a total force. The uniform loads go into WindLoads and the pressures into
     ''' WindPress, in RisElems order, and the report is returned.
     ''' </summary>
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
         Dim Press_BS6399 As New ClsOutput_Collection
         Riser = _Riser
         ' Fac_BS4076 must be set on this pass before Calc_Vs reads it further down. Otherwise a

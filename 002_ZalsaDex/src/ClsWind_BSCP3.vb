@@ -694,11 +694,11 @@ Public Class ClsWind_BSCP3
 
 #Region "Calculate Applied Wind Pressures"
 
-    Public Function Calc_Wind_Press(_Riser As ClsRiser,
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser,
                                     _FEA As ClsRisFEA,
                                     Lined As Boolean,
                                     Dummy As Boolean,
-                                    _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+                                    _DynMode As ClsDynMode) As ClsOutput_Collection
         Dim Output As New ClsOutput_Collection
         Riser = _Riser
         ' Fac_BS4076 comes from the vortex routine only when the BS 4076 vortex code is

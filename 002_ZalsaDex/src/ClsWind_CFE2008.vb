@@ -241,7 +241,7 @@
     ''' reads these fields instead of taking them as arguments. Returns Nothing when a height limit
     ''' is exceeded.
     ''' </summary>
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
         Try
             Dim output As New ClsOutput_Collection
             FEA = _FEA

@@ -640,8 +640,8 @@ Imports System.Windows.Controls
 
 
 #Region "Reporting"
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As Output.ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
-        Dim Coll As New Output.ClsOutput_Collection
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
+        Dim Coll As New ClsOutput_Collection
         Riser = _Riser
         FEA = _FEA
         ' Riser, FEA and the mode must be set before Wind_Pressures. The report parameters read

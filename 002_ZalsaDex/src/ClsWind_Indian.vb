@@ -645,7 +645,7 @@ Partial Public Class ClsWind_Indian
 
 #Region "Private Subs"
 
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, _Lined As Boolean, _Vortex As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IWindVortex.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, _Lined As Boolean, _Vortex As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IWindVortex.Calc_Wind_Press
         Riser = _Riser
         FEA = _FEA
         DynMode = _DynMode

@@ -54,7 +54,7 @@ Imports System.ComponentModel
 
 #End Region
 
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Vortex As Boolean, DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Vortex As Boolean, DynMode As ClsDynMode) As ClsOutput_Collection
         ' Callers receive Nothing here, not an empty collection.
         Return Nothing
     End Function

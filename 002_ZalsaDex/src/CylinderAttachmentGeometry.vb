@@ -1,6 +1,8 @@
 <Serializable>
 Partial Public Class CylinderAttachmentGeometry
     Private IsTangential As Boolean
+    Public Angle, AngleInside, AngleOutside As Units.Angular
+    Public Radius, X, XInside, XOffset, XOutside, Y, YInside, YOutside As Units.Length
     Sub New()
     End Sub
     Sub New(_Angle As Units.Angular, _XOffset As Units.Length, _Radius As Units.Length, _IsTangential As Boolean)

@@ -9,6 +9,11 @@ Partial Public Class EditValues
     Partial Private Class SingleInputClass
         Inherits WPFNotificationsBase
         Implements IUserInput
+        Private _SingleItem As Object
+        Private _UiType As PublicConst.UITypes
+        Private _UnitType As ClsUnit
+        Private _HeaderText, _ToolTip, _Description As String
+        Private _EnableEdit As Boolean
 
 
         Public Sub New()

@@ -6,6 +6,7 @@ Public Module ElevationFinder
         End If
     End Sub
 
+    <Runtime.CompilerServices.Extension()>
     Public Function FindAtElevation(Of T As IElevation)(collection As WPFNotificationsCollectionBase(Of T), Elev As Double) As T
 
         If collection.HasItems.IsFalse Then Return Nothing

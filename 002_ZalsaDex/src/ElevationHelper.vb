@@ -111,7 +111,7 @@ Public Module ElevationHelper
 
             End With
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
     ''' <summary>
@@ -136,7 +136,7 @@ Public Module ElevationHelper
 
             End With
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
     'Notes about low elevs not lining up with the top elevation of the next.

@@ -440,6 +440,7 @@ Public MustInherit Class Entry(Of T)
 #Region "Units"
 
     Public Property IsUnit As Boolean = False Implements IEntry.IsUnit 'Indicates that the entry is associated with a unit measurement and allows a change in units 
+    Public Property UnitName As String
 
     Public Overridable Property UnitType As ClsUnit Implements IEntry.UnitType
     Public Overridable ReadOnly Property CurrentUnit As String Implements IEntry.CurrentUnit

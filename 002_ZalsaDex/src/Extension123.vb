@@ -4,6 +4,7 @@ Public Module Extension123
     ''' Returns defaultValue when the key is Nothing or absent. A Nothing dict throws on
     ''' TryGetValue.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Public Function GetValue(Of TK, TV)(ByVal dict As IDictionary(Of TK, TV), ByVal key As TK, Optional ByVal defaultValue As TV = Nothing) As TV
         If key IsNot Nothing Then
             Dim value As TV

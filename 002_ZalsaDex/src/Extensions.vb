@@ -37,6 +37,7 @@ Public Module Extensions
     ''' the saved setting is put back before returning, so a nested Clone call leaves the outer
     ''' setting as it was.
     ''' </summary>
+    <Extension()>
     Public Function Clone(Of T)(originalObject As T) As T
         If originalObject Is Nothing Then Return Nothing
         Dim DisabelGlobalValidationSaved = ValidationClass.DisableGlobalValidation
@@ -81,6 +82,7 @@ Public Module Extensions
     ''' top-level type. On any other failure it returns a fresh default instance, which needs a
     ''' public parameterless constructor.
     ''' </summary>
+    <Extension()>
     Public Function DeepCloneObject(ByVal originalObject As Object) As Object
         Try
             If originalObject Is Nothing Then
@@ -559,7 +561,6 @@ Public Module Extensions
     ''' Nothing collections are skipped. The result is a new list, so later changes to the inputs do
     ''' not show up in it. Order and duplicates are kept.
     ''' </summary>
-    <Extension()>
     Public Function Combine(Of T)(ParamArray collections As IEnumerable(Of T)()) As IEnumerable(Of T)
         Dim listOfStrings As New List(Of T)
 
@@ -1406,6 +1407,16 @@ Public Module Extensions
 
 
     <Extension()>
+    Public Function [In](Of T)(value As T, ParamArray collectionValues As T()) As Boolean
+        Return [In](value, DirectCast(collectionValues, IEnumerable(Of T)))
+    End Function
+
+    <Extension()>
+    Public Function NotIn(Of T)(value As T, ParamArray collectionValues As T()) As Boolean
+        Return NotIn(value, DirectCast(collectionValues, IEnumerable(Of T)))
+    End Function
+
+    <Extension()>
     Public Function HasItems(Of T)(data As IEnumerable(Of T)) As Boolean
         Return data IsNot Nothing AndAlso data.Any
     End Function
@@ -1516,7 +1527,7 @@ Public Module Extensions
 
 #Region "Finding LINQ Items"
     <Extension()>
-    Public Function FirstValid(Of T)(ParamArray values As T()) As T
+    Public Function FirstValid(Of T)(values As T()) As T
         Return values.FirstOrDefault(Function(v) v IsNot Nothing)
     End Function
     ''' <summary>

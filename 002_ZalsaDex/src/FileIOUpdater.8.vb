@@ -64,7 +64,7 @@ Public Module FileMgmt
         ' FromRectangle picks the screen the saved rectangle overlaps most, or the nearest one, so
         ' a window saved on a removed monitor is moved onto a screen that still exists.
         screenPointedto = Windows.Forms.Screen.FromRectangle(screenArea)
-        Dim screenRectangle As Drawing.Rectangle = screenPointedto.WorkingArea
+        Dim screenRectangle As System.Drawing.Rectangle = screenPointedto.WorkingArea
 
         If pWidth > screenRectangle.Width Then
             pWidth = screenRectangle.Width

@@ -43,6 +43,7 @@ Public Module General
 	''' <param name="item"></param>
 	''' <param name="Validate"></param>
 	''' <remarks></remarks>
+	<Runtime.CompilerServices.Extension()>
 	Public Sub TabColor(uI As Control, item As IValidation, Optional Validate As Boolean = False)
 
 		'nothing is applied

@@ -75,7 +75,7 @@ Public Class WPFGuyWires
             Dim prnt As New ClsPrintGuyHardware
             prnt.PrintGuyWireHardware(FormSettings)
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
 
     End Sub

@@ -8,6 +8,7 @@ Public Module Html
     Function Subscript(subText As String) As String
         Return $"<sub>{subText}</sub>"
     End Function
+    <Runtime.CompilerServices.Extension()>
     Function Subscript(text As String, subText As String) As String
         Return $"{text}{Subscript(subText)}"
     End Function
@@ -21,6 +22,7 @@ Public Module Html
     Function Superscript(superText As String) As String
         Return $"<sup>{superText}</sup>"
     End Function
+    <Runtime.CompilerServices.Extension()>
     Function Superscript(text As String, superText As String) As String
         Return $"{text}{Superscript(superText)}"
     End Function

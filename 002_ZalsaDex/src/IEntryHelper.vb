@@ -4,6 +4,7 @@ Public Module IEntryHelper
     ''' reads B of A. Any failure, such as a missing name or a null A, is logged and returns Nothing
     ''' instead of throwing.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Public Function GetPropertyValue(ByVal src As Object, ByVal propName As String) As Object
 
         Try
@@ -45,6 +46,7 @@ Public Module IEntryHelper
     ''' Entries are refreshed first and SaveEnabled and SaveToolTips last, so the save state sees
     ''' the new values. A source that isn't IUserInput, or has no entries, is ignored.
     ''' </summary>
+    <Runtime.CompilerServices.Extension()>
     Public Sub RaisePropertyChangedAll(ByVal source As IRaisePropertyChanged)
         Dim UserInputs = TryCast(source, IUserInput)?.UserInput
         If UserInputs Is Nothing Then Return

@@ -540,6 +540,9 @@ Partial Public Module Module_StrucShapes
         ''' </summary>
         Protected _Shape As String = ShapeList.FirstOrDefault()
         Protected _Config As String = ConfigList.FirstOrDefault()
+        Protected _Country, _SizeString As String
+        Protected _CwValue, _E0Inches, _HInches, _JInchesToFourth, _R0Inches, _RtsValue, _TfInches, _TwInches, _caValue As Double
+        Protected _FlatIncludeShell As Boolean
 
         Public Property Country As String
             Get

@@ -27,8 +27,8 @@ Public Module PublicConst
 
     'Drawing Settings
     Public Const ArrowHeadSize As Double = 0.5
-    Public Const StyleHdrTbl As System.Drawing.FontStyle = Drawing.FontStyle.Bold
-    Public Const StyleHdr As System.Drawing.FontStyle = Drawing.FontStyle.Bold
+    Public Const StyleHdrTbl As System.Drawing.FontStyle = System.Drawing.FontStyle.Bold
+    Public Const StyleHdr As System.Drawing.FontStyle = System.Drawing.FontStyle.Bold
     Public Const StyleNorm As HTMLFontStyle = HTMLFontStyle.Regular
     Public Const FontName As String = "Courier New"
     ''' <summary>

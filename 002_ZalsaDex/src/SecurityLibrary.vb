@@ -139,7 +139,7 @@ Public Module SecurityLibrary
         End Get
     End Property
 
-    ' The usage reports are written to the log; nothing is sent anywhere.
+    ' The usage reports are written to the log; nothing is sent anywhere. Unused closing counts are Nothing.
     Public Sub PostSessionData(action As String, detail As String)
         ValretroLogAppend($"Usage (session): {action} {detail}")
     End Sub
@@ -148,7 +148,7 @@ Public Module SecurityLibrary
         ValretroLogAppend($"Usage: {action}")
     End Sub
 
-    Public Sub PostClosingDataToSolo(count1 As Integer, count2 As Integer, count3 As Integer, count4 As Integer, count5 As Integer)
+    Public Sub PostClosingDataToSolo(count1 As Integer?, count2 As Integer?, count3 As Integer?, count4 As Integer?, count5 As Integer?)
         ValretroLogAppend($"Usage (closing): {count1} {count2} {count3} {count4} {count5}")
     End Sub
 

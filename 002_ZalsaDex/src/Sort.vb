@@ -30,6 +30,7 @@ Public Module Sort
         Return List_Points3D.OrderByDescending(Function(k) k.X).ThenByDescending(Function(k) k.Y).ThenBy(Function(k) k.Z).ToList
     End Function
 
+    <Runtime.CompilerServices.Extension()>
     Public Function MidPoint(List_Points3d As IEnumerable(Of Point3D)) As Point3D
         Dim x = List_Points3d.Average(Function(pt) pt.X)
         Dim y = List_Points3d.Average(Function(pt) pt.Y)

@@ -48,7 +48,7 @@ Partial Public Class Stiffener
         ConfigUI = New UIDropDown(Me, "Config", "Configuration", "Select the configuration of the stiffener with respect to the component to which it is attached.", "ConfigUI") With {
             .Description = "Configuration of Shape",
             .SetEnable = Function(x As Stiffener) True,
-            .SetVisibility = Function(x As Stiffener) x.ConfigListIsEnabled,
+            .SetVisibility = Function(x As Stiffener) x.ConfigVisibility(x),
             .BindItemSource = "ConfigList"
         }
 
@@ -96,11 +96,11 @@ Partial Public Class Stiffener
         FlatDepth = New Length(Me, Html.Subscript("F", "D"), "Depth of Flat Bar", "The depth of the flat bar stiffener.  If specifying a stiffening ring, the depth would be the dimension of the flat bar that is in the horizontal direction (Parallel to grade).  If specifying a vertical stiffener the depth is the dimension of the flat bar that is Perpendicular to the cylindrical shell.", PublicConst.Sign.Signed, "FlatDepth") With {
             .SetVisibility = Function(x As Stiffener) x.StiffType = "Flat Bar(s)"
         }
-        ' The shown quantity comes from FlatQtyCalcs rather than from a stored value. The field is
+        ' The shown quantity comes from FQGet rather than from a stored value. The field is
         ' visible only while FlatQtyValid holds.
         FlatQty = New Units.Integer(Me, Html.Subscript("F", "Q"), "Quantity of Flat Bars", "Enter the quantity of flat bars.", PublicConst.Sign.Signed, "FlatQty") With {
               .SetVisibility = Function(x As Stiffener) x.StiffType = "Flat Bar(s)" AndAlso x.FlatQtyValid,
-              .BaseOverrideGet = Function(x As Stiffener) x.FlatQtyCalcs()
+              .BaseOverrideGet = Function(x As Stiffener) x.FQGet(x)
           }
         ' Spacing is shown only for more than one flat bar. A single bar has no center-to-center
         ' spacing.

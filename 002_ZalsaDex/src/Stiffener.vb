@@ -35,8 +35,8 @@ Partial Public Class Stiffener
     ''' </summary>
     Private _CustomShape As String = CustomShapeList.FirstOrDefault
     Private _Material As String = MaterialList.FirstOrDefault
-    Private _SizeString As String
     Private _CustomDescription As String
     Private _ShellWidth As Double
+    Private _SectProp As Module_StrucShapes.ShapeProperties
 
 End Class

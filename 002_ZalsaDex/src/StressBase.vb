@@ -192,6 +192,7 @@ Partial Public MustInherit Class StressBase
     End Function
 
 #Region " Stress Factor "
+    Private _stressFactor As Double = 1
     Public Property StressFacNormal As Double = 1
     Public Property AdjustAllowableStressForStressFac As Boolean = False
 

@@ -796,7 +796,7 @@ Public Class UCEyeshot3D
             EntityChanges.VPDesign = VPDesign
             'Select the entity
             Dim Pos As Windows.Point = e.GetPosition(Me)
-            Dim Pos2 As Drawing.Point = New Drawing.Point(Pos.X, Pos.Y)
+            Dim Pos2 As System.Drawing.Point = New System.Drawing.Point(Pos.X, Pos.Y)
             EntityIndex = VPDesign.GetEntityUnderMouseCursor(Pos2, True)
 
             If e.ChangedButton.In(Input.MouseButton.Right) Then AddContextMenu()
@@ -810,7 +810,7 @@ Public Class UCEyeshot3D
     Private Sub Model2_MouseMove(sender As Object, e As Input.MouseEventArgs) Handles VPDesign.MouseMove
         Try
             Dim Pos As Windows.Point = e.GetPosition(Me)
-            Dim Pos2 As Drawing.Point = New Drawing.Point(Pos.X, Pos.Y)
+            Dim Pos2 As System.Drawing.Point = New System.Drawing.Point(Pos.X, Pos.Y)
 
             ' Dragging only starts with the left button held, outside the toolbar, and only for
             ' entities on these label and dimension layers.

@@ -65,17 +65,17 @@ Public Class UCUserInput
                 ' A non-blank binding path gives a label bound to that path; otherwise the fixed
                 ' header text is used.
                 If ValretroFunctions.IsNotBlank(UserInputEntry.BindHeaderText) Then
-                    WPF.AddTextBlockDynamicToCell(GridMain, UserInputEntry.Header, UserInputEntry.BindHeaderText, RowIndex, 0, True, UserInputEntry.Col0Color)
+                    WPF2.AddTextBlockDynamicToCell(GridMain, UserInputEntry.Header, UserInputEntry.BindHeaderText, RowIndex, 0, True, UserInputEntry.Col0Color)
                 Else
-                    WPF.AddTextBlockToCell(GridMain, UserInputEntry.Header, RowIndex, 0, True, UserInputEntry.Col0Color)
+                    WPF2.AddTextBlockToCell(GridMain, UserInputEntry.Header, RowIndex, 0, True, UserInputEntry.Col0Color)
                 End If
             End If
 
             If VisibleCol1 AndAlso Not UserInputEntry.UIType.In(UITypes.Title, UITypes.Description) Then  'ADD DESCRIPTION TO COLUMN 1
                 If ValretroFunctions.IsNotBlank(UserInputEntry.BindDescription) Then
-                    WPF.AddTextBlockDynamicToCell(GridMain, UserInputEntry.Description, UserInputEntry.BindDescription, RowIndex, 1, True, UserInputEntry.Col1Color)
+                    WPF2.AddTextBlockDynamicToCell(GridMain, UserInputEntry.Description, UserInputEntry.BindDescription, RowIndex, 1, True, UserInputEntry.Col1Color)
                 Else
-                    WPF.AddTextBlockToCell(GridMain, UserInputEntry.Description, RowIndex, 1, True, UserInputEntry.Col1Color)
+                    WPF2.AddTextBlockToCell(GridMain, UserInputEntry.Description, RowIndex, 1, True, UserInputEntry.Col1Color)
                 End If
             End If
 
@@ -83,19 +83,19 @@ Public Class UCUserInput
             If VisibleCol2 Then 'ADD INPUT CONTROL TO COLUMN 2
                 Select Case UserInputEntry.UIType
                     Case UITypes.String, UITypes.StringD, UITypes.StringDU, UITypes.StringI, UITypes.StringIU, UITypes.Scientific, UITypes.ScientificU, UITypes.Integer, UITypes.IntegerU, UITypes.Single, UITypes.SingleU, UITypes.Double, UITypes.DoubleU
-                        WPF.AddTextBoxToCell(GridMain, UserInputEntry, RowIndex, 2, True)
+                        WPF2.AddTextBoxToCell(GridMain, UserInputEntry, RowIndex, 2, True)
                     Case UITypes.DropDown
-                        WPF.AddComboToCell(GridMain, UserInputEntry, RowIndex, 2, True)
+                        WPF2.AddComboToCell(GridMain, UserInputEntry, RowIndex, 2, True)
                     Case UITypes.CheckBox
-                        WPF.AddCheckToCell(GridMain, UserInputEntry, RowIndex, 2, True)
+                        WPF2.AddCheckToCell(GridMain, UserInputEntry, RowIndex, 2, True)
                     Case UITypes.Button
-                        WPF.AddButtonToCell(GridMain, UserInputEntry, RowIndex, 2, True)
+                        WPF2.AddButtonToCell(GridMain, UserInputEntry, RowIndex, 2, True)
                     ' Title and Description rows get no label or description cells and are placed
                     ' from column 0 instead of column 2.
                     Case UITypes.Title
-                        WPF.AddTitleToCell(GridMain, UserInputEntry, RowIndex, 0)
+                        WPF2.AddTitleToCell(GridMain, UserInputEntry, RowIndex, 0)
                     Case UITypes.Description
-                        WPF.AddDescriptionToCell(GridMain, UserInputEntry, RowIndex, 0)
+                        WPF2.AddDescriptionToCell(GridMain, UserInputEntry, RowIndex, 0)
                 End Select
 
             End If
@@ -104,7 +104,7 @@ Public Class UCUserInput
             If VisibleCol2 AndAlso UserInputEntry.UIType.NotIn(UITypes.DropDown, UITypes.Button, UITypes.Description, UITypes.Title, UITypes.CheckBox) Then
                 ' Units are shown only for text-entry types; drop-downs, checkboxes, buttons,
                 ' titles and descriptions get none.
-                WPF.AddTextBlockToCell(GridMain, UserInputEntry.CurrentUnit, RowIndex, 3, True, UserInputEntry.Col3Color)
+                WPF2.AddTextBlockToCell(GridMain, UserInputEntry.CurrentUnit, RowIndex, 3, True, UserInputEntry.Col3Color)
             End If
 
         Next

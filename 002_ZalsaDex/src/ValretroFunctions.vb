@@ -48,12 +48,14 @@ Public Module ValretroFunctions
 	''' <summary>
 	''' Returns True if the text is Nothing, empty or only white space
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function IsBlank(originalValue As String) As Boolean
 		Return String.IsNullOrWhiteSpace(originalValue)
 	End Function
 	''' <summary>
 	''' Returns True if the text is not blank
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function IsNotBlank(originalValue As String) As Boolean
 		Return Not IsBlank(originalValue)
 	End Function
@@ -75,6 +77,7 @@ Public Module ValretroFunctions
 		Dim difference As Double = Math.Abs(originalValue - newValue)
 		If difference > 0.0 AndAlso difference <= toleranceDifference Then originalValue = newValue
 	End Sub
+	<Runtime.CompilerServices.Extension()>
 	Public Function IsMatch(value1 As Double, value2 As Double, Optional toleranceDifference As Double = 0.01) As Boolean
 		Dim difference As Double = Math.Abs(value1 - value2)
 		Return (difference <= toleranceDifference)
@@ -311,6 +314,7 @@ Public Module ValretroFunctions
 	''' The test is strict: a difference of exactly 0.1 does not match. This differs from IsMatch,
 	''' which is inclusive at 0.01.
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function ElevMatch(Elevation As Double, compare As Double) As Boolean
 		'Returns TRUE if both elevs are within 0.1 inches of each other
 
@@ -333,6 +337,7 @@ Public Module ValretroFunctions
 
 		Return ((elevation < maxTop) AndAlso (Not (ElevMatch(elevation, maxTop))))
 	End Function
+	<Runtime.CompilerServices.Extension()>
 	Public Function ElevLessOrMatch(elevation As Double, maxTop As Double) As Boolean
 		'Perform the following logic: elevation < maxTop
 		'Also includes tolerance in case an elev is within 0.1in of the check
@@ -352,6 +357,7 @@ Public Module ValretroFunctions
 		'    ElevLess(16.0,15.85)=TRUE
 		Return (ElevLess(maxBot, elevation))
 	End Function
+	<Runtime.CompilerServices.Extension()>
 	Public Function ElevMoreOrMatch(elevation As Double, maxBot As Double) As Boolean
 		'Perform the following logic: elevation > maxbot
 		'Also includes tolerance in case an elev is within 0.1in of the check
@@ -488,6 +494,7 @@ Public Module ValretroFunctions
 	''' and for any exception. A one-point list also returns 0.0 without extrapolation, because
 	''' there is no segment to interpolate.
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function Interpolate_List(vX As List(Of Double), vY As List(Of Double), x As Double, Optional Extrapolate As Boolean = False) As Double
 		'This will perform a Linear Interpolation
 		'Given a List of doubles for X and Y, and given a value for X, return a double for Y
@@ -551,6 +558,7 @@ Public Module ValretroFunctions
 	''' Rows must be sorted ascending by rowFilter. An exact hit makes row1 and row2 the same row,
 	''' and Interpolate_LinLin then returns that row's value. Non-numeric cells throw in CDbl.
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function Interpolate(DtTemp As DataTable, rowFilter As String, columnFilter As String, Value As Double) As Double
 		'This will perform a interpolation (only one input value)
 		If DtTemp.Rows.Count = 0 Then Return 0.0
@@ -573,9 +581,11 @@ Public Module ValretroFunctions
 
 	End Function
 
+	<Runtime.CompilerServices.Extension()>
 	Public Function DoubleInterpolate(DtTemp As DataTable, rowFilter As String, rowValue As Double, columnHeader As String, columnValue As Double, columnRange As IEnumerable(Of Integer)) As Double
 		Return DoubleInterpolate(DtTemp.AsEnumerable, rowFilter, rowValue, columnHeader, columnValue, columnRange)
 	End Function
+	<Runtime.CompilerServices.Extension()>
 	Public Function DoubleInterpolate(tableEnum As EnumerableRowCollection(Of DataRow), rowFilter As String, rowValue As Double, columnHeader As String, columnValue As Double, columnRange As IEnumerable(Of Integer)) As Double
 
 		'This will perform a following 4 interpolations (to interpolate between two values)
@@ -799,6 +809,7 @@ Public Module ValretroFunctions
 		Return ind
 	End Function
 
+	<Runtime.CompilerServices.Extension()>
 	Public Sub List_Add_Unique_Object(ByRef AL As List(Of Double), entry As Double)
 		'Adds the object to the AL if the entry is not already in the AL
 		If (AL Is Nothing) OrElse (Double.IsNaN(entry)) Then Exit Sub
@@ -807,6 +818,7 @@ Public Module ValretroFunctions
 		If AL.All(Function(item) Math.Abs(entry - item) > 0.0001) Then AL.Add(entry)
 	End Sub
 
+	<Runtime.CompilerServices.Extension()>
 	Public Sub List_Add_Unique_Object(ByRef AL As List(Of Object), entry As Object)
 		'Adds the object to the AL if the entry is not already in the AL
 		'Works for values of Type String, Integer, Double, OR Datatables rows (any Type object actually)
@@ -823,6 +835,7 @@ Public Module ValretroFunctions
 		Next
 		AL.Add(entry)
 	End Sub
+	<Runtime.CompilerServices.Extension()>
 	Public Sub List_Add_Unique_Object(ByRef AL As List(Of String), entry As String)
 		'Adds the Str to the AL if the entry is not already in the AL
 		If (AL Is Nothing) OrElse (entry Is Nothing) Then Exit Sub
@@ -949,6 +962,7 @@ Public Module ValretroFunctions
 	''' <summary>
 	''' Every item, including the last, is followed by a newline.
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function List_to_String(AL As List(Of String)) As String
 		Return AL.Aggregate("", Function(current, item) current & item & Environment.NewLine)
 	End Function
@@ -966,6 +980,7 @@ Public Module ValretroFunctions
 	''' up to one item. Empty items and the start of a line get no separator, and every line except
 	''' the last ends with ",".
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Function List_to_String(AL As List(Of String), MaxStringLength As Integer, Optional AddSpaceBetweenValues As Boolean = True) As List(Of String)
 		'Takes a List of Strings (AL) and returns a List of Strings (AL)
 		'Each element of the AL is a Multi-line String where each line is less than the Max_String_Length

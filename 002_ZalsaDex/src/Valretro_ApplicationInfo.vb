@@ -109,7 +109,7 @@ Public Module Valretro_ApplicationInfo
         Public Property ProductID As Integer
         Public Property ProductOptionIDs As New ProdOptionID
 
-        Public Property ResourceManager As Resources.ResourceManager
+        Public Property ResourceManager As System.Resources.ResourceManager
         Public Property SaveAs As Action
         Public Property SaveFileNew As Action
         Public ReadOnly Property UTMTag As String
@@ -152,8 +152,8 @@ Public Module Valretro_ApplicationInfo
                 ' Set Common Culture
                 Globalization.CultureInfo.CurrentCulture = Globalization.CultureInfo.InvariantCulture
                 Globalization.CultureInfo.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
-                Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
-                Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
+                System.Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
+                System.Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
                 Globalization.CultureInfo.DefaultThreadCurrentCulture = Globalization.CultureInfo.InvariantCulture
                 Globalization.CultureInfo.DefaultThreadCurrentUICulture = Globalization.CultureInfo.InvariantCulture
 

@@ -12,7 +12,7 @@ Imports ZalsaDex.Riser
 Public MustInherit Class VortexBase
     Inherits CodeBase
     Implements IVortexStandardBase
-    Implements General.IUserInput
+    Implements IUserInput
 
 
     Sub New()

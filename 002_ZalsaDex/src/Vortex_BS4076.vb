@@ -287,7 +287,7 @@ Skip_Next_Part:
         Dim dr As New ClsOutput_Collection
 
         dr.AddHdr(TOCLevel - 1, "Vortex Shedding per " + "BS 4076", "Vortex Shedding Analysis per " + "BS 4076 : 1989", "Ref Appendix B 'Wind-excited Oscillations'",
-                  pass, HorizontalAlignment:=HorizontalAlignment.Center, FontStyle:=General.HTMLFontStyle.Bold)
+                  pass, HeaderTextHorizontalAlignment:=HorizontalAlignment.Center, DefaultHTMLFontStyle:=General.HTMLFontStyle.Bold)
         dr.AddBlank()
         dr.Add(Out)
 

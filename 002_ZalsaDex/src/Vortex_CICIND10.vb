@@ -14,7 +14,7 @@ Partial Public Class Vortex_CICIND10
     Private _TitleUI As UIEntry
     Private _Use_Full As Units.Boolean
     Private _Acceleration, _AirDens, _Aln, _C1n, _C2n, _Can, _Cln, _F1, _Fn, _IntegralUnSquared, _IvTop, _KaMaxN, _Kan, _Kpn, _Mon, _Mred, _Re, _Scn, _St, _Syn, _Vc, _Vcr, _Vlimit, _Vlwr, _Vupr, _Zcr As Parameter
-    Private _FullBz, _FullC1n, _FullC2n, _FullCan, _FullFn, _FullFs, _FullIntegralGn, _FullIv, _FullKan, _FullKao, _FullKarn, _FullKarnDen, _FullKarnNum, _FullVb, _FullVr, _FullYn, _Full_V As DenseMatrix
+    Private _FullBz, _FullC1n, _FullC2n, _FullKpn, _FullCan, _FullFn, _FullFs, _FullIntegralGn, _FullIv, _FullKan, _FullKao, _FullKarn, _FullKarnDen, _FullKarnNum, _FullVb, _FullVr, _FullYn, _Full_V As DenseMatrix
     Private _Vzero As DenseVector
     Private _DynMode1 As ClsDynMode
     Private _IntegralMUnSquared As Double?

@@ -99,6 +99,7 @@ Public Module WPF
         End If
         Return childControl
     End Function
+    <Runtime.CompilerServices.Extension()>
     Public Function ToBitmapImage(source As Bitmap) As System.Windows.Media.Imaging.BitmapImage
         If source Is Nothing Then Return Nothing
 

@@ -6,19 +6,23 @@ Imports System.Runtime.CompilerServices
 
 Public Module WPFEyeShot
 
+    <Extension()>
     Public Function ToBrush(drawingColor As System.Drawing.Color) As Brush
         Dim mediaColor As System.Windows.Media.Color = ToMediaColor(drawingColor)
         Return New SolidColorBrush(mediaColor)
     End Function
 
+    <Extension()>
     Public Function ToBrush(mediaColor As System.Windows.Media.Color) As Brush
         Return New SolidColorBrush(mediaColor)
     End Function
 
+    <Extension()>
     Public Function ToMediaColor(drawingColor As System.Drawing.Color) As System.Windows.Media.Color
         Return System.Windows.Media.Color.FromArgb(drawingColor.A, drawingColor.R, drawingColor.G, drawingColor.B)
     End Function
 
+    <Extension()>
     Public Function ToDrawingColor(mediaColor As System.Windows.Media.Color) As System.Drawing.Color
         Return System.Drawing.Color.FromArgb(mediaColor.A, mediaColor.R, mediaColor.G, mediaColor.B)
     End Function

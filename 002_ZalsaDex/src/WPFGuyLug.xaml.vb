@@ -47,7 +47,7 @@ Partial Public Class WPFGuyLug
             ' The constructor blocks in ShowDialog, so Saved already holds its final value here.
             Return myForm.Saved
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
             Return False
         End Try
     End Function

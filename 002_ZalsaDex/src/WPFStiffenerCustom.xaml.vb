@@ -68,7 +68,7 @@ Public Class WPFStiffenerCustom
             ' Read after the dialog has closed.
             Return WPFSTI.UserInputDG.Saved
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
             Return True
         End Try
     End Function

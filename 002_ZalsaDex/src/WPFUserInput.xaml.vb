@@ -68,7 +68,7 @@ Public Class WPFUserInput
             Dim _WPFUserInput = New WPFUserInput(UserInputClass, windowTitle, DescCol0:=DescCol0, DescCol1:=DescCol1, DescCol2:=DescCol2, DescCol3:=DescCol3, VisibleCol0:=VisibleCol0, VisibleCol1:=VisibleCol1, VisibleCol2:=VisibleCol2, VisibleCol3:=VisibleCol3, Col2MinWidth:=Col2MinWidth, showCancelButton:=showCancelButton, owner:=owner)
             Return _WPFUserInput.ButtonBar.Saved
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
             Return False
         End Try
     End Function

@@ -91,7 +91,7 @@ Public Class WPFUserInputAnd2DG
             Dim _WPFUserInput = New WPFUserInputAnd2DG(userInputClass, userInputDGClass, userInputDGClass1, windowTitle, MinWidth:=minWidth, MinHeight:=minHeight, ShowButtons:=True, ShowControls:=ShowControls, DescCol0:=DescCol0, DescCol1:=DescCol1, DescCol2:=DescCol2, DescCol3:=DescCol3, VisibleCol0:=VisibleCol0, VisibleCol1:=VisibleCol1, VisibleCol2:=VisibleCol2, VisibleCol3:=VisibleCol3)
             Return Saved
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
             Return True
         End Try
     End Function

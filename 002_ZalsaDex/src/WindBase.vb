@@ -42,6 +42,8 @@ Partial Public MustInherit Class WindBase
 
     MustOverride ReadOnly Property Basis As ClsWindConversion Implements IStackWindStandardBase.Basis
 
+    MustOverride Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+
     MustOverride Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0, Optional WindElev_ft As Double = 0) As Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
 
     Sub CloneBase(ByRef NewClone As WindBase)

@@ -953,7 +953,7 @@ Public Class Wind_Euro
 
     'http://www.eurocode-online.com/Wind-Loading-to-EN-1991-Part-1-4-with-UK-NA.php
     'Calculates Pds for a complete stack
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
         ' Builds the report. As side effects it refills WindLoads and WindPress and writes
         ' Cf_Riser onto every element of FEA.
         Dim Out As New ClsOutput_Collection

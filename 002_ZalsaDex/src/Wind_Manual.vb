@@ -245,11 +245,11 @@ Public Class ClsWind_Manual_Collection
     End Sub
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.ShapeFactorCylinder"/>
-    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As General.Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
+    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
         ' OD is converted to inches before the comparison. An OD of 0.5 ft (6 in) gives 1.2
         ' and 1.0 ft (12 in) gives 0.7. OverallHt_ft and WindElev_ft do not affect the result.
         Dim Shape_factor As Double = If(OD_ft * 12 >= 6.625, 0.7, 1.2)
-        Return New General.Parameter(Html.Subscript("C", "f"), "Shape Factor on Cylinder", Shape_factor, PublicUnits.Unit.None.Places3, "ENGLISH")
+        Return New Parameter(Html.Subscript("C", "f"), "Shape Factor on Cylinder", Shape_factor, PublicUnits.Unit.None.Places3, "ENGLISH")
     End Function
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.Calc_Wind_Press"/>
@@ -758,7 +758,7 @@ Public Class ClsWind_ManualNew
     End Function
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.ShapeFactorCylinder"/>
-    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As General.Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
+    Public Function ShapeFactorCylinder(OD_ft As Double, Optional OverallHt_ft As Double = 0.0, Optional WindElev_ft As Double = 0.0) As Parameter Implements IStackWindStandardBase.ShapeFactorCylinder
         ' Only OD is passed, because the factor does not depend on height or elevation.
         Return WindManualList.ShapeFactorCylinder(OD_ft)
     End Function

@@ -432,7 +432,7 @@ Public Class Wind_NBR6123
     End Function
 
 
-    Public Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection Implements IStackWindStandardBase.Calc_Wind_Press
+    Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
 
         Dim Output As New ClsOutput_Collection
         ' These fields must be assigned before anything below calls H(), ElBot or Members. Riser

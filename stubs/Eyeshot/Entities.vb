@@ -169,6 +169,7 @@ Namespace devDept.Eyeshot.Entities
         Sub TransformBy(t As Transformation)
         Sub Translate(dx As Double, dy As Double, Optional dz As Double = 0)
         Function Clone() As Object
+        Sub Reverse()
     End Interface
 
     ''' <summary>Base for entities lying in a plane.</summary>
@@ -289,6 +290,11 @@ Namespace devDept.Eyeshot.Entities
 
         Private Sub ICurve_Translate(dx As Double, dy As Double, Optional dz As Double = 0) Implements ICurve.Translate
             Translate(dx, dy, dz)
+        End Sub
+
+        ''' <summary>Swaps the start and end points.</summary>
+        Public Sub Reverse() Implements ICurve.Reverse
+            Dim t = StartPoint : StartPoint = EndPoint : EndPoint = t
         End Sub
 
         Private Function ICurve_Clone() As Object Implements ICurve.Clone
@@ -476,6 +482,13 @@ Namespace devDept.Eyeshot.Entities
             Translate(dx, dy, dz)
         End Sub
 
+        ''' <summary>Runs the arc the other way (the plane is flipped).</summary>
+        Public Sub Reverse() Implements ICurve.Reverse
+            Plane.AxisY = -Plane.AxisY : Plane.AxisZ = -Plane.AxisZ
+            Dim s = StartAngle
+            StartAngle = -EndAngle : EndAngle = -s
+        End Sub
+
         Private Function ICurve_Clone() As Object Implements ICurve.Clone
             Return Clone()
         End Function
@@ -528,6 +541,11 @@ Namespace devDept.Eyeshot.Entities
 
         Public Sub New(plane As Plane, radiusX As Double, radiusY As Double, startAngle As Double, endAngle As Double, flag As Boolean)
             Me.New(plane, plane.Origin, radiusX, radiusY, startAngle, endAngle, flag)
+        End Sub
+
+        ''' <summary>Elliptical arc about a centre in the XY-parallel plane.</summary>
+        Public Sub New(center As Point3D, radiusX As Double, radiusY As Double, startAngle As Double, endAngle As Double, flag As Boolean)
+            Me.New(Plane.XY, center, radiusX, radiusY, startAngle, endAngle, flag)
         End Sub
 
         Public Sub New(plane As Plane, center As Point3D, radiusX As Double, radiusY As Double, startAngle As Double, endAngle As Double, flag As Boolean)
@@ -591,6 +609,13 @@ Namespace devDept.Eyeshot.Entities
 
         Private Sub ICurve_Translate(dx As Double, dy As Double, Optional dz As Double = 0) Implements ICurve.Translate
             Translate(dx, dy, dz)
+        End Sub
+
+        ''' <summary>Runs the arc the other way (the plane is flipped).</summary>
+        Public Sub Reverse() Implements ICurve.Reverse
+            Plane.AxisY = -Plane.AxisY : Plane.AxisZ = -Plane.AxisZ
+            Dim s = StartAngle
+            StartAngle = -EndAngle : EndAngle = -s
         End Sub
 
         Private Function ICurve_Clone() As Object Implements ICurve.Clone
@@ -695,6 +720,10 @@ Namespace devDept.Eyeshot.Entities
             Translate(dx, dy, dz)
         End Sub
 
+        Public Sub Reverse() Implements ICurve.Reverse
+            Array.Reverse(Vertices)
+        End Sub
+
         Private Function ICurve_Clone() As Object Implements ICurve.Clone
             Return Clone()
         End Function
@@ -789,6 +818,13 @@ Namespace devDept.Eyeshot.Entities
 
         Private Sub ICurve_Translate(dx As Double, dy As Double, Optional dz As Double = 0) Implements ICurve.Translate
             Translate(dx, dy, dz)
+        End Sub
+
+        Public Sub Reverse() Implements ICurve.Reverse
+            CurveList.Reverse()
+            For Each c In CurveList
+                c.Reverse()
+            Next
         End Sub
 
         Private Function ICurve_Clone() As Object Implements ICurve.Clone
@@ -910,8 +946,10 @@ Namespace devDept.Eyeshot.Entities
             Return CreateRectangle(Plane.XY, width, height, centered)
         End Function
 
-        Public Shared Function CreateRectangle(x As Double, y As Double, width As Double, height As Double) As Region
-            Dim r = CreateRectangle(width, height, False)
+        ''' <summary>Rectangle with its corner (or centre) at x, y, turned by an angle (radians) about that point.</summary>
+        Public Shared Function CreateRectangle(x As Double, y As Double, width As Double, height As Double, Optional rotation As Double = 0, Optional centered As Boolean = False) As Region
+            Dim r = CreateRectangle(width, height, centered)
+            If rotation <> 0 Then r.Rotate(rotation, Vector3D.AxisZ)
             r.Translate(x, y, 0)
             Return r
         End Function
@@ -923,8 +961,21 @@ Namespace devDept.Eyeshot.Entities
             Return New Region(lp, plane)
         End Function
 
+        ''' <summary>Rectangle in a plane with its corner (or centre) at plane coordinates x, y, turned by an angle (radians).</summary>
+        Public Shared Function CreateRectangle(plane As Plane, x As Double, y As Double, width As Double, height As Double, Optional rotation As Double = 0, Optional centered As Boolean = False) As Region
+            Dim r = CreateRectangle(width, height, centered)
+            If rotation <> 0 Then r.Rotate(rotation, Vector3D.AxisZ)
+            r.Translate(x, y, 0)
+            r.TransformBy(New Transformation(plane.Origin, plane.AxisX, plane.AxisY, plane.AxisZ))
+            Return r
+        End Function
+
         Public Shared Function CreateCircle(radius As Double) As Region
             Return CreateCircle(Plane.XY, 0, 0, radius)
+        End Function
+
+        Public Shared Function CreateCircle(x As Double, y As Double, radius As Double) As Region
+            Return CreateCircle(Plane.XY, x, y, radius)
         End Function
 
         Public Shared Function CreateCircle(plane As Plane, x As Double, y As Double, radius As Double) As Region
@@ -1004,7 +1055,7 @@ Namespace devDept.Eyeshot.Entities
             Return RevolveAsSolid(0, deltaAngle, axis, center, 32, tol)
         End Function
 
-        Public Function RevolveAsMesh(startAngle As Double, deltaAngle As Double, axis As Vector3D, center As Point3D, slices As Integer, tol As Double, nature As Mesh.natureType) As Mesh
+        Public Function RevolveAsMesh(startAngle As Double, deltaAngle As Double, axis As Vector3D, center As Point3D, slices As Integer, tol As Double, Optional nature As Mesh.natureType = Mesh.natureType.Smooth) As Mesh
             Return New Mesh With {.Vertices = BodyEntity.Revolve(ProfilePoints(), startAngle, deltaAngle, axis, center)}
         End Function
 
@@ -1062,7 +1113,7 @@ Namespace devDept.Eyeshot.Entities
             Return SweepPoints(profile.SelectMany(Function(c) c.GetPointsByLength(16)), rail)
         End Function
 
-        Public Shared Function Sweep(rail As ICurve, profile As Region, Optional tol As Double = 0.01, Optional method As sweepMethodType = sweepMethodType.FrenetSerret) As Solid
+        Public Shared Function Sweep(rail As ICurve, profile As Region, Optional tol As Double = 0.01, Optional method As sweepMethodType = sweepMethodType.FrenetSerret, Optional flag As Boolean = False) As Solid
             Return SweepPoints(profile.ProfilePoints(), rail)
         End Function
 
@@ -1071,12 +1122,12 @@ Namespace devDept.Eyeshot.Entities
         End Function
 
         ''' <summary>Boolean removal is not computed; the solid is unchanged and no pieces are returned.</summary>
-        Public Function ExtrudeRemove(region As Region, direction As Vector3D, tol As Double, ByRef pieces As Solid()) As Boolean
+        Public Function ExtrudeRemove(region As Region, direction As Vector3D, tol As Double, Optional ByRef pieces As Solid() = Nothing) As Boolean
             pieces = Nothing
             Return True
         End Function
 
-        Public Function ExtrudeRemove(region As Region, amount As Double, tol As Double, ByRef pieces As Solid()) As Boolean
+        Public Function ExtrudeRemove(region As Region, amount As Double, tol As Double, Optional ByRef pieces As Solid() = Nothing) As Boolean
             pieces = Nothing
             Return True
         End Function
@@ -1085,7 +1136,7 @@ Namespace devDept.Eyeshot.Entities
             Return True
         End Function
 
-        Public Function RevolveRemove(region As Region, startAngle As Double, deltaAngle As Double, axis As Vector3D, center As Point3D, slices As Integer, tol As Double, ByRef pieces As Solid()) As Boolean
+        Public Function RevolveRemove(region As Region, startAngle As Double, deltaAngle As Double, axis As Vector3D, center As Point3D, slices As Integer, tol As Double, Optional ByRef pieces As Solid() = Nothing) As Boolean
             pieces = Nothing
             Return True
         End Function

@@ -103,6 +103,13 @@ Namespace devDept.Eyeshot
             Next
         End Sub
 
+        Public Overloads Sub AddRange(items As IEnumerable(Of Entity), layerName As String, color As System.Drawing.Color)
+            If items Is Nothing Then Return
+            For Each e In items.ToList()
+                Add(e, layerName, color)
+            Next
+        End Sub
+
         ''' <summary>Adds the entity only when the same instance is not already present.</summary>
         Public Sub AddUnique(ent As Entity)
             If ent IsNot Nothing AndAlso Not Contains(ent) Then MyBase.Add(ent)
@@ -139,13 +146,6 @@ Namespace devDept.Eyeshot
         Public Sub Scale(factor As Double)
             For Each e In Me
                 e.Scale(factor)
-            Next
-        End Sub
-
-        ''' <summary>Moves every entity to the given layer.</summary>
-        Public Sub LayerChange(layerName As String)
-            For Each e In Me
-                e.LayerName = layerName
             Next
         End Sub
 

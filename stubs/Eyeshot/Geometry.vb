@@ -289,18 +289,6 @@ Namespace devDept.Geometry
             Translate(v.X, v.Y, v.Z)
         End Sub
 
-        Public Sub MirrorXY()
-            Z = -Z
-        End Sub
-
-        Public Sub MirrorXZ()
-            Y = -Y
-        End Sub
-
-        Public Sub MirrorYZ()
-            X = -X
-        End Sub
-
         Public Function ToArray() As Double()
             Return {X, Y, Z}
         End Function
@@ -545,43 +533,43 @@ Namespace devDept.Geometry
         End Function
     End Class
 
-    ''' <summary>Plane equation a*x + b*y + c*z + d = 0.</summary>
+    ''' <summary>Plane equation X*x + Y*y + Z*z + D = 0 (X, Y, Z: the unit normal).</summary>
     <Serializable>
     Public Class PlaneEquation
-        Public Property A As Double
-        Public Property B As Double
-        Public Property C As Double
+        Public Property X As Double
+        Public Property Y As Double
+        Public Property Z As Double
         Public Property D As Double
 
         Public Sub New()
         End Sub
 
-        Public Sub New(a As Double, b As Double, c As Double, d As Double)
-            Me.A = a : Me.B = b : Me.C = c : Me.D = d
+        Public Sub New(x As Double, y As Double, z As Double, d As Double)
+            Me.X = x : Me.Y = y : Me.Z = z : Me.D = d
         End Sub
 
         Public Sub New(origin As Point3D, normal As Vector3D)
             Dim n = New Vector3D(normal.X, normal.Y, normal.Z)
             n.Normalize()
-            A = n.X : B = n.Y : C = n.Z
-            D = -(A * origin.X + B * origin.Y + C * origin.Z)
+            X = n.X : Y = n.Y : Z = n.Z
+            D = -(X * origin.X + Y * origin.Y + Z * origin.Z)
         End Sub
 
         Public ReadOnly Property Normal As Vector3D
             Get
-                Return New Vector3D(A, B, C)
+                Return New Vector3D(X, Y, Z)
             End Get
         End Property
 
-        ''' <summary>Signed distance of a point from the plane (the normal is unit length).</summary>
+        ''' <summary>Signed distance of a point from the plane.</summary>
         Public Function DistanceTo(p As Point3D) As Double
-            Dim l = Math.Sqrt(A * A + B * B + C * C)
+            Dim l = Math.Sqrt(X * X + Y * Y + Z * Z)
             If l = 0 Then Return 0
-            Return (A * p.X + B * p.Y + C * p.Z + D) / l
+            Return (X * p.X + Y * p.Y + Z * p.Z + D) / l
         End Function
 
         Public Function Clone() As PlaneEquation
-            Return New PlaneEquation(A, B, C, D)
+            Return New PlaneEquation(X, Y, Z, D)
         End Function
     End Class
 
@@ -633,7 +621,7 @@ Namespace devDept.Geometry
 
         ''' <summary>Plane from an equation.</summary>
         Public Sub New(eq As PlaneEquation)
-            Me.New(New Point3D(-eq.A * eq.D, -eq.B * eq.D, -eq.C * eq.D) / Math.Max(eq.A * eq.A + eq.B * eq.B + eq.C * eq.C, Double.Epsilon), eq.Normal)
+            Me.New(New Point3D(-eq.X * eq.D, -eq.Y * eq.D, -eq.Z * eq.D) / Math.Max(eq.X * eq.X + eq.Y * eq.Y + eq.Z * eq.Z, Double.Epsilon), eq.Normal)
         End Sub
 
         Private Sub SetAxes(xAxis As Vector3D, yAxis As Vector3D)
@@ -758,6 +746,26 @@ Namespace devDept.Geometry
 
         Public Function DistanceTo(p As Point3D) As Double
             Return Vector3D.Dot(New Vector3D(Origin, p), AxisZ)
+        End Function
+
+        ''' <summary>Same origin and axes (within 1e-9).</summary>
+        Public Shared Operator =(a As Plane, b As Plane) As Boolean
+            If a Is Nothing OrElse b Is Nothing Then Return a Is Nothing AndAlso b Is Nothing
+            Return Point3D.AreEqual(a.Origin, b.Origin, 0.000000001) AndAlso Point3D.AreEqual(a.AxisX, b.AxisX, 0.000000001) AndAlso
+                Point3D.AreEqual(a.AxisY, b.AxisY, 0.000000001) AndAlso Point3D.AreEqual(a.AxisZ, b.AxisZ, 0.000000001)
+        End Operator
+
+        Public Shared Operator <>(a As Plane, b As Plane) As Boolean
+            Return Not (a = b)
+        End Operator
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Dim p = TryCast(obj, Plane)
+            Return p IsNot Nothing AndAlso Me = p
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return 0
         End Function
     End Class
 

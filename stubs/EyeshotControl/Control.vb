@@ -157,7 +157,7 @@ Namespace devDept.Eyeshot.Control
             ActiveViewport.ViewType = view
         End Sub
 
-        Public Sub ZoomFit()
+        Public Sub ZoomFit(Optional flag As Boolean = False, Optional margin As Integer = 0)
         End Sub
 
         Public Sub AdjustNearAndFarPlanes()
@@ -226,6 +226,15 @@ Namespace devDept.Eyeshot
     Public MustInherit Class WorkUnit
         Public Overridable Sub DoWork()
         End Sub
+    End Class
+
+End Namespace
+
+Namespace devDept.Eyeshot.Control.Labels
+
+    ''' <summary>A list of viewport labels (kept, not drawn).</summary>
+    Public Class LabelList
+        Inherits System.Collections.ObjectModel.Collection(Of Object)
     End Class
 
 End Namespace
