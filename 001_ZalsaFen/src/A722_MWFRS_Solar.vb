@@ -23,7 +23,7 @@ Public Class A722_MWFRS_Solar
     End Function
 
     Protected Overrides Function Ga() As Units.Dimensionless
-        Dim _Ga = New Units.Dimensionless(Me, Name:=Html.Subscript("γ", "a"),
+        Dim _Ga = New Units.Dimensionless(Me, Symbol:=Html.Subscript("γ", "a"),
                     Description:=$"Solar Panel Press Equalization Factor [{Ref.Ch29.Solar.EqualizationFig}]")
 
         ' γa is the mean of the gap factor and the h2 factor. For example, 0.6 and 0.8 give 0.7.
@@ -32,7 +32,7 @@ Public Class A722_MWFRS_Solar
     End Function
 
     Protected Overrides Function Gap() As Units.Length
-        Dim _Gap = New Units.Length(Me, Name:="Gap",
+        Dim _Gap = New Units.Length(Me, Symbol:="Gap",
                     Description:=$"Min({Solar.Sc}, {Solar.Sr}) [{Solar.Sc}={Solar.Sc.DisplayUnit}, {Solar.Sr}={Solar.Sr.DisplayUnit}]")
 
         ' Both spacings are compared in inches, and the smaller one governs.
@@ -50,7 +50,7 @@ Public Class A722_MWFRS_Solar
 
     Protected Overrides Function GaGap() As Units.Dimensionless
 
-        Dim _Ga = New Units.Dimensionless(Me, Name:=Html.SubscriptDouble("γ", "a", "Gap"),
+        Dim _Ga = New Units.Dimensionless(Me, Symbol:=Html.SubscriptDouble("γ", "a", "Gap"),
                 Description:=$"Solar Panel Press Equalization Factor for Gap [{Ref.Ch29.Solar.EqualizationFig}]")
 
         ' Gap is passed in inches to match the 0.25 and 0.75 bounds. Here Calc_Ga1 sits at the
@@ -63,7 +63,7 @@ Public Class A722_MWFRS_Solar
 
     Protected Overrides Function GaH2() As Units.Dimensionless
 
-        Dim _Ga = New Units.Dimensionless(Me, Name:=Html.SubscriptDouble("γ", "a", "H2"),
+        Dim _Ga = New Units.Dimensionless(Me, Symbol:=Html.SubscriptDouble("γ", "a", "H2"),
             Description:=$"Solar Panel Press Equalization Factor for H2 [{Ref.Ch29.Solar.EqualizationFig}]")
 
         ' The ends are reversed compared with GaGap: Calc_Ga2 applies at h2 <= 5 in and Calc_Ga1

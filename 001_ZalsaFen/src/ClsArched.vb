@@ -84,7 +84,7 @@ Public Class ClsArched
             .Col0Color = Brushes.LightSlateGray
         }
 
-        W = New Units.Length(Input_Class:=Me, Name:="W", Description:="Building Width", ToolTip:="Enter the width of the building which is the plan dimension in the plane of the arch.", Friend_PropertyVariableName:="W") With {
+        W = New Units.Length(parent:=Me, Symbol:="W", Description:="Building Width", ToolTip:="Enter the width of the building which is the plan dimension in the plane of the arch.", parameter:="W") With {
             .Col0Color = Brushes.LightCyan,
             .BaseOverrideSet = Sub(x As ClsArched, Value As Double)
                                    x.SlopeUpdate()
@@ -94,7 +94,7 @@ Public Class ClsArched
             .SetDefaultFeetMeters = True
         }
 
-        L = New Units.Length(Input_Class:=Me, Name:="L", Description:="Building Length", ToolTip:="Enter the length of the building, which is the plan dimension that is along the length of the arch ridge.", Friend_PropertyVariableName:="L") With {
+        L = New Units.Length(parent:=Me, Symbol:="L", Description:="Building Length", ToolTip:="Enter the length of the building, which is the plan dimension that is along the length of the arch ridge.", parameter:="L") With {
             .Col0Color = Brushes.LightCyan,
             .SetDefaultFeetMeters = True
         }
@@ -484,7 +484,7 @@ Public Class ClsArched
 
     Public Function RiseToSpan() As Units.Dimensionless
 
-        Dim Output As New Units.Dimensionless(Input_Class:=Me, Name:="r", Description:="Rise to Span Ratio", Friend_PropertyVariableName:="RiseToSpan")
+        Dim Output As New Units.Dimensionless(parent:=Me, Symbol:="r", Description:="Rise to Span Ratio", parameter:="RiseToSpan")
         Output.SetDefaultValue = Units.Dimensionless.From.Places3(ArchRiseToSpan)
         Output.SetDefaultPlaces3 = True
 

@@ -52,13 +52,13 @@ Public Class ClsCCEntryBase
         {.Header = NameOf(Span),
          .SetDefaultFeetMeters = True, .SetDefaultValue = Length.From.Feet(1)}
 
-        Me.Area_Override = New Area(Me, "Area Override", "Overrides the existing area calculation", Nothing, UIName:="Area_Override") With
+        Me.Area_Override = New Area(Me, "Area Override", "Overrides the existing area calculation", Nothing, parameter:="Area_Override") With
         {.SetDefaultValue = Area.From.SquareInches(-99)}
 
         ' Any Area_Override value other than -99 square inches replaces the computed area.
         ' Otherwise Area = EffectiveWidth × Span, so the example above gives 48 × 144 = 6912 sq in
         ' (48 sq ft).
-        Me.Area = New Area(Me, NameOf(Area), "Span • Width", "The area of the component and cladding entry: Area = Effective Width x Span. The effective width is based upon the 1/3 rule and so if the area doesn't look as expected, please look at the help for further explanation of the 1/3 rule.", UIName:="Area") With
+        Me.Area = New Area(Me, NameOf(Area), "Span • Width", "The area of the component and cladding entry: Area = Effective Width x Span. The effective width is based upon the 1/3 rule and so if the area doesn't look as expected, please look at the help for further explanation of the 1/3 rule.", parameter:="Area") With
         {.BaseOverrideGet = Function(x As ClsCCEntryBase) If(x.Area_Override.SquareInches <> -99, x.Area_Override.SquareInches, x.EffectiveWidth.Inches * x.Span.Inches), .SetDefaultFeetMeters = True, .SetEnable = Function(x) False}
 
         ' The roof choice is read from and written to the shared CCInformation setting rather than

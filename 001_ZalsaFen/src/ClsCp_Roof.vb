@@ -3,7 +3,7 @@ Imports ZalsaDex.PublicUnits
 
 <Serializable>
 Public Class ClsCp_Roof
-    Inherits Parent
+    Inherits UniversalParent
 
 #Region " Public Class Variables "
 

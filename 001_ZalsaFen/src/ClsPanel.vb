@@ -5,7 +5,7 @@ Imports ZalsaDex.Extensions
 
 <Serializable>
 Public Class ClsPanel
-    Inherits Parent
+    Inherits UniversalParent
 
     ''' <summary>
     ''' Shape holds "Trapezoid" or "Triangle". A "Triangle" uses PtLwrLeft, PtLwrRight and PtUpr; a

@@ -472,7 +472,7 @@ Imports ZalsaDex
         .SetVisibility = Function(x As ClsSettings) CBool(x.ShowOptions),
         .ClickMethod = AddressOf DefaultOptionsClick,
         .SetEnable = Function(x As ClsSettings) Not x.ShowOptionsEnable,
-        .ExcludeInputEcho = True}
+        .ExcludedInputEcho = True}
     ''' <summary>
     ''' Most of these go through setters that each call Validate(), so validation runs several times
     ''' before the final call. OverridePmin and IsChanneling are not reset here and are not checked
@@ -857,7 +857,7 @@ Imports ZalsaDex
     Public Property HelpButtonUI As UIButton = New UIButton(Me, "HelpButton", "Help", String.Format("Click to obtain help on how to modify {0}.", HelpText), "HelpButtonUI") With {
         .Description = String.Format("Help on modifying {0}", HelpText),
         .ClickMethod = AddressOf HelpButtonClick,
-        .ExcludeInputEcho = True}
+        .ExcludedInputEcho = True}
     Private Sub HelpButtonClick()
         WPFOutput.ViewHelp($"{HelpText} Help", Help)
     End Sub

@@ -87,7 +87,7 @@ Public MustInherit Class ClsStructureBase
     ''' afterwards to rename the button text.
     ''' </summary>
     Protected Sub New()
-        HelpButtonUI = New ZalsaDex.UIButton(Me, "HelpButton", "Help", "Click to obtain help on how to enter " & HelpText & ".", "HelpButtonUI") With {.Description = "Help on " & HelpText, .ClickMethod = AddressOf HelpButtonClick, .ExcludeInputEcho = True}
+        HelpButtonUI = New ZalsaDex.UIButton(Me, "HelpButton", "Help", "Click to obtain help on how to enter " & HelpText & ".", "HelpButtonUI") With {.Description = "Help on " & HelpText, .ClickMethod = AddressOf HelpButtonClick, .ExcludedInputEcho = True}
     End Sub
     ''' <summary>
     ''' Help is read again on each click.

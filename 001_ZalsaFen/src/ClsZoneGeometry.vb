@@ -5,7 +5,7 @@ Imports ZalsaDex
 
 <Serializable()>
 Public Class ClsZoneGeometry
-    Inherits Parent
+    Inherits UniversalParent
     Public Zone As String
     Public OuterCurve As List(Of Point2D)
     Public InnerCurve As List(Of Point2D) = Nothing

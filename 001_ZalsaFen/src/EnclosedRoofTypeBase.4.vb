@@ -93,12 +93,12 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
                                                                                                                                                                                                                                                                                                                      .SetVisibility = Function(x) x.IsCustomRoof}
 
 
-        EHtNegY = New Length(Me, Html.Subscript("E", "Ht-y"), "Eave Height on -Y Wall",$"{ToolTipEHt}", PropertyName:=NameOf(EHtNegY)) With {.Col0Color = Brushes.Bisque,
+        EHtNegY = New Length(Me, Html.Subscript("E", "Ht-y"), "Eave Height on -Y Wall",$"{ToolTipEHt}", parameter:=NameOf(EHtNegY)) With {.Col0Color = Brushes.Bisque,
                                                                                                                                               .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof,
                                                                                                                                               .SetDefaultFeetMeters = True,
                                                                                                                                               .BaseOverride = "EHtNegYVal"}
 
-        EHtPosY = New Length(Me, Html.Subscript("E", "Ht+y"), "Eave Height on +Y Wall",$"{ToolTipEHt}", PropertyName:=NameOf(EHtPosY)) With {.Col0Color = Brushes.LightGreen,
+        EHtPosY = New Length(Me, Html.Subscript("E", "Ht+y"), "Eave Height on +Y Wall",$"{ToolTipEHt}", parameter:=NameOf(EHtPosY)) With {.Col0Color = Brushes.LightGreen,
                                                                                                                                               .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof,
                                                                                                                                               .SetDefaultFeetMeters = True,
                                                                                                                                               .BaseOverride = "EHtPosYVal"}
@@ -109,13 +109,13 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
                                                                                                                                                                                                                                                   .Col0Color = Brushes.Bisque}
 
         F_W_Validate = False
-        F_W = New Length(Me, NameOf(F_W), "Flat Width of Roof", "The width of the flat section on the top of the roof.", propertyName:=NameOf(F_W)) With {.Col0Color = Brushes.LightCyan,
+        F_W = New Length(Me, NameOf(F_W), "Flat Width of Roof", "The width of the flat section on the top of the roof.", parameter:=NameOf(F_W)) With {.Col0Color = Brushes.LightCyan,
                                                                                              .SetDefaultFeetMeters = True}
 
         W_Validation = True
         ' W is disabled when IsMulti is True. The tooltip for MultiGabled and Stepped roofs calls
         ' it calculated. Writes go through W_BaseOverrideSet, not straight to a field.
-        W = New Length(Me, "W", "Building Width", "", PropertyName:=NameOf(W)) With {.Col0Color = Brushes.LightCyan,
+        W = New Length(Me, "W", "Building Width", "", parameter:=NameOf(W)) With {.Col0Color = Brushes.LightCyan,
                                                                             .SetToolTip = Function(x As EnclosedRoofTypeBase) If(x.RoofTypeName.In({"MultiGabled", "Stepped"}), "The overall width of the building including all modules which is automatically calculated.", "Enter the width of the building, if there is a roof with a ridge then the width is the length perpendicular to the ridge."),
                                                                             .SetEnable = Function(x As EnclosedRoofTypeBase) Not x.IsMulti,
                                                                             .BaseOverrideSet = AddressOf W_BaseOverrideSet,
@@ -124,17 +124,17 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' Wmodule and Nmodule are visible only for multi-module roofs. No lower limit on Nmodule
         ' is enforced here.
-        Wmodule = New Length(Me, Html.Subscript("W", "mod"), "Module Width", "Width of a single module in the direction perpendicular to the ridge.", propertyName:=NameOf(Wmodule)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsMulti,
+        Wmodule = New Length(Me, Html.Subscript("W", "mod"), "Module Width", "Width of a single module in the direction perpendicular to the ridge.", parameter:=NameOf(Wmodule)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsMulti,
                                                                                                                                                        .Col0Color = Brushes.LightCyan,
                                                                                                                                                        .SetDefaultFeetMeters = True}
 
 
-        Nmodule = New Units.Integer(Me, Html.Subscript("N", "mod"), "Number of Modules", "The building is comprised of two (2) or more repeating modules. Enter the number of modules to be considered.", propertyName:=NameOf(Nmodule)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsMulti,
+        Nmodule = New Units.Integer(Me, Html.Subscript("N", "mod"), "Number of Modules", "The building is comprised of two (2) or more repeating modules. Enter the number of modules to be considered.", parameter:=NameOf(Nmodule)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsMulti,
                                                                                                                                                               .Col0Color = Brushes.LightCyan}
 
 
         L_Validation = True
-        L = New Length(Me, "L", "Building Length", "Enter the length of the building, if there is a roof with a ridge then the length is the length along the ridge.", propertyName:=NameOf(L)) With {.Col0Color = Brushes.LightCyan,
+        L = New Length(Me, "L", "Building Length", "Enter the length of the building, if there is a roof with a ridge then the length is the length along the ridge.", parameter:=NameOf(L)) With {.Col0Color = Brushes.LightCyan,
                                                                                                          .SetDefaultFeetMeters = True}
 
         ' The overhang collection exists before the OH button that opens it.
@@ -192,14 +192,14 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' The lambdas ignore x and read and write ASCE.Standard.Building. Vi is not held on this
         ' roof instance, and a write here goes to that object.
-        Vi = New Length(Me, NameOf(Vi), "Unpartitioned Internal Volume", "The total unpartitioned volume of the building.", propertyName:=NameOf(Vi)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility,
+        Vi = New Length(Me, NameOf(Vi), "Unpartitioned Internal Volume", "The total unpartitioned volume of the building.", parameter:=NameOf(Vi)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility,
                                                                                                  .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) ASCE.Standard.Building.Vi.Inches,
                                                                                                  .BaseOverrideSet = Sub(x As EnclosedRoofTypeBase, value As Double) ASCE.Standard.Building.Vi.Inches.Value = value,
                                                                                                  .SetDefaultFeetMeters = True}
 
         ' Like Vi, Aog lives on ASCE.Standard.Building rather than on this roof. It is shown only
         ' when PartiallyEnclosedVisibility is True.
-        Aog = New Area(Me, NameOf(Aog), "Total Opening Area", "The total area of openings in the building envelope (Walls and Roof)", propertyName:=NameOf(Aog)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility,
+        Aog = New Area(Me, NameOf(Aog), "Total Opening Area", "The total area of openings in the building envelope (Walls and Roof)", parameter:=NameOf(Aog)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility,
                                                                                                                 .SetDefaultFeetMeters = True,
                                                                                                                 .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) ASCE.Standard.Building.Aog.SquareInches,
                                                                                                                 .BaseOverrideSet = Sub(x As EnclosedRoofTypeBase, value As Double) ASCE.Standard.Building.Aog.SquareInches.Value = value}
@@ -209,7 +209,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
                                                                                                                                                          .SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility}
 
         ' Zi reads and writes ZiValue through BaseOverride.
-        Zi = New Length(Me, Html.Subscript("z", "i"), "Highest Opening Elevation", "This is used to calculate qi (Internal pressure) for partially enclosed buildings, which is sometimes needed for the C&C pressure calculation.  Enter 0 in order to have the software conservatively use the mean roof height 'h'.", PropertyName:=NameOf(Zi)) With {.BaseOverride = NameOf(ZiValue),
+        Zi = New Length(Me, Html.Subscript("z", "i"), "Highest Opening Elevation", "This is used to calculate qi (Internal pressure) for partially enclosed buildings, which is sometimes needed for the C&C pressure calculation.  Enter 0 in order to have the software conservatively use the mean roof height 'h'.", parameter:=NameOf(Zi)) With {.BaseOverride = NameOf(ZiValue),
                                                                                                                                                                                                                                                                                                      .SetDefaultFeetMeters = True}
 
         ' IsElevatedUI binds to IsElevated. Clearing the field first makes every roof start at
@@ -220,7 +220,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' Visible only when IsElevated is True. The default units are set by name here, not
         ' through SetDefaultFeetMeters.
-        Helev = New Length(Me, Html.Subscript("H", "elev"), "Elevated Structure Height", "The height of the elevated structure. For example, if the floor of the building is 10 ft above grade then enter a value of 10 ft.", PropertyName:=NameOf(Helev)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated,
+        Helev = New Length(Me, Html.Subscript("H", "elev"), "Elevated Structure Height", "The height of the elevated structure. For example, if the floor of the building is 10 ft above grade then enter a value of 10 ft.", parameter:=NameOf(Helev)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated,
                                                                                                                                                                                                                                                                  .BaseOverride = NameOf(Helev_Value),
                                                                                                                                                                                                                                 .SetDefaultImperial = "Feet",
                                                                                                                                                                                                                                 .SetDefaultMetric = "Meters"}
@@ -245,9 +245,9 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' Wx and Wy are each one stilt's plan dimension. The area getters read them through
         ' .Inches.
-        Wx = New Length(Me, Html.Subscript("W", "x"), "Stilt Width Along Ridge", "The width of a single stilt in the direction along the ridge of the building, which would coincide with the 'X' direction in the graphical display.", PropertyName:=NameOf(Wx)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
+        Wx = New Length(Me, Html.Subscript("W", "x"), "Stilt Width Along Ridge", "The width of a single stilt in the direction along the ridge of the building, which would coincide with the 'X' direction in the graphical display.", parameter:=NameOf(Wx)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
 
-        Wy = New Length(Me, Html.Subscript("W", "y"), "Stilt Width Normal to Ridge", "The width of a single stilt in the direction normal to the ridge of the building, which would coincide with the 'Y' direction in the graphical display.", PropertyName:=NameOf(Wy)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
+        Wy = New Length(Me, Html.Subscript("W", "y"), "Stilt Width Normal to Ridge", "The width of a single stilt in the direction normal to the ridge of the building, which would coincide with the 'Y' direction in the graphical display.", parameter:=NameOf(Wy)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
 
         ' With Stilts selected on an elevated building, Ap is the plan area of the stilt grid,
         ' Nx•Ny•Wx•Wy. Using the defaults set at the end gives 4•4•18•18 = 5184 in². Otherwise the
@@ -255,33 +255,33 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         ' Stilts mode the value is always computed and cannot be edited.
         Ap = New Area(Me, Html.Subscript("A", "p"), "", "The sum of the cross-sectional areas of the supporting structural elements and any enclosed or parti" &
 "ally enclosed spaces beneath the building, as seen in a horizontal cross-section through the space under the build" &
-"ing. If the 'Stilts' option is selected, this is automatically calculated", PropertyName:=NameOf(Ap)) With {.SetDescription = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), $"Plan cross sectional area: {x.Nx}•{x.Ny}•{x.Wx}•{x.Wy}", "Plan cross sectional area"),
+"ing. If the 'Stilts' option is selected, this is automatically calculated", parameter:=NameOf(Ap)) With {.SetDescription = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), $"Plan cross sectional area: {x.Nx}•{x.Ny}•{x.Wx}•{x.Wy}", "Plan cross sectional area"),
                                                                                                            .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
                                                                                                            .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}) AndAlso x.IsElevated, x.Nx.All*x.Ny.All*x.Wx.Inches*x.Wy.Inches,x.Ap.NativeValue)}
 
         ' In Stilts mode Apxz counts one row of Nx stilts facing the wind: Nx•Wx•Helev. With the
         ' defaults and Helev = 120 in, that is 4•18•120 = 8640 in². In Manual mode the stored
         ' entry is returned.
-        Apxz = New Area(Me, Html.Subscript("A", "pxz"), "Proj Area Norm to Ridge", $"The sum of the areas of the supporting structural elements and any enclosed, partially enclosed or partially open spaces, as projected onto a vertical plane normal to the wind direction normal to the ridge (xz plane). If the 'Stilts' option is selected, this is automatically calculated as {Nx}•{Wx}•{Helev}", PropertyName:=NameOf(Apxz)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
+        Apxz = New Area(Me, Html.Subscript("A", "pxz"), "Proj Area Norm to Ridge", $"The sum of the areas of the supporting structural elements and any enclosed, partially enclosed or partially open spaces, as projected onto a vertical plane normal to the wind direction normal to the ridge (xz plane). If the 'Stilts' option is selected, this is automatically calculated as {Nx}•{Wx}•{Helev}", parameter:=NameOf(Apxz)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
                                                                                                                                                                                                                                                                          .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), x.Nx.All*x.Wx.Inches*x.Helev.Inches,x.Apxz.NativeValue)}
 
         ' This mirrors Apxz for the other wind direction, using Ny and Wy: Ny•Wy•Helev. With the
         ' defaults and Helev = 120 in, it gives 8640 in² as well.
-        Apyz = New Area(Me, Html.Subscript("A", "pyz"), "Proj Area Along Ridge", $"The sum of the areas of the supporting structural elements and any enclosed, partially enclosed or partially open spaces, as projected onto a vertical plane normal to the wind direction along the ridge (yz plane). If the 'Stilts' option is selected, this is automatically calculated as {Ny}•{Wy}•{Helev}", PropertyName:=NameOf(Apyz)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
+        Apyz = New Area(Me, Html.Subscript("A", "pyz"), "Proj Area Along Ridge", $"The sum of the areas of the supporting structural elements and any enclosed, partially enclosed or partially open spaces, as projected onto a vertical plane normal to the wind direction along the ridge (yz plane). If the 'Stilts' option is selected, this is automatically calculated as {Ny}•{Wy}•{Helev}", parameter:=NameOf(Apyz)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
                                                                                                                                                                                                                                                                          .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), x.Ny.All*x.Wy.Inches*x.Helev.Inches,x.Apyz.NativeValue)}
 
         ' Unlike Apxz, Asxz counts every stilt, Nx•Ny, with no shielding. With the defaults and
         ' Helev = 120 in it is 4•4•18•120 = 34560 in², which is Ny times Apxz.
         Asxz = New Area(Me, Html.Subscript("A", "sxz"), "", "The projected area of all structural elements below the elevated building perpendicular to the win" &
 "d direction, neglecting potential shielding. If the 'Stilts' option is selected, this is automatically calculated",
-                                               propertyName:=NameOf(Asxz)) With {.SetDescription = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), $"Projected Area of Struc Elements: {x.Nx}•{x.Ny}•{x.Wx}•{x.Helev}", "Projected XZ Area of Struc Elements"),
+                                               parameter:=NameOf(Asxz)) With {.SetDescription = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), $"Projected Area of Struc Elements: {x.Nx}•{x.Ny}•{x.Wx}•{x.Helev}", "Projected XZ Area of Struc Elements"),
                                                                                  .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
                                                                                  .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), x.Nx.All*x.Ny.All*x.Wx.Inches*x.Helev.Inches,x.Asxz.NativeValue)}
 
         ' This is the same as Asxz but uses the stilt width Wy: Nx•Ny•Wy•Helev.
         Asyz = New Area(Me, Html.Subscript("A", "syz"), "", "The projected area of all structural elements below the elevated building perpendicular to the win" &
 "d direction, neglecting potential shielding. If the 'Stilts' option is selected, this is automatically calculated",
-                                               propertyName:=NameOf(Asyz)) With {.SetDescription = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), $"Projected Area of Struc Elements: {x.Nx}•{x.Ny}•{x.Wy}•{x.Helev}", "Projected YZ Area of Struc Elements"),
+                                               parameter:=NameOf(Asyz)) With {.SetDescription = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), $"Projected Area of Struc Elements: {x.Nx}•{x.Ny}•{x.Wy}•{x.Helev}", "Projected YZ Area of Struc Elements"),
                                                                                  .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsElevated AndAlso  x.ElevatedType = "Manual",
                                                                                  .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) If(x.ElevatedType.In({"Stilts"}), x.Nx.All*x.Ny.All*x.Wy.Inches*x.Helev.Inches,x.Asyz.NativeValue)}
 

@@ -5,4 +5,8 @@ Public Enum Axes
     X = 0
     Y = 1
     Z = 2
+    x_ = X
+    b = X
+    n = Y
+    r = Z
 End Enum

@@ -545,7 +545,7 @@ Partial Public Class BatchPostFileEntry
     ''' </summary>
     Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
-            If Me.BatchPost IsNot Nothing AndAlso Me.BatchPost.ShowOldInputChecks Then
+            If Me.BatchPost IsNot Nothing AndAlso CBool(Me.BatchPost.ShowOldInputChecks) Then
                 Return {FileNameUI, OldVersionUI, OldDuplicatesUI, OldInputUniquesUI, OldCheckOutUniquesUI, NewVersionUI, NewDuplicatesUI, NewInputUniquesUI, NewCheckOutUniquesUI, InputComparisonsUI, BCInputUI, BCOutputUI, DraftableOutputUI, OutputComparisonsUI, RerunUI, RefreshUI, SummaryUI, Acceptable, CommentUI}
             Else
                 Return {FileNameUI, OldVersionUI, NewVersionUI, NewDuplicatesUI, NewInputUniquesUI, NewCheckOutUniquesUI, InputComparisonsUI, OutputComparisonsUI, BCInputUI, BCOutputUI, DraftableOutputUI, RerunUI, RefreshUI, SummaryUI, Acceptable, CommentUI}

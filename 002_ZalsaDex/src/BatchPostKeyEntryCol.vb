@@ -34,7 +34,7 @@ Public Class BatchPostKeyEntryCol
     Private _BatchPostKey As BatchPostKey = Nothing
 
     Public Sub CheckAll(Value As Boolean)
-        For Each item In Me
+        For Each item As BatchPostKeyEntry In Me
             item.Include.Value = Value
         Next
     End Sub
@@ -66,7 +66,7 @@ Public Class BatchPostKeyEntryCol
         _PassQty = -1
         _ResultsSummary = Nothing
         _BatchPostKey = Nothing
-        For Each item In Me
+        For Each item As BatchPostKeyEntry In Me
             item.Refresh()
         Next
     End Sub
@@ -91,7 +91,7 @@ Public Class BatchPostKeyEntryCol
     ''' </summary>
     Public Sub SetDisableValidation(value As Boolean)
         DisableValidation = value
-        For Each item In Me
+        For Each item As BatchPostKeyEntry In Me
             item.SetDisableValidation(value)
         Next
     End Sub

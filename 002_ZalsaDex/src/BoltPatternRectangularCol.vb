@@ -9,18 +9,18 @@ Public Class BoltPatternRectangularCol
     Inherits List(Of BoltPatternRectangular)
 
     'Bolt Layout
-    Public Property Nrow As Units.[Integer] = New Units.[Integer](Me, Html.Subscript("N", "row"), "Number of Bolt Rows", Symbol:="Nrow") With {.ToolTip = "Number of Bolt Rows Horizontally"}
-    Public Property Ncol As Units.[Integer] = New Units.[Integer](Me, Html.Subscript("N", "col"), "Number of Bolt Columns", Symbol:="Ncol") With {.ToolTip = "Number of Bolt Columns Vertically"}
-    Public Property Srow As Length = New Length(Me, Html.Subscript("S", "row"), "Spacing of Bolt Rows", Symbol:="Srow") With {.ToolTip = "Spacing of Bolt Rows Horizontally"}
-    Public Property Scol As Length = New Length(Me, Html.Subscript("S", "col"), "Spacing of Bolt Columns", Symbol:="Scol") With {.ToolTip = "Spacing of Bolt Columns Vertically"}
+    Public Property Nrow As Units.[Integer] = New Units.[Integer](Me, Html.Subscript("N", "row"), "Number of Bolt Rows", parameter:="Nrow") With {.ToolTip = "Number of Bolt Rows Horizontally"}
+    Public Property Ncol As Units.[Integer] = New Units.[Integer](Me, Html.Subscript("N", "col"), "Number of Bolt Columns", parameter:="Ncol") With {.ToolTip = "Number of Bolt Columns Vertically"}
+    Public Property Srow As Length = New Length(Me, Html.Subscript("S", "row"), "Spacing of Bolt Rows", parameter:="Srow") With {.ToolTip = "Spacing of Bolt Rows Horizontally"}
+    Public Property Scol As Length = New Length(Me, Html.Subscript("S", "col"), "Spacing of Bolt Columns", parameter:="Scol") With {.ToolTip = "Spacing of Bolt Columns Vertically"}
 
-    Public ReadOnly Property Frow As Force = New Force(Me, Html.Subscript("F", "row"), "Force Along Row Axis", Symbol:="Frow")
-    Public ReadOnly Property Fcol As Force = New Force(Me, Html.Subscript("F", "col"), "Force Along Column Axis", Symbol:="Fcol")
-    Public ReadOnly Property Fn As Force = New Force(Me, Html.Subscript("F", "n"), "Force Normal to Bolt Pattern", Symbol:="Fn")
+    Public ReadOnly Property Frow As Force = New Force(Me, Html.Subscript("F", "row"), "Force Along Row Axis", parameter:="Frow")
+    Public ReadOnly Property Fcol As Force = New Force(Me, Html.Subscript("F", "col"), "Force Along Column Axis", parameter:="Fcol")
+    Public ReadOnly Property Fn As Force = New Force(Me, Html.Subscript("F", "n"), "Force Normal to Bolt Pattern", parameter:="Fn")
 
-    Public ReadOnly Property Mrow As Moment = New Moment(Me, Html.Subscript("M", "row"), "Moment About Row Axis", Symbol:="Mrow")
-    Public ReadOnly Property Mcol As Moment = New Moment(Me, Html.Subscript("M", "col"), "Moment About Column Axis", Symbol:="Mcol")
-    Public ReadOnly Property Mn As Moment = New Moment(Me, Html.Subscript("M", "n"), "Moment About Axis Normal to Bolt Pattern", Symbol:="Mn")
+    Public ReadOnly Property Mrow As Moment = New Moment(Me, Html.Subscript("M", "row"), "Moment About Row Axis", parameter:="Mrow")
+    Public ReadOnly Property Mcol As Moment = New Moment(Me, Html.Subscript("M", "col"), "Moment About Column Axis", parameter:="Mcol")
+    Public ReadOnly Property Mn As Moment = New Moment(Me, Html.Subscript("M", "n"), "Moment About Axis Normal to Bolt Pattern", parameter:="Mn")
 
     'Default Bolt Used in Descriptions
     Private bolt0 As New BoltPatternRectangular
@@ -105,7 +105,7 @@ Public Class BoltPatternRectangularCol
 
     Public ReadOnly Property Irow_tot As Area 'Sum of All Row Moments of Inertia About Neutral Axis
         Get
-            Dim t = New Area(Me, Html.Subscript("I", "row"), $"Row Moment of Inertia: {bolt0.Drow.Superscript("2")}", Symbol:="Irow_tot")
+            Dim t = New Area(Me, Html.Subscript("I", "row"), $"Row Moment of Inertia: {bolt0.Drow.Superscript("2")}", parameter:="Irow_tot")
             ' Starting at zero means an empty or single-row pattern yields 0, which the bolt
             ' formulas read as "no moment term".
             t.SetDefaultValue = Area.From.SquareInches(0)
@@ -117,7 +117,7 @@ Public Class BoltPatternRectangularCol
     End Property
     Public ReadOnly Property Icol_tot As Area ' Sum of All Col Moments of Inertia About Neutral Axis
         Get
-            Dim t = New Area(Me, Html.Subscript("I", "col"), $"Col Moment of Inertia: {bolt0.Dcol.Superscript("2")}", Symbol:="Icol_tot")
+            Dim t = New Area(Me, Html.Subscript("I", "col"), $"Col Moment of Inertia: {bolt0.Dcol.Superscript("2")}", parameter:="Icol_tot")
             t.SetDefaultValue = Area.From.SquareInches(0)
             For Each b In Me
                 t.SquareInches.Value += b.Icol.SquareInches
@@ -127,7 +127,7 @@ Public Class BoltPatternRectangularCol
     End Property
     Public ReadOnly Property In_tot As Area 'Sum of All Polar Moments of Inertia About Neutral Axis
         Get
-            Dim t = New Area(Me, Html.Subscript("I", "n"), $"Polar Moment of Inertia:{bolt0.Drow.Superscript("2") + bolt0.Dcol.Superscript("2")}", Symbol:="In_tot")
+            Dim t = New Area(Me, Html.Subscript("I", "n"), $"Polar Moment of Inertia:{bolt0.Drow.Superscript("2") + bolt0.Dcol.Superscript("2")}", parameter:="In_tot")
             t.SetDefaultValue = Area.From.SquareInches(0)
             For Each b In Me
                 t.SquareInches.Value += b.In
@@ -139,7 +139,7 @@ Public Class BoltPatternRectangularCol
     'Number of Bolts for Even Loading. Must Divide Bolting Pattern by This to get Average
     Public ReadOnly Property Nb As Units.[Integer]
         Get
-            Dim t = New Units.[Integer](Me, Html.Subscript("N", "b"), $"Number of Bolts:{Nrow}•{Ncol}", Symbol:="Nb")
+            Dim t = New Units.[Integer](Me, Html.Subscript("N", "b"), $"Number of Bolts:{Nrow}•{Ncol}", parameter:="Nb")
             ' 3 rows by 2 columns gives Nb=6.
             t.SetDefaultValue = Units.[Integer].From.All(Nrow.Value * Ncol.Value)
             Return t
@@ -188,7 +188,7 @@ Public Class BoltPatternRectangularCol
     'Maximum Bolt Tension
     Public ReadOnly Property T As Force
         Get
-            Dim tension = New Force(Me, "T", "Max Bolt Tension", Symbol:="T")
+            Dim tension = New Force(Me, "T", "Max Bolt Tension", parameter:="T")
             ' Starting at zero keeps the reported maximum non-negative and gives 0 for an empty
             ' pattern.
             tension.SetDefaultValue = Force.From.Pounds(0)
@@ -202,7 +202,7 @@ Public Class BoltPatternRectangularCol
     'Maximum Shear in the Bolt
     Public ReadOnly Property V As Force
         Get
-            Dim t = New Force(Me, "V", "Max Bolt Shear", Symbol:="V")
+            Dim t = New Force(Me, "V", "Max Bolt Shear", parameter:="V")
             ' Same as T: starts at zero, so an empty pattern reports 0 shear.
             t.SetDefaultValue = Force.From.Pounds(0)
             For Each boltij In Me

@@ -7,7 +7,7 @@ Option Explicit On
 #End Region
 
 <Serializable()> Public Class ClsConfig
-            Inherits ax
+            Inherits UniversalParent
 
 #Region "Properties"
 

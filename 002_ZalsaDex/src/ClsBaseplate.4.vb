@@ -266,10 +266,10 @@ Partial Public Class ClsBaseplate
                     '======================================================
 
                     'Base Plate Material weight (cubic inches to cubic feet)
-                    Wm = PublicConst.Pi / 4 * (OD.Inches.Value ^ 2 - ID.Inches.Value ^ 2) * Tb.Inches.Value * (1 / 1728) * Density
+                    Wm = PublicUnits.Pi / 4 * (OD.Inches.Value ^ 2 - ID.Inches.Value ^ 2) * Tb.Inches.Value * (1 / 1728) * Density
                     ' Only a continuous chair has a full top ring. It runs from the stack outside
                     ' diameter to OD.
-                    Wt = If(Me.BaseplateType = "Chair Continuous Plate", PublicConst.Pi / 4 * (OD.Inches.Value ^ 2 - Dstk.Inches ^ 2) * TT.Inches.Value * (1 / 1728) * Density, 0)
+                    Wt = If(Me.BaseplateType = "Chair Continuous Plate", PublicUnits.Pi / 4 * (OD.Inches.Value ^ 2 - Dstk.Inches ^ 2) * TT.Inches.Value * (1 / 1728) * Density, 0)
 
 
                     'Gusset Material weight
@@ -288,7 +288,7 @@ Partial Public Class ClsBaseplate
                     'Tank Roof, Tank Seal, or Damping Pad
                     If Washer.WasherType <> "None" AndAlso Pw > 0 AndAlso Pl > 0 AndAlso Pt > 0 Then
                         'Nearest pad weight by assuming volume of rectangle minus hole for riser
-                        Wp = (Pw * Pl - (PublicConst.Pi / 4 * Pdh ^ 2)) * Pt * (1 / 1728) * 490.0# * Nbolt.All
+                        Wp = (Pw * Pl - (PublicUnits.Pi / 4 * Pdh ^ 2)) * Pt * (1 / 1728) * 490.0# * Nbolt.All
                         IsDampZero = False
                     Else : Wp = 0 : Wtop = 0
                     End If

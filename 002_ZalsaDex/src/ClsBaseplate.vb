@@ -16,7 +16,7 @@ Imports ZalsaDex.Units
         End Get
     End Property
 
-    Public Property Fg As Length Implements IStackWeight.Fg
+    Public Property Fg As Length
 
 #Region " Properties "
 

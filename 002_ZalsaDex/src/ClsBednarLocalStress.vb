@@ -144,7 +144,7 @@ Partial Public Class ClsBednarLocalStress
             End If
         End Get
     End Property
-    Public ReadOnly Property UnityRatio As Units.Unity
+    Public ReadOnly Property UnityRatio As Units.Unity Implements IStressCheck.UnityRatio
         Get
             ' Ratio of total to allowable stress, both in ksi, so the units cancel.
             Return New Units.Unity(Me, Html.Subscript("UR", "local"), String.Format("Unity Ratio: {0}/{1}", Stot, Sallow), Nothing, PublicConst.Sign.Signed, "UnityRatio") With {.SetDefaultValue = Units.Unity.From.Places3(Stot.KSI / Sallow.KSI)}

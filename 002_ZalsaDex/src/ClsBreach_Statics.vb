@@ -9,7 +9,7 @@ Imports Sign = ZalsaDex.PublicConst.Sign
 ''' </summary>
 <Serializable>
 Public Class ClsBreach_Statics
-    Inherits ax
+    Inherits UniversalParent
 
     ''' <summary>
     ''' Inverse-sine label used only in the displayed formula text.

@@ -6,7 +6,7 @@ Imports System.Windows.Media
 ''' </summary>
 <Serializable>
 Public Class ClsCone
-    Inherits ax
+    Inherits UniversalParent
 
 
 #Region "Constructors"

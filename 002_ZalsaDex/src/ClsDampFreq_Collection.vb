@@ -41,7 +41,7 @@ Partial Public Class ClsDampFreq_Collection
         ' pair.
         ElevationHelper.ValidateListNext(Me, "Frequency", AddressOf Validate2Items)
         If Count > 0 Then
-            For Each item In Me
+            For Each item As ClsDampFreq In Me
                 ' Raised for every item so the damping fields refresh after the mode list changes.
                 item.RaisePropertyChanged("Damping")
             Next
@@ -60,12 +60,12 @@ Partial Public Class ClsDampFreq_Collection
     End Sub
 
     Public Sub OverrideDampingEnableChanged()
-        For Each Item In Me
+        For Each Item As ClsDampFreq In Me
             Item.OverrideDampingEnableChanged()
         Next
     End Sub
     Public Sub FileIO(prefix As String)
-        For Each item In Me
+        For Each item As ClsDampFreq In Me
             item.FileIO(prefix)
         Next
     End Sub

@@ -34,7 +34,7 @@ Public Class ClsFatigue_AISC36010_Collection
 
     Public Sub FatigueButtonClick()
         'Edit the Fatigue Catgory List
-        For Each item In Me
+        For Each item As ClsFatigue_AISC36010 In Me
             item.Parent = Me
         Next
         WPFUserInputDG.Edit(Me, "Fatigue Category AISC 360", 500, 450)

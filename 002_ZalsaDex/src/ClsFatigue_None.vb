@@ -14,8 +14,8 @@ Public Class ClsFatigue_None : Inherits FatigueBase : Implements IFatigueStandar
         CodeDescUI = New UIString(Me, NameOf(CodeDesc), NameOf(CodeDesc),
                                   "Go to the design standard tab to select a fatigue code.  It may be that the vortex shedding code is not one that generates equivalent loading and checks per fatigue, and in those instances the fatigue code is not utilized.", "CodeDescUI") With {.Description = "No Fatigue Code is Entered.", .SetEnable = Function(x) False}
 
-        Code_Fatigue = NameOf(Code_Fatigue_None)
-        CodeDesc = NameOf(Code_Fatigue_None)
+        Code_Fatigue = "Code_Fatigue_None"
+        CodeDesc = "Code_Fatigue_None"
 
         ' A 50-year life is kept so the value matches the FileIO default.
         TyrsLife = 50

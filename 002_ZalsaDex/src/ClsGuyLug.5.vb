@@ -56,22 +56,22 @@ Partial Public Class ClsGuyLug
 
             'Get Loads
             Dim theta As New Units.Angular(Me, Symbol:="θ", Description:="Cable Angle to Horizontal",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Angular.From.Degrees(GuySet.AngIdeal(count) * 180.0 / Math.PI)}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Angular.From.Degrees(GuySet.AngIdeal(count) * 180.0 / Math.PI)}
             ' The cosine and sine are plain numbers held in the Degrees field of an Angular
             ' unit, and Hh and Hv read them back through .Degrees. Change both sides together.
             ' Example: AngIdeal 0.7854 rad gives θ = 45°, so cos = 0.707, and Pu = 10 kips
             ' gives Hh = 7.07 kips.
             Dim cos_theta As New Units.Angular(Me, Symbol:="cos(θ)", Description:="cosine angle",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Angular.From.Degrees(Math.Cos(theta.Degrees * Math.PI / 180))}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Angular.From.Degrees(Math.Cos(theta.Degrees * Math.PI / 180))}
             Dim sin_theta As New Units.Angular(Me, Symbol:="sin(θ)",
-                                           Description:="sine angle", Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Angular.From.Degrees(Math.Sin(theta.Degrees * Math.PI / 180))}
+                                           Description:="sine angle", Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Angular.From.Degrees(Math.Sin(theta.Degrees * Math.PI / 180))}
             ' The largest tension in the set is used for every check below.
             Dim Pu As New Units.Force(Me, Symbol:=Html.Subscript("P", "Max"), Description:="Maximum Cable Tensile Load",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(GuySet.MaxTension.Max), .SetDefaultKipKN = True}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(GuySet.MaxTension.Max), .SetDefaultKipKN = True}
             Dim Hv As New Units.Force(Me, Symbol:=Html.Subscript("H", "v"), Description:=$"Vertical Load: {Pu}•{sin_theta}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(Pu.Kips * sin_theta.Degrees), .SetDefaultKipKN = True}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(Pu.Kips * sin_theta.Degrees), .SetDefaultKipKN = True}
             Dim Hh As New Units.Force(Me, Symbol:=Html.Subscript("H", "h"), Description:=$"Horizontal Load: {Pu}•{cos_theta}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(Pu.Kips * cos_theta.Degrees), .SetDefaultKipKN = True}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(Pu.Kips * cos_theta.Degrees), .SetDefaultKipKN = True}
             GuyLugText.AddLine("Loads:", FontStyle:=HTMLFontStyle.Bold)
             GuyLugText.AddEntries2Col({Pu, theta, Hh, Hv})
             GuyLugText.AddBlank()
@@ -88,21 +88,21 @@ Partial Public Class ClsGuyLug
             Dim matpropRow As MaterialPropertyRow = MaterialPropertiesMaster.GetMaterial(Material).PropertiesAtTemperature(Temp)
             ' Properties are taken at the hot temperature at the lug elevation.
             Dim Fy As New Units.Stress(Me, Symbol:=Html.Subscript("F", "y"), Description:="Yield Stress @ Temperature",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(matpropRow.YieldStress)}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(matpropRow.YieldStress)}
             'Check for thermal difference
             Dim elem As ClsRisElem = FEA.RisElems.FindElem(GuySet.ElevAct(count))
             ' Example: Fy = 36 ksi gives Ft = 21.6 ksi for ASD and 32.4 ksi otherwise.
             Dim Fu As New Units.Stress(Me, Symbol:=Html.Subscript("F", "t"), Description:=$"Allow Tensile Stress: {If(ASD, "0.6", "0.9")}•{Fy}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.6, 0.9) * Fy.KSI)}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.6, 0.9) * Fy.KSI)}
             Dim Fv As New Units.Stress(Me, Symbol:=Html.Subscript("F", "v"), Description:=$"Allow Shear Stress: {If(ASD, "0.4", "0.6")}•{Fy}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.4, 0.6) * Fy.KSI)}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.4, 0.6) * Fy.KSI)}
             Dim Fb As New Units.Stress(Me, Symbol:=Html.Subscript("F", "b"), Description:=$"Allow Bending Stress: {If(ASD, "0.66", "0.99")}•{Fy}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.66, 0.99) * Fy.KSI)}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.66, 0.99) * Fy.KSI)}
             Dim Fbr As New Units.Stress(Me, Symbol:=Html.Subscript("F", "br"), Description:=$"Allow Bearing Stress: {If(ASD, $"{Fy}", $"1.5•{Fy}")}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, Fy.KSI, 1.5 * Fy.KSI))}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, Fy.KSI, 1.5 * Fy.KSI))}
             ' The weld allowable scales Fuw, not Fy.
             Dim Fw As New Units.Stress(Me, Symbol:=Html.Subscript("F", "w"), Description:=$"Allow Weld stress: {If(ASD, "0.3", "0.45")}•{Me.Fuw}",
-                                           Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.3, 0.45) * Me.Fuw.KSI)}
+                                           Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.3, 0.45) * Me.Fuw.KSI)}
 
             GuyLugText.AddLine($"Material Properties: ({Material} @ {Temperature.SendStrToForm(Temp, GlobalVars.UnitsGlobal, True)})", FontStyle:=HTMLFontStyle.Bold)
             GuyLugText.AddEntries2Col({Fy, Me.Fuw, Fu, Fv, Fb, Fbr, Fw})
@@ -129,21 +129,21 @@ Partial Public Class ClsGuyLug
             If GuySet.GuyHardware.StackTermination <> "" Then
                 'Check Pin to Hole Clearance for Guy Lug and Pin
                 Dim PinDiaTxt As New Units.Length(Me, Symbol:=Html.Subscript("S", "d"), Description:="Pin Diameter attached to Guy Lug",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(PinDia.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(PinDia.Inches)}
                 Dim HoleDiaTxt As New Units.Length(Me, Symbol:=Html.Subscript("H", "d"), Description:="Hole Diameter in Guy Lug",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(HoleDia_Hd)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(HoleDia_Hd)}
                 Dim HoleClearTxt As New Units.Length(Me, Symbol:=Html.Subscript("H", "clear"), Description:=$"Hole Clearance: {HoleDiaTxt}-{PinDiaTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(HoleDiaTxt.Inches - PinDiaTxt.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(HoleDiaTxt.Inches - PinDiaTxt.Inches)}
                 Dim HClearMinGuyLugTxt As New Units.Length(Me, Symbol:=Html.Subscript("H", "min"), Description:="Minimum Hole Clearance",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Hole_Min.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Hole_Min.Inches)}
                 Dim HClearMaxGuyLugTxt As New Units.Length(Me, Symbol:=Html.Subscript("H", "max"), Description:="Maximum Allowed Hole Clearance",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Hole_Max.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Hole_Max.Inches)}
                 ' This ratio reaches 1.0 when the clearance equals the minimum and rises as
                 ' the clearance shrinks. Example: Hmin 0.0625 in / clearance 0.125 in = 0.500.
                 Dim RRMin_GuyLugTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "min"), Description:=$"Minimum Clearance: {HClearMinGuyLugTxt}/{HoleClearTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Hole_Min.Inches / HoleClearTxt.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Hole_Min.Inches / HoleClearTxt.Inches)}
                 Dim RRMax_GuyLugTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "max"), Description:=$"Maximum Clearance: {HoleClearTxt}/{HClearMaxGuyLugTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(HoleClearTxt.Inches / guySettings.Hole_Max.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(HoleClearTxt.Inches / guySettings.Hole_Max.Inches)}
                 GuyLugText.AddLine("Check Clearance between " & GuySet.GuyHardware.StackTermination & " Pin and Hole:", FontStyle:=HTMLFontStyle.Bold)
                 GuyLugText.AddEntries2Col({PinDiaTxt, HoleDiaTxt, HoleClearTxt, HClearMinGuyLugTxt, HClearMaxGuyLugTxt, RRMin_GuyLugTxt, RRMax_GuyLugTxt})
                 ' The clamp comes after the ratios are computed and printed. So only the
@@ -156,15 +156,15 @@ Partial Public Class ClsGuyLug
 
                 'Check Inside clearance between Lug Pin and Radius
                 Dim CrotchTxt As New Units.Length(Me, Symbol:="Crotch", Description:="Pin Center to Jaw Crotch",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawDepth.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawDepth.Inches)}
                 ' This is the distance left between the jaw crotch and the lug edge: jaw depth
                 ' minus lug radius.
                 Dim ClearInTxt As New Units.Length(Me, Symbol:=Html.Subscript("C", "i"), Description:=$"Inside Clearance: Crotch-{Radius_R}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawDepth.Inches - Radius_R.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawDepth.Inches - Radius_R.Inches)}
                 Dim ClearInMinTxt As New Units.Length(Me, Symbol:=Html.Subscript("C", "min"), Description:="Minimum Inside Clearance",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Inside_Clearance.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Inside_Clearance.Inches)}
                 Dim RRMin_InsideTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "min"), Description:=$"Minimum Clearance: {ClearInMinTxt}/{ClearInTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Inside_Clearance.Inches / ClearInTxt.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Inside_Clearance.Inches / ClearInTxt.Inches)}
 
                 GuyLugText.AddLine("Check Inside Clearance between " & GuySet.GuyHardware.StackTermination & " Clevis Jaw Crotch and Lug Radius:", FontStyle:=HTMLFontStyle.Bold)
                 GuyLugText.AddEntries2Col({Radius_R, CrotchTxt, ClearInTxt, ClearInMinTxt, RRMin_InsideTxt})
@@ -176,19 +176,19 @@ Partial Public Class ClsGuyLug
                 GuyLugText.AddLine("Check " & GuySet.GuyHardware.StackTermination & " Clevis Jaw Width for Clearance:", FontStyle:=HTMLFontStyle.Bold)
                 ' Example: Bt 1.0 in + 2 × 0.5 in = 2.0 in.
                 Dim TotalLugThkTxt As New Units.Length(Me, Symbol:=Html.Subscript("T", "tot"), Description:=$"Total Lug Thickness:  {Bt}+2•{Pt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(Bt().Inches + 2 * Me.Pt.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(Bt().Inches + 2 * Me.Pt.Inches)}
                 Dim JawWidthTxt As New Units.Length(Me, Symbol:=Html.Subscript("J", "width"), Description:="Inside Width of Clevis Jaw",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawWidth.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawWidth.Inches)}
                 Dim JawClearTxt As New Units.Length(Me, Symbol:=Html.Subscript("J", "clear"), Description:=$"Jaw Clearance: {JawWidthTxt} - {TotalLugThkTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawWidth.Inches - TotalLugThkTxt.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(JawWidth.Inches - TotalLugThkTxt.Inches)}
                 Dim JawClearMinTxt As New Units.Length(Me, Symbol:=Html.Subscript("J", "min"), Description:="Minimum Required Jaw Clearance",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Jaw_Min.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Jaw_Min.Inches)}
                 Dim JawClearMaxTxt As New Units.Length(Me, Symbol:=Html.Subscript("J", "max"), Description:="Maximum Allowed Jaw Clearance",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Jaw_Max.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Length.From.Inches(guySettings.Jaw_Max.Inches)}
                 Dim RRMin_JawTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "min"), Description:=$"Minimum Clearance:  {JawClearMinTxt}/{JawClearTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Jaw_Min.Inches / JawClearTxt.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(guySettings.Jaw_Min.Inches / JawClearTxt.Inches)}
                 Dim RRMax_JawTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "max"), Description:=$"Maximum Clearance:  {JawClearTxt}/{JawClearMaxTxt}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(JawClearTxt.Inches / guySettings.Jaw_Max.Inches)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(JawClearTxt.Inches / guySettings.Jaw_Max.Inches)}
                 GuyLugText.AddEntries2Col({TotalLugThkTxt, JawWidthTxt, JawClearTxt, JawClearMinTxt, JawClearMaxTxt, RRMin_JawTxt, RRMax_JawTxt})
 
                 ' This is the same quantity as JawClearTxt, computed again. Keep the two in
@@ -202,9 +202,9 @@ Partial Public Class ClsGuyLug
                 ' Example: Pu 20 kips / (1.0 in × 2.0 in) = 10 ksi. Against ASD Fbr = Fy = 36
                 ' ksi, UR = 0.278.
                 Dim fbrPinGuyLug As New Units.Stress(Me, Symbol:=Html.Subscript("f", "br"), Description:=$"Bearing: {Pu}/[{PinDiaTxt}•({Bt}+2•{Pt})]",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(Pu.Kips / (PinDiaTxt.Inches * (Bt().Inches + 2 * Pt.Inches)))}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(Pu.Kips / (PinDiaTxt.Inches * (Bt().Inches + 2 * Pt.Inches)))}
                 Dim RRbrGuyLugBoltTxt As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "fbr"), Description:=$"Unity Ratio:  {fbrPinGuyLug}/{Fbr}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(fbrPinGuyLug.KSI / Fbr.KSI)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(fbrPinGuyLug.KSI / Fbr.KSI)}
                 GuyLugText.AddEntries2Col({PinDiaTxt, fbrPinGuyLug, RRbrGuyLugBoltTxt})
                 GuyLugText.AddBlank()
 
@@ -212,14 +212,14 @@ Partial Public Class ClsGuyLug
 
                 'Check shear stress in pin
                 Dim Asguylug As New Units.Area(Me, Symbol:=Html.Subscript("A", "s"), Description:=$"({Radius_R}-{HoleDiaTxt}/2)•{Bt}+({Pd}/2-{HoleDiaTxt}/2)•{Pt}•2",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Area.From.SquareInches((Radius_R.Inches - HoleDiaTxt.Inches / 2) * Bt().Inches + (Pd().Inches / 2 - HoleDiaTxt.Inches / 2) * Pt.Inches * 2)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Area.From.SquareInches((Radius_R.Inches - HoleDiaTxt.Inches / 2) * Bt().Inches + (Pd().Inches / 2 - HoleDiaTxt.Inches / 2) * Pt.Inches * 2)}
                 ' The factor 2 counts both tear-out planes beside the hole. Example: R 2.0 in,
                 ' Hd 1.0625 in, Bt 1.0 in, Pd 3.0 in, Pt 0.5 in gives As = 1.469 + 0.969 =
                 ' 2.438 in². With Pu 20 kips, fs = 20 / 4.875 = 4.10 ksi.
                 Dim fvGuyLugTxt As New Units.Stress(Me, Symbol:=Html.Subscript("f", "s"), Description:=$"Shear Tearout: {Pu}/(2•{Asguylug})",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(Pu.Kips / (2 * Asguylug.SquareInches))}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(Pu.Kips / (2 * Asguylug.SquareInches))}
                 Dim RRfvguylug As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "fs"), Description:=$"Unity Ratio:  {fvGuyLugTxt}/{Fv}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(fvGuyLugTxt.KSI / Fv.KSI)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(fvGuyLugTxt.KSI / Fv.KSI)}
                 GuyLugText.AddLine("Shear Tearout:", FontStyle:=HTMLFontStyle.Bold)
                 GuyLugText.AddEntries2Col({Asguylug, fvGuyLugTxt, RRfvguylug})
                 GuyLugText.AddBlank()
@@ -230,9 +230,9 @@ Partial Public Class ClsGuyLug
                 If GuySet.GuyHardware.Adj = "Turnbuckle" Then
                     'Check Turnbuckle Capacity
                     Dim Pub As New Units.Force(Me, Symbol:=Html.Subscript("T", "Cap"), Description:="Turnbuckle Capacity",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(GuySet.GuyHardware.Adj_Capacity), .SetDefaultKipKN = True}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Force.From.Kips(GuySet.GuyHardware.Adj_Capacity), .SetDefaultKipKN = True}
                     Dim RRpub As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "cap"), Description:=$"Turnbuckle Capacity: {Pu}/{Pub}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(Pu.Kips / Pub.Kips)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(Pu.Kips / Pub.Kips)}
 
                     GuyLugText.AddLine("Turnbuckle Capacity:", FontStyle:=HTMLFontStyle.Bold)
                     GuyLugText.AddEntries2Col({Pu, Pub, RRpub})
@@ -245,9 +245,9 @@ Partial Public Class ClsGuyLug
                 If GuySet.GuyHardware.StackTermination = "Rope Clips" Then
                     'Check Shackle Capacity
                     Dim Pus As New Units.Force(Me, Symbol:=Html.Subscript("S", "cap"), Description:="Shackle Capacity",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Force.From.Pounds(GuySet.GuyHardware.Shackle.Capacity), .SetDefaultKipKN = True}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Force.From.Pounds(GuySet.GuyHardware.Shackle.Capacity), .SetDefaultKipKN = True}
                     Dim RRPus As New Units.Unity(Me, Symbol:=Html.Subscript("UR", "cap"), Description:=$"Check Shackle Capacity: {Pu}/{Pus}",
-                                               Sign:=Sign.Signed, NameTag:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(Pu.Kips / Pus.Kips)}
+                                               Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Unity.From.Places3(Pu.Kips / Pus.Kips)}
 
                     GuyLugText.AddLine("Shackle Capacity:", FontStyle:=HTMLFontStyle.Bold)
                     GuyLugText.AddEntries2Col({Pu, Pus, RRPus})
@@ -301,6 +301,8 @@ Partial Public Class ClsGuyLug
 
         Return analysis_text
     End Function
+
+    Private ResultFailBool As Boolean
 
     ''' <summary>
     ''' A ratio above 1 sets the flag that Analysis then reports as FAIL. A ratio of exactly 1

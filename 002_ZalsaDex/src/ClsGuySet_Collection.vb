@@ -243,7 +243,7 @@ Partial Public Class ClsGuySet_Collection
         Next
     End Sub
     Public Sub Set_Dummy_Memb_Props(ByRef Members As ClsMemb_Collection)
-        For Each Item In Me
+        For Each Item As ClsGuySet In Me
             Item.Set_Dummy_Memb_Props(Members)
         Next
     End Sub
@@ -277,7 +277,7 @@ Partial Public Class ClsGuySet_Collection
     ''' remove.
     ''' </summary>
     Private Sub UpdateGuysPerSet()
-        For Each item In Me
+        For Each item As ClsGuySet In Me
             item.GuyLug.GuysPerSet = GuysPerSet
         Next
 

@@ -125,7 +125,7 @@ Public Class ClsMembEndForce
     ''' Square root of the sum of squares of the included moments, with excluded ones counted as
     ''' zero. E.g. Mx = 3 and Mz = 4 with Incl_My False gives 5. Any exception yields 0.
     ''' </summary>
-    Public Function Mres(ByVal Incl_Mx As Boolean, ByVal Incl_My As Boolean, ByVal Incl_Mz As Boolean) As Double
+    Public Function Mres(Optional ByVal Incl_Mx As Boolean = True, Optional ByVal Incl_My As Boolean = True, Optional ByVal Incl_Mz As Boolean = True) As Double
 
         Try
 

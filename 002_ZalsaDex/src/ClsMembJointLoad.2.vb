@@ -447,7 +447,7 @@ End Class
 ''' </summary>
 <Serializable>
 Public Class ClsRisMembJointLoad
-    Inherits ParentClass
+    Inherits UniversalParent
     Public Property Desc As String
     Public Property LoadingType As String
     Public Property LoadType As String

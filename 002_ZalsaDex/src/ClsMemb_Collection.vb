@@ -118,7 +118,7 @@ Public Class ClsMemb_Collection
     ''' Returns the number of the first member whose chosen end sits at the given point, or 0 when
     ''' none does. StartOrEnd 1 tests the start joint; any other value tests the end joint.
     ''' </summary>
-    Function FindMembNum(FEA As ClsRisFEA, StartOrEnd As Integer, X As Double, Y As Double, Z As Double) As Integer
+    Function FindMembNum(FEA As ClsRisFEA, StartOrEnd As Integer, X As Double, Y As Double, Optional Z As Double = 0) As Integer
 
         Dim joints = FEA.Joints
         Dim angle As Double = FEA.Config.RiserAngle * Math.PI / 180

@@ -167,7 +167,7 @@ Public Class ClsNozzle_Collection
         If DisableValidation Then Exit Sub
         ' The flag blocks re-entry if an item's validation triggers collection validation again.
         DisableValidation = True
-        For Each Item In Me
+        For Each Item As ClsNozzle In Me
             Item.Validate()
         Next
         DisableValidation = False

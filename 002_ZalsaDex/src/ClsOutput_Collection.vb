@@ -22,7 +22,7 @@ Public Class ClsOutput_Collection
         MyBase.AddRange(items)
     End Sub
     Public Sub New(items As IEnumerable(Of ClsOutput_Collection))
-        For Each item In items
+        For Each item As ClsOutput_Collection In items
             Add(item)
         Next
     End Sub
@@ -30,7 +30,7 @@ Public Class ClsOutput_Collection
     Public Function DictInputs() As Dictionary(Of String, Object)
         Dim dict As New Dictionary(Of String, Object)
 
-        For Each Item In Me
+        For Each Item As ReportItem In Me
             For Each kvp In Item.CheckOuts
                 If IsNothing(kvp.Key) Then
                     Continue For
@@ -77,7 +77,7 @@ Public Class ClsOutput_Collection
     End Sub
 
     Public Overloads Sub Add(list As List(Of String), Optional _Color As System.Windows.Media.Color = Nothing)
-        For Each Item In list
+        For Each Item As String In list
             AddLine(Item.ToString, _Color)
         Next
     End Sub
@@ -95,7 +95,7 @@ Public Class ClsOutput_Collection
         End If
     End Sub
     Public Overloads Sub Add(source As IEnumerable(Of Object))
-        For Each item In source
+        For Each item As Object In source
             ' A ClsOutput_Collection matches this branch, so its items are copied one at a time.
             If TypeOf item Is IEnumerable(Of ReportItem) Then
                 For Each report In DirectCast(item, IEnumerable(Of ReportItem))

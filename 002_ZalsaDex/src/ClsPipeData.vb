@@ -95,7 +95,7 @@ Public Class ClsPipeData
             ValidateElevation("Flex3", _Elev, Header)
         End If
         ' Raised after validation so the bound fields show the new error state.
-        RaisePropertyChangedAll(Me)
+        IEntryHelper.RaisePropertyChangedAll(Me)
     End Sub
     ''' <summary>List of UIEntry</summary>
     Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput

@@ -13,7 +13,7 @@ Public Class ClsReactions_Collection
 
     Public Function Find_Reactions(JointNum As Integer, LoadNum As Integer, Optional ByVal Iteration As Integer = 0) As ClsReactions
 
-        For Each Item In (From Reactions1 In Me Where Reactions1.JointNum = JointNum And
+        For Each Item As ClsReactions In (From Reactions1 In Me Where Reactions1.JointNum = JointNum And
                                                     Reactions1.LoadNum = LoadNum)
             ' Iteration 0 accepts any iteration, so the first match in collection order is
             ' returned, which is not necessarily the highest iteration.
@@ -33,7 +33,7 @@ Public Class ClsReactions_Collection
     Public Function Find_Reactions(JointNumList As List(Of Integer), LoadNum As Integer, Optional ByVal Iteration As Integer = 0) As ClsReactions
 
         Dim Rtn As New ClsReactions
-        For Each Item In (From Reactions1 In Me Where Reactions1.JointNum.In(JointNumList) And
+        For Each Item As ClsReactions In (From Reactions1 In Me Where Reactions1.JointNum.In(JointNumList) And
                                                     Reactions1.LoadNum = LoadNum)
             If Iteration = 0 Or Iteration = Item.Iteration Then
                 Rtn.Add_To(Item)
@@ -50,7 +50,7 @@ Public Class ClsReactions_Collection
 
         ' Only combinations are checked. One entry is added per combination even when no reaction
         ' at the support matches, which keeps the list in LoadInfo order.
-        For Each Item In FEA.LoadInfo.Where(Function(x) x.PrimaryLoad = False)
+        For Each Item As FEA_LoadInfo.ClsLoadInfo In FEA.LoadInfo.Where(Function(x) x.PrimaryLoad = False)
             Dim RctInfo As New ClsReactions
             ' All restraint joints of the support, with all their iterations, are merged into one
             ' reaction per combination.
@@ -166,7 +166,7 @@ Public Class ClsReactions_Collection
             'Add Deadman Support Points To Total List Of Supports
             '########################################################################################################################
             Dim DeadmanSupports As ClsSupport_Collection = FEA.SupportsDeadmen.Clone()
-            For Each Item In DeadmanSupports
+            For Each Item As ClsSupport In DeadmanSupports
                 ' SupportType fills the Restraint Description column, so each deadman is labelled
                 ' by its Description.
                 Item.SupportType = Item.Description
@@ -331,7 +331,7 @@ Public Class ClsReactions_Collection
         '########################################################################################################################
         Dim Supports As ClsSupport_Collection = FEA.Riser.Supports.Clone()   'Rigid Supports
         If FEA.Riser.IsGuyed Then
-            For Each Item In FEA.SupportsDeadmen
+            For Each Item As ClsSupport In FEA.SupportsDeadmen
                 Supports.Add(Item)
             Next
         End If
@@ -499,7 +499,7 @@ Public Class ClsReactions_Collection
         Dim Rtn As Double
         ' Iteration is matched exactly, so 0 selects only items stored with iteration 0. This
         ' differs from Find_Reactions, where 0 accepts any iteration.
-        For Each Item In Me.Where(Function(x) x.LoadNum = LoadNum And x.Iteration = Iteration)
+        For Each Item As ClsReactions In Me.Where(Function(x) x.LoadNum = LoadNum And x.Iteration = Iteration)
             If ForceType = 1 Then Rtn += Item.Fx.Pounds
             If ForceType = 2 Then Rtn += Item.Fy.Pounds
             If ForceType = 3 Then Rtn += Item.Fz.Pounds
@@ -573,7 +573,7 @@ Public Class ClsReactions_Collection
     ''' </summary>
     Private Function List_Unique_LoadNums() As List(Of Double)
         Dim Rtn As New List(Of Double)
-        For Each Item In Me
+        For Each Item As ClsReactions In Me
             List_Add_Unique_Object(Rtn, CDbl(Item.LoadNum))
         Next
         Rtn.Sort()
@@ -589,7 +589,7 @@ Public Class ClsReactions_Collection
         ' -1 disables the joint or load filter. Starting at 0 means an empty collection or no
         ' match returns 0.
         Dim Rtn As Integer = 0
-        For Each Item In Me
+        For Each Item As ClsReactions In Me
             Dim Include As Boolean = True
             With Item
                 If JointNum > -1 AndAlso JointNum <> .JointNum Then Include = False
@@ -679,7 +679,7 @@ Public Class ClsReactions_Collection
     End Function
 
     Public Function IsMoment() As Boolean
-        For Each Item In Me
+        For Each Item As ClsReactions In Me
             If Item.IsMoment Then Return True
         Next
         Return False
@@ -691,7 +691,7 @@ Public Class ClsReactions_Collection
 
     Public Function Clone() As ClsReactions_Collection
         Dim Rtn As New ClsReactions_Collection
-        For Each Item In Me
+        For Each Item As ClsReactions In Me
             Rtn.Add(Item.Clone)
         Next
         Return Rtn.With()
@@ -725,13 +725,13 @@ Public Class ClsReactions_Collection
         Dim Iterations As New List(Of Integer)
         ' Where is evaluated lazily, so the In check sees numbers added earlier in this loop and
         ' each iteration is recorded once.
-        For Each Item In Items2.Where(Function(Restraint1) Restraint1.LoadNum = LoadNum And Not Restraint1.Iteration.In(Iterations))
+        For Each Item As ClsReactions In Items2.Where(Function(Restraint1) Restraint1.LoadNum = LoadNum And Not Restraint1.Iteration.In(Iterations))
             Iterations.Add(Item.Iteration)
         Next
 
         Iterations.Sort()
         For Each Iteration In Iterations
-            For Each Item In Items2.Where(Function(Restraint1) Restraint1.LoadNum = LoadNum AndAlso Restraint1.Iteration = Iteration)
+            For Each Item As ClsReactions In Items2.Where(Function(Restraint1) Restraint1.LoadNum = LoadNum AndAlso Restraint1.Iteration = Iteration)
                 With Item
                 End With
             Next

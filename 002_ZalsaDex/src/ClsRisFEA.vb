@@ -5,7 +5,7 @@ Imports devDept.Geometry
 
 <Serializable>
 Public Class ClsRisFEA
-    Inherits ax
+    Inherits UniversalParent
 
 #Region "Properties"
     Public Property JointDeflections As New ClsJointDefl_Collection

@@ -277,8 +277,8 @@ Imports ZalsaDex.Reports
         If ValretroFileIO.ReadOrWrite = "WRITE" Then
             ' Write permission is checked before anything is queued; on denial nothing is
             ' written.
-            Dim per As New Security.Permissions.FileIOPermission(Security.Permissions.FileIOPermissionAccess.Write, FileMgmt.CurrentFileName)
-            If Not Security.SecurityManager.IsGranted(per) Then
+            Dim per As New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.Write, FileMgmt.CurrentFileName)
+            If Not System.Security.SecurityManager.IsGranted(per) Then
                 ValretroBox.Show($"Permission denied to write to {FileMgmt.CurrentFileName}.{vbCrLf}" +
                     "You must do a 'Save As' to write to another location.", "Permission Denied")
                 Return
@@ -1086,8 +1086,8 @@ Imports ZalsaDex.Reports
         LiftingTableImpact = Nothing
 
         'Set the Dims to Lifting Dims            
-        Lift.Wt = Riser.Item(0).Item("Dead").Weight
-        Lift.COG = Riser.Item(0).Item("Dead").COG
+        Lift.Wt = Riser.Weights(0).Item("Dead").Weight
+        Lift.COG = Riser.Weights(0).Item("Dead").COG
         Lift.Lift_Dcyl = Riser.Dims.FindOD(Lift.LiftUpr, 0).Inches.Value
         Lift.Lift_Tcyl = Riser.Dims.FindThk(Lift.LiftUpr, False, 0).Inches.Value
         Lift.Lift_Matl = Riser.RisMatls.FindMaterial(Lift.LiftUpr).MaterialSpecificationLookup
@@ -1793,22 +1793,22 @@ Imports ZalsaDex.Reports
         With Codes.CurrentSeismic
             ' Seismic weight is dead + live × Fac_Live + operating × Fac_Oper, with the
             ' factors rounded to three places.
-            Dim SeismicWeights As WeightDetailsCollection = Riser.Item(TOCLevel).Item("Dead").Clone
-            If Riser.Item(0).ContainsKey("Live") Then SeismicWeights.AddToCollection(Riser.Item(TOCLevel).Item("Live").ApplyFactor(.Fac_Live.Places3.Value))
-            If Riser.Item(0).ContainsKey("Operating") Then SeismicWeights.AddToCollection(Riser.Item(TOCLevel).Item("Operating").ApplyFactor(.Fac_Oper.Places3.Value))
+            Dim SeismicWeights As WeightDetailsCollection = Riser.Weights(TOCLevel).Item("Dead").Clone
+            If Riser.Weights(0).ContainsKey("Live") Then SeismicWeights.AddToCollection(Riser.Weights(TOCLevel).Item("Live").ApplyFactor(.Fac_Live.Places3.Value))
+            If Riser.Weights(0).ContainsKey("Operating") Then SeismicWeights.AddToCollection(Riser.Weights(TOCLevel).Item("Operating").ApplyFactor(.Fac_Oper.Places3.Value))
             SeismicWeights.ChangeLoadType("Seismic")
             ' If the riser already holds a "Seismic" weight entry, these weights are appended
             ' to it rather than replacing it.
-            If Riser.Item(0).ContainsKey("Seismic") Then
-                Dim SeismicCollection As WeightDetailsCollection = Riser.Item(0).Item("Seismic")
+            If Riser.Weights(0).ContainsKey("Seismic") Then
+                Dim SeismicCollection As WeightDetailsCollection = Riser.Weights(0).Item("Seismic")
                 For Each Weight As WeightDetails In SeismicWeights
                     SeismicCollection.Add(Weight)
                 Next
             Else
-                Riser.Item(0).Add("Seismic", SeismicWeights)
+                Riser.Weights(0).Add("Seismic", SeismicWeights)
             End If
             If Codes.Code_Seismic <> "Code_Seismic_None" Then
-                Output.Add(Riser.Item(TOCLevel).Item("Seismic").Summary(TOCLevel, RiserType, "Seismic"))
+                Output.Add(Riser.Weights(TOCLevel).Item("Seismic").Summary(TOCLevel, RiserType, "Seismic"))
             End If
 
             ' Reassigns the masses of the model passed in.
@@ -2180,8 +2180,8 @@ Imports ZalsaDex.Reports
 
         With Riser
             Dim MemberJointLoads As New ClsRisMembJointLoad_Collection
-            If Riser.Item(0).ContainsKey("Operating") AndAlso Riser.Item(0)("Operating").MemberJointLoads IsNot Nothing Then
-                MemberJointLoads.AddRange(Riser.Item(0)("Operating").MemberJointLoads)
+            If Riser.Weights(0).ContainsKey("Operating") AndAlso Riser.Weights(0)("Operating").MemberJointLoads IsNot Nothing Then
+                MemberJointLoads.AddRange(Riser.Weights(0)("Operating").MemberJointLoads)
             End If
             If .ExtLoads.Count > 0 Then
                 ExtLoadVector = ExtLoadVector.Add(.ExtLoads.LoadVector(FEA, "Operating", False))
@@ -2209,8 +2209,8 @@ Imports ZalsaDex.Reports
         Dim MemberJointLoads As New ClsRisMembJointLoad_Collection
 
 
-        If Riser.Item(0).ContainsKey("Live") Then
-            MemberJointLoads.AddRange(Riser.Item(0)("Live").MemberJointLoads)
+        If Riser.Weights(0).ContainsKey("Live") Then
+            MemberJointLoads.AddRange(Riser.Weights(0)("Live").MemberJointLoads)
         End If
 
         Dim ExtLoadVector As New DenseVector(FEA.Joints.Count * 6)

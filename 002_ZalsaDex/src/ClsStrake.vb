@@ -123,7 +123,7 @@ Imports ZalsaDex.General
         Thick.Inches.Value = 0.25
 
         Header = "Helical Strakes"
-        ValidationClass.SetAll(Me)
+        ValidationClass.SetAll(Me, False)
 
     End Sub
 

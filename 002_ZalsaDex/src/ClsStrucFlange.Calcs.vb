@@ -166,13 +166,13 @@ Partial Public Class ClsStrucFlange
             }
 
         ' Zero when no riser or riser dimensions are available.
-        Ds = New Units.Length(parent:=Me, header:=Html.Subscript("D", "s"), Descript:="Outer Diameter of Stack", parameter:="Ds") With
+        Ds = New Units.Length(parent:=Me, Symbol:=Html.Subscript("D", "s"), Description:="Outer Diameter of Stack", parameter:="Ds") With
         {.BaseOverrideGet = Function(x As ClsStrucFlange) If(x.Riser?.Dims?.FindOD(Elevation, 0).Inches.Value, 0)
         }
 
         ' Uses the thinner of the two shell elements, corroded or not as Config says. Config and
         ' both rise elements must therefore be set before this is read.
-        Ts = New Units.Length(parent:=Me, header:=Html.Subscript("T", "s"), Descript:="Thickness of Cylindrical Shell", parameter:="Ts") With
+        Ts = New Units.Length(parent:=Me, Symbol:=Html.Subscript("T", "s"), Description:="Thickness of Cylindrical Shell", parameter:="Ts") With
             {.BaseOverrideGet = Function(x As ClsStrucFlange) Math.Min(x._RisElem_Above.Thick(x.Config.Corroded), x._RisElem_Below.Thick(x.Config.Corroded))}
 
         RadialDistBC = New Units.Length(Me, Html.Subscript("R", "BC"), "", "Radial distance from Bolt Circle Diameter to the (Inner or Outer) Diameter of Stack.", PublicConst.Sign.Signed, "RadialDistBC") With

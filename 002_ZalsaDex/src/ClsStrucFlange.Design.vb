@@ -212,10 +212,10 @@ Partial Public Class ClsStrucFlange
     Private Function Dw() As Units.Length
         Dim HText As String = Html.Subscript("D", "w")
         If Not IsInsideStack Then
-            Return New Units.Length(parent:=Me, header:=HText, Descript:=$"Flange Weld Diameter: {Ds}", parameter:="Dw") With
+            Return New Units.Length(parent:=Me, Symbol:=HText, Description:=$"Flange Weld Diameter: {Ds}", parameter:="Dw") With
                 {.SetDefaultValue = Units.Length.From.Inches(Ds.Inches)}
         Else
-            Return New Units.Length(parent:=Me, header:=HText, Descript:=$"Flange Weld Diameter: {Ds}-2•{Ts}", parameter:="Dw") With
+            Return New Units.Length(parent:=Me, Symbol:=HText, Description:=$"Flange Weld Diameter: {Ds}-2•{Ts}", parameter:="Dw") With
                 {.SetDefaultValue = Units.Length.From.Inches(Ds.Inches - 2 * Ts.Inches)}
         End If
     End Function
@@ -226,10 +226,10 @@ Partial Public Class ClsStrucFlange
     Private Function Lr() As Units.Length
         Dim HText As String = Html.Subscript("L", "r")
         If Not IsInsideStack Then
-            Return New Units.Length(parent:=Me, header:=HText, descript:=$"Radial Length of Flange: ({FlangeOD}-{Dw()})/2", parameter:="Lr") With
+            Return New Units.Length(parent:=Me, Symbol:=HText, Description:=$"Radial Length of Flange: ({FlangeOD}-{Dw()})/2", parameter:="Lr") With
                 {.SetDefaultValue = Units.Length.From.Inches((FlangeOD.Inches - Dw().Inches) / 2)}
         Else
-            Return New Units.Length(parent:=Me, header:=HText, descript:=$"Radial Length of Flange: ({Dw()}-{FlangeOD})/2", parameter:="Lr") With
+            Return New Units.Length(parent:=Me, Symbol:=HText, Description:=$"Radial Length of Flange: ({Dw()}-{FlangeOD})/2", parameter:="Lr") With
                 {.SetDefaultValue = Units.Length.From.Inches((Dw().Inches - FlangeOD.Inches) / 2)}
         End If
     End Function
@@ -242,10 +242,10 @@ Partial Public Class ClsStrucFlange
         Dim HText As String = "A'"
         Dim Tpl = Unit.Length.In_mm.SendStrToForm(0.0625, True, False)
         If Not IsInsideStack Then
-            Return New Units.Length(parent:=Me, header:=HText, descript:=$"Dist from Flange OD to Bolt Hole Edge: ({FlangeOD}-{FlangeBCD})•0.5-({Dbolt}/2+{Tpl})", parameter:="Ap") With
+            Return New Units.Length(parent:=Me, Symbol:=HText, Description:=$"Dist from Flange OD to Bolt Hole Edge: ({FlangeOD}-{FlangeBCD})•0.5-({Dbolt}/2+{Tpl})", parameter:="Ap") With
                 {.SetDefaultValue = Units.Length.From.Inches((FlangeOD.Inches - FlangeBCD.Inches) * 0.5 - ((Dbolt.Inches / 2) + 0.0625))}
         Else
-            Return New Units.Length(parent:=Me, header:=HText, descript:=$"Dist from Flange OD to Bolt Hole Edge: ({FlangeBCD}-{FlangeOD})•0.5-({Dbolt}/2+{Tpl})", parameter:="Ap") With
+            Return New Units.Length(parent:=Me, Symbol:=HText, Description:=$"Dist from Flange OD to Bolt Hole Edge: ({FlangeBCD}-{FlangeOD})•0.5-({Dbolt}/2+{Tpl})", parameter:="Ap") With
                 {.SetDefaultValue = Units.Length.From.Inches((FlangeBCD.Inches - FlangeOD.Inches) * 0.5 - ((Dbolt.Inches / 2) + 0.0625))}
         End If
     End Function
@@ -256,10 +256,10 @@ Partial Public Class ClsStrucFlange
     ''' </summary>
     Private Function Af() As Units.Length
         If ED() > 1.25 * Bf() Then
-            Return New Units.Length(parent:=Me, header:=Html.Subscript("A", "f"), descript:=$"Dist from Bolt Center to Flange OD: 1.25•{Bf()}", parameter:="Af") With
+            Return New Units.Length(parent:=Me, Symbol:=Html.Subscript("A", "f"), Description:=$"Dist from Bolt Center to Flange OD: 1.25•{Bf()}", parameter:="Af") With
                 {.SetDefaultValue = Units.Length.From.Inches(1.25 * Bf())}
         Else
-            Return New Units.Length(parent:=Me, header:=Html.Subscript("A", "f"), descript:=$"Dist from Bolt Center to Flange OD: {ED()}", parameter:="Af") With
+            Return New Units.Length(parent:=Me, Symbol:=Html.Subscript("A", "f"), Description:=$"Dist from Bolt Center to Flange OD: {ED()}", parameter:="Af") With
                 {.SetDefaultValue = Units.Length.From.Inches(ED().Value)} 'ED is value instead of just ED since it is generating a validation
         End If
     End Function
@@ -270,10 +270,10 @@ Partial Public Class ClsStrucFlange
     ''' </summary>
     Private Function Bf() As Units.Length
         If Not IsInsideStack Then
-            Return New Units.Length(parent:=Me, header:=Html.Subscript("B", "f"), descript:=$"Dist from Bolt Center to Flange Weld: ({FlangeBCD}-{Dw()})•0.5", parameter:="Bf") With
+            Return New Units.Length(parent:=Me, Symbol:=Html.Subscript("B", "f"), Description:=$"Dist from Bolt Center to Flange Weld: ({FlangeBCD}-{Dw()})•0.5", parameter:="Bf") With
                 {.SetDefaultValue = Units.Length.From.Inches((FlangeBCD.Inches - Dw().Inches) * 0.5)}
         Else
-            Return New Units.Length(parent:=Me, header:=Html.Subscript("B", "f"), descript:=$"Dist from Bolt Center to Flange Weld: ({Dw()}-{FlangeBCD})•0.5", parameter:="Bf") With
+            Return New Units.Length(parent:=Me, Symbol:=Html.Subscript("B", "f"), Description:=$"Dist from Bolt Center to Flange Weld: ({Dw()}-{FlangeBCD})•0.5", parameter:="Bf") With
                 {.SetDefaultValue = Units.Length.From.Inches((Dw().Inches - FlangeBCD.Inches) * 0.5)}
         End If
     End Function
@@ -283,10 +283,10 @@ Partial Public Class ClsStrucFlange
     ''' </summary>
     Private Function ED() As Units.Length
         If Not IsInsideStack Then
-            Return New Units.Length(parent:=Me, header:="ED", descript:=$"Edge Distance: ({FlangeOD}-{FlangeBCD})*0.5", parameter:="ED") With
+            Return New Units.Length(parent:=Me, Symbol:="ED", Description:=$"Edge Distance: ({FlangeOD}-{FlangeBCD})*0.5", parameter:="ED") With
                 {.SetDefaultValue = Units.Length.From.Inches((FlangeOD.Inches - FlangeBCD.Inches) * 0.5)}
         Else
-            Return New Units.Length(parent:=Me, header:="ED", descript:=$"Edge Distance: ({FlangeBCD}-{FlangeOD})*0.5", parameter:="ED") With
+            Return New Units.Length(parent:=Me, Symbol:="ED", Description:=$"Edge Distance: ({FlangeBCD}-{FlangeOD})*0.5", parameter:="ED") With
                 {.SetDefaultValue = Units.Length.From.Inches((FlangeBCD.Inches - FlangeOD.Inches) * 0.5)}
         End If
     End Function
@@ -337,7 +337,7 @@ Partial Public Class ClsStrucFlange
     End Sub
 
     Protected Function MatlFlange() As Units.String
-        Return New Units.String(parent:=Me, header:=Html.Subscript("Mat", "f"), Descript:="Flange Material", parameter:="MatlFlange") With
+        Return New Units.String(parent:=Me, Symbol:=Html.Subscript("Mat", "f"), Description:="Flange Material", parameter:="MatlFlange") With
             {.Value = Material.MaterialSpecification}
     End Function
 
@@ -376,7 +376,7 @@ Partial Public Class ClsStrucFlange
     End Sub
 
     Protected Function MatlBoltParam() As Units.String
-        Return New Units.String(parent:=Me, header:=Html.Subscript("Mat", "b"), Descript:="Bolt Material", parameter:="MatlBoltParam") With
+        Return New Units.String(parent:=Me, Symbol:=Html.Subscript("Mat", "b"), Description:="Bolt Material", parameter:="MatlBoltParam") With
             {.Value = Matl_Bolt.MatlSpec}
     End Function
 

@@ -17,18 +17,18 @@ Public Class ClsSupportChair
     ''' bolts, because 2 bolts have no spacing along the gusset.
     ''' </summary>
     Public Property Htg As New Units.Length(Me, "Htg", "Height of Gusset Flat",
-    "On the bottom end of the gusset there is a flat section, this is the height of that flat section.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Htg") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Nlugs As New Units.Integer(Me, Html.Subscript("N", "lugs"), "Number of Support Lugs", "The number of Support Lugs.  This must be a minimum of 3 lugs to maintain structural stability, but typically is a value of 4.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Nlugs") With {.Description = "Number of Support Lugs", .SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Wf As New Units.Length(Me, "Wf", "Width of Support Flange", "Width of the flange for the supporting beam.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Wf") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Gap As New Units.Length(Me, "Gap", "Gap between OD of Stack & Edge of Beam", "The gap between the outer diameter of the stack and the inside edge of the support beam.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Gap") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    "On the bottom end of the gusset there is a flat section, this is the height of that flat section.", Sign:=PublicConst.Sign.UnSigned, parameter:="Htg") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Nlugs As New Units.Integer(Me, Html.Subscript("N", "lugs"), "Number of Support Lugs", "The number of Support Lugs.  This must be a minimum of 3 lugs to maintain structural stability, but typically is a value of 4.", Sign:=PublicConst.Sign.UnSigned, parameter:="Nlugs") With {.Description = "Number of Support Lugs", .SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Wf As New Units.Length(Me, "Wf", "Width of Support Flange", "Width of the flange for the supporting beam.", Sign:=PublicConst.Sign.UnSigned, parameter:="Wf") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Gap As New Units.Length(Me, "Gap", "Gap between OD of Stack & Edge of Beam", "The gap between the outer diameter of the stack and the inside edge of the support beam.", Sign:=PublicConst.Sign.UnSigned, parameter:="Gap") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
     Public Property Dus As New Units.Length(Me, "Dus", "Depth of Upper Stiffener",
-    "The depth of the stiffening ring at the top of the lug.  The depth is the radial distance that the stiffener projects from the stack shell.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Dus") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    "The depth of the stiffening ring at the top of the lug.  The depth is the radial distance that the stiffener projects from the stack shell.", Sign:=PublicConst.Sign.UnSigned, parameter:="Dus") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
     Public Property Hs As New Units.Length(Me, "Hs", "Height of Support Lug",
-    "The height of the support lug.  This is the distance from the top of the upper stiffener to the bottom of the lower stiffener.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Hs") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Tw As New Units.Length(Me, Html.Subscript("T", "w"), "Fillet Weld Size", "The size of the fillet welds to be used on the support lug.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Tw") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Wb As New Units.Length(Me, Html.Subscript("W", "b"), "Bolt Spacing Perpendicular to Gussets", "The center to center spacing of the bolts perpendicular to the gusset direction.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Wb") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Ed As New Units.Length(Me, "Ed", "Edge Distance", "Distance from the center of the bolt hole to the outer edge of the bottom stiffener plate.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Ed") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
-    Public Property Lb As New Units.Length(Me, "Lb", "Bolt Spacing Parallel to Gusset", "The center to center spacing of the bolts parallel with the gussets.", Sign:=PublicConst.Sign.UnSigned, UniqueID:="Lb") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair() AndAlso x.Nbolt.All = 4}
+    "The height of the support lug.  This is the distance from the top of the upper stiffener to the bottom of the lower stiffener.", Sign:=PublicConst.Sign.UnSigned, parameter:="Hs") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Tw As New Units.Length(Me, Html.Subscript("T", "w"), "Fillet Weld Size", "The size of the fillet welds to be used on the support lug.", Sign:=PublicConst.Sign.UnSigned, parameter:="Tw") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Wb As New Units.Length(Me, Html.Subscript("W", "b"), "Bolt Spacing Perpendicular to Gussets", "The center to center spacing of the bolts perpendicular to the gusset direction.", Sign:=PublicConst.Sign.UnSigned, parameter:="Wb") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Ed As New Units.Length(Me, "Ed", "Edge Distance", "Distance from the center of the bolt hole to the outer edge of the bottom stiffener plate.", Sign:=PublicConst.Sign.UnSigned, parameter:="Ed") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair()}
+    Public Property Lb As New Units.Length(Me, "Lb", "Bolt Spacing Parallel to Gusset", "The center to center spacing of the bolts parallel with the gussets.", Sign:=PublicConst.Sign.UnSigned, parameter:="Lb") With {.SetVisibility = Function(x As ClsSupportChair) x.IsSupportChair() AndAlso x.Nbolt.All = 4}
     ''' <summary>
     ''' For example, Dstk 48, Gap 1, Wf 8 and an OH of 0.5 give 48 + 2·9.5 = 67 in.
     ''' </summary>
@@ -375,17 +375,17 @@ Public Class ClsSupportChair
         If BasisBoltDesign = "Brownell & Young" Then Return Nothing
         Const Vb As String = "ShearResistance"
         Dim STEel_SHEAR As Units.Force = Bolt.Shear_Strength(BasisBoltDesign, IsSeismicLoad, ASD, SupportType, Pbolt.Pounds, Tb.Inches, Html.Subscript("V", "b"))
-        Dim Vb1 As New Units.Force(Me, Html.Subscript("V", "b1"), $"Bolt Shear Strength Including Stress Factor: {STEel_SHEAR}•{StressFactor}", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Force.From.Pounds(STEel_SHEAR.Pounds * StressFactor), .SetDefaultKipKN = True}
+        Dim Vb1 As New Units.Force(Me, Html.Subscript("V", "b1"), $"Bolt Shear Strength Including Stress Factor: {STEel_SHEAR}•{StressFactor}", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Force.From.Pounds(STEel_SHEAR.Pounds * StressFactor), .SetDefaultKipKN = True}
         ' Pretension adds to the friction clamp only when steel sleeves are used, or when the
         ' support is not a concrete foundation. For example, 50 %, Aroot 0.606 in², 58 ksi, 2
         ' bolts and 4 lugs give 0.5·0.606·58000·8 = 140.6 kips.
-        Dim Vpt As New Units.Force(Me, Html.Subscript("V", "pt"), $"Total Pretension acting on Baseplate: ({AnchorBoltPretension.Percentage}/100)•{Aroot}•{FboltUlt}•{Nbolt}", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Force.From.Pounds(If(AnchorBoltPretension.BoltSteelSleeves Or SupportType <> "Concrete Foundation",
+        Dim Vpt As New Units.Force(Me, Html.Subscript("V", "pt"), $"Total Pretension acting on Baseplate: ({AnchorBoltPretension.Percentage}/100)•{Aroot}•{FboltUlt}•{Nbolt}", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Force.From.Pounds(If(AnchorBoltPretension.BoltSteelSleeves Or SupportType <> "Concrete Foundation",
             AnchorBoltPretension.Percentage / 100 * Aroot.SquareInches * FboltUlt.PSI * Nbolt.All * Nlugs.All, 0)), .SetDefaultMetric = "Kilonewtons"}
-        Dim Vf As New Units.Force(Me, Html.Subscript("V", "f"), $"Shear Resistance Offered by Friction: ({Vbp}+{Vpt})•{Friction}", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Force.From.Pounds((Vbp.Pounds + Vpt.Pounds) * Friction.Places2), .SetDefaultKipKN = True}
+        Dim Vf As New Units.Force(Me, Html.Subscript("V", "f"), $"Shear Resistance Offered by Friction: ({Vbp}+{Vpt})•{Friction}", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Force.From.Pounds((Vbp.Pounds + Vpt.Pounds) * Friction.Places2), .SetDefaultKipKN = True}
         ' The divisor is Vb1, the stress-factored bolt shear, not STEel_SHEAR as the label shows.
         ' For example, Sbp 20 kips, Vf 15 kips and Vb1 5 kips give 1 bolt needed. If Vb1 is zero,
         ' this Double division gives infinity, and the message at the zero check is shown.
-        Dim Nbs1 As New Units.Dimensionless(Me, Html.Subscript("N", "bs"), $"Number of Bolts needed to Resist Shear: ({Sbp}-{Vf})/{STEel_SHEAR}", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Dimensionless.From.Places2((Sbp.Pounds - Vf.Pounds) / Vb1.Pounds)}
+        Dim Nbs1 As New Units.Dimensionless(Me, Html.Subscript("N", "bs"), $"Number of Bolts needed to Resist Shear: ({Sbp}-{Vf})/{STEel_SHEAR}", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Dimensionless.From.Places2((Sbp.Pounds - Vf.Pounds) / Vb1.Pounds)}
         ' When friction alone carries the shear, the required bolt count is forced to zero, so the
         ' ratio becomes zero.
         If Vf >= Sbp.Pounds Then
@@ -396,11 +396,11 @@ Public Class ClsSupportChair
         End If
         ' The value is half of all anchor bolts, Nlugs·Nbolt/2. For example, 4 lugs of 2 bolts
         ' give 4, so 1 needed bolt gives a ratio of 0.25.
-        Dim Nbs2 As New Units.Dimensionless(Me, Html.SubscriptDouble("N", "b", "max"), $"Max Num of Bolts Desired to Resist Shear: 0.5•{Nbs1}", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Dimensionless.From.Places2(Nlugs.All * Nbolt.All / 2)}
-        Dim PT As New Units.Dimensionless(Me, "PT", "Pretension of Bolt as % of Ultimate Tensile", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Dimensionless.From.Places3(AnchorBoltPretension.Percentage)}
+        Dim Nbs2 As New Units.Dimensionless(Me, Html.SubscriptDouble("N", "b", "max"), $"Max Num of Bolts Desired to Resist Shear: 0.5•{Nbs1}", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Dimensionless.From.Places2(Nlugs.All * Nbolt.All / 2)}
+        Dim PT As New Units.Dimensionless(Me, "PT", "Pretension of Bolt as % of Ultimate Tensile", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Dimensionless.From.Places3(AnchorBoltPretension.Percentage)}
         ' The result is in kips: area·ultimate·percent/100·0.001. For example,
         ' 0.606·58000·50/100·0.001 = 17.6 kips per bolt.
-        Dim pt2 As New Units.Force(Me, Html.Subscript("PT", "bolt"), $"Pretension Load in Each Bolt: {Aroot}•{FboltUlt}•PT", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Force.From.Kips(Aroot.SquareInches * FboltUlt.PSI * PT.Places3 / 100 * 0.001), .SetDefaultKipKN = True}
+        Dim pt2 As New Units.Force(Me, Html.Subscript("PT", "bolt"), $"Pretension Load in Each Bolt: {Aroot}•{FboltUlt}•PT", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Force.From.Kips(Aroot.SquareInches * FboltUlt.PSI * PT.Places3 / 100 * 0.001), .SetDefaultKipKN = True}
 
         Outputrep.AddLine("Shear Resistance:", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Bold)
         Outputrep.Add({Sbp, Vf, Friction})
@@ -425,7 +425,7 @@ Public Class ClsSupportChair
             Outputrep.AddLine($"{Vb1} is 0 because tension is high and there is no excess bolt capacity to resist the shear", Colors.Goldenrod, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
         End If
         Outputrep.Add({Nbs1, Nbs2})
-        Dim UR As New Units.Unity(Me, Html.Subscript("UR", "shear"), $"Unity Ratio:  {Nbs1}/{Nbs2}", Sign:=PublicConst.Sign.Signed, UniqueID:=Vb) With {.SetDefaultValue = Units.Unity.From.Places3(Nbs1.Places3 / Nbs2.Places3), .OutputPre = Outputrep, .OutputPost = OutputChange}
+        Dim UR As New Units.Unity(Me, Html.Subscript("UR", "shear"), $"Unity Ratio:  {Nbs1}/{Nbs2}", Sign:=PublicConst.Sign.Signed, parameter:=Vb) With {.SetDefaultValue = Units.Unity.From.Places3(Nbs1.Places3 / Nbs2.Places3), .OutputPre = Outputrep, .OutputPost = OutputChange}
         Call WorstCases.AddRatio("Shear", UR.Value, 1, LoadNum, Config.IsHot, Config.Corroded, Config.Direction, 0, False, LoadDesc, Nothing, Nothing)
         ' Any shear left after friction triggers the half-of-the-bolts note.
         If Nbs1 > 0 Then

@@ -6,6 +6,8 @@ Imports Ookii.Dialogs.Wpf
     Inherits WPFNotificationsBase
     Implements IUserInput
 
+    Private selectedPathSetting As Setting
+
     Sub New()
 
         'Ensure default filepath of new file is always pointing to the stored filepath.

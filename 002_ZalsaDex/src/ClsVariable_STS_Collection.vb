@@ -56,7 +56,7 @@
     ''' Prints every entry, including those left out of the table by the elevation filter.
     ''' </summary>
     Sub ConsoleWriteline()
-        For Each Item In Me
+        For Each Item As ClsVariable_STS In Me
             Item.ConsoleWriteline()
         Next
     End Sub

@@ -21,7 +21,7 @@ Imports System.Windows
     Public Overridable Property Title As String = "Standard: ASCE 7-05"
     Public Overridable Property TitleUI As UIEntry = New UIEntry(Me, "Title", PublicConst.UITypes.Title, Unit.String, Title, "ASCE 7-05 'Minimum Design Loads for Buildings and Other Structures'", "TitleUI") With {.Description = Title}
 
-    Protected Property WindCode As New Units.String(Me, "Code", "Wind Code", NameSetOverride:="WindCode") With {.BaseOverrideGet = Function(x As ClsWind_ASCE705) x.Header.Replace("Wind", "").Trim}
+    Protected Property WindCode As New Units.String(Me, "Code", "Wind Code", parameter:="WindCode") With {.BaseOverrideGet = Function(x As ClsWind_ASCE705) x.Header.Replace("Wind", "").Trim}
 
     Public Overridable Property V As Double
         Set(value As Double)
@@ -511,7 +511,7 @@ Imports System.Windows
     Protected Function D() As Parameter
         ' A near-zero override gives the average OD of the whole stack, or 1.0 when there are no
         ' elements. B and L below both equal D because the section is round.
-        Return New Parameter("D", "Structure Depth", If(Doverride.IsZero(0.0001), If(RisElems.Count > 0, RisElems.AvgOD("Whole Stack"), 1.0), Doverride), Unit.Length.Ft_m_3places, "ENGLISH")
+        Return New Parameter("D", "Structure Depth", If(Doverride.IsZero(0.0001), If(RisElems.Count > 0, RisElems.AvgOD("Whole Stack", "OD"), 1.0), Doverride), Unit.Length.Ft_m_3places, "ENGLISH")
     End Function
 
     Public Function B() As Parameter

@@ -292,10 +292,10 @@ Public Class ClsWind_NBCC15
         Dim Para_AirDens As New Parameter("ρ", "Air density", DampCriteria.Air_Dens _
                                      * PublicUnits.Unit.Density.Pcf_kcm_4places.Metric_Per_English, PublicUnits.Unit.Density.Pcf_kcm_4places, "METRIC")
         ' Code Ref = Para 4.1.7.8
-        Dim Para_Vref As New Parameter(Html.Subscript("V", "ref"), $"Equivalent Wind Speed: (2•{Importance}•{Q}/{Para_AirDens}){Html.Superscript(, "0.5")}  [4.1.7.8]", _
+        Dim Para_Vref As New Parameter(Html.Subscript("V", "ref"), $"Equivalent Wind Speed: (2•{Importance}•{Q}/{Para_AirDens}){Html.Superscript("0.5")}  [4.1.7.8]", _
                        ((2 * Importance.Places3 * 1000 * Q.KPa) / Para_AirDens) ^ (0.5), Unit.Velocity.Mph_mPers, "METRIC")
         ' This equals Vref*(CeH)^0.5. Example: Vref = 28.9 m/s and CeH = 1.36 give Vh = 33.7 m/s.
-        Dim Para_Vhx As New Parameter(Html.Subscript("V", "h"), $"Mean Hourly Wind Speed @ Top:(2•{Importance}•{Q}•{Para_Cet}/{Para_AirDens}){Html.Superscript(, "0.5")} [{Ref.Sec}4.1.7.8]", _
+        Dim Para_Vhx As New Parameter(Html.Subscript("V", "h"), $"Mean Hourly Wind Speed @ Top:(2•{Importance}•{Q}•{Para_Cet}/{Para_AirDens}){Html.Superscript("0.5")} [{Ref.Sec}4.1.7.8]", _
                        ((2 * Importance.Places3 * (Q.KPa * 1000) * Para_Cet) / Para_AirDens) ^ (0.5), PublicUnits.Unit.Velocity.Mph_mPers, "METRIC")
 
         Dim Para_V3 As New Parameter(Html.Subscript("V", "3"), $"Equivalent speed for 3 sec gust, 50 yr Recurrence", _
@@ -364,24 +364,24 @@ Public Class ClsWind_NBCC15
         ' Code Ref = Para 4.1.7.8(4)
         ' denominator -- was missing a ^2 -- see NBCC2015W10 History V1.03
         Dim Para_Fz As New Parameter("F", $"Gust Energy Ratio: {Para_Xo.Superscript("2")}" & _
-                       $"/(1+{Para_Xo.Superscript("2")}){Html.Superscript(, "4/3")}" & _
+                       $"/(1+{Para_Xo.Superscript("2")}){Html.Superscript("4/3")}" & _
                        $" [{Ref.Sec}4.1.7.8(4)]", ((Para_Xo ^ 2) / ((1 + Para_Xo ^ 2) ^ (4 / 3))), PublicUnits.Unit.None.Places3)
 
         ' Code Ref = Para 4.1.7.8(4)
         ' numerator is squared ^2 in equation but not defined -- see NBCC2015W10 History V1.03
         Dim Para_Bmod As New Parameter("ν", $"{Para_NaturalFreq}" & _
                        $"•[{Para_Size}•{Para_Fz}/({Para_Size}•{Para_Fz}+{Para_Beta}" & _
-        $"•{Para_Bz})]{Html.Superscript(, "0.5")}  [{Ref.Sec}4.1.7.8(4)]", ((Para_NaturalFreq * ((Para_Size * Para_Fz) _
+        $"•{Para_Bz})]{Html.Superscript("0.5")}  [{Ref.Sec}4.1.7.8(4)]", ((Para_NaturalFreq * ((Para_Size * Para_Fz) _
                        / ((Para_Size * Para_Fz) + (Para_Beta * Para_Bz))) ^ 0.5)), PublicUnits.Unit.None.Places3)
 
         ' Example continued: xo = 1220*0.8/30 = 32.5, so F = 32.5²/(1+32.5²)^(4/3) = 0.098.
         Dim Para_COV As New Parameter("COV", $"[({k}/{Para_Cet})•({Para_Bz}+{Para_Size}" & _
-          $"•{Para_Fz}/{Para_Beta})]{Html.Superscript(, "0.5")} [{Ref.Sec}4.1.7.8(4)]", _
+          $"•{Para_Fz}/{Para_Beta})]{Html.Superscript("0.5")} [{Ref.Sec}4.1.7.8(4)]", _
              ((k / Para_Cet) * (Para_Bz + Para_Size * Para_Fz / Para_Beta)) ^ 0.5, PublicUnits.Unit.None.Places3)
 
         ' Code Ref = Para 4.1.7.8(4)
-        Dim Para_gp As New Parameter(Html.Subscript("g", "p"), $"Peak Factor: [2•Log({Para_Bmod}•3600)]{Html.Superscript(, "0.5")}" & _
-                    $"+0.577/[2•Log({Para_Bmod}•3600)]{Html.Superscript(, "0.5")}" & _
+        Dim Para_gp As New Parameter(Html.Subscript("g", "p"), $"Peak Factor: [2•Log({Para_Bmod}•3600)]{Html.Superscript("0.5")}" & _
+                    $"+0.577/[2•Log({Para_Bmod}•3600)]{Html.Superscript("0.5")}" & _
                     $" [{Ref.Sec}4.1.7.8(4)]", ((2 * Math.Log(Para_Bmod * 3600)) ^ 0.5 + 0.577 / (2 * Math.Log(Para_Bmod * 3600)) ^ 0.5), PublicUnits.Unit.None.Places3)
 
 

@@ -305,7 +305,7 @@
 	Public Overrides Sub Validate()
 		' The unity ratio must stay below 1 for the entry to validate.
 		UnityRatioUI.Places3.ValueMeets("<", 1, "The Unity ratio exceeded the passing ratio and values need to be adjusted for it to pass.")
-		RaisePropertyChangedAll(Me)
+		IEntryHelper.RaisePropertyChangedAll(Me)
 	End Sub
 
 

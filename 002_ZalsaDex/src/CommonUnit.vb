@@ -81,7 +81,7 @@ End Function
 ''' <param name="ClearError">True - Preexisting errors will be cleared </param>
 ''' <param name="Warning">False prevents Run() and will show an Error Message.  True will create an Warning Message (appropraite for situations where the solution might actually work even though it is outside the typical range).  </param>
 ''' <param name="Tolerance">When testing Equals/Not Equals the tolerance determines how close is close enough.  0.1 equals EXACTLY 0.1, while 0.11 (1.1x) equals if tolerance is 10% or higher (.1 or greater).  </param>
-Public Sub ValueMeets(Comparison As String, comparisonValue As Double, Optional ErrorStringOverride As String = "", Optional ClearError As Boolean = True, Optional Warning As Boolean = False, Optional Tolerance As Double = 0.01)
+Public Sub ValueMeets(Comparison As String, Optional comparisonValue As Double = 0, Optional ErrorStringOverride As String = "", Optional ClearError As Boolean = True, Optional Warning As Boolean = False, Optional Tolerance As Double = 0.01)
 ' This clears every error on the parent Parameter, not only errors from this check.
 ' AcceptableRange passes False on its maximum checks so the minimum's message survives.
 If ClearError Then ParentUnit.ClearErrors()

@@ -36,7 +36,7 @@ Public MustInherit Class CommonUnitBase(Of T)
         Return ParentUnit.DisplayLength(ShowUnits, Units_Output)
     End Function
 
-    Public Overridable Sub LineIO(Prefix As String, defaultValue As T)
+    Public Overridable Sub LineIO(Prefix As String, Optional defaultValue As T = Nothing)
         With ParentUnit
             Dim _validate As Boolean = .ValidateParent
             ' Validation is off only while the line is read or written, then the earlier setting

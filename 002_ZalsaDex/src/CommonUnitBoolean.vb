@@ -3,7 +3,7 @@ Public Class CommonUnitBoolean : Inherits CommonUnitBase(Of Boolean)
     Sub New()
         MyBase.New()
     End Sub
-    Sub New(_parentEntry As Entry(Of Boolean), _Symbol As String)
+    Sub New(_parentEntry As Entry(Of Boolean), Optional _Symbol As String = "")
         ' Me.New runs the base constructor first, so the identity conversions exist before the
         ' parent and symbol are set.
         Me.New

@@ -4,7 +4,7 @@ Public Class CommonUnitString
     Sub New()
         MyBase.New()
     End Sub
-    Sub New(_parentEntry As Entry(Of String), _Symbol As String)
+    Sub New(_parentEntry As Entry(Of String), Optional _Symbol As String = "")
         Me.New
         Me.ParentUnit = _parentEntry
         Me.Symbol = _Symbol

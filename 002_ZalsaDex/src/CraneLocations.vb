@@ -7,5 +7,13 @@ Partial Module PublicConst
         COG
         Custom
         Mid
+        Central
+        MidPoints
+        CL
+        LC
+        CrnBtwLugs
+        CrnOverCOG
+        Above_Lift_Points
+        At_MultiPoint_Center
     End Enum
 End Module

@@ -901,7 +901,7 @@ Public MustInherit Class Entry(Of T)
         End Get
     End Property
     'For WPF Controls instead of just a string
-    Protected Overridable ReadOnly Property HeaderTableColumn As List(Of String)
+    Protected Overridable ReadOnly Property HeaderTableColumn As List(Of String) Implements IEntry.HeaderTableColumn
         Get
             ' Splits on whitespace and keeps the first word apart. "Wall Thickness Max" gives
             ' "Wall" and "Thickness Max", and a one-word header gives that word and "".
@@ -951,7 +951,7 @@ Public MustInherit Class Entry(Of T)
         End Get
     End Property
 
-    Public Property Parameter As String
+    Public Property Parameter As String Implements IEntry.Parameter
         Get
             ' SetParameter wins unless it returns Nothing. The same rule applies to Description
             ' and ToolTip.

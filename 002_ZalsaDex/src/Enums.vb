@@ -43,6 +43,10 @@ Public Enum Severity
     [Error] = 0
     Warning = 1
     None = 99
+    Red = [Error]
+    VeryHigh = [Error]
+    Fatal = [Error]
+    Undefined = [Error]
 End Enum
 Public Module StackAttach
     Public Structure StackAttachLoadTypes

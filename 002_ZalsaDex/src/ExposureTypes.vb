@@ -14,7 +14,7 @@ Public Class ExposureTypes
 
 
     Public Overrides Sub UpdateSelectedItem(name As String)
-        For Each item In Items
+        For Each item As ExposureType In Items
             ' No match leaves CurrentItem unchanged; if names repeat, the last matching item wins.
             If item.Name = name Then CurrentItem = item
         Next

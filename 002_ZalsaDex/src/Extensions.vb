@@ -1407,6 +1407,11 @@ Public Module Extensions
 
 
     <Extension()>
+    Public Function IsFalse(value As Boolean) As Boolean
+        Return Not value
+    End Function
+
+    <Extension()>
     Public Function [In](Of T)(value As T, ParamArray collectionValues As T()) As Boolean
         Return [In](value, DirectCast(collectionValues, IEnumerable(Of T)))
     End Function

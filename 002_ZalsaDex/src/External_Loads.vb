@@ -181,7 +181,7 @@ Public Class ClsExtLoad
                                    "then the resultant should be considered.  For example, if the vertical direction is Y, then the Mx and Mz moment would be combined as (Mx^2+Mz^2)^0.5 for the resultant.   " &
                                    "The torsional moment on the stack (My in our example) is not considered, because cylinders can handle a lot of torsion, and most stack codes don't consider the torsion load.  ",
                                    Sign:=PublicConst.Sign.Signed,
-                                   UIName:="Moment")
+                                   parameter:="Moment")
 
         Shear = New Units.Force(Me,
                                 "Shear",
@@ -190,14 +190,14 @@ Public Class ClsExtLoad
                                 "(Wind, seismic, etc..).  If more than one shear load is being considered, then the resultant is to be used.  For example, if the vertical axis is the Y axis, then the shear in the X and Z directions would be combined as " &
                                 "(X^2+Z^2)^0.5 for the resultant.",
                                 Sign:=PublicConst.Sign.UnSigned,
-                                UIName:="Shear")
+                                parameter:="Shear")
 
         Vertical = New Units.Force(Me,
                                    "Vertical",
                                    "The vertical load acting on the stack",
                                    "The vertical load acting on the stack. A positive force is acting upward, and a negative force is acting downward.",
                                    Sign:=PublicConst.Sign.Signed,
-                                   UIName:="Vertical")
+                                   parameter:="Vertical")
 
         'If the load type is 'Dead', then the vertical load will be calculated as a wt. (lb or kg).  Otherwise the vertical load is treated as a force (lbf or kgf).
         MbaseUI = New UIEntry(Me,

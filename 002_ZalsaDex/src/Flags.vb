@@ -3,6 +3,11 @@
 ''' </summary>
 Public Module Flags
 
+    ''' <summary>
+    ''' Extensions.Clone copies with ValretroClone.DeepClone when set, otherwise with DeepCloneObject.
+    ''' </summary>
+    Public Property ValretroClone As Boolean
+
     Public Class Stack
         Public Shared Property Springs As Boolean
         Public Shared Property GuideWGap As Boolean

@@ -24,7 +24,7 @@ Public Module General
 		Try
 			' The Error severity check comes before HasErrors, so real errors show pink even
 			' when lesser issues are also present.
-			If item.Errors(Severity.Error) Then Return Brushes.LightPink
+			If item.HasErrorType(Severity.Error) Then Return Brushes.LightPink
 			If item.HasErrors Then Return Brushes.Orange
 			Return BaseStyle
 		Catch ex As Exception
@@ -151,6 +151,10 @@ Public Module General
 		BoldUnderline
 		ItalicUnderline
 		BoldItalicUnderline
+		Normal = Regular
+		NoChange = Regular
+		HDR1 = Bold
+		Italics = Italic
 	End Enum
 
 

@@ -55,6 +55,8 @@ Public Interface IEntry
     ReadOnly Property RowVisibilitySetter As Setter
     Function IsBlank() As Boolean
     Property Header As String
+    Property Parameter As String
+    ReadOnly Property HeaderTableColumn As List(Of String)
     ReadOnly Property BindHeaderText As String
     Property HeaderColor As Brush
     ReadOnly Property HeaderColorSetter As Setter

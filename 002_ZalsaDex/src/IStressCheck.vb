@@ -9,4 +9,8 @@ Public Interface IStressCheck
     Function Output(TOCLevel As Integer) As ClsOutput_Collection
     Function ParameterCol() As Entries
     Function Result() As String
+    Property Load As ClsPtLoad
+    Sub SetLoad(SetLoad As ClsPtLoad)
+    ReadOnly Property UnityRatio As Units.Unity
+    Function Edit() As Boolean
 End Interface

@@ -4,6 +4,9 @@ Public Interface IValidation
     ReadOnly Property MeasurementsList As List(Of IEntry)
     Property Validation As ValidationClass
     Property DisableValidation As Boolean
+    ReadOnly Property HasErrors As Boolean
+    ReadOnly Property HasErrorType(severity As Severity) As Boolean
+    ReadOnly Property PropertyCustomErrors As Dictionary(Of String, List(Of CustomErrorType))
     Sub ClearCollectionErrorsAll()
     ''' <summary>
     ''' globalValidation defaults to True here as well as in AddIssue.

@@ -9,5 +9,6 @@ Partial Module PublicConst
         LoadPoint
         CranePoint
         CraneRestraint
+        CenterOfGravity = COG
     End Enum
 End Module

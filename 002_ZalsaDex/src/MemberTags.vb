@@ -8,5 +8,9 @@ Partial Module PublicConst
         LiftCable
         StructureToLug
         SpreaderBeam
+        MemberStack
+        MemberRigid
+        MemberCableFromPtToCrane
+        MemberVerticalStack
     End Enum
 End Module

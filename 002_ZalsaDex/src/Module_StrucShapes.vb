@@ -17,7 +17,7 @@ Partial Public Module Module_StrucShapes
     <Serializable>
     Partial Public Class ShapeProperties : Inherits WPFNotificationsBaseRiser
         'Cross Sectional Area of Column
-        Public Property A As Area = New Area(Me, Html.Subscript("A", "g"), "Cross Sectional Area") With {
+        Public Property A As Units.Area = New Units.Area(Me, Html.Subscript("A", "g"), "Cross Sectional Area") With {
             .BaseOverrideGet = Function(x As ShapeProperties) If(x.IsFlat(), x.FlatDepth.Inches * x.FlatThk.Inches, x.A.NativeValue)
         }
 

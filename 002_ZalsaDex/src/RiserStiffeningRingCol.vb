@@ -2,7 +2,7 @@
 Public Class RiserStiffeningRingCol
     Inherits StackAttachDiscreteCollection(Of RiserStiffeningRing)
     Public Property Stress_Code As String
-    Public Property Stiff_Ring_Collection As StiffeningRingCollection = New StiffeningRingCollection
+    Public Property Stiff_Ring_Collection As StiffenerCollection = New StiffenerCollection
     Private Property Unique_Elevs As List(Of Object) = New List(Of Object)
     Private Property Unique_Index As List(Of Double) = New List(Of Double)
     Private Property Unique_ID As List(Of Object) = New List(Of Object)
@@ -66,7 +66,7 @@ Public Class RiserStiffeningRingCol
             End If
         Next
 
-        Dim StiffRingCol As New StiffeningRingCollection
+        Dim StiffRingCol As New StiffenerCollection
         Dim VirtualStiffCol = StiffRingCol.Virtual_Stiffener_Collection(Riser.BreachCol)
 
         For i1 = 0 To VirtualStiffCol.Count - 1
@@ -398,7 +398,7 @@ Public Class RiserStiffeningRingCol
             .Unique_ID = Me.Unique_ID.Clone,
             .Parent = Me.Parent
             }
-        For Each item In Me
+        For Each item As RiserStiffeningRing In Me
             newCol.Add(item.Clone())
         Next
         Return newCol

@@ -207,7 +207,7 @@ Public Class RiserUI : Inherits WPFNotificationsBase : Implements IUserInput
     ''' Neither ring collection has a validating setter; assigning a new collection does not call
     ''' Validate or reset Parent.
     ''' </summary>
-    Public Property StiffRings As New StiffeningRingCollection With {.Parent = Me, .EntitiesChanged = True}
+    Public Property StiffRings As New StiffenerCollection With {.Parent = Me, .EntitiesChanged = True}
     ''' <summary>
     ''' Not listed in UserInput and has no button. It is only rebuilt from StiffRingsClick.
     ''' </summary>
@@ -888,7 +888,7 @@ Public Class RiserUI : Inherits WPFNotificationsBase : Implements IUserInput
         DisableValidation = True
         ' Raises change notifications for the members of this riser so every button re-reads its
         ' text, visibility and enable state after an edit.
-        RaisePropertyChangedAll(Me)
+        IEntryHelper.RaisePropertyChangedAll(Me)
         DisableValidation = False
     End Sub
 #End Region

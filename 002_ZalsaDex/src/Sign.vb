@@ -6,5 +6,15 @@ Partial Module PublicConst
         Signed
         UnSigned
         ScientificU
+        Positive = UnSigned
+        PositiveOnly = UnSigned
+        Pos = UnSigned
+        PosOnly = UnSigned
+        Plus = UnSigned
+        NonNegative = UnSigned
+        Main_Structure = UnSigned
+        None = Signed
+        Any = Signed
+        Arbitrary = Signed
     End Enum
 End Module

@@ -95,6 +95,12 @@ Public MustInherit Class StackAttachBase
     }
 #End Region
 #Region "Load Type and Weight"
+    Protected _StackAttachLoadType As String = "Uniform"
+    Public Overridable ReadOnly Property StackAttachLoadType As String
+        Get
+            Return _StackAttachLoadType
+        End Get
+    End Property
     ''' <summary>
     ''' The span is multiplied by 12 for the unit's base value, so top 40 and bottom 10 give 360.
     ''' The entry is display-only.

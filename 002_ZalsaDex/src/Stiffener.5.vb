@@ -46,7 +46,7 @@ Partial Public Class Stiffener
         ConfigUI.SetEnable = Function(x As Stiffener) True
         ' The configuration list is shown only when the base country, shape and size have more
         ' than one configuration to choose from.
-        ConfigUI.SetVisibility = Function(x As Stiffener) GetNumber_Of_Configurations(x.BaseCountry, x.BaseShape, x.BaseSize) > 1
+        ConfigUI.SetVisibility = Function(x As Stiffener) x.ConfigList.Count > 1
         ConfigUI.BindItemSource = NameOf(ConfigList)
 
         DimensionsButtonUI = New UIButton(Me, "DimensionsButton", "Dimensions", "Click to view the dimensions of rectangles that make up the shape selected. If a Corrosion Allowance is specified then the dimensions are going to be the corroded dimensions.", "DimensionsButtonUI") With {.Description = "View Corroded Dimensions of Shape"}

@@ -6,6 +6,14 @@
 	Inherits WPFNotificationsCollectionBase(Of Stiffener)
 	Implements IUserInputs
 
+	Public ReadOnly Property ButtonText As String
+		Get
+			Return $"Quantity = {Count}"
+		End Get
+	End Property
+	Property EntitiesChanged As Boolean = False
+	Property Visible As Boolean = True
+
 #Region "Methods"
 #Region "FileIO"
 

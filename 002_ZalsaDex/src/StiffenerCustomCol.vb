@@ -62,7 +62,7 @@ Public Class StiffenerCustomCol
         If vpd.Layers.HasItems = False Then Exit Sub
         BuildLayers(vpd, "Default")
         Try
-            For Each Item In Me
+            For Each Item As StiffenerCustom In Me
                 vpd.Entities.Add(Item.Entity2D, "Default")
             Next
             vpd.Invalidate()

@@ -22,6 +22,17 @@ Partial Module PublicConst
         CheckBox
         DropDown
         Button
+        Number = DoubleU
+        Numeric = DoubleU
+        Text = DoubleU
+        TextBox = DoubleU
+        Txt_Entry = DoubleU
+        TypeName = DoubleU
+        Velocity = DoubleU
+        Length = DoubleU
+        Output = DoubleU
+        Int = [Integer]
+        IntU = IntegerU
 
     End Enum
 

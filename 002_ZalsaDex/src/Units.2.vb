@@ -22,32 +22,32 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             ' Me.New() runs first so the units, AllowableTypes and default display units exist
             ' before the caller's settings are applied. Any SetDefault property used afterwards
             ' overrides those defaults.
             Me.New()
             ' Parent validation is switched on only when a tooltip is given. Passing Nothing for
-            ' _toolTip turns it off.
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
+            ' ToolTip turns it off.
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
             ' Only Sign.Signed gives a signed double input. Every other Sign value, ScientificU
             ' included, maps to DoubleU.
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public WriteOnly Property SetDefaultImperial As String
             Set
@@ -118,25 +118,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public WriteOnly Property SetDefaultImperial() As String
             Set
@@ -221,25 +221,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public WriteOnly Property SetDefaultImperial() As String
             Set
@@ -327,23 +327,23 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
             UIType = UITypes.CheckBox
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         ''' <summary>
         ''' Both display slots point at All because a flag has no separate imperial or metric form.
@@ -497,25 +497,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public WriteOnly Property SetDefaultImperial() As String
             Set
@@ -654,25 +654,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Optional Description As String = "", Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.New
@@ -795,25 +795,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public WriteOnly Property SetDefaultFeetMeters As Boolean
             Set
@@ -1033,25 +1033,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Optional Description As String = "", Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -1310,27 +1310,27 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
             ' The same sign rule as the double entries, but with integer inputs: Int for Signed,
             ' IntU for anything else.
-            UIType = If(_sign = Sign.Signed, UITypes.Int, UITypes.IntU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            UIType = If(Sign = Sign.Signed, UITypes.Int, UITypes.IntU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -1433,25 +1433,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Optional Description As String = "", Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -1614,25 +1614,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Class From
             Public Shared Function PoundInch(value As Double) As Moment
@@ -1728,25 +1728,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -1839,25 +1839,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Class From
             Public Shared Function PoundFootPerRadian(value As Double) As SpringConstRotational
@@ -1935,25 +1935,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2007,23 +2007,23 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
             UIType = UITypes.String
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Sub New()
             MyBase.new
@@ -2100,16 +2100,16 @@ Partial Public Class Units
         ''' Same setup as the other entries: units and defaults first, then the caller's settings,
         ''' then the sign rule for the input type.
         ''' </summary>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2144,12 +2144,12 @@ Partial Public Class Units
         ''' about 6.67E-6 per °F.
         ''' </summary>
         Public ReadOnly Property Celsius As New CommonUnit(Me, "1/°C", 1.0 * (5 / 9), "0.00E+00", "0.00E+00")
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
             ' Only Signed, UnSigned and ScientificU set UIType here. Any other Sign value leaves
             ' UIType as the base class left it.
             Select Case Sign
@@ -2162,9 +2162,9 @@ Partial Public Class Units
                 Case Sign.ScientificU
                     UIType = UITypes.ScientificU
             End Select
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2258,25 +2258,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2399,16 +2399,16 @@ Partial Public Class Units
                 Return ColorNorm
             End Get
         End Property
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Optional Description As String = "", Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Sub New()
             MyBase.New
@@ -2529,25 +2529,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2633,25 +2633,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2719,25 +2719,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public Sub New()
             MyBase.new
@@ -2785,25 +2785,25 @@ Partial Public Class Units
         ''' <summary>
         ''' Constructor for a measurement
         ''' </summary>
-        ''' <param name="_source">Item that creates this entry (Usually Me)</param>
-        ''' <param name="_Parameter">Variaable Name of Entry</param>
-        ''' <param name="_Description">Human Readable Description</param>
-        ''' <param name="_toolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
-        ''' <param name="_sign">Positive, negative, or either</param>
-        ''' <param name="memberName">Property name that created this entry</param>
-        ''' <remarks>memberName is automatically filled in for the property name that this is created under. If a
+        ''' <param name="parent">Item that creates this entry (Usually Me)</param>
+        ''' <param name="Symbol">Variaable Name of Entry</param>
+        ''' <param name="Description">Human Readable Description</param>
+        ''' <param name="ToolTip">ToolTip Description if I ever get around to putting a ToolTip</param>
+        ''' <param name="Sign">Positive, negative, or either</param>
+        ''' <param name="parameter">Property name that created this entry</param>
+        ''' <remarks>parameter is automatically filled in for the property name that this is created under. If a
         ''' procedure creates a <see cref="Measurement"/> member, (Scratchpad for example, then pass the procedure 
         ''' in the constructor.</remarks>
-        Sub New(_source As Object, _Parameter As String, _Description As String, Optional _toolTip As String = Nothing, Optional _sign As Sign = Sign.Signed, <CallerMemberName> Optional memberName As String = Nothing)
+        Sub New(parent As Object, Symbol As String, Description As String, Optional ToolTip As String = Nothing, Optional Sign As Sign = Sign.Signed, <CallerMemberName> Optional parameter As String = Nothing)
             Me.New()
-            ValidateParent = _toolTip IsNot Nothing
-            ParentUserInput = _source
-            SourceBase = memberName
-            Sign = _sign
-            UIType = If(_sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
-            [Parameter] = _Parameter
-            Description = _Description
-            ToolTip = _toolTip
+            ValidateParent = ToolTip IsNot Nothing
+            ParentUserInput = parent
+            SourceBase = parameter
+            Me.Sign = Sign
+            UIType = If(Sign = Sign.Signed, UITypes.Double, UITypes.DoubleU)
+            Me.Parameter = Symbol
+            Me.Description = Description
+            Me.ToolTip = ToolTip
         End Sub
         Public WriteOnly Property SetDefaultMetric() As String
             Set

@@ -18,6 +18,9 @@ Public Class UniversalParent
             SetParentProperties(Me)
         End Set
     End Property
+    Public Function GetParentRoot() As IParentRoot Implements IParent.GetParentRoot
+        Return FindParent(Of IParentRoot)(Me)
+    End Function
 End Class
 
 <Serializable()>
@@ -35,6 +38,9 @@ Public Class ParentCollection(Of T)
             SetParentProperties(Me)
         End Set
     End Property
+    Public Function GetParentRoot() As IParentRoot Implements IParent.GetParentRoot
+        Return FindParent(Of IParentRoot)(Me)
+    End Function
 
     Protected Overrides Sub InsertItem(index As Integer, item As T)
         If TypeOf item Is IParent Then

@@ -327,17 +327,17 @@ Public Module ValretroFileIO
     End Function
 
     Public Property ReadOrWrite As String
-    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As String, ByVal DefaultVal As String)
+    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As String, Optional ByVal DefaultVal As String = "")
         LineIOInternal(VarName, VarVal, DefaultVal)
     End Sub
-    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As Double, ByVal DefaultVal As Double)
+    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As Double, Optional ByVal DefaultVal As Double = 0)
         LineIOInternal(VarName, VarVal, DefaultVal)
     End Sub
-    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As Integer, ByVal DefaultVal As Integer)
+    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As Integer, Optional ByVal DefaultVal As Integer = 0)
         LineIOInternal(VarName, VarVal, DefaultVal)
     End Sub
 
-    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As Boolean, ByVal DefaultVal As Boolean)
+    Public Sub LineIO(ByVal VarName As String, ByRef VarVal As Boolean, Optional ByVal DefaultVal As Boolean = False)
         LineIOInternal(VarName, VarVal, DefaultVal)
     End Sub
 

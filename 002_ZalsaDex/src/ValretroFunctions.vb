@@ -786,11 +786,11 @@ Public Module ValretroFunctions
 	''' <summary>
 	''' This returns a scaled copy; the matrix itself is unchanged.
 	''' </summary>
-	Function MatrixColumnToList(Mat As DenseMatrix, ColNum As Integer, Fac As Double) As List(Of Double)
+	Function MatrixColumnToList(Mat As DenseMatrix, ColNum As Integer, Optional Fac As Double = 1) As List(Of Double)
 		Return Mat.Column(ColNum).Select(Function(item) item * Fac).ToList
 	End Function
 
-	Function MatrixRowToList(Mat As DenseMatrix, RowNum As Integer, Fac As Double) As List(Of Double)
+	Function MatrixRowToList(Mat As DenseMatrix, RowNum As Integer, Optional Fac As Double = 1) As List(Of Double)
 		Return Mat.Row(RowNum).Select(Function(item) item * Fac).ToList
 	End Function
 
@@ -1044,7 +1044,7 @@ Public Module ValretroFunctions
 	''' the value at the larger x of the bracketing pair is returned, e.g. 25 on {10..60}/{100..600}
 	''' gives 300.
 	''' </summary>
-	Public Function List_Lookup(ListLookup As List(Of Double), ListValues As List(Of Double), Lookup As Double, Extrapolate As Boolean, Optional InterpolateBetween As Boolean = True) As Double
+	Public Function List_Lookup(ListLookup As List(Of Double), ListValues As List(Of Double), Lookup As Double, Optional Extrapolate As Boolean = False, Optional InterpolateBetween As Boolean = True) As Double
 		'Given a ListLookup {10, 20, 30, 40, 50, 60} and a ListValues {100, 200, 300, 400, 500, 600}
 		'   this will return the value of the ListValues by interpolating the Lookup location
 		'   ex) List_Lookup(ListLookup, ListValues, 25, False, True) will give the value of 250 by interpolating 25 between 20 and 30
@@ -1443,14 +1443,14 @@ Public Module ValretroFunctions
 	''' <summary>
 	''' The returned vector is the input scaled to unit length, e.g. (3,4,0) gives (0.6,0.8,0).
 	''' </summary>
-	Public Function Direction_Vector(X As Double, Y As Double, Z As Double) As DenseVector
+	Public Function Direction_Vector(Optional Dx As Double = 0, Optional Dy As Double = 0, Optional Dz As Double = 0) As DenseVector
 		'Unit Direction Vector for Ellipse Eyeshot Entity
-		Dim Length_Vector As Double = (X ^ 2 + Y ^ 2 + Z ^ 2) ^ 0.5
+		Dim Length_Vector As Double = (Dx ^ 2 + Dy ^ 2 + Dz ^ 2) ^ 0.5
 		' A zero-length input divides by zero and gives NaN components.
 		Dim DirVector As New DenseVector(3)
-		DirVector(0) = X
-		DirVector(1) = Y
-		DirVector(2) = Z
+		DirVector(0) = Dx
+		DirVector(1) = Dy
+		DirVector(2) = Dz
 		Return DirVector.Divide(Length_Vector)
 	End Function
 

@@ -54,7 +54,7 @@ Public Class Vortex_BS4076
         K = 3.5
         Located_In_Town.Value = False
         Along_Factor = 1
-        Code_Vortex = NameOf(Code_Vortex_BS4076)
+        Code_Vortex = "Code_Vortex_BS4076"
         Header = "Vortex BS 4076"
     End Sub
 

@@ -1,3 +1,4 @@
+Imports MathNet.Numerics.LinearAlgebra.Double
 Partial Public Class Vortex_CICIND10
     Inherits VortexBase
     Implements IVortexStandard

@@ -236,6 +236,27 @@ Partial Public Class Vortex_CICIND10
         End Get
     End Property
 
+    ''' <summary>
+    ''' Ka/Ka_max of Fig C3.3.4: one row per Vr_table row (V/Vcr) and one column per Iv_table
+    ''' column. These values are not read off the chart. Each column is a smooth-flow peak at
+    ''' V/Vcr = 1 (width 0.1386) spread by wind speed turbulence of Iv, so the peak height
+    ''' follows Eqn 7.36 (1 - 3•Iv) for small Iv. They are to be checked against the chart.
+    ''' </summary>
+    Public Shared ReadOnly Property Kao_table As DenseMatrix
+        Get
+            Const B As Double = 0.1386
+            Dim Vr = Vr_table, Iv = Iv_table
+            Dim Kao As New DenseMatrix(Vr.RowCount, Iv.ColumnCount)
+            For i = 0 To Vr.RowCount - 1
+                For j = 0 To Iv.ColumnCount - 1
+                    Dim w2 As Double = B ^ 2 + 2 * (Iv(0, j) * Vr(i, 0)) ^ 2
+                    Kao(i, j) = B / Math.Sqrt(w2) * Math.Exp(-(Vr(i, 0) - 1) ^ 2 / w2)
+                Next
+            Next
+            Return Kao
+        End Get
+    End Property
+
 #End Region
 
 End Class

@@ -79,7 +79,7 @@ Public Class WPFNotificationsBase
     ''' <summary>
     ''' Keyed by property name; each list holds that property's errors and warnings.
     ''' </summary>
-    Protected ReadOnly Property PropertyCustomErrors As Dictionary(Of String, List(Of CustomErrorType)) = New Dictionary(Of String, List(Of CustomErrorType))
+    Protected ReadOnly Property PropertyCustomErrors As Dictionary(Of String, List(Of CustomErrorType)) = New Dictionary(Of String, List(Of CustomErrorType)) Implements IValidation.PropertyCustomErrors
 
     Public ReadOnly Property MeasurementsList As List(Of IEntry) = New List(Of IEntry) Implements IValidation.MeasurementsList
 
@@ -94,7 +94,7 @@ Public Class WPFNotificationsBase
     ''' <summary>
     ''' Gets a value that indicates whether the entity has validation errors.
     ''' </summary>
-    Public ReadOnly Property HasErrors As Boolean Implements INotifyDataErrorInfo.HasErrors
+    Public ReadOnly Property HasErrors As Boolean Implements INotifyDataErrorInfo.HasErrors, IValidation.HasErrors
         Get
             ' True as soon as any property key is present or any measurement is registered; the
             ' contents of the error lists are not inspected, and ClearErrors and
@@ -103,7 +103,7 @@ Public Class WPFNotificationsBase
         End Get
     End Property
 
-    Public ReadOnly Property HasErrorType(severity As Severity) As Boolean
+    Public ReadOnly Property HasErrorType(severity As Severity) As Boolean Implements IValidation.HasErrorType
         Get
             Return PropertyCustomErrors.ToList.Any(Function(keyValuePair) keyValuePair.Value.Any(Function(customErrorType) customErrorType.Severity = severity)) OrElse MeasurementsList.Any(Function(measurement) measurement(severity))
         End Get
@@ -685,6 +685,9 @@ Public Class WPFNotificationsBase
             Parents.SetParentProperties(Me)
         End Set
     End Property
+    Public Function GetParentRoot() As IParentRoot Implements IParent.GetParentRoot
+        Return FindParent(Of IParentRoot)(Me)
+    End Function
 
     Private ReadOnly Property IsParentEnumerable As Boolean
         Get

@@ -51,7 +51,7 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
 
 
 #Region "PropertyCustomErrorMessages"
-    Protected ReadOnly Property PropertyCustomErrors As New Dictionary(Of String, List(Of CustomErrorType))
+    Protected ReadOnly Property PropertyCustomErrors As New Dictionary(Of String, List(Of CustomErrorType)) Implements IValidation.PropertyCustomErrors
     Public ReadOnly Property MeasurementsList As New List(Of IEntry) Implements IValidation.MeasurementsList
 
     Public Overridable Function ErrorColor() As System.Windows.Media.Brush Implements IValidation.ErrorColor
@@ -63,7 +63,7 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
 #Region "INotifyDataErrorInfo"
     Public Event ErrorsChanged As EventHandler(Of System.ComponentModel.DataErrorsChangedEventArgs) Implements System.ComponentModel.INotifyDataErrorInfo.ErrorsChanged
 
-    Public ReadOnly Property HasErrors() As Boolean Implements System.ComponentModel.INotifyDataErrorInfo.HasErrors
+    Public ReadOnly Property HasErrors() As Boolean Implements System.ComponentModel.INotifyDataErrorInfo.HasErrors, IValidation.HasErrors
         Get
             ' Every item must implement INotifyDataErrorInfo or the Cast throws. A non-empty
             ' MeasurementsList by itself makes this True.
@@ -71,7 +71,7 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
                 OrElse MeasurementsList.HasItems
         End Get
     End Property
-    Public ReadOnly Property HasErrorType(severity As Severity) As Boolean
+    Public ReadOnly Property HasErrorType(severity As Severity) As Boolean Implements IValidation.HasErrorType
         Get
             Return PropertyCustomErrors.Any(Function(keyValuePair) keyValuePair.Value.Any _
                 (Function(customErrorType) customErrorType.Severity = severity)) OrElse
@@ -446,6 +446,9 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
             SetParentProperties(Me)
         End Set
     End Property
+    Public Function GetParentRoot() As IParentRoot Implements IParent.GetParentRoot
+        Return FindParent(Of IParentRoot)(Me)
+    End Function
 
     Protected Overrides Sub InsertItem(index As Integer, item As T)
         ' Every item must implement IParent or this cast throws. The parent is set before

@@ -55,7 +55,7 @@ Public Class ErrorCollectionConverter
             ' Create a list to store error messages
             Dim errorMessages = New List(Of String)()
 
-            For Each err In Errors
+            For Each err As ValidationError In Errors
                 Dim CustomError = CType(err.ErrorContent, CustomErrorType)
                 ' Each entry begins with a new line, so the first message already sits below the
                 ' "Issues:" heading.
@@ -96,7 +96,7 @@ Public Class ErrorColorCollectionConverter
             ' 99 is the starting minimum, so an empty collection passes 99, cast to Severity, to
             ' BorderColor.
             Dim LevelMax As Integer = 99
-            For Each err In Errors
+            For Each err As ValidationError In Errors
                 Dim CustomError = CType(err.ErrorContent, CustomErrorType)
                 If CustomError.Severity < LevelMax Then
                     LevelMax = CustomError.Severity
@@ -128,7 +128,7 @@ Public Class ErrorBackgroundOverrideConverter
             End If
             Dim Errors = CType(value, ReadOnlyObservableCollection(Of ValidationError))
             Dim LevelMax As Integer = 99
-            For Each err In Errors
+            For Each err As ValidationError In Errors
                 Dim CustomError = CType(err.ErrorContent, CustomErrorType)
                 If CustomError.Severity < LevelMax Then
                     LevelMax = CustomError.Severity
@@ -158,7 +158,7 @@ Public Class ErrorBackgroundColorConverter
                 Return CustomErrorType.BackGroundColor(Severity.Error)
             End If
             Dim LevelMax As Integer = 99
-            For Each err In Errors
+            For Each err As ValidationError In Errors
                 Dim CustomError = CType(err.ErrorContent, CustomErrorType)
                 If CustomError.Severity < LevelMax Then
                     LevelMax = CustomError.Severity

@@ -1368,7 +1368,7 @@ Public Class Wind_Euro
         If Not Orography.HasItems Then AddError("CoValues", $"No Orography Values Entered", Header)
         GetErrors(Orography, "CoValues", Header, True)
 
-        RaisePropertyChangedAll(Me)
+        IEntryHelper.RaisePropertyChangedAll(Me)
 
         DisableValidation = False
     End Sub

@@ -163,7 +163,7 @@ Public Class ClsWind_Manual_Collection
                     'Elev-Press
                     Dim ElevsList As New List(Of Double)
                     Dim WindList As New List(Of Double)
-                    For Each item In Me
+                    For Each item As ClsWind_Manual In Me
                         ElevsList.Add(item.Elevation)
                         WindList.Add(item.Pressure)
                     Next
@@ -270,7 +270,7 @@ Public Class ClsWind_Manual_Collection
 
         Dim ElevsList As New List(Of Double)
         Dim WindList As New List(Of Double)
-        For Each item In Me
+        For Each item As ClsWind_Manual In Me
             ElevsList.Add(item.Elevation)
             WindList.Add(item.Pressure)
         Next

@@ -22,7 +22,7 @@ Partial Public Class Application
         ' any later ones are ignored.
         For Each i In e.Args
             If i.ToLower.EndsWith(".lug") OrElse i.ToLower.EndsWith(".lft") Then
-                FileMgmt.CurrentFileName = i
+                ZalsaDex.FileMgmt.CurrentFileName = i
                 Exit For
             End If
         Next
@@ -73,7 +73,7 @@ Partial Public Class Application
 
     End Sub
 
-    Private Sub App_DispatcherUnhandledException(sender As Object, e As DispatcherUnhandledExceptionEventArgs) Handles Me.DispatcherUnhandledException
+    Private Sub App_DispatcherUnhandledException(sender As Object, e As DispatcherUnhandledExceptionEventArgs)
         WPFError.ShowMessage(e.Exception)
         ValretroLog.ValretroLogStop()
         ' Marking the exception handled keeps the application running after the message is shown,

@@ -121,7 +121,7 @@ Public Class ClsAttachCylinder
     End Property
 
     Private Function Lug() As LugBase
-        Return GetParent(Of LugBase)()
+        Return Me.GetParent(Of LugBase)()
     End Function
 
     Public ReadOnly Property ErrorLugFitOnRepadLength As String
@@ -130,7 +130,7 @@ Public Class ClsAttachCylinder
             If Parent IsNot Nothing Then
                 ' Only a ClsConfig_CylTran parent gets a detailed message. Other parent types
                 ' return an empty string, and no parent returns the generic text.
-                If GetParent(Of ILugBase)?.GetType = GetType(ClsConfig_CylTran) Then
+                If Me.GetParent(Of ILugBase)?.GetType = GetType(ClsConfig_CylTran) Then
                     Results = $"The Stiffener Width (Ws) ({Lug.Ws.DisplayValueFormatted}) is too large to fit on the Repad Length ({Rl.DisplayValueFormatted}). Resolve by one or more of the following:  1) Increase Repad Length ({Lug.Rl}), 2) Decrease stiffener width ({Lug.Ws})."
                 Else
                     Results = ""
@@ -153,7 +153,7 @@ Public Class ClsAttachCylinder
         Get
             Dim Results As String
             If Parent IsNot Nothing Then
-                If GetParent(Of ILugBase)?.GetType = GetType(ClsConfig_CylTran) Then
+                If Me.GetParent(Of ILugBase)?.GetType = GetType(ClsConfig_CylTran) Then
                     Results = $"The Lug Length ({Lug.W1}+2•{Lug.Ts}+2•{Lug.Twa} = ({PublicUnits.Unit.Length.In_mm.SendStrToForm(Lug.WidthAcrossCylAxis, True)}) is too long to fit on the Repad Width ({Rw.DisplayValueFormatted}). Resolve by one or more of the following:  1) Increase Repad Width ({Lug.Rw}), 2) Decrease lug width ({Lug.W1}), 3) Decrease Stiffener Thickness if applicable ({Lug.Ts}), 4) Decrease weld size ({Lug.Twa})."
                 Else
                     Results = ""

@@ -107,7 +107,7 @@ Public Class ClsConfig_CylTran : Inherits LugBase
 
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
-            Return UIEntries_Builder(True)
+            Return UIEntries_Builder(True, False, False, False, True, False, True)
         End Get
     End Property
 

@@ -13,8 +13,7 @@ Public Class ClsConfig_IBeamEnd
 
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
-            Return UIEntries_Builder(DimD1:=False, DimD2:=True, DimD3:=False, DimHl:=True, DimHs:=True,
-                              ShowPartialStiffener:=False, ShowTeePlate:=False)
+            Return UIEntries_Builder(False, True, False, True, True, False, False)
         End Get
     End Property
 

@@ -27,8 +27,7 @@ Public Class ClsConfig_IBeamPar
     '   ========================================
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
-            Return UIEntries_Builder(DimD1:=True, DimD2:=False, DimD3:=False, DimHl:=False, DimHs:=True,
-                              ShowPartialStiffener:=False, ShowTeePlate:=False)
+            Return UIEntries_Builder(True, False, False, False, True, False, False)
         End Get
     End Property
 

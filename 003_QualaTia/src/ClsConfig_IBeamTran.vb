@@ -102,13 +102,10 @@ Public Class ClsConfig_IBeamTran : Inherits LugBase
         Stiffeners.FileIO(prefix)
     End Sub
 
-    Public Overrides Property Lunbraced As Units.Length
+    Public Overrides ReadOnly Property Lunbraced As Units.Length
         Get
             Return CType(LunbracedBacking1.CopyTo(Me), Units.Length)
         End Get
-        Set(value As Units.Length)
-            LunbracedBacking1.SetValue(value)
-        End Set
     End Property
 
     Public Overrides Function Entities(ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByVal rX As Double, ByVal rY As Double, ByVal rZ As Double, ByVal Rotation_Angle As Double, ByVal Rotation_Vector As Vector3D, ByVal Rotation_Pt As Point3D, ByVal LugShiftRotate As ClsEntityTransformation, ByVal Chg_vpLug As ClsEntityChange_Collection, ByVal TextSize As Double, ByVal IsLiftSys As Boolean, Optional ShowDimensions As Boolean = True) As EntityList

@@ -44,13 +44,10 @@ Public Class ClsConfig_PltPer : Inherits LugBase
         DisableValidation = False
     End Sub
 
-    Public Overrides Property Lunbraced As Units.Length
+    Public Overrides ReadOnly Property Lunbraced As Units.Length
         Get
             Return CType(LunbracedBacking1.CopyTo(Me), Units.Length)
         End Get
-        Set(value As Units.Length)
-            LunbracedBacking1.SetValue(value)
-        End Set
     End Property
 
     Public Overrides Sub Validate()
@@ -83,9 +80,9 @@ Public Class ClsConfig_PltPer : Inherits LugBase
                 ' -L2 and Z = -Ws/2. It then traces L1 in -Y and Ws in Z. For example, W1 = 4, W2
                 ' = 0.5 and Ts = 0.25 give X = -2.75.
                 entLine.Add(CenterPoint, X:=-W1.Inches / 2 - W2.Inches - Ts.Inches, Y:=-L2.Inches, Z:=-Ws.Inches / 2)
-                entLine.AddRelativeToLast(dx:=0.0, dy:=-L1.Inches, dz:=0.0)
-                entLine.AddRelativeToLast(dx:=0.0, dy:=0.0, dz:=Ws.Inches)
-                entLine.AddRelativeToLast(dx:=0.0, dy:=L1.Inches, dz:=0.0)
+                entLine.AddRelativeToLast(0.0, -L1.Inches, 0.0)
+                entLine.AddRelativeToLast(0.0, 0.0, Ws.Inches)
+                entLine.AddRelativeToLast(0.0, L1.Inches, 0.0)
                 Return entLine.ListICurve
             Else
                 Return Nothing

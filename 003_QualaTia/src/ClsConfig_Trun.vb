@@ -48,6 +48,7 @@ Public Class ClsConfig_Trun
         End Get
     End Property
 
+    Private _Hl As ZalsaDex.Units.Length
     ''' <summary>See Base class for comments.</summary>
     Public Overrides Property Hl() As ZalsaDex.Units.Length
         Set(ByVal Length As ZalsaDex.Units.Length)

@@ -4,7 +4,7 @@ Imports ZalsaDex.PublicConst
 
 <Serializable>
 Public Class ClsCrane
-    Inherits Parent
+    Inherits UniversalParent
 
     Public Property IsSpreaderBeam As Boolean
     Public Property VerticalDist As New Length(Me, Html.Subscript("H", "crane"), "Height of crane above Lift points") With {.SetDefaultFeetMeters = True}

@@ -10,6 +10,8 @@ Imports System.Math
 ''' </summary>
 <Serializable()> Public Class ClsKeeperStress
 Inherits ClsStressCheckBase
+    Private Const DescriptionLong As String = "Keeper Plate Bending Stress"
+    Private Const DescriptionShort As String = "Keeper Plate Bending"
     Public Sub New(_Lug As ILugBase, _Load As ClsPtLoad, WorstCaseCol AS ClsWorstCase_Collection)
         TitleBase = DescriptionLong
         Lug = _Lug

@@ -253,7 +253,7 @@ Imports ZalsaDex.Templates
 #Region "Generate Output"
     Public Overloads ReadOnly Property Help(Optional ByVal TOCLevel As Integer = Nothing, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return Me.SelectedLift(0, HorizontalAlignment.Center)
+            Return Me.SelectedLift.Help(0, HorizontalAlignment.Center)
         End Get
     End Property
     Public Sub DisplayHelp()
@@ -543,11 +543,11 @@ Imports ZalsaDex.Templates
         Try
             If ValretroFileIO.ReadOrWrite <> "WRITE" Then
                 FileNum = FreeFile()
-                FileOpen(FileNum, FileMgmt.CurrentFileName, OpenMode.Input, OpenAccess.Read)
+                FileOpen(FileNum, ZalsaDex.FileMgmt.CurrentFileName, OpenMode.Input, OpenAccess.Read)
                 Seek(FileNum, 1)
                 Dim BuildDate As String = ""
-                Input(FileNum, Version)
-                Input(FileNum, BuildDate)
+                FileSystem.Input(FileNum, Version)
+                FileSystem.Input(FileNum, BuildDate)
 
                 Version = Trim(UCase(Version))
                 If Not Version.Contains("VERSION") Or BuildDate >= "1.0.0.0" Then
@@ -568,7 +568,7 @@ Imports ZalsaDex.Templates
 
             ' The list update runs before ReadFile.
             FileIOUpdater.LiftListUpdate()
-            ValretroFileIO.ReadFile(FileMgmt.CurrentFileName, True)
+            ValretroFileIO.ReadFile(ZalsaDex.FileMgmt.CurrentFileName, True)
         End If
 
         Try
@@ -593,7 +593,7 @@ Imports ZalsaDex.Templates
                 If CheckOut IsNot Nothing And ValretroFileIO.ReadOrWrite = "WRITE" Then CheckOut.FileIO(Loc)
             End If
             TreeViewModel.FileIO()
-            If ValretroFileIO.ReadOrWrite = "WRITE" Then ValretroFileIO.FileIOWriter(FileMgmt.CurrentFileName)
+            If ValretroFileIO.ReadOrWrite = "WRITE" Then ValretroFileIO.FileIOWriter(ZalsaDex.FileMgmt.CurrentFileName)
 
             ' Rebuilds the selected lift's geometry from the values just read or written.
             Create_LiftSys()
@@ -655,7 +655,7 @@ Imports ZalsaDex.Templates
         Dim Out As New ClsOutput_Collection
         Dim Angle As String = If(IsRotatingSystem(), $"_{Rotation_Angle}", "")
         Dim FileNameStaad As String
-        FileNameStaad = FileMgmt.CurrentFileName
+        FileNameStaad = ZalsaDex.FileMgmt.CurrentFileName
         If FileNameStaad = "" Then FileNameStaad = "Temp.lug"
         ' Drops the last four characters as the extension. Example: "Job.lft" at 30° on a stack
         ' lift becomes "Job_30_STAADPRO.std". A blank name gives "Temp_STAADPRO.std".

@@ -12,6 +12,8 @@ Imports ZalsaDex.Html
 ''' </summary>
 <Serializable()> Public Class ClsLocalStressNone
 Inherits ClsStressCheckBase
+    Private Const DescriptionLong As String = "Local Stress Not Checked"
+    Private Const DescriptionShort As String = "Local Stress"
     Public Sub New(_Lug As ILugBase, _Load As ClsPtLoad, WorstCaseCol As ClsWorstCase_Collection)
         TitleBase = DescriptionLong
         Lug = _Lug

@@ -11,7 +11,7 @@ Imports ZalsaDex.Units
 <Serializable>
 Public Class ClsLugSectionProperties
   Inherits ClsStressCheckBase
-  Public ReadOnly Property DistFromHole As New Length(Me, "Dist", "Distance From Hole", PN:="DistFromHole")
+  Public ReadOnly Property DistFromHole As New Length(Me, "Dist", "Distance From Hole", parameter:="DistFromHole")
   Public Sub New()
     ' Rectangles is built on first call, not here.
     _Rectangles = Nothing
@@ -74,7 +74,7 @@ Public Class ClsLugSectionProperties
       If Lug.IsCheek AndAlso DistFromHole.Inches <= Lug.CheekPlate.Dc.Inches / 2 Then
         Width = 2 * ((Lug.CheekPlate.Dc.Inches / 2) ^ 2 - DistFromHole.Inches ^ 2) ^ 0.5
       End If
-      Return New Length(Me, Html.Subscript("W", "cheek"), "Width of Cheek Plate", PN:="WidthCheek") With {.SetDefaultValue = Length.From.Inches(Width)}
+      Return New Length(Me, Html.Subscript("W", "cheek"), "Width of Cheek Plate", parameter:="WidthCheek") With {.SetDefaultValue = Length.From.Inches(Width)}
     End Get
   End Property
   Public WidthHoleOverride As Length
@@ -87,7 +87,7 @@ Public Class ClsLugSectionProperties
       If DistFromHole.Inches <= Dh.Inches / 2 Then
         Width = If(IsEqual(Dh.Inches / 2, DistFromHole.Inches, 0.01), 0, 2 * ((Dh.Inches / 2) ^ 2 - DistFromHole.Inches ^ 2) ^ 0.5)
       End If
-      Return New Length(Me, Html.Subscript("W", "hole"), "Width of Hole", PN:="WidthHole") With {.SetDefaultValue = Length.From.Inches(Width)}
+      Return New Length(Me, Html.Subscript("W", "hole"), "Width of Hole", parameter:="WidthHole") With {.SetDefaultValue = Length.From.Inches(Width)}
     End Get
   End Property
   Private _SingleRectangle As ClsRectangle
@@ -107,7 +107,7 @@ Public Class ClsLugSectionProperties
       ' list. The Case order decides which length wins for a listed lug that is also stiffened.
       Dim UseLb_Eqn As Boolean = True '3-26, 3-29, 3-31, 3-32
       If _Lb Is Nothing Then
-        _Lb = New Length(Me, Html.Subscript("L", "b"), "Unbraced Length", PN:="Lb")
+        _Lb = New Length(Me, Html.Subscript("L", "b"), "Unbraced Length", parameter:="Lb")
         Select Case True
           Case UseLb_Eqn = (Lug.Id.[In]({"Lug_Cylinder_Vertical", "Lug_IBeam_Lapped", "Lug_IBeam_End", "Lug_Channel_Web", "Lug_Channel_End", "Lug_Plate_Perpendicular"}))
             _Lb.Description = $"Unbraced Length: {Hl}"
@@ -156,7 +156,7 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Fbs_Allow_Rectangle As Stress
     Get
       If _Fbs_Allow_Rectangle Is Nothing Then
-        Dim New_Fbs_Allow As New Stress(Me, Html.Subscript("F", "bs"), "", PN:="Fbs_Allow_Rectangle")
+        Dim New_Fbs_Allow As New Stress(Me, Html.Subscript("F", "bs"), "", parameter:="Fbs_Allow_Rectangle")
         Select Case True
           ' The bands are tested on Places3 values with the same tests as EqnValue, so the
           ' reported equation number names the branch used here. Change both together.
@@ -190,7 +190,7 @@ Public Class ClsLugSectionProperties
     Get
       If _Eqn3_20 Is Nothing Then
         ' These are report rows only and hold no value.
-        _Eqn3_20 = New Dimensionless(Me, "E:3-20", $"Equation 3-20: {Ratio} ≤ {LimitLwr}       | {Fbs_Allow} = 1.25•{Fyld}/{Nd}", PN:="Eqn3_20")
+        _Eqn3_20 = New Dimensionless(Me, "E:3-20", $"Equation 3-20: {Ratio} ≤ {LimitLwr}       | {Fbs_Allow} = 1.25•{Fyld}/{Nd}", parameter:="Eqn3_20")
       End If
       Return _Eqn3_20
     End Get
@@ -199,7 +199,7 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Eqn3_22 As Dimensionless
     Get
       If _Eqn3_22 Is Nothing Then
-        _Eqn3_22 = New Dimensionless(Me, "E:3-22", $"Equation 3-22: {LimitLwr} < {Ratio} ≤ {LimitUpr} | {Fbs_Allow} = {IShape.Cltb}•{Cb}•[1.52-0.274•{Ratio}•{Fyld}/{E}]•{Fyld}/{Nd} ≤ 1.25•{Fyld}/{Nd}", PN:="Eqn3_22")
+        _Eqn3_22 = New Dimensionless(Me, "E:3-22", $"Equation 3-22: {LimitLwr} < {Ratio} ≤ {LimitUpr} | {Fbs_Allow} = {IShape.Cltb}•{Cb}•[1.52-0.274•{Ratio}•{Fyld}/{E}]•{Fyld}/{Nd} ≤ 1.25•{Fyld}/{Nd}", parameter:="Eqn3_22")
       End If
       Return _Eqn3_22
     End Get
@@ -208,7 +208,7 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Eqn3_24 As Dimensionless
     Get
       If _Eqn3_24 Is Nothing Then
-        _Eqn3_24 = New Dimensionless(Me, "E:3-24", $"Equation 3-24: {Ratio} > {LimitUpr}       | {Fbs_Allow} = {IShape.Cltb}•1.9•{E}•{Cb}/({Nd}•{Ratio}) ≤ 1.25•{Fyld}/{Nd}", PN:="Eqn3_24")
+        _Eqn3_24 = New Dimensionless(Me, "E:3-24", $"Equation 3-24: {Ratio} > {LimitUpr}       | {Fbs_Allow} = {IShape.Cltb}•1.9•{E}•{Cb}/({Nd}•{Ratio}) ≤ 1.25•{Fyld}/{Nd}", parameter:="Eqn3_24")
       End If
       Return _Eqn3_24
     End Get
@@ -216,42 +216,42 @@ Public Class ClsLugSectionProperties
   Private _Area As Area
   Public ReadOnly Property Area As Area
     Get
-      If _Area Is Nothing Then _Area = New Area(Me, "A", "Area", PN:="Area") With {.SetDefaultValue = Area.From.SquareInches(Rectangles.Comb_Area), .SetDefaultInchCmPrecise = True}
+      If _Area Is Nothing Then _Area = New Area(Me, "A", "Area", parameter:="Area") With {.SetDefaultValue = Area.From.SquareInches(Rectangles.Comb_Area), .SetDefaultInchCmPrecise = True}
       Return _Area
     End Get
   End Property
   Private _Istrong As MomOfInertia
   Public ReadOnly Property Istrong As MomOfInertia
     Get
-      If _Istrong Is Nothing Then _Istrong = New MomOfInertia(Me, Html.Subscript("I", "s"), "Moment of Inertia Strong Axis", PN:="Istrong") With {.SetDefaultValue = MomOfInertia.From.InchesToFourth(Rectangles.Comb_Ix), .SetDefaultInCmPrecise = True}
+      If _Istrong Is Nothing Then _Istrong = New MomOfInertia(Me, Html.Subscript("I", "s"), "Moment of Inertia Strong Axis", parameter:="Istrong") With {.SetDefaultValue = MomOfInertia.From.InchesToFourth(Rectangles.Comb_Ix), .SetDefaultInCmPrecise = True}
       Return _Istrong
     End Get
   End Property
   Private _Sstrong As Volume
   Public ReadOnly Property Sstrong As Volume
     Get
-      If _Sstrong Is Nothing Then _Sstrong = New Volume(Me, Html.Subscript("S", "s"), "Section Modulus Strong Axis", PN:="Sstrong") With {.SetDefaultValue = Volume.From.CubicInches(Rectangles.Comb_Sx)}
+      If _Sstrong Is Nothing Then _Sstrong = New Volume(Me, Html.Subscript("S", "s"), "Section Modulus Strong Axis", parameter:="Sstrong") With {.SetDefaultValue = Volume.From.CubicInches(Rectangles.Comb_Sx)}
       Return _Sstrong
     End Get
   End Property
   Private _Iweak As MomOfInertia
   Public ReadOnly Property Iweak As MomOfInertia
     Get
-      If _Iweak Is Nothing Then _Iweak = New MomOfInertia(Me, Html.Subscript("I", "w"), "Moment of Inertia Weak Axis", PN:="Iweak") With {.SetDefaultValue = MomOfInertia.From.InchesToFourth(Rectangles.Comb_Iy), .SetDefaultInCmPrecise = True}
+      If _Iweak Is Nothing Then _Iweak = New MomOfInertia(Me, Html.Subscript("I", "w"), "Moment of Inertia Weak Axis", parameter:="Iweak") With {.SetDefaultValue = MomOfInertia.From.InchesToFourth(Rectangles.Comb_Iy), .SetDefaultInCmPrecise = True}
       Return _Iweak
     End Get
   End Property
   Private _Sweak As Volume
   Public ReadOnly Property Sweak As Volume
     Get
-      If _Sweak Is Nothing Then _Sweak = New Volume(Me, Html.Subscript("S", "w"), "Section Modulus Weak Axis", PN:="Sweak") With {.SetDefaultValue = Volume.From.CubicInches(Rectangles.Comb_Sy)}
+      If _Sweak Is Nothing Then _Sweak = New Volume(Me, Html.Subscript("S", "w"), "Section Modulus Weak Axis", parameter:="Sweak") With {.SetDefaultValue = Volume.From.CubicInches(Rectangles.Comb_Sy)}
       Return _Sweak
     End Get
   End Property
   Private _Rmin As Length
   Public ReadOnly Property Rmin As Length
     Get
-      If _Rmin Is Nothing Then _Rmin = New Length(Me, Html.Subscript("R", "min"), "Radius of Gyration", PN:="Rmin") With {.SetDefaultValue = Length.From.Inches(Rectangles.Comb_rmin)}
+      If _Rmin Is Nothing Then _Rmin = New Length(Me, Html.Subscript("R", "min"), "Radius of Gyration", parameter:="Rmin") With {.SetDefaultValue = Length.From.Inches(Rectangles.Comb_rmin)}
       Return _Rmin
     End Get
   End Property
@@ -259,20 +259,20 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Dxc As Length
     Get
       ' The centroid offset is kept as a magnitude, so its sign does not reach Ms or Mt.
-      If _Dxc Is Nothing Then _Dxc = New Length(Me, Html.Subscript("D", "cs"), "Centroid Offset Strong Dir", PN:="Dxc") With {.SetDefaultValue = Length.From.Inches(Abs(Rectangles.Comb_Yc))}
+      If _Dxc Is Nothing Then _Dxc = New Length(Me, Html.Subscript("D", "cs"), "Centroid Offset Strong Dir", parameter:="Dxc") With {.SetDefaultValue = Length.From.Inches(Abs(Rectangles.Comb_Yc))}
       Return _Dxc
     End Get
   End Property
   ''' <summary>
   ''' Follows IsIBeamSection unless it is set.
   ''' </summary>
-  Public ReadOnly Property IsStiffener As New ZalsaDex.Units.Boolean(Me, "Stif", "Stiffeners in this Region", PN:="IsStiffener") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) x.IsIBeamSection}
+  Public ReadOnly Property IsStiffener As New ZalsaDex.Units.Boolean(Me, "Stif", "Stiffeners in this Region", parameter:="IsStiffener") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) x.IsIBeamSection}
   Private _D As Length
   Public ReadOnly Property D As Length
     Get
       ' D and Thk are 0 for I-beam sections. Ratio and the limits are left empty there, so no
       ' division by Thk happens.
-      If _D Is Nothing Then _D = New Length(Me, "d", $"Depth of Section: {WidthLeft}+{WidthRight}", PN:="D") With {.SetDefaultValue = Length.From.Inches(If(IsIBeamSection, 0, WidthLeft.Inches + WidthRight.Inches))}
+      If _D Is Nothing Then _D = New Length(Me, "d", $"Depth of Section: {WidthLeft}+{WidthRight}", parameter:="D") With {.SetDefaultValue = Length.From.Inches(If(IsIBeamSection, 0, WidthLeft.Inches + WidthRight.Inches))}
       Return _D
     End Get
   End Property
@@ -303,7 +303,7 @@ Public Class ClsLugSectionProperties
         If IsIBeamSection Then
           _Ratio = New Dimensionless
         Else
-          _Ratio = New Dimensionless(Me, "λ", $"Ratio: {Lunbraced}•{D}/{Thk}{Html.Superscript("", "2")} {Eqn3_21}", PN:="Ratio") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) x.Lunbraced.Inches * x.D.Inches / x.Thk.Inches ^ 2, .SetDefaultPlaces1 = True}
+          _Ratio = New Dimensionless(Me, "λ", $"Ratio: {Lunbraced}•{D}/{Thk}{Html.Superscript("", "2")} {Eqn3_21}", parameter:="Ratio") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) x.Lunbraced.Inches * x.D.Inches / x.Thk.Inches ^ 2, .SetDefaultPlaces1 = True}
         End If
       End If
       Return _Ratio
@@ -318,7 +318,7 @@ Public Class ClsLugSectionProperties
         Else
           ' E and Fyld are both read in PSI, so the limit does not depend on the units. Example:
           ' 0.08•29000/36 = 64.4.
-          _LimitLwr = New Dimensionless(Me, Html.Subscript("λ", "lwr"), $"Ratio Lower Limit: 0.08•{E}/{Fyld} {Eqn3_21}", PN:="LimitLwr") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) 0.08 * x.E.PSI / x.Fyld.PSI, .SetDefaultPlaces1 = True}
+          _LimitLwr = New Dimensionless(Me, Html.Subscript("λ", "lwr"), $"Ratio Lower Limit: 0.08•{E}/{Fyld} {Eqn3_21}", parameter:="LimitLwr") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) 0.08 * x.E.PSI / x.Fyld.PSI, .SetDefaultPlaces1 = True}
         End If
       End If
       Return _LimitLwr
@@ -331,7 +331,7 @@ Public Class ClsLugSectionProperties
         If IsIBeamSection Then
           _LimitUpr = New Dimensionless
         Else
-          _LimitUpr = New Dimensionless(Me, Html.Subscript("λ", "upr"), $"Ratio Upper Limit: 1.9•{E}/{Fyld} {Eqn3_21}", PN:="LimitUpr") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) 1.9 * x.E.PSI / x.Fyld.PSI, .SetDefaultPlaces1 = True}
+          _LimitUpr = New Dimensionless(Me, Html.Subscript("λ", "upr"), $"Ratio Upper Limit: 1.9•{E}/{Fyld} {Eqn3_21}", parameter:="LimitUpr") With {.BaseOverrideGet = Function(x As ClsLugSectionProperties) 1.9 * x.E.PSI / x.Fyld.PSI, .SetDefaultPlaces1 = True}
         End If
       End If
       Return _LimitUpr
@@ -418,7 +418,7 @@ Public Class ClsLugSectionProperties
         Else
           ' The sign is kept here. Example: Fs = 2, a distance of 5, Fa = 10 and Dxc = 0.3 give
           ' -10 + 3 = -7 kip-in. Fbs uses the absolute value.
-          _Ms = New Moment(Me, Html.Subscript("M", "s"), $"Strong Moment: -{Fs}•{DistFromHole}+{Fa}•{Dxc}", PN:="Ms") With {.SetDefaultValue = Moment.From.KipInch(-Fs.Kips * DistFromHole.Inches + Fa.Kips * Dxc.Inches), .SetDefaultKipIn_KNcm = True}
+          _Ms = New Moment(Me, Html.Subscript("M", "s"), $"Strong Moment: -{Fs}•{DistFromHole}+{Fa}•{Dxc}", parameter:="Ms") With {.SetDefaultValue = Moment.From.KipInch(-Fs.Kips * DistFromHole.Inches + Fa.Kips * Dxc.Inches), .SetDefaultKipIn_KNcm = True}
         End If
       End If
       Return _Ms
@@ -432,7 +432,7 @@ Public Class ClsLugSectionProperties
           _Mw = New Moment
         Else
           ' For lap type lugs the axial load acts half a plate thickness off the weak axis.
-          _Mw = New Moment(Me, Html.Subscript("M", "w"), $"Weak Moment: {Fw}•{DistFromHole}{If(Lug.IsLapTypeLug, $"-{Fa}•{Thk}/2", "")}", PN:="Mw") With {.SetDefaultValue = Moment.From.KipInch(Fw.Kips * DistFromHole.Inches - If(Lug.IsLapTypeLug, Fa.Kips * Thk.Inches / 2, 0)), .SetDefaultKipIn_KNcm = True}
+          _Mw = New Moment(Me, Html.Subscript("M", "w"), $"Weak Moment: {Fw}•{DistFromHole}{If(Lug.IsLapTypeLug, $"-{Fa}•{Thk}/2", "")}", parameter:="Mw") With {.SetDefaultValue = Moment.From.KipInch(Fw.Kips * DistFromHole.Inches - If(Lug.IsLapTypeLug, Fa.Kips * Thk.Inches / 2, 0)), .SetDefaultKipIn_KNcm = True}
         End If
       End If
       Return _Mw
@@ -445,7 +445,7 @@ Public Class ClsLugSectionProperties
         If Lug Is Nothing Then
           _Mt = New Moment
         Else
-          _Mt = New Moment(Me, Html.Subscript("M", "t"), $"Torsion Moment: {If(Lug.IsLapTypeLug, $"{Fs}•{Thk}/2-{Fw}•{Dxc}", $"{Fw}•{Dxc}")}", PN:="Mt") With {.SetDefaultValue = Moment.From.KipInch(If(Lug.IsLapTypeLug, Fs.Kips * Thk.Inches / 2 - Fw.Kips * Dxc.Inches, Fw.Kips * Dxc.Inches)), .SetDefaultKipIn_KNcm = True}
+          _Mt = New Moment(Me, Html.Subscript("M", "t"), $"Torsion Moment: {If(Lug.IsLapTypeLug, $"{Fs}•{Thk}/2-{Fw}•{Dxc}", $"{Fw}•{Dxc}")}", parameter:="Mt") With {.SetDefaultValue = Moment.From.KipInch(If(Lug.IsLapTypeLug, Fs.Kips * Thk.Inches / 2 - Fw.Kips * Dxc.Inches, Fw.Kips * Dxc.Inches)), .SetDefaultKipIn_KNcm = True}
         End If
       End If
       Return _Mt
@@ -477,21 +477,21 @@ Public Class ClsLugSectionProperties
     Get
       ' Pounds over square inches gives PSI. A zero Area divides by zero here and in the shear
       ' stresses.
-      If _Ft Is Nothing Then _Ft = New Stress(Me, Html.Subscript("f", "t"), $"Tensile Stress: {Fa}/{Area}", PN:="Ft") With {.SetDefaultValue = Stress.From.PSI(Fa.Pounds / Area.SquareInches)}
+      If _Ft Is Nothing Then _Ft = New Stress(Me, Html.Subscript("f", "t"), $"Tensile Stress: {Fa}/{Area}", parameter:="Ft") With {.SetDefaultValue = Stress.From.PSI(Fa.Pounds / Area.SquareInches)}
       Return _Ft
     End Get
   End Property
   Private _Fbs As Stress
   Public ReadOnly Property Fbs As Stress
     Get
-      If _Fbs Is Nothing Then _Fbs = New Stress(Me, Html.Subscript("f", "bs"), $"Strong Axis Bending Stress: {Ms}/{Sstrong}", PN:="Fbs") With {.SetDefaultValue = Stress.From.PSI(Math.Abs(Ms.PoundInch / Sstrong.CubicInches))}
+      If _Fbs Is Nothing Then _Fbs = New Stress(Me, Html.Subscript("f", "bs"), $"Strong Axis Bending Stress: {Ms}/{Sstrong}", parameter:="Fbs") With {.SetDefaultValue = Stress.From.PSI(Math.Abs(Ms.PoundInch / Sstrong.CubicInches))}
       Return _Fbs
     End Get
   End Property
   Private _Fbw As Stress
   Public ReadOnly Property Fbw As Stress
     Get
-      If _Fbw Is Nothing Then _Fbw = New Stress(Me, Html.Subscript("f", "bw"), $"Weak Axis Bending Stress: {Mw}/{Sweak}", PN:="Fbw") With {.SetDefaultValue = Stress.From.PSI(Math.Abs(Mw.PoundInch / Sweak.CubicInches))}
+      If _Fbw Is Nothing Then _Fbw = New Stress(Me, Html.Subscript("f", "bw"), $"Weak Axis Bending Stress: {Mw}/{Sweak}", parameter:="Fbw") With {.SetDefaultValue = Stress.From.PSI(Math.Abs(Mw.PoundInch / Sweak.CubicInches))}
       Return _Fbw
     End Get
   End Property
@@ -499,7 +499,7 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property UnityRatioTensileAndBending As Unity
     Get
       ' Each term uses the absolute stress, so opposite signs do not cancel.
-      If _UnityRatioTensileAndBending Is Nothing Then _UnityRatioTensileAndBending = New Unity(Me, Html.Subscript("UR", "comb"), $"Unity Ratio Combined Stress: {Ft}/{Ft_Allow}+{Fbs}/{Fbs_Allow}+{Fbw}/{Fbw_Allow}", PN:="UnityRatioTensileAndBending") With {.SetDefaultValue = Unity.From.Places3(Abs(Ft.PSI.Value) / Ft_Allow.PSI + Abs(Fbs.PSI.Value) / Fbs_Allow.PSI + Abs(Fbw.PSI.Value) / Fbw_Allow.PSI)}
+      If _UnityRatioTensileAndBending Is Nothing Then _UnityRatioTensileAndBending = New Unity(Me, Html.Subscript("UR", "comb"), $"Unity Ratio Combined Stress: {Ft}/{Ft_Allow}+{Fbs}/{Fbs_Allow}+{Fbw}/{Fbw_Allow}", parameter:="UnityRatioTensileAndBending") With {.SetDefaultValue = Unity.From.Places3(Abs(Ft.PSI.Value) / Ft_Allow.PSI + Abs(Fbs.PSI.Value) / Fbs_Allow.PSI + Abs(Fbw.PSI.Value) / Fbw_Allow.PSI)}
       Return _UnityRatioTensileAndBending
     End Get
   End Property
@@ -507,14 +507,14 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Fnx As Stress
     Get
       ' Fnx is always 0, so Fcr reduces to (Fny²+3•Fv²)^0.5.
-      If _Fnx Is Nothing Then _Fnx = New Stress(Me, Html.Subscript("f", "nx"), $"Normal Stress in X Direction {Html.Subscript($"{Ref.Sec}3.2-5")}", PN:="Fnx") With {.SetDefaultValue = Stress.From.PSI(0)}
+      If _Fnx Is Nothing Then _Fnx = New Stress(Me, Html.Subscript("f", "nx"), $"Normal Stress in X Direction {Html.Subscript($"{Ref.Sec}3.2-5")}", parameter:="Fnx") With {.SetDefaultValue = Stress.From.PSI(0)}
       Return _Fnx
     End Get
   End Property
   Private _Fny As Stress
   Public ReadOnly Property Fny As Stress
     Get
-      If _Fny Is Nothing Then _Fny = New Stress(Me, Html.Subscript("f", "ny"), $"Normal Stress in Y: {Ft}+{Fbs}+{Fbw} {Html.Subscript($"{Ref.Sec}3.2-5")}", PN:="Fny") With {.SetDefaultValue = Stress.From.PSI(Ft.PSI + Fbs.PSI + Fbw.PSI)}
+      If _Fny Is Nothing Then _Fny = New Stress(Me, Html.Subscript("f", "ny"), $"Normal Stress in Y: {Ft}+{Fbs}+{Fbw} {Html.Subscript($"{Ref.Sec}3.2-5")}", parameter:="Fny") With {.SetDefaultValue = Stress.From.PSI(Ft.PSI + Fbs.PSI + Fbw.PSI)}
       Return _Fny
     End Get
   End Property
@@ -522,14 +522,14 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property a As Length
     Get
       ' The value is half of WidthLeft + WidthRight.
-      If _a Is Nothing Then _a = New Length(Me, "a", $"{WidthLeft}+{WidthRight}", PN:="a") With {.SetDefaultValue = Length.From.Inches((WidthLeft.Inches + WidthRight.Inches) / 2)}
+      If _a Is Nothing Then _a = New Length(Me, "a", $"{WidthLeft}+{WidthRight}", parameter:="a") With {.SetDefaultValue = Length.From.Inches((WidthLeft.Inches + WidthRight.Inches) / 2)}
       Return _a
     End Get
   End Property
   Private _b As Length
   Public ReadOnly Property b As Length
     Get
-      If _b Is Nothing Then _b = New Length(Me, "b", $"{T}/2", PN:="b") With {.SetDefaultValue = Length.From.Inches(T.Inches / 2)}
+      If _b Is Nothing Then _b = New Length(Me, "b", $"{T}/2", parameter:="b") With {.SetDefaultValue = Length.From.Inches(T.Inches / 2)}
       Return _b
     End Get
   End Property
@@ -537,7 +537,7 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Tmax As Stress
     Get
       ' Example: a = 4, b = 0.5 and Mt = 1000 lb-in give 375•1.0867 = 407.5 psi.
-      If _Tmax Is Nothing Then _Tmax = New Stress(Me, Html.Subscript("τ", "max"), $"3{Mt}/(8•{a}•{b.Superscript("2")})•(1+0.6095•{b}/{a}+0.8865•({b}/{a}){Html.Superscript("", "2")}-1.8023•({b}/ {a}){Html.Superscript("", "3")}+0.91•({b}/{a.Superscript("4")}))", PN:="Tmax") With {.SetDefaultValue = Stress.From.PSI(3 * Mt.PoundInch / (8 * a.Inches * (b.Inches ^ 2)) * (1 + 0.6095 * b.Inches / a.Inches + 0.8865 * (b.Inches / a.Inches) ^ 2 - 1.8023 * (b.Inches / a.Inches) ^ 3 + 0.91 * (b.Inches / a.Inches) ^ 4))}
+      If _Tmax Is Nothing Then _Tmax = New Stress(Me, Html.Subscript("τ", "max"), $"3{Mt}/(8•{a}•{b.Superscript("2")})•(1+0.6095•{b}/{a}+0.8865•({b}/{a}){Html.Superscript("", "2")}-1.8023•({b}/ {a}){Html.Superscript("", "3")}+0.91•({b}/{a.Superscript("4")}))", parameter:="Tmax") With {.SetDefaultValue = Stress.From.PSI(3 * Mt.PoundInch / (8 * a.Inches * (b.Inches ^ 2)) * (1 + 0.6095 * b.Inches / a.Inches + 0.8865 * (b.Inches / a.Inches) ^ 2 - 1.8023 * (b.Inches / a.Inches) ^ 3 + 0.91 * (b.Inches / a.Inches) ^ 4))}
       Return _Tmax
     End Get
   End Property
@@ -545,21 +545,21 @@ Public Class ClsLugSectionProperties
   Public ReadOnly Property Fvx As Stress
     Get
       ' The torsional peak is added directly to the direct shear.
-      If _Fvx Is Nothing Then _Fvx = New Stress(Me, Html.Subscript("f", "vs"), $"Shear Stress Strong: {Fs}/{Area}+{Tmax}", PN:="Fvx") With {.SetDefaultValue = Stress.From.PSI(Fs.Pounds / Area.SquareInches + Tmax.PSI)}
+      If _Fvx Is Nothing Then _Fvx = New Stress(Me, Html.Subscript("f", "vs"), $"Shear Stress Strong: {Fs}/{Area}+{Tmax}", parameter:="Fvx") With {.SetDefaultValue = Stress.From.PSI(Fs.Pounds / Area.SquareInches + Tmax.PSI)}
       Return _Fvx
     End Get
   End Property
   Private _Fvz As Stress
   Public ReadOnly Property Fvz As Stress
     Get
-      If _Fvz Is Nothing Then _Fvz = New Stress(Me, Html.Subscript("f", "vw"), $"Shear Stress Weak: {Fw}/{Area}", PN:="Fvz") With {.SetDefaultValue = Stress.From.PSI(Fw.Pounds / Area.SquareInches)}
+      If _Fvz Is Nothing Then _Fvz = New Stress(Me, Html.Subscript("f", "vw"), $"Shear Stress Weak: {Fw}/{Area}", parameter:="Fvz") With {.SetDefaultValue = Stress.From.PSI(Fw.Pounds / Area.SquareInches)}
       Return _Fvz
     End Get
   End Property
   Private _Fv As Stress
   Public ReadOnly Property Fv As Stress
     Get
-      If _Fv Is Nothing Then _Fv = New Stress(Me, Html.Subscript("f", "v"), $"Shear Stress: ({Fvx.Superscript("2")}+{Fvz.Superscript("2")}){Html.Superscript("", "0.5")}", PN:="Fv") With {.SetDefaultValue = Stress.From.PSI((Fvx.PSI ^ 2 + Fvz.PSI ^ 2) ^ 0.5)}
+      If _Fv Is Nothing Then _Fv = New Stress(Me, Html.Subscript("f", "v"), $"Shear Stress: ({Fvx.Superscript("2")}+{Fvz.Superscript("2")}){Html.Superscript("", "0.5")}", parameter:="Fv") With {.SetDefaultValue = Stress.From.PSI((Fvx.PSI ^ 2 + Fvz.PSI ^ 2) ^ 0.5)}
       Return _Fv
     End Get
   End Property
@@ -568,21 +568,21 @@ Public Class ClsLugSectionProperties
     Get
       ' Example: Fny = 10000 and Fv = 2000 give 10583 psi. Against 36000/2 that is a unity ratio
       ' of 0.588.
-      If _Fcr Is Nothing Then _Fcr = New Stress(Me, Html.Subscript("f", "cr"), $"Combined: ({Fnx.Superscript("2")}-{Fnx}•{Fny}+{Fny.Superscript("2")}+3•{Fv.Superscript("2")}){Html.Superscript("", "0.5")}", PN:="Fcr") With {.SetDefaultValue = Stress.From.PSI((Fnx.PSI ^ 2 - Fnx.PSI * Fny.PSI + Fny.PSI ^ 2 + 3 * Fv.PSI ^ 2) ^ 0.5)}
+      If _Fcr Is Nothing Then _Fcr = New Stress(Me, Html.Subscript("f", "cr"), $"Combined: ({Fnx.Superscript("2")}-{Fnx}•{Fny}+{Fny.Superscript("2")}+3•{Fv.Superscript("2")}){Html.Superscript("", "0.5")}", parameter:="Fcr") With {.SetDefaultValue = Stress.From.PSI((Fnx.PSI ^ 2 - Fnx.PSI * Fny.PSI + Fny.PSI ^ 2 + 3 * Fv.PSI ^ 2) ^ 0.5)}
       Return _Fcr
     End Get
   End Property
   Private _Fcr_Allow As Stress
   Public ReadOnly Property Fcr_Allow As Stress
     Get
-      If _Fcr_Allow Is Nothing Then _Fcr_Allow = New Stress(Me, Html.Subscript("f", "cr"), $"Allowable Critical Stress: {Fyld}/{Nd}", PN:="Fcr_Allow") With {.SetDefaultValue = Stress.From.PSI(Fyld.PSI / Nd.Value)}
+      If _Fcr_Allow Is Nothing Then _Fcr_Allow = New Stress(Me, Html.Subscript("f", "cr"), $"Allowable Critical Stress: {Fyld}/{Nd}", parameter:="Fcr_Allow") With {.SetDefaultValue = Stress.From.PSI(Fyld.PSI / Nd.Value)}
       Return _Fcr_Allow
     End Get
   End Property
   Private _UnityRatioNormalAndShear As Unity
   Public ReadOnly Property UnityRatioNormalAndShear As Unity
     Get
-      If _UnityRatioNormalAndShear Is Nothing Then _UnityRatioNormalAndShear = New Unity(Me, Html.Subscript("UR", "shr"), $"Unity Ratio: {Fcr}/{Fcr_Allow}", PN:="UnityRatioNormalAndShear") With {.SetDefaultValue = Unity.From.Places3(Fcr.PSI / Fcr_Allow.PSI)}
+      If _UnityRatioNormalAndShear Is Nothing Then _UnityRatioNormalAndShear = New Unity(Me, Html.Subscript("UR", "shr"), $"Unity Ratio: {Fcr}/{Fcr_Allow}", parameter:="UnityRatioNormalAndShear") With {.SetDefaultValue = Unity.From.Places3(Fcr.PSI / Fcr_Allow.PSI)}
       Return _UnityRatioNormalAndShear
     End Get
   End Property
@@ -591,7 +591,7 @@ Public Class ClsLugSectionProperties
   ''' </summary>
   Public Overrides ReadOnly Property UnityRatio As Unity
     Get
-      Dim Result As New Unity(Me, Html.Subscript("UR", "max"), $"Unity Ratio: Max({UnityRatioTensileAndBending}, {UnityRatioNormalAndShear})", PN:="UnityRatio") With {.SetDefaultValue = Unity.From.Places3(Math.Max(UnityRatioTensileAndBending.Value, UnityRatioNormalAndShear.Value))}
+      Dim Result As New Unity(Me, Html.Subscript("UR", "max"), $"Unity Ratio: Max({UnityRatioTensileAndBending}, {UnityRatioNormalAndShear})", parameter:="UnityRatio") With {.SetDefaultValue = Unity.From.Places3(Math.Max(UnityRatioTensileAndBending.Value, UnityRatioNormalAndShear.Value))}
       Return Result
     End Get
   End Property

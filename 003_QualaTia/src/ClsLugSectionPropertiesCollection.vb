@@ -12,6 +12,10 @@ Partial Public Class ClsLugSectionPropertiesCollection
     Implements IStressCheck
 
     Private Property Load As ClsPtLoad Implements IStressCheck.Load
+    Private Lug As ILugBase
+    Private StressType As String
+    Private TOCLevel As Integer
+    Private LugDesc As String
 
     Public Sub New
     End Sub
@@ -202,7 +206,7 @@ Partial Public Class ClsLugSectionPropertiesCollection
         Return Table.Output()
     End Function
 
-    Public ReadOnly Property UnityRatio As ZalsaDex.Units.Unity
+    Public ReadOnly Property UnityRatio As ZalsaDex.Units.Unity Implements IStressCheck.UnityRatio
         Get
             Select Case StressType
                 Case "Normal & Shear"
@@ -235,6 +239,15 @@ Partial Public Class ClsLugSectionPropertiesCollection
 
     Protected Function ParameterCol() As Entries Implements IStressCheck.ParameterCol
         Return New Entries
+    End Function
+    Private Sub SetLoad(SetLoad As ClsPtLoad) Implements IStressCheck.SetLoad
+        Load = SetLoad
+    End Sub
+    ''' <summary>
+    ''' Checks are not editable, so this always returns False.
+    ''' </summary>
+    Private Function Edit() As Boolean Implements IStressCheck.Edit
+        Return False
     End Function
 
 #End Region

@@ -106,7 +106,7 @@ Imports ZalsaDex
         End Get
     End Property
 
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserHelp.Help
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim HelpText = New ClsOutput_Collection
             HelpText.AddLineMulti("Users of ValretroStack software can link a ValretroStack file to their QualaTia analysis, so that the common variables are shared.   This screen summarizes the discrepancies between these two screens.  Select which values shall be used, and the other file will be updated.  For example, if you select to 'Use QualaTia' then the ValretroStack file will be updated to use QualaTia values, and if you select 'Use ValretroStack' then QualaTia will be updated to use the ValretroStack Values.")

@@ -7,6 +7,8 @@ Imports ZalsaDex.Units
 <Serializable>
 Partial Public Class ClsPipeAxialBending
     Inherits ClsStressCheckBase
+    Private Const DescriptionLong As String = "Pipe Axial and Bending Stress"
+    Private Const DescriptionShort As String = "Pipe Axial & Bending"
 
     Sub New(_Lug As ILugBase, _Load As ClsPtLoad, WorstCaseCol As ClsWorstCase_Collection)
         TitleBase = DescriptionLong
@@ -29,6 +31,7 @@ Partial Public Class ClsPipeAxialBending
     End Property
 
 
+    Private _PipeLoad As ClsPtLoad
     Private Function PipeLoad() As ClsPtLoad
 
         ' The corrected loads are cached on first use, so every property reads the same values. A

@@ -71,7 +71,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _a As Units.Area
+    Protected _a As Units.Area
     Protected ReadOnly Property A As Units.Area
         Get
             If _a Is Nothing Then _a = New Units.Area(Me, "A", "Area of Ring", Nothing, , "A") With {.SetDefaultValue = Units.Area.From.SquareInches(Rectangles.Comb_Area), .SetDefaultInchCmPrecise = True}
@@ -79,7 +79,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _i As Units.MomOfInertia
+    Protected _i As Units.MomOfInertia
     Protected ReadOnly Property I As Units.MomOfInertia
         Get
             If _i Is Nothing Then _i = New Units.MomOfInertia(Me, "I", "Moment of Inertia", Nothing, , "I") With {.SetDefaultValue = Units.MomOfInertia.From.InchesToFourth(Rectangles.Comb_Iy), .SetDefaultInCmPrecise = True}
@@ -87,7 +87,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _s As Units.Volume
+    Protected _s As Units.Volume
     Protected ReadOnly Property S As Units.Volume
         Get
             If _s Is Nothing Then _s = New Units.Volume(Me, "S", "Section Modulus of Ring", Nothing, , "S") With {.SetDefaultValue = Units.Volume.From.CubicInches(Rectangles.Comb_Sy), .SetDefaultInCmPrecise = True}
@@ -95,7 +95,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _alpha As Units.Dimensionless
+    Protected _alpha As Units.Dimensionless
     Protected ReadOnly Property Alpha As Units.Dimensionless
         Get
             ' α = I/(A•Rm²). For example, I = 10 in⁴, A = 5 in² and Rm = 20 in give α = 10/(5•400)
@@ -105,7 +105,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _k2 As Units.Dimensionless
+    Protected _k2 As Units.Dimensionless
     Protected ReadOnly Property K2 As Units.Dimensionless
         Get
             If _k2 Is Nothing Then _k2 = New Units.Dimensionless(Me, Html.Subscript("K", "2"), $"Parameter:  {1}-{Alpha}", Nothing, , "K2") With {.SetDefaultValue = Units.Dimensionless.From.Places5(1 - Alpha.Value)}
@@ -113,7 +113,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _w As Units.UniformForce
+    Protected _w As Units.UniformForce
     Protected ReadOnly Property w As Units.UniformForce
         Get
             ' The lug load is spread evenly around the shell circumference. For example, F = 10000
@@ -123,7 +123,9 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _fb As Units.Stress
+    Protected _mmax As Units.Moment
+    Protected MustOverride ReadOnly Property MMax As Units.Moment
+    Protected _fb As Units.Stress
     Protected ReadOnly Property fb As Units.Stress
         Get
             ' MMax keeps its sign, so fb and the unity ratio carry that sign too.
@@ -132,7 +134,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _fb_allow As Units.Stress
+    Protected _fb_allow As Units.Stress
     Protected ReadOnly Property Fb_Allow As Units.Stress
         Get
             ' For example, Fyld = 36 ksi and Nd = 2 give 1.25•36/2 = 22.5 ksi.
@@ -141,7 +143,7 @@ Public MustInherit Class ClsRingStressBase
         End Get
     End Property
 
-    Private _unityRatio As Units.Unity
+    Protected _unityRatio As Units.Unity
     Public Overrides ReadOnly Property UnityRatio As Units.Unity
         Get
             ' A ratio above 1 means the bending stress exceeds the allowable.

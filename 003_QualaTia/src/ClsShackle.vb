@@ -184,7 +184,7 @@ Public Class ClsShackle
     Public ReadOnly Property Loads As ClsPtLoad_Collection
         Get
             Dim LugX As ClsLug
-            LugX = FindParent(Of ClsLug)()
+            LugX = Me.FindParent(Of ClsLug)()
             ' An empty collection is returned instead of Nothing, so callers can iterate and test
             ' HasItems without a null check.
             If LugX?.Loads Is Nothing Then Return New ClsPtLoad_Collection
@@ -199,10 +199,10 @@ Public Class ClsShackle
     Public ReadOnly Property SelectedLug As ILugBase
         Get
             Dim LugX As ILug
-            LugX = GetParent(Of ILug)()
+            LugX = Me.GetParent(Of ILug)()
             If LugX IsNot Nothing Then Return LugX.SelectedLug
 
-            Dim LugX2 As ClsLug = FindParent(Of ClsLug)()
+            Dim LugX2 As ClsLug = Me.FindParent(Of ClsLug)()
             Return LugX2?.SelectionLugTypes?.CurrentItem
         End Get
     End Property
@@ -340,7 +340,7 @@ Public Class ClsShackle
             .Description = "Reset to use default clearances",
             .ClickMethod = AddressOf StandardClick,
             .SetVisibility = Function(x As ClsShackle) Not x.Manual,
-            .ExcludeInputEcho = True}
+            .ExcludedInputEcho = True}
 
     Protected Sub StandardClick()
         If ValretroBox.Show("Overwrite clearance values with default values?", "Overwrite Values?",, MessageBoxImage.None,, "Yes", "No") = MessageBoxResult.Yes Then

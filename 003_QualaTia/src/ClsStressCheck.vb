@@ -77,6 +77,8 @@ End Class
 <Serializable()>
 Public Class ClsWeldStressCheek
     Inherits ClsStressCheckBase
+    Private Const DescriptionLong As String = "Cheek Plate Weld Stress"
+    Private Const DescriptionShort As String = "Cheek Plate Weld"
 
     Public Sub New(_Lug As ILugBase, _Load As ClsPtLoad, WorstCaseCol As ClsWorstCase_Collection)
         TitleBase = DescriptionLong
@@ -159,6 +161,8 @@ End Class
 <Serializable()>
 Public Class ClsWeldStressKeeper
     Inherits ClsStressCheckBase
+    Private Const DescriptionLong As String = "Keeper Plate Weld Stress"
+    Private Const DescriptionShort As String = "Keeper Plate Weld"
 
     Public Sub New(_Lug As ILugBase, _Load As ClsPtLoad, WorstCaseCol As ClsWorstCase_Collection)
         TitleBase = DescriptionLong

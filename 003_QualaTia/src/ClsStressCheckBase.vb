@@ -27,10 +27,10 @@ Imports ValretroLib = ZalsaDex
     ''' <summary>
     ''' Starts empty, and nothing in this class adds to it.
     ''' </summary>
-    ReadOnly Property MeasurementsList As New List(Of ValretroLib.IEntry) Implements ValretroLib.ICheckOutput.MeasurementsList
+    ReadOnly Property MeasurementsList As New List(Of ValretroLib.IEntry) Implements ValretroLib.IValidation.MeasurementsList
 
 
-    Public Overridable Function ErrorColor() As System.Windows.Media.Brush Implements IParameter.ErrorColor
+    Public Overridable Function ErrorColor() As System.Windows.Media.Brush Implements ValretroLib.IValidation.ErrorColor
         Return ValretroLib.General.GetTabColor(Me)
     End Function
 
@@ -311,7 +311,7 @@ Imports ValretroLib = ZalsaDex
     ''' Section layout is a header carrying PASS/FAIL, then the subclass entries in two columns,
     ''' then a blank line. The level passed in is kept in TOCLevel.
     ''' </summary>
-    Public Overridable Function Output(ByVal zTOCLevel As Integer) As ValretroLib.ClsOutput_Collection Implements ValretroLib.ICheckOutput.Output
+    Public Overridable Function Output(ByVal zTOCLevel As Integer) As ValretroLib.ClsOutput_Collection Implements ValretroLib.IStressCheck.Output
         TOCLevel = zTOCLevel
         Dim OutCol As New ValretroLib.ClsOutput_Collection()
         OutCol.AddHdr(TOCLevel, TOC, Title, "", Result())
@@ -358,25 +358,25 @@ Imports ValretroLib = ZalsaDex
 #End Region
 
 #Region "IValidation"
-    ReadOnly Property PropertyCustomErrors As Dictionary(Of String, List(Of ValretroLib.CustomErrorType)) Implements ValretroLib.IValidationBase.PropertyCustomErrors
+    ReadOnly Property PropertyCustomErrors As Dictionary(Of String, List(Of ValretroLib.CustomErrorType)) Implements ValretroLib.IValidation.PropertyCustomErrors
         Get
             Throw New NotImplementedException()
         End Get
     End Property
 
-    ReadOnly Property HasErrors As Boolean Implements ValretroLib.IValidationBase.HasErrors
+    ReadOnly Property HasErrors As Boolean Implements ValretroLib.IValidation.HasErrors
         Get
             Throw New NotImplementedException()
         End Get
     End Property
 
-    ReadOnly Property HasErrorType(ByVal severity As ValretroLib.Severity) As Boolean Implements ValretroLib.IValidationBase.HasErrorType
+    ReadOnly Property HasErrorType(ByVal severity As ValretroLib.Severity) As Boolean Implements ValretroLib.IValidation.HasErrorType
         Get
             Throw New NotImplementedException()
         End Get
     End Property
 
-    Public Property Validation As ValretroLib.ValidationClass Implements ValretroLib.IValidationBase.Validation
+    Public Property Validation As ValretroLib.ValidationClass Implements ValretroLib.IValidation.Validation
         Get
             Throw New NotImplementedException
         End Get
@@ -385,7 +385,7 @@ Imports ValretroLib = ZalsaDex
         End Set
     End Property
 
-    Public Property DisableValidation As Boolean Implements ValretroLib.IValidationBase.DisableValidation
+    Public Property DisableValidation As Boolean Implements ValretroLib.IValidation.DisableValidation
         Get
             Throw New NotImplementedException
         End Get
@@ -397,7 +397,7 @@ Imports ValretroLib = ZalsaDex
     ''' <summary>
     ''' Always returns Nothing, and assigned values are discarded.
     ''' </summary>
-    Public Property Parent As Object Implements ValretroLib.IValidationBase.Parent
+    Public Property Parent As Object Implements ValretroLib.IValidation.Parent
         Get
             Return Nothing
         End Get
@@ -409,15 +409,15 @@ Imports ValretroLib = ZalsaDex
     ''' <summary>
     ''' These validation hooks do nothing, so a check never records issues.
     ''' </summary>
-    Public Sub ClearCollectionErrorsAll() Implements ValretroLib.IValidationBase.ClearCollectionErrorsAll
+    Public Sub ClearCollectionErrorsAll() Implements ValretroLib.IValidation.ClearCollectionErrorsAll
     End Sub
-    Public Sub GetSubErrors(sourceErrors As Dictionary(Of String, List(Of ValretroLib.CustomErrorType)), propertyName As String, header As String, Optional globalValidation As Boolean = True) Implements ValretroLib.IValidationBase.GetSubErrors
+    Public Sub GetSubErrors(sourceErrors As Dictionary(Of String, List(Of ValretroLib.CustomErrorType)), propertyName As String, header As String, Optional globalValidation As Boolean = True) Implements ValretroLib.IValidation.GetSubErrors
     End Sub
-    Sub AddIssue(propertyName As String, errorMessage As String, Optional severity As ValretroLib.Severity = ValretroLib.Severity.Undefined, Optional header As String = "", Optional collectionError As Boolean = False, Optional globalValidation As Boolean = True) Implements ValretroLib.IValidationBase.AddIssue
+    Sub AddIssue(propertyName As String, errorMessage As String, Optional severity As ValretroLib.Severity = ValretroLib.Severity.Undefined, Optional header As String = "", Optional collectionError As Boolean = False, Optional globalValidation As Boolean = True) Implements ValretroLib.IValidation.AddIssue
     End Sub
-    Public Sub Validate() Implements ValretroLib.IValidationBase.Validate
+    Public Sub Validate() Implements ValretroLib.IValidation.Validate
     End Sub
-    Public Sub ValidateSubItems() Implements ValretroLib.IValidationBase.ValidateSubItems
+    Public Sub ValidateSubItems() Implements ValretroLib.IValidation.ValidateSubItems
     End Sub
 #End Region
 #End Region
@@ -425,7 +425,7 @@ Imports ValretroLib = ZalsaDex
     ''' <summary>
     ''' Checks are not editable, so this always returns False.
     ''' </summary>
-    Public Function Edit() As Boolean Implements ValretroLib.IStressCheck.Edit
+    Public Function Edit() As Boolean Implements ValretroLib.IStressCheck.Edit, ValretroLib.IValidation.Edit
         Return False
     End Function
 End Class

@@ -11,8 +11,10 @@ Imports ZalsaDex.Units
 <Serializable>
 Public Class ClsWeldStressLug
     Inherits QualaTia.ClsStressCheckBase
+    Private Const DescriptionLong As String = "Lug Weld Stress"
+    Private Const DescriptionShort As String = "Lug Weld"
 
-    Public Sub New(ByVal _Lug As ILugBase, ByVal _Load As ClsPtLoad, ByVal WorstCaseCol As ClsWorstCase_Collection)
+    Public Sub New(ByVal _Lug As ILugBase, ByVal _Load As ClsPtLoad, Optional ByVal WorstCaseCol As ClsWorstCase_Collection = Nothing)
         TitleBase = DescriptionLong
 
         Lug = _Lug

@@ -11,6 +11,8 @@ Imports ZalsaDex.Units
 <Serializable>
 Public Class ClsWeldStressRepad
     Inherits QualaTia.ClsStressCheckBase
+    Private Const DescriptionLong As String = "Repad Weld Stress"
+    Private Const DescriptionShort As String = "Repad Weld"
 
     Public Sub New(ByVal _Lug As ILugBase, ByVal _Load As ClsPtLoad, ByVal WorstCaseCol As ClsWorstCase_Collection)
         TitleBase = DescriptionLong

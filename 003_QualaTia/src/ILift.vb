@@ -8,7 +8,7 @@ Imports ZalsaDex.Output
 ''' model dimensions.
 ''' </summary>
 Public Interface ILift
-	Inherits ZalsaDex.IGridImageSelectionItem 'LiftSysSpec
+	Inherits ZalsaDex.IGridImageSelectionItem, System.ComponentModel.INotifyDataErrorInfo 'LiftSysSpec
 
 	'Dashboard Inputs
 
@@ -55,7 +55,7 @@ Public Interface ILift
 
 	Sub Create_LiftSys()
 
-	Default ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+	ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection
 
 	Property ValretroStackFileSupported As Boolean
 

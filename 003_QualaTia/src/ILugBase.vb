@@ -42,7 +42,7 @@ Public Interface ILugBase
 	''' </summary>
 	Sub SetDisableValidation(ByVal value As Boolean)
 	ReadOnly Property UIEntries As IEnumerable(Of IEntry)
-	Default ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+	ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection
 	''' <summary>
 	''' prefix is a key prefix. The shown implementations append Id and a dot before saving their
 	''' values.

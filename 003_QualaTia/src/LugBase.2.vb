@@ -11,19 +11,10 @@ Partial Public MustInherit Class LugBase
     Private _Bolt As ClsBolt
 
 #Region "Description"
-    Public Property LugSectionProperties As ClsLugSectionPropertiesCollection
 #End Region 'Description
 
 #Region "Attachment Cylinder"
 
-    Public Property Rt As Length Implements ILugBase.Rt
-        Get
-            Return AttachCylinder.Rt.CopyTo(Me)
-        End Get
-        Set(value As Length)
-            AttachCylinder.Rt = value
-        End Set
-    End Property
     Public Property Dcyl As Length Implements ILugBase.Dcyl
         Get
             Return AttachCylinder.Dcyl.CopyTo(Me)
@@ -58,13 +49,11 @@ Partial Public MustInherit Class LugBase
 
 #Region "Attachment Plate"
 
-    Public Property AttachPlate As ClsAttachPlate
     Public ReadOnly Property AttachPlateDesc As String
         Get
             Return AttachPlate.Description
         End Get
     End Property
-    Public Property AttachPlateUI As UIButton
     Private Sub AttachPlateClick()
         With AttachPlate
             ' The plate is sized to the lug before the editor opens. Its length is the lug
@@ -111,13 +100,11 @@ Partial Public MustInherit Class LugBase
 
 #Region "Attachment Stiffeners"
 
-    Public Property Stiffeners As LugStiffeners.ClsLugStiffeners Implements ILugBase.Stiffeners
     Public ReadOnly Property StiffenersDesc As String
         Get
             Return Stiffeners.Description
         End Get
     End Property
-    Public Property StiffenersUI As UIButton
     Protected Overridable Sub StiffenersClick()
         ' Set each time before editing so the stiffeners refer to this lug.
         Stiffeners.Parent = Me
@@ -195,7 +182,6 @@ Partial Public MustInherit Class LugBase
 
 #Region "Attachment Weld to Structure"
 
-    Public Property IsFP As Units.Boolean
     Protected ReadOnly Property IsFPWeld As Boolean
         Get
             ' Full penetration applies only when the lug type offers it and the box is
@@ -215,7 +201,6 @@ Partial Public MustInherit Class LugBase
         End Get
     End Property
 
-    Public Property Twa As Length Implements ILugBase.Twa
 
 #Region "Description"
 
@@ -240,7 +225,6 @@ Partial Public MustInherit Class LugBase
 #End Region 'Description
 
 
-    Public ReadOnly Property NwList As IEnumerable(Of String)
     Public Property Nw As String Implements ILugBase.Nw
         Get
             Return _Nw
@@ -251,9 +235,7 @@ Partial Public MustInherit Class LugBase
             Validate()
         End Set
     End Property
-    Public Property NwUI As UIDropDown
 
-    Public Overridable Property Hl As Length Implements ILugBase.Hl
     Public Function WeldLoad(_Load As ClsPtLoad) As ClsPtLoad Implements ILugBase.WeldLoad
         ' Cleared first so values derived from the previous load are rebuilt for this one.
         ClearBackingFields()
@@ -271,7 +253,6 @@ Partial Public MustInherit Class LugBase
             End With
         End If
     End Function
-    Public ReadOnly Property LocationList As IEnumerable(Of String)
     Public Property Loc As String
         Get
             Return _Loc
@@ -282,8 +263,6 @@ Partial Public MustInherit Class LugBase
             Validate()
         End Set
     End Property
-    Public Property LocDesc As String
-    Public Property LocUI As UIDropDown
 
     Public Overridable ReadOnly Property Lunbraced As Length Implements ILugBase.Lunbraced
         Get
@@ -312,16 +291,12 @@ Partial Public MustInherit Class LugBase
 
 #Region "Attachment Bolting to Structure"
 
-    Public Property IsPairVisible As Boolean
-    Public Property IsPair As Units.Boolean Implements ILugBase.IsPair
-    Public Property IsRadial As Units.Boolean
     Protected ReadOnly Property IsTangential As Boolean
         Get
             ' There are only two orientations, so tangential is simply not radial.
             Return Not IsRadial
         End Get
     End Property
-    Public Property PairSpacing As Length Implements ILugBase.PairSpacing
     Public Property PairAngleValue() As Double
         Get
             ' Reads 0 for a single lug. The stored value is kept, so setting IsPair again
@@ -337,7 +312,6 @@ Partial Public MustInherit Class LugBase
             Validate()
         End Set
     End Property
-    Public Property PairAngle As Angular Implements ILugBase.PairAngle
     Protected ReadOnly Property PairHalfAngle As Angular
         Get
             ' Half of PairAngleValue, so it is 0 whenever IsPair is off. Example: 60 gives 30.
@@ -362,7 +336,6 @@ Partial Public MustInherit Class LugBase
         End Get
     End Property
 
-    Public Property IsBolt As Units.Boolean
     Public ReadOnly Property IsBoltVisible As Boolean
         Get
             ' Only these lug types can be bolted to the structure.
@@ -385,15 +358,6 @@ Partial Public MustInherit Class LugBase
             Return Not IsBolt
         End Get
     End Property
-    Public Property Nrow As Units.Integer Implements ILugBase.Nrow
-    Public Property Ncol As Units.Integer Implements ILugBase.Ncol
-    Public Property Srow As Length Implements ILugBase.Srow
-    Public Property Scol As Length Implements ILugBase.Scol
-    Public Property Erow As Length Implements ILugBase.Erow
-    Public Property Ecol As Length Implements ILugBase.Ecol
-    Public Property Dbh As Length Implements ILugBase.Dbh
-    Public Property Db As Length Implements ILugBase.Db
-    Public Property IsSlip As Units.Boolean Implements ILugBase.IsSlip
     Public ReadOnly Property SlipCriticalRequirements As String Implements ILugBase.SlipCriticalRequirements
         Get
             Return "ASME BTH-1 has some special criteria that must be followed when the connection is designed as slip-critical. " &
@@ -438,7 +402,6 @@ Partial Public MustInherit Class LugBase
             Return New Length(Me, Html.Subscript("ED", "row"), "Edge Distance on Rows") With {.SetDefaultValue = Length.From.Inches(edgeDist)}
         End Get
     End Property
-    Public Property BoltMaterial As ClsBoltMatl
     Public Property BoltMaterialSpec As String Implements ILugBase.BoltMaterialSpec
         Get
             Return BoltMaterial.MatlSpec
@@ -470,7 +433,6 @@ Partial Public MustInherit Class LugBase
             Return BoltMaterial.MatlSpec
         End Get
     End Property
-    Public Property BoltMaterialUI As UIButton
     Private Sub BoltMatlClick()
         If WPFUserInput.Edit(BoltMaterial, "Anchor Bolt Material", "Parameters", "Description", "Value", "Units", True, True, True, True, 10, True, FileMgmt.LugForm) Then
             ' Cleared after a confirmed edit so the bolt picks up the edited material

@@ -15,7 +15,7 @@ Partial Public MustInherit Class LugBase
 
 #Region "Data Entry"
 #Region "Help"
-    Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help, ILugBase.Help
         Get
             ' Help is generated from the current UIEntries, with no extra text.
             Return (HelpBuilder.Standard(UIEntries, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment))
@@ -23,7 +23,6 @@ Partial Public MustInherit Class LugBase
     End Property
 
 #End Region
-    Dim _Nd As Dimensionless
 
     Public ReadOnly Property NdValue As Single
         Get
@@ -55,10 +54,11 @@ Partial Public MustInherit Class LugBase
         Me._LugSectionProperties = Nothing
     End Sub
 
+    Private _LugSectionProperties As ClsLugSectionPropertiesCollection
     Property LugSectionProperties As ClsLugSectionPropertiesCollection
         Get
-            ' Built lazily on first read and kept until ClearBackingFields or the setter replaces
-            ' it; a later change to the lug dimensions does not refresh it.
+            ' Built lazily on first read and kept until ClearBackingFields (also run when L1 or L2
+            ' is set) or the setter replaces it.
             If _LugSectionProperties Is Nothing Then
                 _LugSectionProperties = New ClsLugSectionPropertiesCollection(Me, Nothing, Nothing, "Tensile & Bending")
             End If
@@ -69,44 +69,15 @@ Partial Public MustInherit Class LugBase
         End Set
     End Property
 
-    Private _LocalStressBasis As String
-    Private _LocalStressBasisList As IEnumerable(Of String)
-    Private _LocalStressBasisUI As UIDropDown
-    Private _AllowLocalStressOverride As Units.Boolean
-    Private _AllowLocalStressUser As Stress
-    Private _CoefOfFriction As Dimensionless
-    Private _Dk As Length
-    Private _Tko As Length
-    Private _Tki As Length
-    Private _Twk As Length
-    Private _IsFPk As Units.Boolean
-    Private _DisableRingCheck As Units.Boolean
-    Private _HasShackle As Boolean
     Private _ShackleData As ClsShackleData
     Private _Loads As ClsPtLoad_Collection
 
-    Property LocalStressBasis As String
-        Get
-            Return _LocalStressBasis
-        End Get
-        Set(value As String)
-            _LocalStressBasis = value
-        End Set
-    End Property
     ReadOnly Property LocalStressBasisList As IEnumerable(Of String)
         Get
             Return _LocalStressBasisList
         End Get
     End Property
 
-    Property LocalStressBasisUI As UIDropDown
-        Get
-            Return _LocalStressBasisUI
-        End Get
-        Set(value As UIDropDown)
-            _LocalStressBasisUI = value
-        End Set
-    End Property
     ''' <summary>
     ''' Hidden by default; derived lugs override this to show local-stress inputs.
     ''' </summary>
@@ -115,86 +86,14 @@ Partial Public MustInherit Class LugBase
             Return False
         End Get
     End Property
-    Property AllowLocalStressOverride As Units.Boolean Implements ILugBase.AllowLocalStressOverride
-        Get
-            Return _AllowLocalStressOverride
-        End Get
-        Set(value As Units.Boolean)
-            _AllowLocalStressOverride = value
-        End Set
-    End Property
-    Property AllowLocalStressUser As Stress Implements ILugBase.AllowLocalStressUser
-        Get
-            Return _AllowLocalStressUser
-        End Get
-        Set(value As Stress)
-            _AllowLocalStressUser = value
-        End Set
-    End Property
-    Property CoefOfFriction As Dimensionless Implements ILugBase.CoefOfFriction
-        Get
-            Return _CoefOfFriction
-        End Get
-        Set(value As Dimensionless)
-            _CoefOfFriction = value
-        End Set
-    End Property
 
     'Neumann ring method
-    Property [Dk] As Length Implements ILugBase.Dk
-        Get
-            Return _Dk
-        End Get
-        Set(value As Length)
-            _Dk = value
-        End Set
-    End Property
     ReadOnly Property TkMin As Length
         Get
             ' The smaller of the two ring thicknesses; for example, Tki 0.5 in and Tko 0.375 in
             ' give 0.375 in.
             Return {Tki, Tko}.Min
         End Get
-    End Property
-    Property Tko As Length Implements ILugBase.Tko
-        Get
-            Return _Tko
-        End Get
-        Set(value As Length)
-            _Tko = value
-        End Set
-    End Property
-    Property Tki As Length Implements ILugBase.Tki
-        Get
-            Return _Tki
-        End Get
-        Set(value As Length)
-            _Tki = value
-        End Set
-    End Property
-    Property Twk As Length Implements ILugBase.Twk
-        Get
-            Return _Twk
-        End Get
-        Set(value As Length)
-            _Twk = value
-        End Set
-    End Property
-    Property IsFPk As Units.Boolean
-        Get
-            Return _IsFPk
-        End Get
-        Set(value As Units.Boolean)
-            _IsFPk = value
-        End Set
-    End Property
-    Property DisableRingCheck As Units.Boolean
-        Get
-            Return _DisableRingCheck
-        End Get
-        Set(value As Units.Boolean)
-            _DisableRingCheck = value
-        End Set
     End Property
 
     ReadOnly Property UIEntries_Builder(IncludeStiffener As Boolean, IncludeHl As Boolean, IncludeLocation As Boolean, IncludeNumberWelds As Boolean, IncludeW2 As Boolean, IncludeDisableRing As Boolean, IncludeLocalStress As Boolean) As IEnumerable(Of IEntry)
@@ -330,14 +229,6 @@ Partial Public MustInherit Class LugBase
         End Set
     End Property
 
-    Property HasShackle As Boolean Implements ILugBase.HasShackle
-        Get
-            Return _HasShackle
-        End Get
-        Set(value As Boolean)
-            _HasShackle = value
-        End Set
-    End Property
 
     Property Shackle As ClsShackle
         Get

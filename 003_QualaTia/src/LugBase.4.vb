@@ -189,7 +189,7 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
                                     .Col0Color = Brushes.LightCoral,
                                     .ClickMethod = AddressOf CheekPlateButtonClick,
                                     .SetVisibility = Function() HasCheekPlates,
-                                    .ExcludeInputEcho = True}
+                                    .ExcludedInputEcho = True}
 
 #End Region
     '*****************************************************************************
@@ -257,10 +257,10 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
 #Region "Lug Attachment Type"
 
     ''' <summary>
-    ''' The base lug reports "Plate". Attachment types are strings, so subclasses override this to
-    ''' name their own.
+    ''' The base lug reports "Plate". Attachment types are strings, so subclasses set this to name
+    ''' their own.
     ''' </summary>
-    Public Overridable ReadOnly Property AttachmentType As String = "Plate"
+    Public Overridable Property AttachmentType As String = "Plate"
 
 #End Region
 
@@ -284,11 +284,11 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
     Public Overridable ReadOnly Property AttachCylinderUI As New UIButton(Me, NameOf(AttachCylinderDesc), "Cylinder",
                     "Click To Select the Cylinder To which the lug Is attached.", NameOf(AttachCylinderUI)) With {
                                     .Description = "Cylinder Attachment", .ClickMethod = AddressOf AttachCylinderClick, .Col0Color = Brushes.LightCoral,
-                                    .SetVisibility = Function() HasCylinder, .ExcludeInputEcho = True}
+                                    .SetVisibility = Function() HasCylinder, .ExcludedInputEcho = True}
 #End Region
 
 #Region "Plate Attachment Data"
-    Public Overridable ReadOnly Property AttachPlate As New ClsAttachPlate
+    Public Overridable Property AttachPlate As New ClsAttachPlate
     Public Overridable ReadOnly Property AttachPlateUI As New UIButton(Me, NameOf(AttachPlateDesc), "Plate",
                     "Click To define the Plate To which the lug Is attached.", NameOf(AttachPlateUI)) With {
                                     .Description = "Plate Attachment", .ClickMethod = AddressOf AttachPlateClick, .Col0Color = Brushes.LightCoral,
@@ -305,7 +305,7 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
     Public Overridable ReadOnly Property StiffenersUI As New UIButton(Me, NameOf(StiffenersDesc), "Stiff",
                     "Click To specify the stiffeners To be used For the lug.", NameOf(StiffenersUI)) With {
                                     .Description = "Lug Stiffeners", .ClickMethod = AddressOf StiffenersClick, .Col0Color = Brushes.LightCoral,
-                                    .SetVisibility = Function() HasStiffeners, .ExcludeInputEcho = True}
+                                    .SetVisibility = Function() HasStiffeners, .ExcludedInputEcho = True}
 
 #End Region
 
@@ -326,7 +326,7 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
     ''' The constructor sets _Nw to "Vertical Sides", which must match an entry here character for
     ''' character. Editing these strings needs the default changed with them.
     ''' </summary>
-    Public Overridable ReadOnly Property _NwList As String() = {"Vertical Sides", "Horizontal Sides", "Vertical Sides & Bottom", "All Sides"}
+    Public Overridable ReadOnly Property NwList As String() = {"Vertical Sides", "Horizontal Sides", "Vertical Sides & Bottom", "All Sides"}
 
     ''' <summary>
     ''' The item source is given as the literal "NwList", not NameOf, so renaming the list property
@@ -352,7 +352,7 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
     ''' The default in _Loc must be one of these strings exactly. LocUI binds to "LocationList" by
     ''' literal, so a rename is not checked at compile time.
     ''' </summary>
-    Public ReadOnly Property _LocationList As String() = {"Outside", "Inside"}
+    Public ReadOnly Property LocationList As String() = {"Outside", "Inside"}
 
     Public Overridable Property _Loc As String = "Outside"
 
@@ -367,10 +367,10 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
 
     ''' <summary>
     ''' In this class the pair inputs below are hidden, because their visibility lambdas return this
-    ''' value. The lambdas read it each time they run, so a subclass that overrides it to True shows
+    ''' value. The lambdas read it each time they run, so a subclass that sets it to True shows
     ''' IsPair, IsRadial, PairSpacing and PairAngle.
     ''' </summary>
-    Public Overridable ReadOnly Property IsPairVisible As Boolean = False
+    Public Overridable Property IsPairVisible As Boolean = False
 
     Public Overridable Property IsPair As New Units.[Boolean](Me, NameOf(IsPair), "Is this a pair of lugs?",
                     "Check this option if this is a pair of of two (2) identical lugs at some spacing that will be used to lift the load. " &
@@ -606,10 +606,10 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
 
 #Region "Properties that provide a cylinder axis from WRC 537 perspective"
     <CodeDom.Compiler.GeneratedCode("Use to track the axis of the 537 Analysis for the cylinder", "1.0")>
-    Private _CylinderAxisWRC As Axes = Axes.X
+    Protected _CylinderAxisWRC As Axes = Axes.X
 
     <CodeDom.Compiler.GeneratedCode("Use to track the axis of the 537 Analysis for the attachment", "1.0")>
-    Private _AttachAxisWRC As Axes = Axes.Y
+    Protected _AttachAxisWRC As Axes = Axes.Y
 
 #End Region
 
@@ -633,6 +633,55 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
     Public Overridable Property CheckOut As New ClsCheckOutput_Collection Implements ILugBase.CheckOut
 #End Region
     '============================================================================================================================
+
+    ''' <summary>
+    ''' The attachment buttons show for their own AttachmentType; the cheek plate and stiffener
+    ''' buttons show on every lug.
+    ''' </summary>
+    Protected Overridable ReadOnly Property HasBeam As Boolean
+        Get
+            Return AttachmentType = "Beam"
+        End Get
+    End Property
+    Protected Overridable ReadOnly Property HasCylinder As Boolean
+        Get
+            Return AttachmentType = "Cylinder"
+        End Get
+    End Property
+    Protected Overridable ReadOnly Property HasPlate As Boolean
+        Get
+            Return AttachmentType = "Plate"
+        End Get
+    End Property
+    Protected Overridable ReadOnly Property HasCheekPlates As Boolean = True
+    Protected Overridable ReadOnly Property HasStiffeners As Boolean = True
+
+    ''' <summary>
+    ''' T and Dt read their own stored inches through these.
+    ''' </summary>
+    Protected Overridable ReadOnly Property TValue As Double
+        Get
+            Return T.NativeValue
+        End Get
+    End Property
+    Protected Overridable ReadOnly Property DtValue As Double
+        Get
+            Return Dt.NativeValue
+        End Get
+    End Property
+    Public Property PairSpacingValue As Double
+    Public Property DbhValue As Double
+    Public Property DbValue As Double
+
+    ''' <summary>
+    ''' The section properties run along L1 and L2, so a new length drops the cached ones.
+    ''' </summary>
+    Protected Overridable Sub SetL1(val As Double)
+        ClearBackingFields()
+    End Sub
+    Protected Overridable Sub SetL2(val As Double)
+        ClearBackingFields()
+    End Sub
 
     Public Sub New()
         ' The constructor runs after all field initializers. It fills in values on the Units

@@ -121,9 +121,9 @@ Partial Public MustInherit Class LugBase
         Dim pW1 = WidthLeft(New Units.Length())
         Dim pW2 = WidthRight(New Units.Length())
         Return New Units.Length(Me,
-                                subscript:=Html.Subscript("W", "hole"),
+                                Symbol:=Html.Subscript("W", "hole"),
                                 description:=$"Lug Width at Hole: {pW1}+{pW2}",
-                                property_name:=NameOf(LugWidthAtHole)
+                                parameter:=NameOf(LugWidthAtHole)
             ) With {.SetDefaultValue = Units.Length.From.Inches(pW1.Inches + pW2.Inches)}
     End Function
 
@@ -132,8 +132,8 @@ Partial Public MustInherit Class LugBase
     Public Function Be() As Units.Length Implements ILugBase.Be
         ' This uses the narrower side, so an off-center hole is checked on its tighter edge.
         ' Example: widths 2.5 and 3.0 with Dh=1.5 give 2.5-0.75=1.75.
-        Be = New Units.Length(Me, subscript:=Html.Subscript("b", "e"),
-                          description:="Hole Edge Distance", property_name:=NameOf(Be)
+        Be = New Units.Length(Me, Symbol:=Html.Subscript("b", "e"),
+                          description:="Hole Edge Distance", parameter:=NameOf(Be)
         ) With {.SetDefaultValue = Units.Length.From.Inches(
                        Math.Min(WidthLeft(New Units.Length()).Inches, WidthRight(New Units.Length()).Inches) - Dh.Inches / 2)}
     End Function
@@ -152,8 +152,6 @@ Partial Public MustInherit Class LugBase
         End If
     End Function
 
-    Public Property Prefix As String Implements ILugBase.Prefix
-    Public Property CheckOut As ClsCheckOutput_Collection Implements ILugBase.CheckOut
 
     Protected Sub DuplicateLoadFix(ByVal LoadIndex As Integer, ByVal Output As ClsOutput_Collection)
         'LoadIndex is index in Loads array'

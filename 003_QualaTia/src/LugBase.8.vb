@@ -270,7 +270,7 @@ Partial Public MustInherit Class LugBase
 
     Protected Function Le() As Length
         ' Le = 1.56·√((Dcyl/2)·Tcyl). Example: Dcyl = 48, Tcyl = 0.5 gives 1.56·√12 ≈ 5.40 in.
-        Le = New Length(Me, Html.Subscript("L", "e"), $"1.56•(({Dcyl}/2)•{Tcyl}){Html.Superscript("", "0.5")}", PropertyNameOverride:="Le") With {
+        Le = New Length(Me, Html.Subscript("L", "e"), $"1.56•(({Dcyl}/2)•{Tcyl}){Html.Superscript("", "0.5")}", parameter:="Le") With {
             .SetDefaultValue = Length.From.Inches(1.56 * ((Dcyl.Inches / 2) * Tcyl.Inches) ^ 0.5)
         }
     End Function

@@ -35,7 +35,7 @@ Partial Public MustInherit Class LugBase
         ' than with the ring check on.
         If Not CBool(DisableRingCheck) Then
             _StressChecks.Add(New ClsStressCheckCollection((From Load In Loads
-                                                            Select New ClsRingOneLoadAtBottom(Me, Load, WorstCases)).ToList))
+                                                            Select New ClsRingOneLoadAtBottom(Me, Load, WorstCases, TitleBase, Load.Fres, Rectangles, ParametersRectangles)).ToList))
         End If
     End Sub
 

@@ -34,9 +34,6 @@ Imports ZalsaDex
         End Get
     End Property
 
-    Protected ReadOnly TT_L1 As String
-    Public Overridable Property L1 As Units.Length Implements ILugBase.L1
-    Public Property L2 As Units.Length Implements ILugBase.L2
     Public Property TailOffset As Double Implements ILugBase.TailOffset
         Get
             ' The tail offset is the base-to-hole-centre length plus half of Dcyl. The setter
@@ -56,9 +53,6 @@ Imports ZalsaDex
             End If
         End Set
     End Property
-    Private ReadOnly TT_R As String
-    Public Property Radius As Units.Length Implements ILugBase.Radius, IShackle.Radius
-    Private ReadOnly TT_Dh As String
     Protected _DhValue As Double
     Public Property DhValue As Double Implements IShackle.DhValue
         Get
@@ -72,7 +66,6 @@ Imports ZalsaDex
             Validate()
         End Set
     End Property
-    Public Property Dh As Units.Length Implements ILugBase.Dh
     Public ReadOnly Property ErrorDhR As String
         Get
             ' The hole is compared with the full lug diameter, 2*R, not with R.
@@ -87,12 +80,6 @@ Imports ZalsaDex
         End Get
     End Property
 
-    Private ReadOnly TT_W1 As String
-    Public Property W1 As Units.Length Implements ILugBase.W1
-    Private ReadOnly TT_W2 As String
-    Public Property W2 As Units.Length Implements ILugBase.W2
-    Private ReadOnly TT_T As String
-    Public Property T As Units.Length Implements ILugBase.T, IShackle.T
 
     Private _Category As String
     Public Property Category As String
@@ -106,7 +93,6 @@ Imports ZalsaDex
             If EyeshotLug.Lug IsNot Nothing Then EyeshotLug.Lug.Category = value
         End Set
     End Property
-    Public Property CategoryUI As UIString
     Public Function CategoryIEntry() As IEntry
         Return CategoryUI
     End Function
@@ -141,7 +127,6 @@ Imports ZalsaDex
 
 #Region "Cheek Plate"
 
-    Public Property CheekPlate As ClsCheekPlates Implements ILugBase.CheekPlate
     ''' <summary>
     ''' This property is stored on CheekPlate, so CheekPlate must be set before IsCheek is read or
     ''' written.
@@ -163,7 +148,6 @@ Imports ZalsaDex
             Return CheekPlate.Description
         End Get
     End Property
-    Public Property CheekPlateButtonUI As UIButton
     Private Sub CheekPlateButtonClick()
         ' The parent is set before the editor opens, so the edited cheek plate refers to this lug.
         CheekPlate.Parent = Me
@@ -214,10 +198,6 @@ Imports ZalsaDex
 
 
 #Region "Attachment"
-    Public Property Lt As Units.Length Implements ILugBase.Lt
-    Public Property Dt As Units.Length Implements ILugBase.Dt
-    Public Property Tt As Units.Length Implements ILugBase.Tt
-    Public Property AttachmentType As String
 
     Private _AttachBeam As Stiffener
     Public Property AttachBeam As Stiffener
@@ -259,7 +239,6 @@ Imports ZalsaDex
             Return AttachBeam.Tw.Inches.Value
         End Get
     End Property
-    Public Property AttachBeamUI As UIButton
     Private Sub AttachBeamClick()
         If WPFStiffener.Edit(AttachBeam, FileMgmt.LugForm) Then
             RaisePropertyChanged(NameOf(AttachBeamDesc))
@@ -267,13 +246,11 @@ Imports ZalsaDex
         End If
     End Sub
 
-    Public Property AttachCylinder As ClsAttachCylinder Implements ILugBase.AttachCylinder
     Public ReadOnly Property AttachCylinderDesc As String
         Get
             Return AttachCylinder.Description
         End Get
     End Property
-    Public Property AttachCylinderUI As UIButton
     Private Sub AttachCylinderClick()
         ' The parent is set before the editor opens, so the edited cylinder refers to this lug.
         AttachCylinder.Parent = Me
@@ -323,8 +300,6 @@ Imports ZalsaDex
 #End Region
 
 #Region "Lug Position (Root & FP)"
-    Private ReadOnly TT_Twa As Object
-    Protected _Loc As String
 #End Region
 
 #Region "Pair Info"
@@ -332,7 +307,6 @@ Imports ZalsaDex
 #End Region
 
 #Region "General Attachment Properties"
-    Public ColorKeeper As Brush
 #End Region
 
 #Region "Attachment Cylinder Checking Parameters "

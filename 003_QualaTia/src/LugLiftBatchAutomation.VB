@@ -83,7 +83,7 @@ Public Module LugLiftGlobal
 
             BatchTools.IsBatchProcessPassed = True
             'In the case of the batch process, pass the file name value
-            FileMgmt.CurrentFileName = fileName1
+            ZalsaDex.FileMgmt.CurrentFileName = fileName1
             Try
                 'clear global variable before starting new analysis
                 Dim output As New ClsOutput_Collection
@@ -110,7 +110,7 @@ Public Module LugLiftGlobal
         BatchTools.IsBatchProcessPassed = True
 
         'In case of batchprocess ,pass filename value
-        FileMgmt.CurrentFileName = fileName1
+        ZalsaDex.FileMgmt.CurrentFileName = fileName1
 
         Try
             'clear global variable before starting new analysis
@@ -118,7 +118,7 @@ Public Module LugLiftGlobal
 
             '------Perform Analysis---------
 
-            If Len(FileMgmt.CurrentFileName) > 0 Then
+            If Len(ZalsaDex.FileMgmt.CurrentFileName) > 0 Then
                 EyeshotLug.Lug = New ClsLug
                 EyeshotLug.Lug.FileIOTop("READ")
             End If

@@ -84,7 +84,7 @@ End Class
         Z = New Units.Length(Me, "Z", "Z Coordinate", Nothing, Nothing, "Z") With {.SetDefaultFeetMeters = True}
     End Sub
 
-    Sub New(WtLb As Double, XFeet As Double, YFeet As Double, ZFeet As Double)
+    Sub New(WtLb As Double, Optional XFeet As Double = 0, Optional YFeet As Double = 0, Optional ZFeet As Double = 0)
         Wt = New Units.Weight(Me, "W", "Weight", Nothing, Nothing, "Wt") : X = New Units.Length(Me, "X", "X Coordinate", Nothing, Nothing, "X") With {.SetDefaultFeetMeters = True}
         Y = New Units.Length(Me, "Y", "Y Coordinate", Nothing, Nothing, "Y") With {.SetDefaultFeetMeters = True}
         Z = New Units.Length(Me, "Z", "Z Coordinate", Nothing, Nothing, "Z") With {.SetDefaultFeetMeters = True}

@@ -72,7 +72,7 @@ Public Class WPFSelectAnalysis
             Me.Show()
 
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
     Private Sub Lifting_Click(sender As Object, e As EventArgs) Handles BtnLifting2.Click, BtnLifting1.Click

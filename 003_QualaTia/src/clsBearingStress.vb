@@ -11,7 +11,7 @@ Imports ZalsaDex
   Private _UnityRatio As Units.Unity = Nothing
   Private _ParameterCol As ZalsaDex.Entries = Nothing
 
-  Public Sub New(_Lug As ILugBase, _Load As ZalsaDex.ClsPtLoad, WorstCaseCol As ZalsaDex.ClsWorstCase_Collection)
+  Public Sub New(_Lug As ILugBase, _Load As ZalsaDex.ClsPtLoad, Optional WorstCaseCol As ZalsaDex.ClsWorstCase_Collection = Nothing)
     MyBase.New()
     TitleBase = "Bearing Stress at Pin"
     ' Lug and Load must be set before the worst-case entry below, because it evaluates both

@@ -12,6 +12,12 @@ Imports ZalsaDex.General
 Imports ZalsaDex.Units
 <Serializable> Public Class ClsBoltStressLug
     Inherits ClsStressCheckBase
+    Private _BoltLoads As ClsPtLoad
+    Private _UnityRatio As Unity
+    Private BoltPattern As BoltPatternRectangularCol
+    Private _fv, _fp, _ft As Stress
+    Private _Ps As Force
+    Private _As As Area
 #Region "Initialization"
     'New analysis
     Public Sub New(ByVal _Lug As ILugBase, ByVal _Load As ClsPtLoad, ByVal WorstCaseCol As ClsWorstCase_Collection)

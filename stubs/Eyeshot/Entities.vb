@@ -2,7 +2,8 @@
 ' Entities keep what they are given (points, planes, sizes, text, colour, layer) and Translate/Rotate/
 ' Scale/TransformBy apply the transform to the stored points. Solids, regions and meshes made by
 ' extrude/revolve/sweep only keep sample points of their profile (enough for a bounding box); no
-' boolean, meshing, drawing or rendering is done.
+' boolean, meshing, drawing or rendering is done. Also here (namespace devDept.Geometry): Triangle area and
+' centroid, and Utility.ConvexHull (keeps the points as a mesh; no hull is computed).
 Option Strict Off
 Imports System.Collections.Generic
 Imports System.Linq
@@ -34,8 +35,6 @@ Namespace devDept.Eyeshot.Entities
         Public Property ColorMethod As colorMethodType = colorMethodType.byLayer
         Public Property Visible As Boolean = True
         Public Property Selected As Boolean
-        Public Property LineWeight As Single = 1
-        Public Property EntityData As Object
 
         ''' <summary>Live references to the points the entity stores (moved by transforms).</summary>
         Protected Overridable Function StoredPoints() As IEnumerable(Of Point3D)
@@ -68,14 +67,19 @@ Namespace devDept.Eyeshot.Entities
         End Function
 
         Public Overridable Sub TransformBy(t As Transformation)
-            For Each p In StoredPoints().Distinct().ToList()
-                If p IsNot Nothing Then p.TransformBy(t)
+            ' Each stored object is moved once, even when the entity lists it twice.
+            Dim done As New List(Of Object)
+            For Each p In StoredPoints()
+                If p Is Nothing OrElse done.Any(Function(q) q Is p) Then Continue For
+                p.TransformBy(t) : done.Add(p)
             Next
-            For Each v In StoredVectors().Distinct().ToList()
-                If v IsNot Nothing Then v.TransformBy(t)
+            For Each v In StoredVectors()
+                If v Is Nothing OrElse done.Any(Function(q) q Is v) Then Continue For
+                v.TransformBy(t) : done.Add(v)
             Next
-            For Each pl In StoredPlanes().Distinct().ToList()
-                If pl IsNot Nothing Then pl.TransformBy(t)
+            For Each pl In StoredPlanes()
+                If pl Is Nothing OrElse done.Any(Function(q) q Is pl) Then Continue For
+                pl.TransformBy(t) : done.Add(pl)
             Next
         End Sub
 
@@ -207,7 +211,7 @@ Namespace devDept.Eyeshot.Entities
                 Dim segA = New Segment3D(a(i - 1), a(i))
                 For j = 1 To b.Count - 1
                     Dim p As Point3D = Nothing
-                    If Segment3D.Intersection(segA, New Segment3D(b(j - 1), b(j)), p, 0.000001) Then
+                    If Segment3D.Crossing(segA, New Segment3D(b(j - 1), b(j)), p, 0.000001) Then
                         Dim s = run + Point3D.Distance(a(i - 1), p)
                         If Not res.Any(Function(q) Point3D.Distance(q, p) < 0.000001) Then res.Add(New InterPoint(p, s, 0))
                     End If
@@ -406,12 +410,6 @@ Namespace devDept.Eyeshot.Entities
             Return Center + Plane.AxisX * (Radius * Math.Cos(angle)) + Plane.AxisY * (Radius * Math.Sin(angle))
         End Function
 
-        Public ReadOnly Property Domain As Double
-            Get
-                Return EndAngle - StartAngle
-            End Get
-        End Property
-
         Public Property StartPoint As Point3D Implements ICurve.StartPoint
             Get
                 Return PointAt(StartAngle)
@@ -457,7 +455,16 @@ Namespace devDept.Eyeshot.Entities
         End Function
 
         Protected Overrides Function ExtentPoints() As IEnumerable(Of Point3D)
-            Return GetPointsByLength(32)
+            ' The ends plus, for each world axis, the arc points where that coordinate peaks.
+            Dim pts As New List(Of Point3D) From {StartPoint, EndPoint}
+            Dim ax = {Plane.AxisX.X, Plane.AxisX.Y, Plane.AxisX.Z}, ay = {Plane.AxisY.X, Plane.AxisY.Y, Plane.AxisY.Z}
+            For k = 0 To 2
+                Dim th = Math.Atan2(ay(k), ax(k))
+                For Each a In {th, th + Math.PI, th - Math.PI, th + 2 * Math.PI, th - 2 * Math.PI, th + 3 * Math.PI}
+                    If a >= StartAngle AndAlso a <= EndAngle Then pts.Add(PointAt(a))
+                Next
+            Next
+            Return pts
         End Function
 
         Public Overrides Sub TransformBy(t As Transformation)
@@ -832,30 +839,6 @@ Namespace devDept.Eyeshot.Entities
         End Function
     End Class
 
-    ''' <summary>A point entity.</summary>
-    <Serializable>
-    Public Class Point
-        Inherits Entity
-
-        Public Property Position As Point3D
-
-        Public Sub New(p As Point3D)
-            Position = ClonePoint(p)
-        End Sub
-
-        Public Sub New(x As Double, y As Double, Optional z As Double = 0)
-            Position = New Point3D(x, y, z)
-        End Sub
-
-        Protected Overrides Function StoredPoints() As IEnumerable(Of Point3D)
-            Return {Position}
-        End Function
-
-        Protected Overrides Sub CopyMembers()
-            Position = ClonePoint(Position)
-        End Sub
-    End Class
-
     ''' <summary>Base of bodies made from profiles: keeps sample points of their extent.</summary>
     <Serializable>
     Public MustInherit Class BodyEntity
@@ -986,31 +969,9 @@ Namespace devDept.Eyeshot.Entities
             Return New Region(New Circle(plane, center, radius), plane)
         End Function
 
-        Public Shared Function CreatePolygon(ParamArray points As Point2D()) As Region
-            Return New Region(New LinearPath(points.Concat({points(0)})), Plane.XY)
-        End Function
-
-        Public Shared Function CreatePolygon(plane As Plane, points As Point2D()) As Region
-            Return New Region(New LinearPath(points.Concat({points(0)}).Select(Function(p) plane.PointAt(p))), plane)
-        End Function
-
-        Public Shared Function CreatePolygon(points As Point3D()) As Region
-            Return New Region(New LinearPath(points.Concat({points(0)})))
-        End Function
-
         ''' <summary>Boolean intersection is not computed: the regions' extents are not combined.</summary>
         Public Shared Function Intersection(a As Region, b As Region) As Region()
             If a Is Nothing OrElse b Is Nothing Then Return New Region() {}
-            Return {CType(a.Clone(), Region)}
-        End Function
-
-        Public Shared Function Union(a As Region, b As Region) As Region()
-            If a Is Nothing Then Return If(b Is Nothing, New Region() {}, {CType(b.Clone(), Region)})
-            Return {CType(a.Clone(), Region)}
-        End Function
-
-        Public Shared Function Difference(a As Region, b As Region) As Region()
-            If a Is Nothing Then Return New Region() {}
             Return {CType(a.Clone(), Region)}
         End Function
 
@@ -1035,28 +996,21 @@ Namespace devDept.Eyeshot.Entities
             End Get
         End Property
 
-        Public Function ExtrudeAsSolid(amount As Double, tol As Double) As Solid
+        Public Function ExtrudeAsSolid(amount As Double, Optional tol As Double = 0.01) As Solid
             Return ExtrudeAsSolid(Plane.AxisZ * amount, tol)
         End Function
 
-        Public Function ExtrudeAsSolid(direction As Vector3D, tol As Double) As Solid
+        Public Function ExtrudeAsSolid(direction As Vector3D, Optional tol As Double = 0.01) As Solid
             Return New Solid With {.Vertices = BodyEntity.Extrude(ProfilePoints(), direction), .Color = Color, .ColorMethod = ColorMethod, .LayerName = LayerName}
         End Function
 
-        Public Function ExtrudeAsMesh(direction As Vector3D, tol As Double, nature As Mesh.natureType) As Mesh
-            Return New Mesh With {.Vertices = BodyEntity.Extrude(ProfilePoints(), direction)}
-        End Function
-
-        Public Function RevolveAsSolid(startAngle As Double, deltaAngle As Double, axis As Vector3D, center As Point3D, slices As Integer, tol As Double) As Solid
-            Return New Solid With {.Vertices = BodyEntity.Revolve(ProfilePoints(), startAngle, deltaAngle, axis, center)}
-        End Function
-
-        Public Function RevolveAsSolid(deltaAngle As Double, axis As Vector3D, center As Point3D, tol As Double) As Solid
-            Return RevolveAsSolid(0, deltaAngle, axis, center, 32, tol)
+        ''' <summary>Revolves the profile about an axis through a centre (default the origin); only sample points are kept.</summary>
+        Public Function RevolveAsSolid(startAngle As Double, deltaAngle As Double, axis As Vector3D, Optional center As Point3D = Nothing, Optional slices As Integer = 32, Optional tol As Double = 0.01) As Solid
+            Return New Solid With {.Vertices = BodyEntity.Revolve(ProfilePoints(), startAngle, deltaAngle, axis, If(center, Point3D.Origin))}
         End Function
 
         Public Function RevolveAsMesh(startAngle As Double, deltaAngle As Double, axis As Vector3D, center As Point3D, slices As Integer, tol As Double, Optional nature As Mesh.natureType = Mesh.natureType.Smooth) As Mesh
-            Return New Mesh With {.Vertices = BodyEntity.Revolve(ProfilePoints(), startAngle, deltaAngle, axis, center)}
+            Return New Mesh With {.Vertices = BodyEntity.Revolve(ProfilePoints(), startAngle, deltaAngle, axis, If(center, Point3D.Origin))}
         End Function
 
         Public Function SweepAsSolid(rail As ICurve, tol As Double, Optional method As sweepMethodType = sweepMethodType.FrenetSerret) As Solid
@@ -1065,10 +1019,6 @@ Namespace devDept.Eyeshot.Entities
 
         Public Function ConvertToSolid(tol As Double) As Solid
             Return New Solid With {.Vertices = ProfilePoints().ToArray()}
-        End Function
-
-        Public Function ConvertToSurface(tol As Double) As Surface
-            Return New Surface With {.Vertices = ProfilePoints().ToArray()}
         End Function
 
         Public Overrides Sub TransformBy(t As Transformation)
@@ -1141,40 +1091,6 @@ Namespace devDept.Eyeshot.Entities
             Return True
         End Function
 
-        Public Function ExtrudeAdd(region As Region, direction As Vector3D, tol As Double, ByRef pieces As Solid()) As Boolean
-            Vertices = Vertices.Concat(Extrude(region.ProfilePoints(), direction)).ToArray()
-            pieces = Nothing
-            Return True
-        End Function
-
-        ''' <summary>Boolean operations keep the first operand's extent.</summary>
-        Public Shared Function Union(a As Solid, b As Solid) As Solid()
-            If a Is Nothing Then Return If(b Is Nothing, Nothing, {b})
-            If b Is Nothing Then Return {a}
-            Return {New Solid With {.Vertices = a.Vertices.Concat(b.Vertices).Select(Function(p) ClonePoint(p)).ToArray(), .LayerName = a.LayerName, .Color = a.Color, .ColorMethod = a.ColorMethod}}
-        End Function
-
-        Public Shared Function Difference(a As Solid, b As Solid) As Solid()
-            If a Is Nothing Then Return Nothing
-            Return {CType(a.Clone(), Solid)}
-        End Function
-
-        Public Shared Function Intersection(a As Solid, b As Solid) As Solid()
-            If a Is Nothing OrElse b Is Nothing Then Return Nothing
-            Return {CType(a.Clone(), Solid)}
-        End Function
-
-        Public Shared Function CreateBox(width As Double, depth As Double, height As Double) As Solid
-            Return Region.CreateRectangle(width, depth).ExtrudeAsSolid(New Vector3D(0, 0, height), 0)
-        End Function
-
-        Public Shared Function CreateCylinder(radius As Double, height As Double, slices As Integer) As Solid
-            Return Region.CreateCircle(radius).ExtrudeAsSolid(New Vector3D(0, 0, height), 0)
-        End Function
-
-        Public Function ConvertToMesh() As Mesh
-            Return New Mesh With {.Vertices = Vertices.Select(Function(p) ClonePoint(p)).ToArray(), .LayerName = LayerName, .Color = Color, .ColorMethod = ColorMethod}
-        End Function
     End Class
 
     ''' <summary>A surface (sample points only).</summary>
@@ -1246,9 +1162,6 @@ Namespace devDept.Eyeshot.Entities
             Return New Mesh({New Point3D(-r, -r, -wireRadius), New Point3D(r, r, h + wireRadius)}, nature)
         End Function
 
-        Public Shared Function CreateBox(width As Double, depth As Double, height As Double, Optional nature As natureType = natureType.Plain) As Mesh
-            Return New Mesh({New Point3D(0, 0, 0), New Point3D(width, depth, height)}, nature)
-        End Function
     End Class
 
     ''' <summary>A round bar between two points.</summary>
@@ -1308,8 +1221,6 @@ Namespace devDept.Eyeshot.Entities
         Public Property TextString As String
         Public Property Height As Double
         Public Property Alignment As alignmentType = alignmentType.BaselineLeft
-        Public Property StyleName As String
-        Public Property Billboard As Boolean
 
         Public Property InsertionPoint As Point3D
             Get
@@ -1330,24 +1241,12 @@ Namespace devDept.Eyeshot.Entities
             InsertionPoint = insPoint
         End Sub
 
-        Public Sub New(insPoint As Point3D, text As String, height As Double, Optional alignment As alignmentType = alignmentType.BaselineLeft)
-            Me.New(Plane.XY, insPoint, text, height, alignment)
-        End Sub
-
-        Public Sub New(x As Double, y As Double, z As Double, text As String, height As Double, Optional alignment As alignmentType = alignmentType.BaselineLeft)
-            Me.New(New Point3D(x, y, z), text, height, alignment)
-        End Sub
-
         ''' <summary>Copy constructor.</summary>
         Public Sub New(another As Text)
             Me.New(another.Plane, another.TextString, another.Height, another.Alignment)
             LayerName = another.LayerName : Color = another.Color : ColorMethod = another.ColorMethod
-            Visible = another.Visible : StyleName = another.StyleName : Billboard = another.Billboard
+            Visible = another.Visible
         End Sub
-
-        Protected Overrides Function StoredPoints() As IEnumerable(Of Point3D)
-            Return Enumerable.Empty(Of Point3D)()
-        End Function
 
         Protected Overrides Function ExtentPoints() As IEnumerable(Of Point3D)
             Dim w = Height * If(TextString, "").Length * 0.6
@@ -1365,8 +1264,6 @@ Namespace devDept.Eyeshot.Entities
         Public Property TextOverride As String
         Public Property TextPrefix As String
         Public Property TextSuffix As String
-        Public Property Precision As Integer = 2
-        Public Property LinearScale As Double = 1
 
         Protected Sub New(plane As Plane, dimLinePos As Point3D, textHeight As Double)
             MyBase.New(plane, "", textHeight, alignmentType.MiddleCenter)
@@ -1404,10 +1301,6 @@ Namespace devDept.Eyeshot.Entities
             ExtLine1 = ClonePoint(ext1) : ExtLine2 = ClonePoint(ext2)
         End Sub
 
-        Public Sub New(plane As Plane, ext1 As Point2D, ext2 As Point2D, dimLinePos As Point2D, textHeight As Double)
-            Me.New(plane, plane.PointAt(ext1), plane.PointAt(ext2), plane.PointAt(dimLinePos), textHeight)
-        End Sub
-
         ''' <summary>Distance measured along the plane's X axis.</summary>
         Public Overrides ReadOnly Property Value As Double
             Get
@@ -1423,22 +1316,6 @@ Namespace devDept.Eyeshot.Entities
             MyBase.CopyMembers()
             ExtLine1 = ClonePoint(ExtLine1) : ExtLine2 = ClonePoint(ExtLine2)
         End Sub
-    End Class
-
-    ''' <summary>An aligned dimension (measures the true distance).</summary>
-    <Serializable>
-    Public Class AlignedDim
-        Inherits LinearDim
-
-        Public Sub New(plane As Plane, ext1 As Point3D, ext2 As Point3D, dimLinePos As Point3D, textHeight As Double)
-            MyBase.New(plane, ext1, ext2, dimLinePos, textHeight)
-        End Sub
-
-        Public Overrides ReadOnly Property Value As Double
-            Get
-                Return Point3D.Distance(ExtLine1, ExtLine2)
-            End Get
-        End Property
     End Class
 
     ''' <summary>A radius dimension of an arc or circle.</summary>

@@ -70,6 +70,9 @@ Namespace devDept.Eyeshot
     Public Class EntityList
         Inherits List(Of Entity)
 
+        ''' <summary>The layers of the design holding this list (entities on hidden layers are left out of the box).</summary>
+        Friend Property OwnerLayers As LayerKeyedCollection
+
         Public Sub New()
         End Sub
 
@@ -155,44 +158,29 @@ Namespace devDept.Eyeshot
             Next
         End Sub
 
-        Public Overridable Sub UpdateBoundingBox()
-        End Sub
-
-        Public ReadOnly Property BoxMin As Point3D
-            Get
-                Dim b = Bounds(Me)
-                Return b.Item1
-            End Get
-        End Property
-
-        Public ReadOnly Property BoxMax As Point3D
-            Get
-                Dim b = Bounds(Me)
-                Return b.Item2
-            End Get
-        End Property
-
+        ''' <summary>Size of the box around the visible entities on visible layers (infinite when there are none).</summary>
         Public ReadOnly Property BoxSize As Size3D
             Get
-                Return BoxSizeOf(Me)
+                Return BoxSizeOf(Shown())
             End Get
         End Property
 
-        Public Function ClearSelection() As Boolean
-            For Each e In Me
-                e.Selected = False
-            Next
-            Return True
+        Private Function Shown() As IEnumerable(Of Entity)
+            If OwnerLayers Is Nothing Then Return Me
+            Return Me.Where(Function(e)
+                                Dim l = OwnerLayers(e.LayerName)
+                                Return l Is Nothing OrElse l.Visible
+                            End Function)
         End Function
 
         ''' <summary>Box of the given (visible) entities' stored points; infinite sizes when there are none.</summary>
-        Public Shared Function BoxSizeOf(items As IEnumerable(Of Entity)) As Size3D
+        Friend Shared Function BoxSizeOf(items As IEnumerable(Of Entity)) As Size3D
             Dim b = Bounds(items)
             If b.Item1 Is Nothing Then Return New Size3D(Double.PositiveInfinity, Double.PositiveInfinity, Double.PositiveInfinity)
             Return New Size3D(b.Item2.X - b.Item1.X, b.Item2.Y - b.Item1.Y, b.Item2.Z - b.Item1.Z)
         End Function
 
-        Public Shared Function Bounds(items As IEnumerable(Of Entity)) As Tuple(Of Point3D, Point3D)
+        Friend Shared Function Bounds(items As IEnumerable(Of Entity)) As Tuple(Of Point3D, Point3D)
             Dim mn As Point3D = Nothing, mx As Point3D = Nothing
             For Each e In items
                 If e Is Nothing OrElse Not e.Visible Then Continue For
@@ -214,7 +202,6 @@ Namespace devDept.Eyeshot
         Public Property Name As String
         Public Property Color As System.Drawing.Color = System.Drawing.Color.Black
         Public Property Visible As Boolean = True
-        Public Property LineWeight As Single = 1
         Public Property Locked As Boolean
 
         Public Sub New(name As String)
@@ -245,6 +232,7 @@ Namespace devDept.Eyeshot
         Public Sub New(owner As EntityList)
             Me.New()
             Me.Owner = owner
+            If owner IsNot Nothing Then owner.OwnerLayers = Me
         End Sub
 
         Default Public Overloads Property Item(name As String) As Layer
@@ -263,11 +251,6 @@ Namespace devDept.Eyeshot
 
         Public Overloads Function Add(name As String, color As System.Drawing.Color) As Integer
             MyBase.Add(New Layer(name, color))
-            Return Count - 1
-        End Function
-
-        Public Overloads Function Add(name As String, color As System.Drawing.Color, lineWeight As Single) As Integer
-            MyBase.Add(New Layer(name, color) With {.LineWeight = lineWeight})
             Return Count - 1
         End Function
 
@@ -298,15 +281,6 @@ Namespace devDept.Eyeshot
             End Get
         End Property
 
-        Public Sub TurnOff(name As String)
-            Dim l = Item(name)
-            If l IsNot Nothing Then l.Visible = False
-        End Sub
-
-        Public Sub TurnOn(name As String)
-            Dim l = Item(name)
-            If l IsNot Nothing Then l.Visible = True
-        End Sub
     End Class
 
     ''' <summary>Parameters passed to Entity.Draw (nothing is drawn in this stand-in).</summary>

@@ -77,8 +77,16 @@ Namespace devDept.Geometry
             Return New Point2D(a.X + b.X, a.Y + b.Y)
         End Operator
 
-        Public Shared Operator -(a As Point2D, b As Point2D) As Vector2D
-            Return New Vector2D(a.X - b.X, a.Y - b.Y)
+        Public Shared Operator -(a As Point2D, b As Point2D) As Point2D
+            Return New Point2D(a.X - b.X, a.Y - b.Y)
+        End Operator
+
+        Public Shared Operator +(a As Point2D, v As Vector2D) As Point2D
+            Return New Point2D(a.X + v.X, a.Y + v.Y)
+        End Operator
+
+        Public Shared Operator -(a As Point2D, v As Vector2D) As Point2D
+            Return New Point2D(a.X - v.X, a.Y - v.Y)
         End Operator
 
         Public Shared Operator -(a As Point2D) As Point2D
@@ -123,17 +131,20 @@ Namespace devDept.Geometry
     ''' <summary>A vector in the plane.</summary>
     <Serializable>
     Public Class Vector2D
-        Inherits Point2D
+        Implements ICloneable
+
+        Public Property X As Double
+        Public Property Y As Double
 
         Public Sub New()
         End Sub
 
         Public Sub New(x As Double, y As Double)
-            MyBase.New(x, y)
+            Me.X = x : Me.Y = y
         End Sub
 
         Public Sub New(fromPt As Point2D, toPt As Point2D)
-            MyBase.New(toPt.X - fromPt.X, toPt.Y - fromPt.Y)
+            Me.New(toPt.X - fromPt.X, toPt.Y - fromPt.Y)
         End Sub
 
         Public Shared ReadOnly Property AxisX As Vector2D
@@ -148,24 +159,13 @@ Namespace devDept.Geometry
             End Get
         End Property
 
-        Public Shared ReadOnly Property AxisMinusX As Vector2D
-            Get
-                Return New Vector2D(-1, 0)
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property AxisMinusY As Vector2D
-            Get
-                Return New Vector2D(0, -1)
-            End Get
-        End Property
-
         Public ReadOnly Property Length As Double
             Get
                 Return Math.Sqrt(X * X + Y * Y)
             End Get
         End Property
 
+        ''' <summary>Scales the vector to unit length; False when it is zero.</summary>
         Public Function Normalize() As Boolean
             Dim l = Length
             If l = 0 Then Return False
@@ -177,37 +177,37 @@ Namespace devDept.Geometry
             Return a.X * b.X + a.Y * b.Y
         End Function
 
-        Public Shared Function Cross(a As Vector2D, b As Vector2D) As Double
-            Return a.X * b.Y - a.Y * b.X
-        End Function
-
-        Public Overrides Function Clone() As Object
+        Public Function Clone() As Object Implements ICloneable.Clone
             Return New Vector2D(X, Y)
         End Function
 
-        Public Shared Overloads Operator +(a As Vector2D, b As Vector2D) As Vector2D
+        Public Shared Operator +(a As Vector2D, b As Vector2D) As Vector2D
             Return New Vector2D(a.X + b.X, a.Y + b.Y)
         End Operator
 
-        Public Shared Overloads Operator -(a As Vector2D, b As Vector2D) As Vector2D
+        Public Shared Operator -(a As Vector2D, b As Vector2D) As Vector2D
             Return New Vector2D(a.X - b.X, a.Y - b.Y)
         End Operator
 
-        Public Shared Overloads Operator -(a As Vector2D) As Vector2D
+        Public Shared Operator -(a As Vector2D) As Vector2D
             Return New Vector2D(-a.X, -a.Y)
         End Operator
 
-        Public Shared Overloads Operator *(a As Vector2D, s As Double) As Vector2D
+        Public Shared Operator *(a As Vector2D, s As Double) As Vector2D
             Return New Vector2D(a.X * s, a.Y * s)
         End Operator
 
-        Public Shared Overloads Operator *(s As Double, a As Vector2D) As Vector2D
+        Public Shared Operator *(s As Double, a As Vector2D) As Vector2D
             Return New Vector2D(a.X * s, a.Y * s)
         End Operator
 
-        Public Shared Overloads Operator /(a As Vector2D, s As Double) As Vector2D
+        Public Shared Operator /(a As Vector2D, s As Double) As Vector2D
             Return New Vector2D(a.X / s, a.Y / s)
         End Operator
+
+        Public Overrides Function ToString() As String
+            Return $"{X}, {Y}"
+        End Function
     End Class
 
     ''' <summary>A point in space.</summary>
@@ -355,6 +355,14 @@ Namespace devDept.Geometry
             MyBase.New(p.X, p.Y, p.Z)
         End Sub
 
+        ''' <summary>The unit normal of the plane through three points ((p2 - p1) x (p3 - p1)).</summary>
+        Public Sub New(p1 As Point3D, p2 As Point3D, p3 As Point3D)
+            Dim n = Cross(New Vector3D(p1, p2), New Vector3D(p1, p3))
+            n.Normalize()
+            X = n.X : Y = n.Y : Z = n.Z
+        End Sub
+
+
         Public Shared ReadOnly Property AxisX As Vector3D
             Get
                 Return New Vector3D(1, 0, 0)
@@ -370,24 +378,6 @@ Namespace devDept.Geometry
         Public Shared ReadOnly Property AxisZ As Vector3D
             Get
                 Return New Vector3D(0, 0, 1)
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property AxisMinusX As Vector3D
-            Get
-                Return New Vector3D(-1, 0, 0)
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property AxisMinusY As Vector3D
-            Get
-                Return New Vector3D(0, -1, 0)
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property AxisMinusZ As Vector3D
-            Get
-                Return New Vector3D(0, 0, -1)
             End Get
         End Property
 
@@ -417,16 +407,6 @@ Namespace devDept.Geometry
             Return True
         End Function
 
-        Public Function AsNormalized() As Vector3D
-            Dim v = New Vector3D(X, Y, Z)
-            v.Normalize()
-            Return v
-        End Function
-
-        Public Sub Negate()
-            X = -X : Y = -Y : Z = -Z
-        End Sub
-
         Public Shared Function Cross(a As Vector3D, b As Vector3D) As Vector3D
             Return New Vector3D(a.Y * b.Z - a.Z * b.Y, a.Z * b.X - a.X * b.Z, a.X * b.Y - a.Y * b.X)
         End Function
@@ -449,12 +429,6 @@ Namespace devDept.Geometry
             Dim la = a.Length, lb = b.Length
             If la = 0 OrElse lb = 0 Then Return True
             Return Cross(a, b).Length / (la * lb) <= tol
-        End Function
-
-        Public Shared Function ArePerpendicular(a As Vector3D, b As Vector3D, Optional tol As Double = 0.0000000001) As Boolean
-            Dim la = a.Length, lb = b.Length
-            If la = 0 OrElse lb = 0 Then Return True
-            Return Math.Abs(Dot(a, b)) / (la * lb) <= tol
         End Function
 
         Public Shared Function Subtract(a As Point3D, b As Point3D) As Vector3D
@@ -819,17 +793,6 @@ Namespace devDept.Geometry
             Next
         End Sub
 
-        Public ReadOnly Property IsIdentity As Boolean
-            Get
-                For i = 0 To 3
-                    For j = 0 To 3
-                        If m(i, j) <> If(i = j, 1.0, 0.0) Then Return False
-                    Next
-                Next
-                Return True
-            End Get
-        End Property
-
         ''' <summary>Applies the matrix to (x, y, z, w); w = 1 for points, 0 for vectors.</summary>
         Public Function Apply(x As Double, y As Double, z As Double, w As Double) As Double()
             Dim r(3) As Double
@@ -1097,45 +1060,39 @@ Namespace devDept.Geometry
             End Get
         End Property
 
-        ''' <summary>Intersection point of two segments (closest approach within tolerance); False when none.</summary>
-        Public Shared Function Intersection(s1 As Segment3D, s2 As Segment3D, ByRef pt As Point3D, Optional tol As Double = 0.000001) As Boolean
+        ''' <summary>
+        ''' Closest points of two segments' lines (segmentsOnly False: the infinite lines; True: within the
+        ''' segments). False when the lines are parallel (or, with segmentsOnly, the points fall outside).
+        ''' Points closer than 1e-9 are returned as the same point.
+        ''' </summary>
+        Public Shared Function Intersection(s1 As Segment3D, s2 As Segment3D, segmentsOnly As Boolean, ByRef pt1 As Point3D, ByRef pt2 As Point3D) As Boolean
             Dim d1 = New Vector3D(s1.P0, s1.P1), d2 = New Vector3D(s2.P0, s2.P1)
             Dim r = New Vector3D(s2.P0, s1.P0)
             Dim a = Vector3D.Dot(d1, d1), e = Vector3D.Dot(d2, d2), f = Vector3D.Dot(d2, r)
             Dim c = Vector3D.Dot(d1, r), b = Vector3D.Dot(d1, d2)
             Dim denom = a * e - b * b
-            If a = 0 OrElse e = 0 OrElse Math.Abs(denom) < 1.0E-20 Then Return False
+            If a = 0 OrElse e = 0 OrElse Math.Abs(denom) <= 1.0E-12 * a * e Then Return False
             Dim s = (b * f - c * e) / denom
             Dim t = (a * f - b * c) / denom
-            If s < -tol OrElse s > 1 + tol OrElse t < -tol OrElse t > 1 + tol Then Return False
-            Dim q1 = s1.P0 + d1 * s, q2 = s2.P0 + d2 * t
-            If Point3D.Distance(q1, q2) > tol * Math.Max(1, Math.Sqrt(Math.Max(a, e))) Then Return False
-            pt = q1
+            If segmentsOnly AndAlso (s < -0.000000001 OrElse s > 1.000000001 OrElse t < -0.000000001 OrElse t > 1.000000001) Then Return False
+            pt1 = s1.P0 + d1 * s
+            pt2 = s2.P0 + d2 * t
+            If Point3D.Distance(pt1, pt2) < 0.000000001 Then pt2 = CType(pt1.Clone(), Point3D)
             Return True
         End Function
 
-        Public Shared Function Intersection(s1 As Segment3D, s2 As Segment3D) As Point3D
-            Dim p As Point3D = Nothing
-            If Intersection(s1, s2, p) Then Return p
-            Return Nothing
+        ''' <summary>Crossing point of two segments within a tolerance (used by the curve intersections).</summary>
+        Friend Shared Function Crossing(s1 As Segment3D, s2 As Segment3D, ByRef pt As Point3D, tol As Double) As Boolean
+            Dim p1 As Point3D = Nothing, p2 As Point3D = Nothing
+            Dim d1 = New Vector3D(s1.P0, s1.P1), d2 = New Vector3D(s2.P0, s2.P1)
+            If Not Intersection(s1, s2, False, p1, p2) Then Return False
+            Dim s = Vector3D.Dot(New Vector3D(s1.P0, p1), d1) / Vector3D.Dot(d1, d1)
+            Dim t = Vector3D.Dot(New Vector3D(s2.P0, p2), d2) / Vector3D.Dot(d2, d2)
+            If s < -tol OrElse s > 1 + tol OrElse t < -tol OrElse t > 1 + tol Then Return False
+            If Point3D.Distance(p1, p2) > tol * Math.Max(1, Math.Max(d1.Length, d2.Length)) Then Return False
+            pt = p1
+            Return True
         End Function
-    End Class
-
-    ''' <summary>A 2D segment.</summary>
-    <Serializable>
-    Public Class Segment2D
-        Public Property P0 As Point2D
-        Public Property P1 As Point2D
-
-        Public Sub New(p0 As Point2D, p1 As Point2D)
-            Me.P0 = p0 : Me.P1 = p1
-        End Sub
-
-        Public ReadOnly Property Length As Double
-            Get
-                Return Point2D.Distance(P0, P1)
-            End Get
-        End Property
     End Class
 
     ''' <summary>An intersection result: the point and the curve parameters.</summary>
@@ -1165,17 +1122,6 @@ Namespace devDept.Geometry
             Return degrees * Math.PI / 180
         End Function
 
-        Public Shared Function RadToDeg(radians As Double) As Double
-            Return radians * 180 / Math.PI
-        End Function
-
-        Public Shared Function IsZero(value As Double, Optional tol As Double = 0.0000000001) As Boolean
-            Return Math.Abs(value) <= tol
-        End Function
-
-        Public Shared Function AreEqual(a As Double, b As Double, Optional tol As Double = 0.0000000001) As Boolean
-            Return Math.Abs(a - b) <= tol
-        End Function
     End Class
 
 End Namespace

@@ -107,18 +107,9 @@ Namespace devDept.Eyeshot.Control
     Public Class WorkspaceBase
         Inherits System.Windows.Controls.Control
 
-        Private _created As Boolean
-
-        ''' <summary>Marks the control as created (no native surface here).</summary>
+        ''' <summary>Nothing to create: there is no native drawing surface here.</summary>
         Public Sub CreateControl()
-            _created = True
         End Sub
-
-        Public ReadOnly Property Created As Boolean
-            Get
-                Return _created
-            End Get
-        End Property
 
         ''' <summary>Requests a redraw (nothing is drawn).</summary>
         Public Overridable Sub Invalidate()

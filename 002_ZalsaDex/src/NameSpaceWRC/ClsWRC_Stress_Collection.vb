@@ -520,7 +520,7 @@ Namespace NameSpaceWRC
 		''' <summary>
 		''' Every read of StressMax rebuilds all tables, and this property reads it twice.
 		''' </summary>
-		Public ReadOnly Property UnityRatio() As Unity
+		Public ReadOnly Property UnityRatio() As Unity Implements IStressCheck.UnityRatio
 			Get
 				Dim UnityValue As New Unity(Me, Html.Subscript("UR", "wrc"), $"Unity Stress Ratio: {StressMax}/{StressAllow}", Nothing, Sign.Signed, "UnityRatio")
 				' Both stresses are converted to psi so the ratio is unit-free.

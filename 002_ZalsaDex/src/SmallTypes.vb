@@ -1,0 +1,44 @@
+''' <summary>
+''' Base class of the report items.
+''' </summary>
+<Serializable>
+Public Class ValretroObject
+End Class
+
+''' <summary>
+''' Section heading shown above a property.
+''' </summary>
+<AttributeUsage(AttributeTargets.Property)>
+Public Class HeaderAttribute
+    Inherits Attribute
+    Public ReadOnly Property Text As String
+    Public Sub New(text As String)
+        Me.Text = text
+    End Sub
+End Class
+
+''' <summary>
+''' Marks a property whose values come from a catalogue table, looked up by key column.
+''' </summary>
+<AttributeUsage(AttributeTargets.Property)>
+Public Class DynamicPropertyWithCollection
+    Inherits Attribute
+    Public ReadOnly Property TableName As String
+    Public ReadOnly Property KeyColumn As String
+    Public ReadOnly Property ValueColumn As String
+    Public Sub New(tableName As String, keyColumn As String, valueColumn As String)
+        Me.TableName = tableName
+        Me.KeyColumn = keyColumn
+        Me.ValueColumn = valueColumn
+    End Sub
+End Class
+
+Public Interface IParentRoot
+End Interface
+
+''' <summary>
+''' A configuration whose edit window is modal; ValidationClass reopens it for its measurement errors.
+''' </summary>
+Public MustInherit Class PipeItemConfig
+    Inherits WPFNotificationsBase
+End Class

@@ -1,0 +1,123 @@
+Option Strict Off
+
+''' <summary>
+''' The library's WPF-free jobs: the project-file lines (ValretroFileIO), unit conversion
+''' (ClsUnit with an explicit unit system) and the settings store.
+''' </summary>
+Public Class CoreTests
+
+    Private Shared Function TempFile(name As String) As String
+        Dim folder = Path.Combine(Path.GetTempPath(), "ZalsaDexCoreTests")
+        Directory.CreateDirectory(folder)
+        Return Path.Combine(folder, name)
+    End Function
+
+#Region "Project file lines"
+
+    <Fact>
+    Public Sub LineIO_WritesQuotedKeyValueLines()
+        Dim file = TempFile("write.stk")
+        ValretroFileIO.FileIOWriterList.Clear()
+        ValretroFileIO.ReadOrWrite = "WRITE"
+        Dim name = "Stack, North" & vbCrLf & "Side"
+        Dim height = 12.5
+        Dim guyed = True
+        ValretroFileIO.LineIO("Name", name, "")
+        ValretroFileIO.LineIO("Height", height, 0.0)
+        ValretroFileIO.LineIO("Guyed", guyed, False)
+        ValretroFileIO.FileIOWriter(file)
+
+        Assert.Equal({"""Name"",""Stack, NorthSide""", """Height"",12.5", """Guyed"",True"}, IO.File.ReadAllLines(file))
+    End Sub
+
+    <Fact>
+    Public Sub LineIO_ReadsStoredValuesAndFallsBackToDefaults()
+        ValretroFileIO.ReadOrWrite = "READ"
+        ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {
+            {"Height", "12.5"}, {"Name", "Stack, North"}, {"Guyed", "#TRUE#"}, {"Lined", "maybe"}, {"Blank", ""}}
+
+        Dim height As Double, missing As Double, blank As Double
+        Dim name As String = Nothing
+        Dim guyed As Boolean, lined As Boolean = False
+        ValretroFileIO.LineIO("Height", height, 0.0)
+        ValretroFileIO.LineIO("Missing", missing, 7.0)
+        ValretroFileIO.LineIO("Blank", blank, 3.0)
+        ValretroFileIO.LineIO("Name", name, "")
+        ValretroFileIO.LineIO("Guyed", guyed, False)
+        ValretroFileIO.LineIO("Lined", lined, True)
+
+        Assert.Equal(12.5, height)
+        Assert.Equal(7.0, missing)
+        Assert.Equal(3.0, blank)
+        Assert.Equal("Stack, North", name)
+        Assert.True(guyed)
+        Assert.True(lined)
+    End Sub
+
+    <Fact>
+    Public Sub FileIOListUpdater_ReplacesTheKeyIgnoringCaseAndQuotesText()
+        Dim file = TempFile("update.stk")
+        ValretroFileIO.FileIOList = New List(Of String) From {"""Height"",12.5", """NAME"",""Old""", """Other"",1"}
+        ValretroFileIO.FileIOListUpdater("height", 20)
+        ValretroFileIO.FileIOListUpdater("Name", "New")
+        ValretroFileIO.FileIOListWriter(file)
+
+        Assert.Equal({"""height"",20", """Name"",""New""", """Other"",1"}, IO.File.ReadAllLines(file))
+    End Sub
+
+#End Region
+
+#Region "Units"
+
+    <Fact>
+    Public Sub Length_ConvertsBetweenFeetAndMetres()
+        Dim unit = PublicUnits.Unit.Length.Ft_m_3places
+        Assert.Equal(3.048, unit.Conversion(10, "ENGLISH", "METRIC"), 6)
+        Assert.Equal(10, unit.Conversion(3.048, "METRIC", "ENGLISH"), 6)
+        Assert.Equal(10, unit.GetValFromForm("3.048", "METRIC"), 6)
+        Assert.Equal(10, unit.GetValFromForm("10", "ENGLISH"), 6)
+        Assert.Equal(0, unit.GetValFromForm("ten", "ENGLISH"))
+    End Sub
+
+    <Fact>
+    Public Sub Temperature_ConvertsWithOffsetNotFactor()
+        Dim unit = PublicUnits.Unit.Temperature
+        Assert.Equal(100, unit.Conversion(212, "ENGLISH", "METRIC"), 6)
+        Assert.Equal(212, unit.GetValFromForm("100", "METRIC"), 6)
+        Assert.Equal(-40, unit.Conversion(-40, "METRIC", "ENGLISH"), 6)
+    End Sub
+
+#End Region
+
+#Region "Settings"
+
+    <Fact>
+    Public Sub Settings_SaveAndLoadRoundTrip()
+        Settings.FilePath = TempFile("Settings.xml")
+        If IO.File.Exists(Settings.FilePath) Then IO.File.Delete(Settings.FilePath)
+        Settings.LoadXML()
+
+        Dim lastFile As New Setting("PreviousFiles", "File1", "")
+        Dim tolerance As New Setting("BatchTool", "PercentageTolerance", 0.1)
+        Assert.Equal("", lastFile.Value)
+        Assert.Equal(0.1, CDbl(tolerance))
+
+        lastFile.Value = "C:\Jobs\North.stk"
+        Settings.Value("WindowSizes", "Main.Width") = "1024"
+        Settings.Collection("StructureLayerColors") = New Dictionary(Of String, String) From {{"Roof", "-16776961"}, {"Walls", "-65536"}}
+        Settings.SaveXML()
+
+        lastFile.Value = "changed"
+        Settings.Collection("StructureLayerColors") = New Dictionary(Of String, String)
+        Settings.LoadXML()
+
+        Assert.Equal("C:\Jobs\North.stk", lastFile.Value)
+        Assert.Equal("1024", Settings.Value("windowsizes", "main.width"))
+        Assert.Equal("800", Settings.Value("WindowSizes", "Main.Height", "800"))
+        Assert.Equal({"Roof", "Walls"}, Settings.Collection("StructureLayerColors").Keys.ToArray)
+        Assert.Equal("-65536", Settings.Collection("StructureLayerColors")("Walls"))
+    End Sub
+
+#End Region
+
+End Class
