@@ -116,7 +116,7 @@ Public MustInherit Class CC_Ch30Pt7Base
     ''' The overhang and parapet flags are ignored, and only membership in GetZones counts. A
     ''' blank zone is never applicable.
     ''' </summary>
-    Protected Overrides Function Is_Zone_Applicable(Zone As String, Incl_Overhangs As Boolean, Incl_Parapets As Boolean) As Boolean
+    Protected Overrides Function Is_Zone_Applicable(Zone As String, Incl_Overhangs As Boolean, Optional Incl_Parapets As Boolean = False) As Boolean
         If ValretroFunctions.IsBlank(Zone) Then Return False
 
         Return GetZones.Any(Function(item) item = Zone)

@@ -101,7 +101,7 @@ Public Class ClsCCEntryBase
 
     Public Overridable ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return HelpBuilders.HelpBuilder.Standard(UserInput, "Components And Cladding Populate", "Components And Cladding Populate",
+            Return HelpBuilders.HelpBuilder.Standard(UIEntries, "Components And Cladding Populate", "Components And Cladding Populate",
             Description:="The Populate tool is used to populate the C&C Entry table with every zone having the width and span specified on this window.", TOCLevel:=TOCLevel, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment)
         End Get
     End Property
@@ -110,7 +110,7 @@ Public Class ClsCCEntryBase
 
 #Region " User Input "
 
-    Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
+    Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return {DescriptionUI, Width, EffectiveWidth, Span, Area, IncludeRoof, IncludeWall, OnlyValid}
         End Get

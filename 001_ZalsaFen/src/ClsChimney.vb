@@ -10,7 +10,6 @@ Public Class ClsChimney
     Implements IUserInput
     Implements ValretroFileIO.IFileIO
     Implements IElevationRange
-    Implements IElevation
 
     Sub New()
         Shape = "Round Moderately Smooth"

@@ -51,7 +51,7 @@ Public Class ClsHipped
 
 #End Region
 
-    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements IUserInput.UIEntries
+    Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
             Return {HelpButtonUI, UIEntriesSlope, UIEntriesDims, CustomHip, HipLen, End_Pitch, End_Slope, UIEntriesOH, UIEntriesParapet, UIEntriesPartialEncl, UIEntriesHtRA, UIEntriesTransFrames, UIEntriesElevated}.IEntries
         End Get

@@ -50,6 +50,7 @@ Public Class BatchPost
             _OldFiles = value
         End Set
     End Property
+    Private _OldFiles As IO.FileInfo()
 
     Private Sub UpdateOldFiles()
         If OldExists Then
@@ -129,6 +130,7 @@ Public Class BatchPost
             _NewFiles = value
         End Set
     End Property
+    Private _NewFiles As IO.FileInfo()
     ''' <summary>
     ''' Reading Files here builds the comparisons first if they are not cached yet.
     ''' </summary>
@@ -179,7 +181,7 @@ Public Class BatchPost
                                                       "needed and so by default they are hidden to make " &
                                                       "window less cluttered. If you want to include those checks " &
                                                       "then check this box, otherwise leave unchecked to have " &
-                                                      "less data on following window.", NameOf(ShowOldInputChecks)) With {.SetDefaultValue = Units.Boolean.From.All(CBool(BatchTool.ShowOldInputChecks))}
+                                                      "less data on following window.", NameOf(ShowOldInputChecks)) With {.SetDefaultValue = Units.Boolean.From.All(CBool(BatchTool.ShowOldInputChecks.Value))}
     ''' <summary>
     ''' Takes "READ" or "WRITE" and passes it unchanged to each exclusion list.
     ''' </summary>
@@ -281,7 +283,7 @@ Public Class BatchPost
             ValidationClass.ValidateMaster(New IValidation() {Files})
             RefreshUniques()
             ' Applies the saved HidePassing preference before the window opens.
-            Files.HidePassing.Value = BatchTool.HidePassing
+            Files.HidePassing.Value = BatchTool.HidePassing.Value
             SaveSettings()
             ' On accept, the results and exclusions are written and validation reruns. On cancel,
             ' the cache is dropped so edits made in the window are not kept.

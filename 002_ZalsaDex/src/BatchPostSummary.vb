@@ -7,6 +7,8 @@ Partial Public Class BatchPostSummary
     Private ReadOnly NewCheckOuts As BatchPostCheckOutLineCol
     Private ReadOnly OldVersionNumber As String
     Private ReadOnly NewVersionNumber As String
+    Private ReadOnly BatchPost As BatchPost
+    Private ReadOnly FileComparison As BatchPostFileEntry
 
     Public Sub New()
     End Sub

@@ -94,7 +94,7 @@ Public Class ClsAnchorBoltPretension
 
 	Public ReadOnly Property InputEcho As ClsOutput_Collection
 		Get
-			Return InputEchoBuilder.Standard(Me, Header:="Anchor Bolt Pretension:")
+			Return InputEchoBuilder.Standard(Me, title1:="Anchor Bolt Pretension:")
 		End Get
 	End Property
 	Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help

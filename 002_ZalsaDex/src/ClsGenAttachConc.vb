@@ -21,6 +21,7 @@ Public Class ClsGenAttachConc
             Return If(LoadType = "Live", Weight.Lb.Value, 0)
         End Get
     End Property
+    Private _Weight As Units.Weight
     Public Overrides Property Weight As Units.Weight
         Get
             Return _Weight
@@ -30,6 +31,7 @@ Public Class ClsGenAttachConc
         End Set
     End Property
 
+    Private _Area As Units.Length
     Public Property Area As Units.Length
         Get
             Return _Area
@@ -38,6 +40,7 @@ Public Class ClsGenAttachConc
             _Area = value
         End Set
     End Property
+    Private _AreaTotal As Units.Area
     Public Property AreaTotal As Units.Area
         Get
             Return _AreaTotal
@@ -154,7 +157,7 @@ Public Class ClsGenAttachConc
         ' do not depend on the active unit system.
         AreaTotal.SquareFeet.LineIO(Prefix & "AREA", 0.0R)
         Weight.Lb.LineIO(Prefix & "WT", 0.0R)
-        ValretroFileIO.LineIO(Prefix & "TYPE", _LoadType, "Dead")
+        ValretroFileIO.LineIO(Prefix & "TYPE", LoadType, "Dead")
     End Sub
 #End Region
 

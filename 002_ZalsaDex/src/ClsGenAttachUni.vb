@@ -22,6 +22,7 @@ Public Class ClsGenAttachUni
             Return If(LoadType = "Live", WtUniform.PoundPerFoot.Value, 0)
         End Get
     End Property
+    Private _WtUniform As Units.UniformForce
     Public Overrides Property WtUniform As Units.UniformForce
         Get
             Return _WtUniform
@@ -30,6 +31,7 @@ Public Class ClsGenAttachUni
             _WtUniform = value
         End Set
     End Property
+    Private _Area As Units.Length
     Public Property Area As Units.Length
         Get
             Return _Area
@@ -38,6 +40,7 @@ Public Class ClsGenAttachUni
             _Area = value
         End Set
     End Property
+    Private _AreaTotal As Units.Area
     Public Property AreaTotal As Units.Area
         Get
             Return _AreaTotal
@@ -160,7 +163,7 @@ Public Class ClsGenAttachUni
         ' range.
         Area.WindAreaFeet.LineIO(prefix & "AREA", 0.0R)
         WtUniform.PoundPerFoot.LineIO(prefix & "WTUni", 0.0R)
-        ValretroFileIO.LineIO(prefix & "TYPE", _LoadType, "Dead")
+        ValretroFileIO.LineIO(prefix & "TYPE", LoadType, "Dead")
     End Sub
 #End Region
 

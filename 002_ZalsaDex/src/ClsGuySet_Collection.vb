@@ -3,6 +3,8 @@ Partial Public Class ClsGuySet_Collection
     Inherits WPFNotificationsCollectionBaseRiser(Of ClsGuySet)
     Implements IUserInputs, IElevationEntities
 
+    Private _guysperset As Integer
+    Private _symmetrical As Boolean = True
     Public Property GuysPerSet As Integer
         Get
             Return _guysperset

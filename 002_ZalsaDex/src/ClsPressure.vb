@@ -150,7 +150,7 @@ Imports ZalsaDex.Reports
 			cOut.AddLine(" 20 ft    0 psi")
 			cOut.AddBlank()
 			cOut.AddLineMulti("When a floor is specified then the pressure should not go below the elevation of the floor, since this area below the floor would be considered the skirt. ValretroStack will give a warning if the user enters pressure for the skirt region. If the floor/head were at 20 ft, then the pressure would be entered as shown in the example above.")
-			Return HelpBuilders.HelpBuilder.Standard(UserInput, "Internal Pressure", "Internal Pressure", FieldName:="", ToolTip:="", Output:=cOut.[With](), TOCLevel, HeaderTextHorizontalAlignment)
+			Return HelpBuilders.HelpBuilder.Standard(UserInput, "Internal Pressure", "Internal Pressure", "", "", cOut.[With](), TOCLevel, HeaderTextHorizontalAlignment)
 		End Get
 	End Property
 

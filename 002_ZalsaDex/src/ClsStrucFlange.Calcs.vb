@@ -118,22 +118,22 @@ Partial Public Class ClsStrucFlange
         Fl.Parent = Me
         StandardFlange = Fl
 
-        StandardUI = New UIButton(parent:=Me,
-                                  parameter:=NameOf(StandardBtn),
-                                  header:="Standard",
-                                  descript:="Click to select a standard flange.  The plate flange are standard dimensions based upon the bolt diameter, and the other ANSI flanges standards are looked up from the selected standard. Please note that the data entered into this form is a 'snapshot' of the data in the flange selection, it doesn't dynamically update both sets of data to be identical.",
-                                  name:=NameOf(StandardUI)) With
+        StandardUI = New UIButton(_ParentUserInput:=Me,
+                                  sourceProperty:=NameOf(StandardBtn),
+                                  headerText:="Standard",
+                                  toolTip:="Click to select a standard flange.  The plate flange are standard dimensions based upon the bolt diameter, and the other ANSI flanges standards are looked up from the selected standard. Please note that the data entered into this form is a 'snapshot' of the data in the flange selection, it doesn't dynamically update both sets of data to be identical.",
+                                  memberName:=NameOf(StandardUI)) With
                                   {.Description = "Standard",
                                   .ClickMethod = AddressOf StandardClick,
                                   .SetEnable = Function(x As ClsStrucFlange) Not x.IsInsideStack}
 
-        ElevUI = New UIEntry(parent:=Me,
-                             parameter:=NameOf(Elevation),
-                             type:=PublicConst.UITypes.DoubleU,
-                             unit:=Unit.Elevation.Flex3,
-                             header:=NameOf(Elevation),
-                             descript:="Enter the elevation of the flange.  The reference point on the flange is the midpoint between the flange mating surfaces.",
-                             name:=NameOf(ElevUI)) With
+        ElevUI = New UIEntry(_ParentUserInput:=Me,
+                             sourceProperty:=NameOf(Elevation),
+                             uiType:=PublicConst.UITypes.DoubleU,
+                             unitType:=Unit.Elevation.Flex3,
+                             headerText:=NameOf(Elevation),
+                             toolTip:="Enter the elevation of the flange.  The reference point on the flange is the midpoint between the flange mating surfaces.",
+                             memberName:=NameOf(ElevUI)) With
                                   {.Description = NameOf(Elevation)}
 
         ' The flange diameter is stored as a radial distance from the bolt circle. Setting OD 66
@@ -230,8 +230,8 @@ Partial Public Class ClsStrucFlange
                  .ClickMethod = AddressOf MatlBoltBtnClick,
                  .HeaderColor = Brushes.PaleTurquoise}
 
-        NboltUI = New UIEntry(parent:=Me, parameter:=NameOf(NboltValue), type:=PublicConst.UITypes.Integer, unit:=Unit.Integer, header:="Number" & Environment.NewLine & "of Bolts",
-                          descript:="Enter the number of bolts, which are typically a multiple of 4.", name:="NboltUI") With
+        NboltUI = New UIEntry(_ParentUserInput:=Me, sourceProperty:=NameOf(NboltValue), uiType:=PublicConst.UITypes.Integer, unitType:=Unit.Integer, headerText:="Number" & Environment.NewLine & "of Bolts",
+                          toolTip:="Enter the number of bolts, which are typically a multiple of 4.", memberName:="NboltUI") With
             {.Description = "Number of Bolts",
              .HeaderColor = Brushes.PaleTurquoise}
 
@@ -749,7 +749,7 @@ Partial Public Class ClsStrucFlange
 
     Private Function Bolt() As ClsBolt
         If _Bolt Is Nothing Then
-            _Bolt = New ClsBolt(HardwareType:=Matl_Bolt.MatlSpec, Diameter:=Dbolt.Inches, UltimateStrength:=Fu.PSI, AllowableStress:=Matl_Bolt.YieldStress, Coating:=0, Series:="COARSE", Type:="Cast-in Hooked Anchor", CastInHookAnchor:=True)
+            _Bolt = New ClsBolt(Matl_Bolt.MatlSpec, Dbolt.Inches, Fu.PSI, Matl_Bolt.YieldStress, 0, "COARSE", "Cast-in Hooked Anchor", True)
         End If
         Return _Bolt
     End Function

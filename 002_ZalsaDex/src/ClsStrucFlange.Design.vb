@@ -419,9 +419,9 @@ Partial Public Class ClsStrucFlange
     End Property
     Private _NboltUI As UIEntry
     Private Function Nbolt() As Parameter
-        Return New Parameter(header:=Html.Subscript("N", "bolt"),
-                             Descript:=NboltUI.Description,
-                             value:=NboltValue,
+        Return New Parameter(Html.Subscript("N", "bolt"),
+                             NboltUI.Description,
+                             NboltValue,
                              unit:=Unit.Integer)
     End Function
 
@@ -459,9 +459,9 @@ Partial Public Class ClsStrucFlange
     End Property
     Private _FpUI As UIEntry
     Private Function Fp() As Parameter
-        Return New Parameter(header:=Html.Subscript("F", "p"),
-                             Descript:=FpUI.Description,
-                             value:=FpValue,
+        Return New Parameter(Html.Subscript("F", "p"),
+                             FpUI.Description,
+                             FpValue,
                              unit:=FpUI.UnitType)
     End Function
 
@@ -713,7 +713,7 @@ Partial Public Class ClsStrucFlange
             With New ClsOutput_Collection
                 .AddLineMulti("This form is used when a stack body flange is being used to splice the stack cylinders, rather than a weld.  A weld is considered the most structurally sound way to connect two cylinders; however, there are many instances where a bolted flange splice is more desirable.  The flare is designed using the following basis:", Align:=HorizontalAlignment.Left, TextIndent:=105)
                 .AddBlank()
-                .AddURL("", "https://support.example/a/solutions/articles/43000498351", "Structural Flange Design Basis", HorizontalAlignment:=HorizontalAlignment.Left)
+                .AddURL("", "https://support.example/a/solutions/articles/43000498351", "Structural Flange Design Basis", _Align:=HorizontalAlignment.Left)
                 .AddBlank()
                 .AddLineMulti("There are two types of flanges that can be specified, either with or without gussets.", Align:=HorizontalAlignment.Left, TextIndent:=105)
                 .AddBlank()

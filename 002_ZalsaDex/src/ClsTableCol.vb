@@ -14,6 +14,11 @@ Public Class ClsTableCol
 	Public Property Justify_Hdr As Int32
 	Public Property Units_Input As String
 	Public Property Units_Output As String
+	Public Enum jNUM
+		Left = 0
+		Center = 1
+		Right = 2
+	End Enum
 	Public Sub New()
 
 	End Sub
@@ -36,7 +41,7 @@ Public Class ClsTableCol
 		' ENGLISH input and String-type units are kept as given. With a factor of 10, a row value
 		' of 2 is stored as 20.
 		Row.AddRange(Data_Rows.Select(Function(x) If(Not Units_Input.In("ENGLISH", "NONE") AndAlso Not Unit_Type.Name = PublicUnits.Unit.String.Name AndAlso Not TypeOf x Is String AndAlso Not TypeOf x Is IEntry,
-											  x.ConvertToDouble * Unit_Type.English_Per_Metric,
+											  Extensions.ConvertToDouble(x) * Unit_Type.English_Per_Metric,
 											  x)))
 	End Sub
 
@@ -61,7 +66,7 @@ Public Class ClsTableCol
 		Dim L As New List(Of Int32) From {0, V, CStr(Unit_Format).StripHTML.Length}
 
 		' Nothing entries in Row are skipped and add no width.
-		For Each Data In (From x In Row Where x IsNot Nothing)
+		For Each Data As Object In (From x In Row Where x IsNot Nothing)
 			If TypeOf (Data) Is String Then
 				L.Add(Data.ToString.StripHTML.Split(Environment.NewLine).Max(Function(w) w.Length))
 			ElseIf TypeOf Data Is IEntry Then
@@ -93,7 +98,7 @@ Public Class ClsTableCol
 		If HeaderLines IsNot Nothing Then LIST_TO_COMPARE.AddRange(HeaderLines)
 		LIST_TO_COMPARE.Add(Unit_Format())
 
-		For Each Data In (From x In Row Where x IsNot Nothing)
+		For Each Data As Object In (From x In Row Where x IsNot Nothing)
 			If TypeOf (Data) Is String Then
 				LIST_TO_COMPARE.AddRange(CStr(Data).Split({Environment.NewLine}, StringSplitOptions.None))
 			ElseIf TypeOf Data Is IEntry Then
@@ -118,7 +123,7 @@ Public Class ClsTableCol
 		Dim V As Int32 = If(Header_Widths.HasItems, Header_Widths.Max, 0)
 		Dim L As New List(Of Int32) From {0, V, CStr(Unit_Format).StripHTML.Length}
 
-		For Each Data In (From x In Row Where x IsNot Nothing)
+		For Each Data As Object In (From x In Row Where x IsNot Nothing)
 			If TypeOf (Data) Is String Then
 				L.Add(Data.ToString.StripHTML.Split.Max(Function(w) w.Length))
 			ElseIf TypeOf Data Is IEntry Then

@@ -187,22 +187,9 @@ Public Class ClsTableColCollection
         AddCol(Header1, Header2, Unit_Sys, 2, 1, data_list, "ENGLISH", GlobalVars.UnitsGlobal)
     End Sub
 
-    Public Sub AddDouble(Header1 As String, Header2 As String, Unit_Sys As ClsUnit, Rows As IEnumerable(Of Double))
-        AddCol(Header1, Header2, Unit_Sys, 2, 1, Rows.ToListOfObject, "ENGLISH", GlobalVars.UnitsGlobal)
-    End Sub
-
-    Public Sub AddDouble(Header1 As String, Header2 As String, Unit_Sys As ClsUnit, Rows As IEnumerable(Of Double), NativeUnits As String)
-        AddCol(Header1, Header2, Unit_Sys, 2, 1, Rows.ToListOfObject, NativeUnits, GlobalVars.UnitsGlobal)
-    End Sub
-
-    Public Sub AddDouble(Header1 As String, Header2 As String, Unit_Sys As ClsUnit, Rows As IEnumerable(Of Double), NativeUnits As String, UnitsOutput As String)
+    Public Sub AddDouble(Header1 As String, Optional Header2 As String = "", Optional Unit_Sys As ClsUnit = Nothing, Optional Rows As IEnumerable(Of Double) = Nothing,
+                         Optional NativeUnits As String = "ENGLISH", Optional UnitsOutput As String = Nothing, Optional Justify_Num As Integer = 2)
         ' A Nothing output unit falls back to the global units.
-        If UnitsOutput Is Nothing Then UnitsOutput = GlobalVars.UnitsGlobal
-
-        AddCol(Header1, Header2, Unit_Sys, 2, 1, Rows.ToListOfObject, NativeUnits, UnitsOutput)
-    End Sub
-
-    Public Sub AddDouble(Header1 As String, Header2 As String, Unit_Sys As ClsUnit, Rows As IEnumerable(Of Double), NativeUnits As String, UnitsOutput As String, Justify_Num As Integer)
         If UnitsOutput Is Nothing Then UnitsOutput = GlobalVars.UnitsGlobal
 
         AddCol(Header1, Header2, Unit_Sys, Justify_Num, 1, Rows.ToListOfObject, NativeUnits, UnitsOutput)

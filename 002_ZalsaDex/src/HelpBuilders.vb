@@ -23,24 +23,24 @@ Public Module HelpBuilders
 
     Public Class HelpBuilder
 
-        Public Shared Function Standard(ByVal class1 As IUserInput, ByVal tocEntry As String, ByVal title1 As String, ByVal title2 As String,
-        ByVal description As String, Optional ByVal DescriptionOutput As ClsOutput_Collection = Nothing,
-        Optional ByVal TOCLevel As Integer = 0, Optional ByVal HorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) _
+        Public Shared Function Standard(ByVal class1 As IUserInput, Optional ByVal tocEntry As String = "", Optional ByVal title1 As String = "", Optional ByVal title2 As String = "",
+        Optional ByVal description As String = "", Optional ByVal DescriptionOutput As ClsOutput_Collection = Nothing,
+        Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) _
         As ClsOutput_Collection
             Return Standard(class1.UserInput, tocEntry, title1, title2, description, DescriptionOutput,
-                            TOCLevel, HorizontalAlignment)
+                            TOCLevel, HeaderTextHorizontalAlignment)
         End Function
         Public Shared Function Standard(ByVal class1 As IUserInput, ByVal tocAndTitle1 As String, ByVal description As String,
         Optional ByVal DescriptionOutput As ClsOutput_Collection = Nothing,
-        Optional ByVal TOCLevel As Integer = 0, Optional ByVal HorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) _
+        Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) _
         As ClsOutput_Collection
             ' One string serves as both TOC entry and main title; the second title is left empty.
             Return Standard(class1.UserInput, tocAndTitle1, tocAndTitle1, "", description, DescriptionOutput,
-                            TOCLevel, HorizontalAlignment)
+                            TOCLevel, HeaderTextHorizontalAlignment)
         End Function
-        Public Shared Function Standard(ByVal uiList As IEnumerable(Of IEntry), ByVal tocEntry As String, ByVal title1 As String, ByVal title2 As String,
-        ByVal description As String, Optional ByVal DescriptionOutput As ClsOutput_Collection = Nothing,
-        Optional ByVal TOCLevel As Integer = 0, Optional ByVal HorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) _
+        Public Shared Function Standard(ByVal uiList As IEnumerable(Of IEntry), Optional ByVal tocEntry As String = "", Optional ByVal title1 As String = "", Optional ByVal title2 As String = "",
+        Optional ByVal description As String = "", Optional ByVal DescriptionOutput As ClsOutput_Collection = Nothing,
+        Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) _
         As ClsOutput_Collection
 
             ' A blank TOC entry becomes "Help", and a blank title then becomes "Help" too.
@@ -49,7 +49,7 @@ Public Module HelpBuilders
             If IsBlank(title1) Then title1 = LTrim(tocEntry)
 
             Dim HelpContent As ClsOutput_Collection = New ClsOutput_Collection()
-            HelpContent = Header(HelpContent, tocEntry, title1, title2, description, TOCLevel, HorizontalAlignment)
+            HelpContent = Header(HelpContent, tocEntry, title1, title2, description, TOCLevel, HeaderTextHorizontalAlignment)
 
             ' Extra description output sits between the header and the field list, followed by a
             ' blank line.

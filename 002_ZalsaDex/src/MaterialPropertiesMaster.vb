@@ -1147,7 +1147,7 @@ Public Class MaterialPropertiesMaster
         DisableValidation = True
         ClearErrorsAll()
 
-        If Validation.ValidationGlobal Then
+        If ZalsaDex.Validation.ValidationGlobal Then
             DisableValidation = False : Exit Sub
         End If
 
@@ -1313,9 +1313,9 @@ Public Class MaterialPropertiesMaster
                 ' 300}, and a value of 200 gives {70, 300} when HighestTemperature is at least
                 ' 300. TemperatureL starts at 0, so rows at or below 0 never become the lower
                 ' bound by this path.
-                If TemperatureL < ConvertToDouble(rwBelowTemp(temp2).Item(ColumnTemperature.Name)) AndAlso TempValue > ConvertToDouble(rwBelowTemp(temp2).Item(ColumnTemperature.Name)) Then
+                If TemperatureL < Extensions.ConvertToDouble(rwBelowTemp(temp2).Item(ColumnTemperature.Name)) AndAlso TempValue > Extensions.ConvertToDouble(rwBelowTemp(temp2).Item(ColumnTemperature.Name)) Then
                     'Find the highest temperature that is still below the current TempValue value and make this the lower bound.
-                    TemperatureL = ConvertToDouble(rwBelowTemp(temp2).Item(ColumnTemperature.Name))
+                    TemperatureL = Extensions.ConvertToDouble(rwBelowTemp(temp2).Item(ColumnTemperature.Name))
                 End If
             Next
         Else 'If there are no temperatures that are below the value entered then just select the lowest value in the dataset.
@@ -1323,7 +1323,7 @@ Public Class MaterialPropertiesMaster
             rwBelowTemp = dtMaterialDataById.Select(ColumnTemperature.Name & "=Min(" & ColumnTemperature.Name & ")")
             ' Below the whole table, the lower bound is the smallest temperature. With 70, 200 and
             ' 300, a value of 30 gives {70, 70}.
-            TemperatureL = ConvertToDouble(rwBelowTemp(0).Item(ColumnTemperature.Name))
+            TemperatureL = Extensions.ConvertToDouble(rwBelowTemp(0).Item(ColumnTemperature.Name))
         End If
 
         FilterString2 = "Convert(" & ColumnTemperature.Name & ", 'System.Decimal') >=" & TempValue.ToString
@@ -1332,14 +1332,14 @@ Public Class MaterialPropertiesMaster
         If rwAboveTemp.Length > 0 Then
 
             For temp2 = 0 To rwAboveTemp.Length - 1
-                If TemperatureH > ConvertToDouble(rwAboveTemp(temp2).Item(ColumnTemperature.Name)) AndAlso TempValue < ConvertToDouble(rwAboveTemp(temp2).Item(ColumnTemperature.Name)) Then
+                If TemperatureH > Extensions.ConvertToDouble(rwAboveTemp(temp2).Item(ColumnTemperature.Name)) AndAlso TempValue < Extensions.ConvertToDouble(rwAboveTemp(temp2).Item(ColumnTemperature.Name)) Then
                     'Find the lowest temperature that is still above the current TempValue value and make this the upper bound.
-                    TemperatureH = ConvertToDouble(rwAboveTemp(temp2).Item(ColumnTemperature.Name))
+                    TemperatureH = Extensions.ConvertToDouble(rwAboveTemp(temp2).Item(ColumnTemperature.Name))
                 End If
             Next
         Else 'If there are no temperatures that are above the value entered then just select the largest value in the dataset.
             rwAboveTemp = dtMaterialDataById.Select(ColumnTemperature.Name & "=Max(" & ColumnTemperature.Name & ")")
-            TemperatureH = ConvertToDouble(rwAboveTemp(0).Item(ColumnTemperature.Name))
+            TemperatureH = Extensions.ConvertToDouble(rwAboveTemp(0).Item(ColumnTemperature.Name))
         End If
 
         Return {TemperatureL, TemperatureH}

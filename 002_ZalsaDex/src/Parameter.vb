@@ -229,22 +229,22 @@ Public Class Parameter
     End Sub
 
     Public Sub New(ByVal _Parameter As String, ByVal _Description As String, ByVal _Value As Double,
-                   ByVal _Units As ClsUnit, Optional ByVal _NativeUnits As String = "ENGLISH")
+                   ByVal Unit As ClsUnit, Optional ByVal _NativeUnits As String = "ENGLISH")
         Value = _Value
         Me.Parameter = _Parameter
         Me.Description = _Description
-        Me.UnitType = _Units
+        Me.UnitType = Unit
         Me.UnitSystemNative = _NativeUnits
     End Sub
 
     Public Sub New(ByVal _Parameter As String, ByVal _Description As String, ByVal _Value As Object,
-                   ByVal _Units As ClsUnit, Optional ByVal _NativeUnits As String = "ENGLISH")
+                   ByVal Unit As ClsUnit, Optional ByVal _NativeUnits As String = "ENGLISH")
         ' Only a boxed Double keeps its value. Nothing, a boxed Integer or Decimal, or a numeric
         ' string all become 0.
         Value = If(_Value?.GetType = GetType(Double), _Value, CDbl(0))
         Me.Parameter = _Parameter
         Me.Description = _Description
-        Me.UnitType = _Units
+        Me.UnitType = Unit
         Me.UnitSystemNative = _NativeUnits
     End Sub
 
@@ -253,11 +253,11 @@ Public Class Parameter
     ''' _Value must not be Nothing.
     ''' </summary>
     Public Sub New(ByVal _Parameter As String, ByVal _Description As String, ByVal _Value As Parameter,
-                   ByVal _Units As ClsUnit, Optional ByVal _NativeUnits As String = "ENGLISH")
+                   ByVal Unit As ClsUnit, Optional ByVal _NativeUnits As String = "ENGLISH")
         Value = _Value.Value
         Me.Parameter = _Parameter
         Me.Description = _Description
-        Me.UnitType = _Units
+        Me.UnitType = Unit
         Me.UnitSystemNative = _NativeUnits
     End Sub
 

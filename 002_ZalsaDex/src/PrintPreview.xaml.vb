@@ -91,10 +91,10 @@ Public Partial Class PrintPreview : Inherits Window
 
         ' The paginator, Measure and Arrange all use the same size, so each page is laid out at
         ' the selected paper size before it is wrapped.
-        doc.DocumentPaginator.PageSize = SelectedPaperSize.klp
+        doc.DocumentPaginator.PageSize = SelectedPaperSize.PaperSize
         For Each p In pages
-            p.Measure(SelectedPaperSize.klp)
-            p.Arrange(New Rect(New Point(), SelectedPaperSize.klp))
+            p.Measure(SelectedPaperSize.PaperSize)
+            p.Arrange(New Rect(New Point(), SelectedPaperSize.PaperSize))
             p.UpdateLayout()
             Dim container = New PageContent()
             ' PageContent only accepts its page through IAddChild. Once added here, the page has

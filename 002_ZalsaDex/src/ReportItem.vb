@@ -303,10 +303,10 @@ Public MustInherit Class ReportItem
             End If
             If level.Count >= 3 Then
                 If level(2) = "-"c Then
-                    fText.Size = New Unit(6)
+                    fText.Size = New MigraDocCore.DocumentObjectModel.Unit(6)
                 End If
                 If level(2) = "+"c Then
-                    fText.Size = New Unit(9)
+                    fText.Size = New MigraDocCore.DocumentObjectModel.Unit(9)
                 End If
             End If
 
@@ -425,19 +425,19 @@ Public MustInherit Class ReportItem
     Public Sub AddColumn(ByVal table As Table, ByVal px As Double, Optional ByVal alignment As ParagraphAlignment = ParagraphAlignment.Left, Optional rightBorder As Double = 0)
         ' Converts pixels to points. For example, 200 px becomes 150 pt. AddColumn2 takes points
         ' directly.
-        Dim c1 = table.AddColumn(Unit.FromPoint(px * 0.75))
+        Dim c1 = table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromPoint(px * 0.75))
         c1.Format.Alignment = alignment
         ' The border width is in points. Zero leaves the border untouched.
         If (rightBorder).IsNotZero Then
-            c1.Borders.Right.Width = Unit.FromPoint(rightBorder)
+            c1.Borders.Right.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(rightBorder)
         End If
     End Sub
 
     Public Sub AddColumn2(ByVal table As Table, ByVal pt As Double, Optional ByVal alignment As ParagraphAlignment = ParagraphAlignment.Left, Optional rightBorder As Double = 0)
-        Dim c1 = table.AddColumn(Unit.FromPoint(pt))
+        Dim c1 = table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromPoint(pt))
         c1.Format.Alignment = alignment
         If (rightBorder).IsNotZero Then
-            c1.Borders.Right.Width = Unit.FromPoint(rightBorder)
+            c1.Borders.Right.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(rightBorder)
         End If
     End Sub
 

@@ -119,10 +119,10 @@ Public Class RiserSettings
     Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput,
-                                    Title:="Riser Settings",
-                                    Label:="Riser Settings",
-                                    ManualLabel:="",
-                                    Introduction:="The main riser provides the structural support and must have all options checked. Additional risers are considered secondary and the user has the following options to determine how they are handled in the analysis.",
+                                    "Riser Settings",
+                                    "Riser Settings",
+                                    "",
+                                    "The main riser provides the structural support and must have all options checked. Additional risers are considered secondary and the user has the following options to determine how they are handled in the analysis.",
                                     Nothing,
                                     TOCLevel:=TOCLevel, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment)
         End Get

@@ -23,7 +23,7 @@ Public MustInherit Class StackAttachBase
         MyBase.New
     End Sub
 #Region "Description"
-    Private _Description As String = ""
+    Protected _Description As String = ""
     Public Overridable Property Description As String
         Get
             Return _Description
@@ -39,7 +39,7 @@ Public MustInherit Class StackAttachBase
     }
 #End Region
 #Region "Elevation -- COG"
-    Private _ElevTop As Double = RiserHt
+    Protected _ElevTop As Double = RiserHt
     Public Overridable Property TopElev As Double Implements IElevationRange.TopElev
         Get
             Return _ElevTop
@@ -53,7 +53,7 @@ Public MustInherit Class StackAttachBase
         .Description = "Top Elevation",
         .HeaderColor = System.Windows.Media.Brushes.Bisque
     }
-    Private _ElevBot As Double = 0.0
+    Protected _ElevBot As Double = 0.0
     Public Overridable Property ElevBot As Double Implements IElevationRange.ElevBot
         Get
             Return _ElevBot
@@ -75,7 +75,7 @@ Public MustInherit Class StackAttachBase
     ''' Uniform is overwritten on the next read. Example: top 40, bottom 10 gives 25. Other load
     ''' types return the stored value.
     ''' </summary>
-    Private _COG As Double
+    Protected _COG As Double
     Public Overridable Property Elevation As Double Implements IElevation.Elevation
         Get
             Select Case StackAttachLoadType
@@ -122,7 +122,7 @@ Public MustInherit Class StackAttachBase
     ''' total weight divided by the span, and setting it writes the total weight back. Equal top and
     ''' bottom make that division yield infinity or NaN.
     ''' </summary>
-    Private _WtUniformValue As Double = 0.0
+    Protected _WtUniformValue As Double = 0.0
     Public Overridable Property WtUniformValue As Double
         Get
             If StackAttachLoadType = "Uniform" Then
@@ -150,7 +150,7 @@ Public MustInherit Class StackAttachBase
     ''' This mirrors WtUniformValue. Point mode stores the total here, and other modes derive it as
     ''' uniform weight times length. Only one of the two fields is meaningful in each mode.
     ''' </summary>
-    Private _WeightValue As Double
+    Protected _WeightValue As Double
     Public Overridable Property WeightValue As Double
         Get
             If StackAttachLoadType = "Point" Then
@@ -312,7 +312,7 @@ Public MustInherit Class StackAttachDiscrete
     Protected Sub New()
         MyBase.New
     End Sub
-    Private _Elevation As Double
+    Protected _Elevation As Double
     ''' <summary>
     ''' Shadows hides the base Elevation only for calls through this type or IElevation, which is
     ''' re-implemented here. Code holding a StackAttachBase reference still reaches the base

@@ -24,6 +24,7 @@ Partial Public Class MaterialPropertiesStruc
     Public Density As Double = 490
     Public MillTolerance As Double = 1
     Public Notes As String = "User Entered"
+    Public MaterialProperties As MaterialPropertyRowCol
 
     Public Sub New()
         MaterialProperties = New MaterialPropertyRowCol From {New MaterialPropertyRow(100, 29300, 36, 0.0000065, 58, 16.6)}

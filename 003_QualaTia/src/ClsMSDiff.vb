@@ -111,7 +111,7 @@ Imports ZalsaDex
             Dim HelpText = New ClsOutput_Collection
             HelpText.AddLineMulti("Users of ValretroStack software can link a ValretroStack file to their QualaTia analysis, so that the common variables are shared.   This screen summarizes the discrepancies between these two screens.  Select which values shall be used, and the other file will be updated.  For example, if you select to 'Use QualaTia' then the ValretroStack file will be updated to use QualaTia values, and if you select 'Use ValretroStack' then QualaTia will be updated to use the ValretroStack Values.")
             HelpText.AddBlank()
-            Return HelpBuilders.HelpBuilder.Standard(UserInput, CalculationHeaderID:="Piping", TabName:="Piping", Header:="", Notes:="", HelpText.With, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilders.HelpBuilder.Standard(UserInput, "Piping", "Piping", "", "", HelpText.With, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 

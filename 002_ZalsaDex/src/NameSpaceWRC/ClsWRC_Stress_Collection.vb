@@ -10,6 +10,7 @@ Namespace NameSpaceWRC
 
 		Private Description As String = ""
 		Private TOCLevel As Integer = 0
+		Public Property StressAllow As Units.Stress
 
 		Public Sub New()
 		End Sub

@@ -146,8 +146,8 @@ Public Module WRCExtensions
 
     <Runtime.CompilerServices.Extension()> Public Function ToString1(Value As Locations) As String
         Select Case Value
-            Case Locations.Au : Return Html.Subscript("", "u")
-            Case Locations.Al : Return Html.Subscript("", "l")
+            Case Locations.Au : Return Html.Subscript("A", "u")
+            Case Locations.Al : Return Html.Subscript("A", "l")
             Case Locations.Bu : Return Html.Subscript("B", "u")
             Case Locations.Bl : Return Html.Subscript("B", "l")
             Case Locations.Cu : Return Html.Subscript("C", "u")

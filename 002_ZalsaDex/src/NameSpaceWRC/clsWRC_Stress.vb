@@ -4,7 +4,7 @@ Namespace NameSpaceWRC
     Public StressType As WRC.StressTypes 'tous, Pm, Pm+Pb, Pb
     Public Location As WRC.Locations 'Au, Bu, Cu, Du, Al, Bl, Cl, Dl, All, Tous
     Public LoadType As WRC.LoadTypes 'Tous, P, Mc, Ml, Mt, Vc , Vt
-    Public Component As WRC.Components 'Tous, membrane, flexion
+    Public Component As WRC.Components 'Np, Nx (membrane), Mp, Mx (bending), Txp, Tpx (shear)
     Public Stress As Double
     Public Y As Double
     Public Beta As Double
@@ -25,7 +25,7 @@ Namespace NameSpaceWRC
     End Sub
 
     ''' <summary>
-    ''' Returns only -1 or 1. Membrane and Tous share one rule; every other component falls to the
+    ''' Returns only -1 or 1. The membrane components (Np, Nx) share one rule; every other component falls to the
     ''' bending rule.
     ''' </summary>
     Function Sign() As Double
@@ -33,7 +33,7 @@ Namespace NameSpaceWRC
         Select Case LoadType
             Case WRC.LoadTypes.P
                 Select Case Component
-                    Case WRC.Components.Tous, WRC.Components.Membrane
+                    Case WRC.Components.Np, WRC.Components.Nx
                         Return -1
                     Case Else
                         ' For P bending, the four upper points are negative and all other points
@@ -46,7 +46,7 @@ Namespace NameSpaceWRC
                 End Select
             Case WRC.LoadTypes.Mc
                 Select Case Component
-                    Case WRC.Components.Tous, WRC.Components.Membrane
+                    Case WRC.Components.Np, WRC.Components.Nx
                         Select Case Location
                             Case WRC.Locations.Cu, WRC.Locations.Cl
                                 Return -1
@@ -61,7 +61,7 @@ Namespace NameSpaceWRC
                 End Select
             Case WRC.LoadTypes.Ml
                 Select Case Component
-                    Case WRC.Components.Tous, WRC.Components.Membrane
+                    Case WRC.Components.Np, WRC.Components.Nx
                         Select Case Location
                             Case WRC.Locations.Au, WRC.Locations.Al
                                 Return -1

@@ -541,7 +541,7 @@ Namespace Reports.Add
             End If
 
             'Break out Style to allow trimming within code
-            Dim style As String = HTMLInlineStyle(Alignment, ParameterZ.ItemTextColor, TextSize, TextStyle)
+            Dim style As String = HTMLInlineStyle(Alignment, ParameterZ.DynamicTextColor, TextSize, TextStyle)
             Dim strSB = New StringBuilder
             strSB.Append($"<table class=""ParamDescUnit"" {style}><tr>")
             strSB.Append($"<td>{p.Parameter}</td>")

@@ -280,18 +280,18 @@ Namespace Reports.Add
                         If Col.Row(index).ToLower = "FAIL".ToLower Then Return "FAIL"
                     Case Unit.Unity.Places3.Name, Unit.Unity.Scientific.Name, Unit.Unity.Places0.Name
                         ' Plain ratios fail above 1.0; exactly 1.0 passes.
-                        If ConvertToDouble(Col.Row(index)) > 1.0 Then Return "FAIL"
+                        If Extensions.ConvertToDouble(Col.Row(index)) > 1.0 Then Return "FAIL"
                     Case Unit.Unity.PlusOrMinus10.Name
                         ' The value must lie within 0.9..1.1 inclusive. For example, 1.08 passes
                         ' here but fails the plus-or-minus 5 case below.
-                        Dim dbl = ConvertToDouble(Col.Row(index))
+                        Dim dbl = Extensions.ConvertToDouble(Col.Row(index))
                         If dbl > 1.1 Or dbl < 0.9 Then Return "FAIL"
                     Case Unit.Unity.PlusOrMinus05.Name
-                        Dim dbl = ConvertToDouble(Col.Row(index))
+                        Dim dbl = Extensions.ConvertToDouble(Col.Row(index))
                         If dbl > 1.05 Or dbl < 0.95 Then Return "FAIL"
                     Case Unit.Unity.Difference.Name
                         ' A negative difference fails; zero passes.
-                        If ConvertToDouble(Col.Row(index)) < 0 Then Return "FAIL"
+                        If Extensions.ConvertToDouble(Col.Row(index)) < 0 Then Return "FAIL"
                 End Select
             Next
             Return "PASS"
@@ -429,7 +429,7 @@ Namespace Reports.Add
                         ' aligned.
                         If Bottom_Line And RowIndex = MaxRowIndex - 1 And a.IsZero(0.0001) Then Value = If(LCol = 0, "Total", Space(Len(Value)))
                     Else
-                        Dim a As Double = If(PlaceHolder = "ENGLISH" Or PlaceHolder = "NONE", ConvertToDouble(Col.Row(RowIndex)), ConvertToDouble(Col.Row(RowIndex)) * Col.Units.Metric_Per_English)
+                        Dim a As Double = If(PlaceHolder = "ENGLISH" Or PlaceHolder = "NONE", Extensions.ConvertToDouble(Col.Row(RowIndex)), Extensions.ConvertToDouble(Col.Row(RowIndex)) * Col.Units.Metric_Per_English)
                         Value = Format(a + RefElevs.Elev_Adj, Col.Fixed_Format(Col.Units, PlaceHolder))
                         If Bottom_Line And RowIndex = MaxRowIndex - 1 And a.IsZero(0.0001) Then Value = If(LCol = 0, "Total", Space(Len(Value)))
                     End If
@@ -833,7 +833,7 @@ Namespace Reports.Add
                     ' Such a row is dropped and replaced by a 1.5-point bottom border on the row
                     ' above. That is the header row when it was the first data row.
                     LTable.Rows.RemoveObjectAt(LTable.Rows.Count - 1)
-                    CType(LTable.Rows.Last, MigraDocCore.DocumentObjectModel.Tables.Row).Borders.Bottom.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(1.5)
+                    CType(LTable.Rows.LastObject, MigraDocCore.DocumentObjectModel.Tables.Row).Borders.Bottom.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(1.5)
                 End If
 
             Next
@@ -1072,7 +1072,7 @@ Namespace Reports.Add
                     If A = "True" OrElse A = "False" Then
                         cell.Value = A
                     Else
-                        Dim B As Double = ConvertToDouble(A)
+                        Dim B As Double = Extensions.ConvertToDouble(A)
                         If Double.IsNaN(B) Then
                             cell.Value = "NaN"
                         Else

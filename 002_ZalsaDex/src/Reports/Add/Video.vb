@@ -9,7 +9,7 @@ Namespace Reports.Add
         'Does nothing...
     End Sub
 
-    Public Overrides Sub HTMLLineAdd(ByRef htmlSB As Text.StringBuilder)
+    Public Overrides Sub HTMLLineAdd(ByRef htmlSB As System.Text.StringBuilder)
         Dim newline As String = $"<br>{Environment.NewLine}"
         ' ImageName serves as the video id for both the thumbnail and watch URLs.
         Dim itemId As String = ImageName
@@ -74,7 +74,7 @@ Namespace Reports.Add
 
     End Sub
 
-    Public Overrides Sub BatchLineAdd(textSB As Text.StringBuilder)
+    Public Overrides Sub BatchLineAdd(textSB As System.Text.StringBuilder)
     End Sub
 
     Public Overrides Sub ExcelLineAdd(workBook As XLWorkbook)
