@@ -158,7 +158,7 @@ Public Class A710_CC_Fig30_6_1
         SpecialCriteria.Clear()
 
         'Special criteria for ASCE 7-10
-        Dim NoteText_Fig30_6_1_7 As List(Of String) = ValretroFunctions.Split_Into_List("Figure 30.6-1: Note 7: Since parapet ≥ 3 ft (0.9 m) & θ ≤ 10°, then Zone 3 treated as Zone 2")
+        Dim NoteText_Fig30_6_1_7 As List(Of String) = ValretroFunctions.Split_Into_List("Figure 30.6-1: Note 7: Since parapet ≥ 3 ft (0.9 m) & θ ≤ 10°, then Zone 3 treated as Zone 2", 130)
         ' The comparison is inclusive, so a parapet of exactly 3 already qualifies.
         Dim ParapetCriteria_GT_3 As New ClsValueCriteriaCollection From {
             New ClsValueCriteria(">=", 3)

@@ -184,8 +184,8 @@ Imports System.Windows.Media
             Cp.Add(Interpolate_LinLin(1 / 3, (c / H), 0, -0.6, 0))
             Cp.Add(Interpolate_LinLin(1 / 3, (c / H), 0, 0.8, 0))
         End If
-        Output?.Add("CpFN", $"Negative Cp For Floor per Para {Ref.Ch29.Bin.Floor}", Cp(0), "ENGLISH", Unit.None.Places2)
-        Output?.Add("CpFP", $"Positive Cp For Floor per Para {Ref.Ch29.Bin.Floor}", Cp(1), "ENGLISH", Unit.None.Places2)
+        Output?.Add("CpFN", $"Negative Cp For Floor per Para {ZalsaDex.Ref.Ch29.Bin.Floor}", Cp(0), "ENGLISH", Unit.None.Places2)
+        Output?.Add("CpFP", $"Positive Cp For Floor per Para {ZalsaDex.Ref.Ch29.Bin.Floor}", Cp(1), "ENGLISH", Unit.None.Places2)
         Return Cp
     End Function
 
@@ -236,7 +236,7 @@ Imports System.Windows.Media
         Else
             Dim chim_Cylinder = New ClsChimney(Bin.Ht_Cyl_Top, 0, Bin.D_Dia.Feet, Bin.Roughness)
             Cf = chim_Cylinder.Cf
-            Output?.Add("CfC", $"Cylinder Shape Factor per {Ref.Ch29.Chimney.Ref} (Round Moderately Smooth)", Cf, "ENGLISH", Unit.None.Places3)
+            Output?.Add("CfC", $"Cylinder Shape Factor per {ZalsaDex.Ref.Ch29.Chimney.Ref} (Round Moderately Smooth)", Cf, "ENGLISH", Unit.None.Places3)
         End If
 
         Return Cf
@@ -303,7 +303,7 @@ Imports System.Windows.Media
         Dim GCPi = Me.GCPi
         If NegativeGCPi Then GCPi.Value *= -1
         Dim _Pps = Qz * (G_Used * Cp - GCPi)
-        Return New Parameter(_Pps, "p", $"{Qz}•({G_Used}•{Cp}-{GCPi})  {Ref.Ch29.Bin.Equation.Brackets}", Unit.WindPress.Psf_KPa)
+        Return New Parameter(_Pps, "p", $"{Qz}•({G_Used}•{Cp}-{GCPi})  {ZalsaDex.Ref.Ch29.Bin.Equation.Brackets}", Unit.WindPress.Psf_KPa)
     End Function
 
     ''' <summary>
@@ -317,7 +317,7 @@ Imports System.Windows.Media
             Output.AddImage(Image_Name, 400)
         End If
 
-        Output.Add($"h", "Mean Roof Height", Ht(),, Unit.Length.Ft_m_3places)
+        Output.Add($"h", "Mean Roof Height", Ht(), Unit.Length.Ft_m_3places)
         Output.Add(ASCE.Standard.LF_Output)
 
         Output.Add($"H/D", "Ratio of H / D", Hd_Ratio, "ENGLISH", Unit.None.Places2)
@@ -487,7 +487,7 @@ Imports System.Windows.Media
             Panels_Roof.Add_Domed(Bin.D_Dia.Feet, Bin.Roof_Ht.Feet, Bin.D_Dia.Feet, False, "Roof")
 
             Output.AddBlank()
-            Output.AddLine($"Per {Ref.Ch29.Bin.Isolated.Ref} for Domed Roof w/ Slope > 10 Deg use {Ref.Ch27.Pt1.Ref} for Roof Pressures", Colors.DarkGreen)
+            Output.AddLine($"Per {ZalsaDex.Ref.Ch29.Bin.Isolated.Ref} for Domed Roof w/ Slope > 10 Deg use {ZalsaDex.Ref.Ch27.Pt1.Ref} for Roof Pressures", Colors.DarkGreen)
             Output.AddBlank()
 
             ' This sets the building type on the shared standard, and it is not restored
@@ -545,7 +545,7 @@ Imports System.Windows.Media
             Dim CpZ1 = New Parameter(Calc_Cp_Roof(1, Output), Html.Subscript("C", "p"), "External Pressure Coefficient")
             Dim CpZ2 = New Parameter(Calc_Cp_Roof(2, Output), Html.Subscript("C", "p"), "External Pressure Coefficient")
 
-            If ASCE?.Standard.UseTornadoLoads Then Output.Add(ASCE.Standard.KvT)
+            If ASCE?.Standard.UseTornadoLoads Then Output.Add(ASCE.Standard.KvT(True, True, False))
             Dim Pz1 = CalcPressures(CpZ1, False, False, G)
             Dim Pz1_negGCPi = CalcPressures(CpZ1, True, False, G)
             Dim Pz2 = CalcPressures(CpZ2, False, False, G)
@@ -613,7 +613,7 @@ Imports System.Windows.Media
             List_Fz_Pos.Add(List_Fz_Pos.Sum)
             List_My_Pos.Add(List_My_Pos.Sum)
 
-            Dim Table_Pos = New ClsTableData(Me, 2, $"{ASCE.Standard.WindLoadType} Press for {Desc_Roof} (+GCPi)", $"{ASCE.Standard.WindLoadType} Pressures for {Desc_Roof} (+GCPi)", LoadFac_String(ASCE.Standard.LF), RoundToZero:=True)
+            Dim Table_Pos = New ClsTableData(Me, 2, $"{ASCE.Standard.WindLoadType} Press for {Desc_Roof} (+GCPi)", $"{ASCE.Standard.WindLoadType} Pressures for {Desc_Roof} (+GCPi)", LoadFac_String(ASCE.Standard.LF))
 
             Table_Pos.Cols.AddStrings(Desc_Pos, "Description")
             Table_Pos.Cols.AddCol("Cp",, Unit.None.Places3, 2, 1, Cp_Pos)
@@ -646,7 +646,7 @@ Imports System.Windows.Media
             List_Fz_Neg.Add(List_Fz_Neg.Sum)
             List_My_Neg.Add(List_My_Neg.Sum)
 
-            Dim Table_Neg = New ClsTableData(Me, 2, $"{ASCE.Standard.WindLoadType} Press for {Desc_Roof} (-GCPi)", , LoadFac_String(ASCE.Standard.LF), RoundToZero:=True)
+            Dim Table_Neg = New ClsTableData(Me, 2, $"{ASCE.Standard.WindLoadType} Press for {Desc_Roof} (-GCPi)", , LoadFac_String(ASCE.Standard.LF))
 
             Table_Neg.Cols.AddStrings(Desc_Neg, "Description")
             Table_Neg.Cols.AddCol("Cp",, Unit.None.Places3, 2, 1, Cp_Neg)
@@ -846,7 +846,7 @@ Imports System.Windows.Media
         Af_Cyl.Add(Af_Cyl.Sum)
         Fx_Cyl.Add(Fx_Cyl.Sum)
         My_Cyl.Add(My_Cyl.Sum)
-        Dim Table_Pos = New ClsTableData(Me, 2, $"Lateral {ASCE.Standard.WindLoadType} Loads on {Me.Desc_Cyl}", RoundToZero:=True, Ftr:=LoadFac_String(ASCE.Standard.LF))
+        Dim Table_Pos = New ClsTableData(Me, 2, $"Lateral {ASCE.Standard.WindLoadType} Loads on {Me.Desc_Cyl}", Table_Title2:=LoadFac_String(ASCE.Standard.LF))
         Table_Pos.Cols.AddStrings(Desc_Cyl, "Description")
         Table_Pos.Cols.AddCol("Elev", "Top", Unit.Length.Ft_m_3places, 2, 1, Elev_Top_Cyl)
         Table_Pos.Cols.AddCol("Elev", "Bot", Unit.Length.Ft_m_3places, 2, 1, Elev_Bot_Cyl)
@@ -925,7 +925,7 @@ Imports System.Windows.Media
             My_Reaction.Add(List_My_Neg.Last + My_Cyl.Last)
         End If
 
-        Dim Table_Reaction = New ClsTableData(Me, 2, $"{ASCE.Standard.WindLoadType} Base Reactions for {Me.Desc_Cyl}", RoundToZero:=False, Ftr:=LoadFac_String(ASCE.Standard.LF))
+        Dim Table_Reaction = New ClsTableData(Me, 2, $"{ASCE.Standard.WindLoadType} Base Reactions for {Me.Desc_Cyl}", Table_Title2:=LoadFac_String(ASCE.Standard.LF))
         Table_Reaction.Cols.AddStrings(Desc_Reaction, "Description")
         Table_Reaction.Cols.AddDouble(Html.Subscript("F", "x"),, Unit.Force.Lb_N, Fx_Reaction)
         Table_Reaction.Cols.AddDouble("Fz",, Unit.Force.Lb_N, Fz_Reaction)

@@ -467,7 +467,7 @@ Imports ZalsaDex.Reports
         Standard.CheckOut.Add("Gc", Calc_Gc.Places3.Value)
 
         Generate_Output_29_4_3.AddLine("Solar Panel Exposure Criteria:",
-                                       Windows.Media.Colors.Blue, FontSize:=12)
+                                       Windows.Media.Colors.Blue, _TextSize:=12)
         Generate_Output_29_4_3.AddLineMulti("A panel is considered 'Exposed' if it meets the following criteria:")
         Generate_Output_29_4_3.AddLine($"   1) The distance to adjacent solar array or building edge {d1()} is > Max(4•{h2()}, 4 ft [1.2 m])")
         Generate_Output_29_4_3.AddLine($"   2) The distance to adjacent panel {d2()} > Max(4•{h2()}, 4 ft [1.2 m])")
@@ -589,7 +589,7 @@ Imports ZalsaDex.Reports
             Dim d2_txt As String = Html.Subscript("d", "2")
             Dim Output As New ClsOutput_Collection()
             Output.AddLine("Solar Panel Exposure Criteria:",
-                         Windows.Media.Colors.Blue, FontSize:=12)
+                         Windows.Media.Colors.Blue, _TextSize:=12)
             Output.AddLineMulti("A panel is considered 'Exposed' if it meets the following criteria:")
             Output.AddLineMulti($"If {d1_txt} to the roof edge > 0.5h and any one of these are met:")
             Output.AddLine($"  1) The distance to adjacent solar array {d1_txt} is > 4 ft [1.2 m]")
@@ -662,7 +662,7 @@ Imports ZalsaDex.Reports
 
         Dim LoadFac As Double = Standard.LF
         Output.AddLine($"The array shall be located 2•{h2()} ({_2h2.DisplayUnit}) from roof edge, a gable ridge, or a hip ridge.",
-                     Windows.Media.Colors.Red, FontSize:=12)
+                     Windows.Media.Colors.Red, _TextSize:=12)
 
         Output.AddBlank()
 

@@ -33,20 +33,20 @@ Public Class A716_MWFRS_SolidSign
             ' Example: T = 2 ft, B = 10 ft, s = 8 ft gives R = 2 / 10 = 0.2 and e = 0.2 - 0.25 *
             ' 0.2 = 0.15.
             R = SolidSign.T.Feet / Math.Max(SolidSign.B.Feet, SolidSign.S.Feet)
-            Output?.Add($"{_Rmax}", "T / Max(B, s)", R, , PublicUnits.Unit.None.Places3)
+            Output?.Add($"{_Rmax}", "T / Max(B, s)", R, PublicUnits.Unit.None.Places3)
 
             ' If B and s are both zero, R comes out infinite or NaN, and the Else branch then
             ' returns 0.2.
             If R <= 0.4 Then
                 CaseB_eccentricity = 0.2 - 0.25 * R
-                Output?.Add("e", $"Double-Faced & {_Rmax}≤0.4: (0.2-0.25•{_Rmax})", CaseB_eccentricity, , PublicUnits.Unit.None.Places3)
+                Output?.Add("e", $"Double-Faced & {_Rmax}≤0.4: (0.2-0.25•{_Rmax})", CaseB_eccentricity, PublicUnits.Unit.None.Places3)
             Else
                 CaseB_eccentricity = 0.2
-                Output?.Add("e", $"Double-Faced & {_Rmax}>0.4: 0.2", CaseB_eccentricity, , PublicUnits.Unit.None.Places3)
+                Output?.Add("e", $"Double-Faced & {_Rmax}>0.4: 0.2", CaseB_eccentricity, PublicUnits.Unit.None.Places3)
             End If
         Else
             CaseB_eccentricity = 0.2
-            Output?.Add("e", $"Not Double Faced, Case B eccentricity is 0.2", CaseB_eccentricity, , PublicUnits.Unit.None.Places4)
+            Output?.Add("e", $"Not Double Faced, Case B eccentricity is 0.2", CaseB_eccentricity, PublicUnits.Unit.None.Places4)
         End If
     End Function
 
@@ -57,19 +57,19 @@ Public Class A716_MWFRS_SolidSign
             ' This ratio divides by the smaller of B and s, while the eccentricity ratio divides
             ' by the larger.
             R = SolidSign.T.Feet / Math.Min(SolidSign.B.Feet, SolidSign.S.Feet)
-            Output?.Add($"{_Rmin}", "T / Min(B, s)", R, , PublicUnits.Unit.None.Places3)
+            Output?.Add($"{_Rmin}", "T / Min(B, s)", R, PublicUnits.Unit.None.Places3)
             ' Example: T = 3 ft, B = 10 ft, s = 4 ft gives R = 0.75 and a factor of 1 - 0.133 *
             ' 0.75 ≈ 0.900.
             If R <= 0.75 Then
                 CaseAB_Cf_Factor = 1 - 0.133 * R
-                Output?.Add($"{_CfFac}", $"Double-Faced & {_Rmin}<=0.75: 1-0.133•{_Rmin}", CaseAB_Cf_Factor, , PublicUnits.Unit.None.Places3)
+                Output?.Add($"{_CfFac}", $"Double-Faced & {_Rmin}<=0.75: 1-0.133•{_Rmin}", CaseAB_Cf_Factor, PublicUnits.Unit.None.Places3)
             Else
                 CaseAB_Cf_Factor = 1.0
-                Output?.Add($"{_CfFac}", $"Double-Faced & {_Rmin}>0.75: 1", CaseAB_Cf_Factor, , PublicUnits.Unit.None.Places3)
+                Output?.Add($"{_CfFac}", $"Double-Faced & {_Rmin}>0.75: 1", CaseAB_Cf_Factor, PublicUnits.Unit.None.Places3)
             End If
         Else
             CaseAB_Cf_Factor = 1
-            Output?.Add($"{_CfFac}", "Since Not Double Faced Sign: 1", CaseAB_Cf_Factor, , PublicUnits.Unit.None.Places4)
+            Output?.Add($"{_CfFac}", "Since Not Double Faced Sign: 1", CaseAB_Cf_Factor, PublicUnits.Unit.None.Places4)
         End If
     End Function
 

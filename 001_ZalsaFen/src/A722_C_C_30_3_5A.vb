@@ -33,7 +33,7 @@ Public Class A722_CC_Fig30_3_5a_LessThan3Deg
     Inherits A722_CC_Fig30_3_2a
 
     Sub New()
-        Me.Warnings.Add("Slope<=3°", "Per Note 5 of Fig 30.3-5A for Slope <= 3° then Fig 30.3-2A shall be used.")
+        Me.Warnings.Add("Slope<=3°", "Per Note 5 of Fig 30.3-5A for Slope <= 3° then Fig 30.3-2A shall be used.", False)
         Me.Criteria = New ClsMethodCriteria With {
             .ValidStructureTypes = {"Building", "Solar Panels on Roof"},
             .ValidBuildingTypes = {"Enclosed", "Partially Enclosed", "Partially Open", "L Shaped"},
@@ -57,7 +57,7 @@ Public Class A722_CC_Fig30_3_5a_OH_LessThan3Deg
     Inherits A722_CC_Fig30_3_2a_OH
 
     Sub New()
-        Me.Warnings.Add("Slope<=3°", "Per Note 5 of Fig 30.3-5A for Slope <= 3° then Fig 30.3-2A shall be used.")
+        Me.Warnings.Add("Slope<=3°", "Per Note 5 of Fig 30.3-5A for Slope <= 3° then Fig 30.3-2A shall be used.", False)
         Me.Criteria = New ClsMethodCriteria With {
             .ValidStructureTypes = {"Building", "Solar Panels on Roof"},
             .ValidBuildingTypes = {"Enclosed", "Partially Enclosed", "Partially Open", "L Shaped"},

@@ -34,7 +34,7 @@ Public Class A722_CC_Fig30_3_8
             .ValidRoofTypes = {"Arched"}
         }
 
-        Me.Warnings.Add("Zone C", "Zone C consists of Zone 2 and 3 as indicated on referenced roof C&C diagram")
+        Me.Warnings.Add("Zone C", "Zone C consists of Zone 2 and 3 as indicated on referenced roof C&C diagram", False)
 
     End Sub
 

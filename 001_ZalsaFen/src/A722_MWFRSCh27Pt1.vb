@@ -305,7 +305,7 @@ Public Class A722_MWFRSCh27Pt1
 
 
             Dim BuildingAlteredForFloorRoofSurface As A722_MWFRSCh27Pt1 = Me.Clone()
-            BuildingAlteredForFloorRoofSurface.Building = Clone(CC.CCLocations.ActiveLocations.GetBuilding("Floor"))
+            BuildingAlteredForFloorRoofSurface.Building = CC.CCLocations.ActiveLocations.GetBuilding("Floor").Clone
 
             'Some Cleanup (since cloning both) has to happen
             ' 1) Disable the Validation of the New Location ("Floor")
@@ -369,7 +369,7 @@ Public Class A722_MWFRSCh27Pt1Col
     Overloads Sub Add(Description As String, Roof_Slope As Double, B_NormWind As Double, L_ParWind As Double,
                    h_Meanht As Double, Roof_Area As Double, Wind_Direction As String, Building As ClsBuilding,
                    Elev_List As List(Of Double), Optional MWFRSDomed As ClsMWFRSDomed = Nothing,
-                      Optional MWFRSArched As ClsMWFRSArched = Nothing)
+                      Optional MWFRSArched As ClsMWFRSArched = Nothing) Implements IMWFRSCh27Pt1Col.Add
         MyBase.Add(New A722_MWFRSCh27Pt1(Description, Roof_Slope, B_NormWind, L_ParWind, h_Meanht,
         Roof_Area, Wind_Direction, Building, Elev_List, MWFRSDomed, MWFRSArched))
     End Sub

@@ -27,7 +27,7 @@ Public Class A722_MWFRS_Solar
                     Description:=$"Solar Panel Press Equalization Factor [{Ref.Ch29.Solar.EqualizationFig}]")
 
         ' γa is the mean of the gap factor and the h2 factor. For example, 0.6 and 0.8 give 0.7.
-        _Ga.SetDefaultValue = Units.Dimensionless.From.Places3(Places3((GaGap.Value + GaH2.Value) / 2))
+        _Ga.SetDefaultValue = Units.Dimensionless.From.Places3((GaGap.Value + GaH2.Value) / 2)
         Return _Ga
     End Function
 

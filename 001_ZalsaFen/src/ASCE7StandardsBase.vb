@@ -446,7 +446,7 @@ Public MustInherit Class ASCE7StandardsBase
         If Topographic.HillType <> Nothing AndAlso Not Topographic.HillType.In("No Obstruction", "NONE") Then
             ' K2 falls off linearly with distance from the crest and is floored at 0. Example:
             ' x=50, u=1.5, Lh=100 gives 1−50/150=0.667; from x=150 outward it is 0.
-            Return Max(0, 1 - Abs(Topographic.X) / (U() * denom))
+            Return Max(0, 1 - Math.Abs(Topographic.X) / (U() * denom))
         End If
         Return 0
     End Function
@@ -495,7 +495,7 @@ Public MustInherit Class ASCE7StandardsBase
     End Function
 
     Public Function TopographicCalculations() As ClsOutput_Collection Implements IWindStandard.TopographicCalculations
-        Dim Elevs As List(Of Double) = ASCE.Settings.Elevs.Elev_List
+        Dim Elevs As List(Of Double) = ASCE.Elev_List
         Dim Output As New ClsOutput_Collection
         Dim Str As String = "Topographic Factor"
         Output.AddBlank()
@@ -1144,7 +1144,7 @@ Public MustInherit Class ASCE7StandardsBase
         If UseExceptionFora() Then
             a2.OutputPre.AddLine("Special exception per " & Ref.Ch30.Part1.LowRiseWallException)
             CalcMethod.Add(a2)
-            CalcMethod.Add(New Parameter("a", $"Since {slp}<7° & {B}>300 ft [90 m]: Min({a2}, 0.8•{H()})", Min(a2.Value, 0.8 * Building.Ht()), Unit.Length.Ft_m_3places))
+            CalcMethod.Add(New Parameter("a", $"Since {slp}<7° & {B}>300 ft [90 m]: Min({a2}, 0.8•{H()})", Math.Min(a2.Value, 0.8 * Building.Ht()), Unit.Length.Ft_m_3places))
         Else
             CalcMethod.Add(New Parameter("a", $"Max({a1}, 0.04•{B}, 3 ft [0.9 m])", a2.Value, Unit.Length.Ft_m_3places))
         End If

@@ -34,4 +34,29 @@ Public Module CCExtensions
         ' The caller's list is changed in place and the same instance is returned.
         Return ZoneList
     End Function
+    ''' <summary>
+    ''' Returns the object itself, to hand on the target of a With block.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension>
+    Public Function Self(Of T)(ByVal value As T) As T
+        Return value
+    End Function
+
+    <Runtime.CompilerServices.Extension>
+    Public Function [As](Of T)(ByVal value As Object) As T
+        Return CType(value, T)
+    End Function
+
+    ''' <summary>
+    ''' Adds a point offset from the last one along X only.
+    ''' </summary>
+    <Runtime.CompilerServices.Extension>
+    Public Function AddRelative(ByVal value As Generic.List(Of devDept.Geometry.Point2D), ByVal X As Double) As Generic.List(Of devDept.Geometry.Point2D)
+        Return value.AddRelative(X, 0)
+    End Function
+
+    <Runtime.CompilerServices.Extension>
+    Public Function InAny(ByVal value As String, ByVal ParamArray collectionValues As String()) As Boolean
+        Return value.InAny(DirectCast(collectionValues, Generic.IEnumerable(Of String)))
+    End Function
 End Module

@@ -16,7 +16,7 @@ Public Module CCHelper
     End Function
 
 
-    Public Function GetCore(newZones As IEnumerable(Of String), Optional allowedOverHangs As IEnumerable = Nothing, Optional IncludeOverhangs As Boolean = True) As IEnumerable(Of String)
+    Public Function GetCore(newZones As IEnumerable(Of String), Optional allowedOverHangs As IEnumerable(Of String) = Nothing, Optional IncludeOverhangs As Boolean = True) As IEnumerable(Of String)
 
         If newZones Is Nothing Then Return New List(Of String)
 
@@ -56,7 +56,7 @@ Public Module CCHelper
             AL.AddRange({"4", "5"})
         End If
     End Sub
-    Private Sub AddOverHangs(AL As List(Of String), Building As ClsBuilding, allowedOverHangs As IEnumerable)
+    Private Sub AddOverHangs(AL As List(Of String), Building As ClsBuilding, allowedOverHangs As IEnumerable(Of String))
 
         If allowedOverHangs Is Nothing Then allowedOverHangs = AL
 

@@ -11,12 +11,13 @@ Public MustInherit Class CC_Ch30Pt6Base : Inherits CC_PartFigureBase : Implement
     Protected CCPartNo As Integer
 
     Public Overrides Function BuildTableDetailed(CCLoc As ClsCC_Collection) As ClsOutput_Collection
-        Return New ClsOutput_Collection() _
+        With New ClsOutput_Collection()
             .AddHdr(0, $"C&C {ASCE.Standard.WindLoadType } Loads per {ASCE.Standard.CCAnalysis.CCType} {CCLoc.CCLocation}",
-                    $"Components and Cladding (C&C) {ASCE.Standard.WindLoadType } Loads per {ASCE.Standard.CCAnalysis.CCType} {CCLoc.CCLocation}") _
-            .Add(InputEcho()) _
-            .Add(If(TypeOf ASCE.Structure Is ClsCanopy, TableCanopy(), TableParapet(False))) _
-            .With
+                    $"Components and Cladding (C&C) {ASCE.Standard.WindLoadType } Loads per {ASCE.Standard.CCAnalysis.CCType} {CCLoc.CCLocation}")
+            .Add(InputEcho())
+            .Add(If(TypeOf ASCE.Structure Is ClsCanopy, TableCanopy(), TableParapet(False)))
+            Return .With
+        End With
     End Function
 
     Public Overrides Function GetZones() As IEnumerable(Of String)

@@ -64,7 +64,7 @@ Public MustInherit Class CC_Ch30Pt7Base
                 ' The KvT flag is the reverse of IsAdd, so for walls and roof it is the uplift
                 ' case.
                 Dim IsAdd_KzT = If(IsFloor, Not IsUplift, IsUplift)
-                Dim KvT = ASCE.Standard.KvT(IsRoof, IsAdd_KzT)
+                Dim KvT = ASCE.Standard.KvT(IsRoof, IsAdd_KzT, True)
                 Return New WindPress(Me, Header, $"{qz}•({Kd}•{KvT}•{GCp}-{GCpi}) {Formula}") With {.SetDefaultValue = WindPress.From.Psf(qz * (Kd * KvT * GCp - GCpi))}
             Else
                 ' Kd scales both terms. With the same values and Kd = 0.85:

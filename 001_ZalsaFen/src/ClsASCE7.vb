@@ -155,8 +155,8 @@ Partial Public Class ClsASCE7
                 ' Seek is 1-based, so this positions the file at its first byte.
                 Seek(I1, 1)
                 Dim S2 As String = ""
-                Input(I1, S1)
-                Input(I1, S2)
+                FileSystem.Input(I1, S1)
+                FileSystem.Input(I1, S2)
                 S1 = Trim(UCase(S1))
                 'use the version saved in the file to convert it to the proper version. If Version not saved use 0.
                 If S1.Contains("VERSION") Then
@@ -166,7 +166,7 @@ Partial Public Class ClsASCE7
                 End If
 
                 If S1.Contains("VERSION") And S2 <= "2.2.8.6" Then
-                    Input(I1, S1)
+                    FileSystem.Input(I1, S1)
                     FileClose(I1)
                 Else
                     FileClose(I1)
@@ -196,7 +196,7 @@ Partial Public Class ClsASCE7
             ValretroFileIO.LineIO("Form_Units", GlobalVars.UnitsGlobal, "ENGLISH")
             ' NONE is treated as ENGLISH, matching the default used when the field is absent.
             If GlobalVars.UnitsGlobal = "NONE" Then GlobalVars.UnitsGlobal = "ENGLISH"
-            MiscInfo.ProjectInfo.FileIO
+            MiscInfo.ProjectInfo.FileIO("")
 
             'Setup of wind standards and type must be first.  Also the starting information
             'needs to be here as the main routine has a lot of back and forth FileIOs.
@@ -204,17 +204,17 @@ Partial Public Class ClsASCE7
             ValretroFileIO.LineIO("FlagSwitchUnits", FlagSwitchUnits, False)
 
             ValretroLog.ValretroLogAppend("FileIO Start Settings")
-            Settings.FileIO()
+            Settings.FileIO("")
 
             ValretroLog.ValretroLogAppend("FileIO Start Structures")
-            Structures.FileIO()
+            Structures.FileIO("")
 
             ValretroLog.ValretroLogAppend("FileIO Start Standards")
-            Standard.FileIO()
-            Standard.CCAnalysis.FileIO()
+            Standard.FileIO("")
+            Standard.CCAnalysis.FileIO("")
 
             ValretroLog.ValretroLogAppend("FileIO Start CC")
-            CC.CCLocations.FileIO()
+            CC.CCLocations.FileIO("")
 
             ValretroLog.ValretroLogAppend("FileIO Start Viewport")
             Chg_MainViewport.FileIO("MAINVIEWPORT_ENTITYCHG_")

@@ -260,7 +260,7 @@ Public Class ClsASCE7_22
         ' Only the numeric value is replaced, so the label and description of the standard
         ' GCpi stay in the output.
         If OverrideGCpi IsNot Nothing Then
-            GCpi.Value = ConvertToDouble(OverrideGCpi)
+            GCpi.Value = ZalsaDex.Extensions.ConvertToDouble(OverrideGCpi)
         End If
 
         ' When no G is passed, G("", 1) supplies the default gust factor.

@@ -70,16 +70,16 @@ Public Class ClsArched
     Public Sub New()
         'R UIEntry
         RUI = New UIEntry(
-            Input_Class:=Me, Friend_PropertyName:="R", UIType:=ZalsaDex.PublicConst.UITypes.Txt_Entry, The_Unit:=The_Units.Unit.Length.Ft_m_3places,
-            VariableName:="R", VariableDescription:="The Radius of the Arch, which is not necessarily the same as the Height of the Arch (H) shown.  If the Radius of the Arch is 1/2 of the building width, then the Radius (R) and Height (H) are the same value; however, for all other values of H that are less than W/2 the Radius (R) will be larger since the arch represents a segment of the total circle.  The Radius of Arch must be at least ½ of the Building Width (W) or greater.", Control_Name:="RUI") With {
+            _ParentUserInput:=Me, sourceProperty:="R", uiType:=ZalsaDex.PublicConst.UITypes.Txt_Entry, unitType:=The_Units.Unit.Length.Ft_m_3places,
+            headerText:="R", toolTip:="The Radius of the Arch, which is not necessarily the same as the Height of the Arch (H) shown.  If the Radius of the Arch is 1/2 of the building width, then the Radius (R) and Height (H) are the same value; however, for all other values of H that are less than W/2 the Radius (R) will be larger since the arch represents a segment of the total circle.  The Radius of Arch must be at least ½ of the Building Width (W) or greater.", memberName:="RUI") With {
             .Description = "Radius of the Arch",
             .Col0Color = Brushes.LightSlateGray
         }
 
         'h UIEntry
         HUI = New UIEntry(
-            Input_Class:=Me, Friend_PropertyName:="H", UIType:=ZalsaDex.PublicConst.UITypes.Txt_Entry, The_Unit:=The_Units.Unit.Length.Ft_m_3places,
-            VariableName:="H", VariableDescription:="The Height of the Arch from the top of building wall to the peak of the arch, as shown in the image.  The Height of Arch (H) may not exceed ½ of Building Width (W).", Control_Name:="HUI") With {
+            _ParentUserInput:=Me, sourceProperty:="H", uiType:=ZalsaDex.PublicConst.UITypes.Txt_Entry, unitType:=The_Units.Unit.Length.Ft_m_3places,
+            headerText:="H", toolTip:="The Height of the Arch from the top of building wall to the peak of the arch, as shown in the image.  The Height of Arch (H) may not exceed ½ of Building Width (W).", memberName:="HUI") With {
             .Description = "Height of the Arch",
             .Col0Color = Brushes.LightSlateGray
         }
@@ -187,9 +187,9 @@ Public Class ClsArched
 
         If OH_Max > Eht Then
             AddError(
-                Var:="OH",
-                [Error]:=$"OH height ({The_Units.Unit.Length.Ft_m_3places.SendStrToForm(OH_Max)}) exceeds the building eve height ({The_Units.Unit.Length.Ft_m_3places.SendStrToForm(Eht)}) with current building geometry.",
-                HeaderText:=Header)
+                propertyName:="OH",
+                errorMessage:=$"OH height ({The_Units.Unit.Length.Ft_m_3places.SendStrToForm(OH_Max)}) exceeds the building eve height ({The_Units.Unit.Length.Ft_m_3places.SendStrToForm(Eht)}) with current building geometry.",
+                header:=Header)
         End If
 
         'ODDS CASES
@@ -200,7 +200,7 @@ Public Class ClsArched
             ' overhang would point into the wall.
             If W.Feet.Value = R * 2 Then
                 W.AddError("When there is an overhang for the length of the building, the Arch of the building cannot point down into the wall. Adjust the Width or the Radius to correct this issue")
-                AddError(Var:="R", [Error]:="When there is an overhang for the length of the building, the Arch of the building cannot point down into the wall. Adjust the Width or the Radius to correct this issue", HeaderText:=Header)
+                AddError(propertyName:="R", errorMessage:="When there is an overhang for the length of the building, the Arch of the building cannot point down into the wall. Adjust the Width or the Radius to correct this issue", header:=Header)
             End If
         End If
 
@@ -284,8 +284,8 @@ Public Class ClsArched
         Dim OH_Right As ClsPanel_Collection = Panels.Find_Panels("OH_+Y")
         Dim Roof_Col As ClsPanel_Collection = Panels.Find_Panels("Roof")
 
-        Dim Cp_1_4 As Double = determineRoofCpNormRidge.Invoke("Windward Quarter", SlopeValue)
-        Dim Cp_Flat As Double = determineRoofCpNormRidge.Invoke("Leeward Quarter", SlopeValue)
+        Dim Cp_1_4 As Double = determineRoofCpNormRidge.Invoke("Windward Quarter", SlopeValue, 0, 0)
+        Dim Cp_Flat As Double = determineRoofCpNormRidge.Invoke("Leeward Quarter", SlopeValue, 0, 0)
 
         Output.AddRange(Get_CpCol_Cp_NormRidge(Var:="Roof", Description:="Roof", Panels:=Roof_Col, Leading_Edge_Overhang:=Nothing, Location_WQ:="1", Location_CH:="2", Location_LQ:="3", determineRoofCpNormRidge:=determineRoofCpNormRidge, determineWallCpWindward:=determineWallCpWindward))
 
@@ -326,9 +326,9 @@ Public Class ClsArched
         ' any panel straddling a line goes to the center half.
         Dim W_4 As Double = -Me.W.Feet.Value / 4
         Dim W3_4 As Double = Me.W.Feet.Value / 4
-        Dim Cp_1_4 As Double = determineRoofCpNormRidge.Invoke("Windward Quarter", SlopeValue)
-        Dim Cp_Half As Double = determineRoofCpNormRidge.Invoke("Center Half", SlopeValue)
-        Dim Cp_Flat As Double = determineRoofCpNormRidge.Invoke("Leeward Quarter", SlopeValue)
+        Dim Cp_1_4 As Double = determineRoofCpNormRidge.Invoke("Windward Quarter", SlopeValue, 0, 0)
+        Dim Cp_Half As Double = determineRoofCpNormRidge.Invoke("Center Half", SlopeValue, 0, 0)
+        Dim Cp_Flat As Double = determineRoofCpNormRidge.Invoke("Leeward Quarter", SlopeValue, 0, 0)
 
         Dim Output As New ClsCp_Roof_Collection("Normal to Ridge")
 

@@ -13,6 +13,8 @@ Public Class ClsBuilding
             Return CurrentRoofType.KeyDiagram
         End Get
     End Property
+    Private _UserControlEnglish As Controls.UserControl
+    Private _UserControlMetric As Controls.UserControl
     Public Overrides ReadOnly Property UserControl As Controls.UserControl
 
 
@@ -40,7 +42,7 @@ Public Class ClsBuilding
         Get
             ' A stored type that is not valid under the current structure, for example "Open" when
             ' solar panels are on the roof, reverts to the first allowed type on read.
-            If NotIn(_buildingType, AllBuildingTypes) Then _buildingType = AllBuildingTypes.First
+            If _buildingType.NotIn(AllBuildingTypes) Then _buildingType = AllBuildingTypes.First
             Return _buildingType
         End Get
         Set(value As String)
@@ -50,7 +52,7 @@ Public Class ClsBuilding
 
             If value.In(AllBuildingTypes) Then
                 _buildingType = value
-                RaisePropertyChanged()
+                RaisePropertyChanged(NameOf(BuildingType))
                 ' Changing the building type changes which roofs are allowed. The roof list, the
                 ' current roof and the roof selector visibility are therefore all refreshed, and
                 ' then the building is validated.
@@ -169,7 +171,7 @@ Public Class ClsBuilding
             ' An unknown or missing roof name falls back to the first roof allowed for the current
             ' building type.
             CurrentRoofType = CurrentRoofTypes.FirstOrDefault(Function(x) x.RoofTypeName = RoofTypeName, CurrentRoofTypes.First)
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(RoofType))
         End Set
     End Property
     ''' <summary>
@@ -181,16 +183,16 @@ Public Class ClsBuilding
         Get
             ' If the stored roof is no longer allowed, for example after the building type or
             ' structure changed, the getter silently switches to the first allowed roof.
-            If NotIn(_CurrentRoofType, CurrentRoofTypes) Then _CurrentRoofType = CurrentRoofTypes.First
+            If _CurrentRoofType.NotIn(CurrentRoofTypes) Then _CurrentRoofType = CurrentRoofTypes.First
             Return _CurrentRoofType
         End Get
         Set(value As IRoofTypeBase)
-            If NotIn(value, CurrentRoofTypes) Then value = CurrentRoofTypes.First
+            If value.NotIn(CurrentRoofTypes) Then value = CurrentRoofTypes.First
             ' Assigning the current instance again returns here before the change event and
             ' Validate run, so repeated bindings do not revalidate.
             If value Is _CurrentRoofType Then Exit Property
             _CurrentRoofType = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(CurrentRoofType))
             Validate()
         End Set
     End Property
@@ -234,9 +236,9 @@ Public Class ClsBuilding
     Function HtParapet() As Parameter
         If Parapet.IsParapet Then
             ' The parapet height is added on top of the eave height from EHt().
-            Return New Parameter(Html.Subscript("h", "p"), "Height To the top Of the Parapet", EHt() + If(Parapet.IsParapet, Parapet.Parapet_Ht, 0))
+            Return New Parameter(Html.Subscript("h", "p"), "Height To the top Of the Parapet", EHt() + If(Parapet.IsParapet, Parapet.Parapet_Ht, 0), PublicUnits.Unit.Length.Ft_m_3places)
         Else
-            Return New Parameter(Html.Subscript("E", "ht"), "Mean Roof Height", EHt())
+            Return New Parameter(Html.Subscript("E", "ht"), "Mean Roof Height", EHt(), PublicUnits.Unit.Length.Ft_m_3places)
         End If
 
     End Function

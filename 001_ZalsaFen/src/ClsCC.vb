@@ -122,7 +122,7 @@ Public Class ClsCC
 
     Public Property ReferenceUI As New UIString(Me, NameOf(Reference), NameOf(Reference), "Reference where pressure was obtained.", NameOf(ReferenceUI)) With {
        .Description = "Applicable Reference from Standard",
-       .Justify = Entry.Justifications.Left
+       .TextAlignment = TextAlignment.Left
    }
 
     Public Function ReferenceCheckOut() As String
@@ -163,7 +163,7 @@ Public Class ClsCC
         End Get
     End Property
 
-    Default Private ReadOnly Property CCFigureParapet(ParapetZone As String) As CCFigureBase
+    Private ReadOnly Property CCFigureParapet(ParapetZone As String) As CCFigureBase
         Get
             ' The figure key is the zone with "_P" added; for example, wall zone "4" looks up
             ' "4_P".
@@ -178,7 +178,7 @@ Public Class ClsCC
     Public ReadOnly Property a As Length
         Get
             ' Without a figure, an empty length is returned instead of Nothing.
-            Return If(CCFigure?.a(Zone).MoveTo(Me, NameOf(a)), New Length(Me))
+            Return If(CCFigure?.a(Zone).MoveTo(Me, NameOf(a)), New Length(Me, NameOf(a)))
         End Get
     End Property
 
@@ -445,7 +445,7 @@ Public Class ClsCC
 
     Private Function IsParapetCh30Pt4() As Boolean
         If MainMenuGlobal.ASCE Is Nothing Then Return False
-        Return [In](MainMenuGlobal.ASCE.Standard.CCAnalysis.CCTypeAppurtenance, {"Ch 30 Pt 4"})
+        Return MainMenuGlobal.ASCE.Standard.CCAnalysis.CCTypeAppurtenance.In({"Ch 30 Pt 4"})
     End Function
 
 #End Region
@@ -755,14 +755,14 @@ Public Class ClsCC
         If IsBin() Then
             ' For bins the roof zones are listed explicitly; otherwise anything other than wall
             ' zone 4 or 5 counts as roof. Floors are never roof.
-            Return [In](Zone, {"1", "2", "3a", "3b", "4"}) AndAlso Not IsFloor()
+            Return Zone.In({"1", "2", "3a", "3b", "4"}) AndAlso Not IsFloor()
         Else
-            Return Not [In](Zone, {"4", "5"}) AndAlso Not IsFloor()
+            Return Not Zone.In({"4", "5"}) AndAlso Not IsFloor()
         End If
     End Function
 
     Public Function IsWall() As Boolean
-        Return [In](Zone, {"4", "5"}) AndAlso Not IsFloor()
+        Return Zone.In({"4", "5"}) AndAlso Not IsFloor()
     End Function
 
     Public Function IsWallReduction() As Boolean
@@ -776,7 +776,7 @@ Public Class ClsCC
                 ' bases never use it.
                 Return IsWall() AndAlso
                         MainMenuGlobal.ASCE.Standard.ActiveBuilding.Slope_Deg <= 10 AndAlso
-                        NotIn(MainMenuGlobal.ASCE.Standard.ActiveBuilding.RoofType, {"Domed", "Arched"})
+                        MainMenuGlobal.ASCE.Standard.ActiveBuilding.RoofType.NotIn({"Domed", "Arched"})
 
         End Select
     End Function
@@ -886,13 +886,13 @@ Public Class ClsCC
 
     Public Overrides Property DescriptionUI As New UIString(Me, NameOf(Description), NameOf(Description), "Description of the Component and Cladding.  Some examples of descriptions would be window, door, CMU panel, etc...", NameOf(DescriptionUI)) With {
         .Description = "Description of C&C"
-    } Implements IUserInput.DescriptionUI
+    }
 
     Public Property Zone As String
         Get
             ' A stored zone missing from ZoneList reads back as "None", which Validate reports as
             ' an error. Unit tests bypass the check.
-            If ZalsaDex.GlobalInfo.UnitTestingActive OrElse [In](_Zone, ZoneList) Then Return _Zone
+            If ZalsaDex.GlobalInfo.UnitTestingActive OrElse _Zone.In(ZoneList) Then Return _Zone
             Return "None"
         End Get
         Set(value As String)
@@ -924,7 +924,7 @@ Public Class ClsCC
     Public Property ZoneUI() As New UIDropDown(Me, NameOf(Zone), NameOf(Zone), "Specify the zone for the component and cladding. The zones with _OH are for overhangs and _P are for Parapet.", NameOf(ZoneUI)) With {
                                                                             .BindItemSource = NameOf(ZoneList),
                                                                             .Description = "Applicable Zone per Figure",
-                                                                            .Justify = Entry.Justifications.Center
+                                                                            .TextAlignment = TextAlignment.Center
                         }
 
 #Region "Elevations"
@@ -934,7 +934,7 @@ Public Class ClsCC
             Dim tempBool = MainMenuGlobal.ASCE?.Standard.CCAnalysis.UseElevationOnWalls()
             ' Elevations apply only when the analysis uses them on walls and the zone is wall zone
             ' 4 or 5.
-            Return If(Not tempBool, False, If([In](Zone, {"4", "5"}), tempBool, False))
+            Return If(Not tempBool, False, If(Zone.In({"4", "5"}), tempBool, False))
         End Get
     End Property
 
@@ -1066,9 +1066,9 @@ Public Class ClsCC
         ' An unknown zone or "None" is an error. A zone outside the valid zones, the valid parapet
         ' zones and the applicable overhang zones is only a warning, and only when the zone
         ' validation flag is on.
-        If (NotIn(Zone, ZoneList)) OrElse (Zone = "None") Then
+        If (Zone.NotIn(ZoneList)) OrElse (Zone = "None") Then
             AddError(NameOf(Zone), $"Invalid Zone ""{Zone}""", NameOf(Zone))
-        ElseIf Flags.Wind.CCZoneValidation AndAlso NotIn(Zone, vzl) AndAlso NotIn(Zone, vpzl) AndAlso NotIn(Zone, vozl) Then
+        ElseIf Flags.Wind.CCZoneValidation AndAlso Zone.NotIn(vzl) AndAlso Zone.NotIn(vpzl) AndAlso Zone.NotIn(vozl) Then
             AddWarning(NameOf(Zone), $"It is not possible to have zone ""{Zone}"" based upon the dimensions of the building", NameOf(Zone))
         End If
 
@@ -1190,7 +1190,7 @@ Public Class ClsCC
 
     Public Property OneThirdRuleUI As New UIString(Me, NameOf(OneThirdRule), "1/3 Rule", "", NameOf(OneThirdRuleUI)) With {
         .Description = "Width limited to Span/3",
-        .Justify = Entry.Justifications.Left
+        .TextAlignment = TextAlignment.Left
     }
 
 #End Region

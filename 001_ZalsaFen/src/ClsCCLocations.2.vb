@@ -80,7 +80,7 @@ Public Class ClsCCUniqueArea_Collection
         Get
             ' Values are in square feet, in entry order, with duplicates kept.
             Dim Temp As New List(Of Double)
-            For Each Item In Me
+            For Each Item As ClsCCUniqueArea In Me
                 Temp.Add(Item.Area.SquareFeet.Value)
             Next
             Return Temp

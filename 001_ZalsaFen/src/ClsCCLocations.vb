@@ -16,8 +16,8 @@ Public Class ClsCCEntryBase
 
     Public Property Description As String
     Public Overridable Property DescriptionUI As UIString = New UIString(Me, NameOf(Description), _
-                            ShortDescription:="Desc", Details:="Enter the Description to use for each entry.  If left empty then the default description will be 'Zone X', where 'X' is the zone number for that entry.", _
-                            UIName:=NameOf(DescriptionUI)) With {.Description = "Override Default Description"}
+                            headerText:="Desc", toolTip:="Enter the Description to use for each entry.  If left empty then the default description will be 'Zone X', where 'X' is the zone number for that entry.", _
+                            memberName:=NameOf(DescriptionUI)) With {.Description = "Override Default Description"}
     Public Property Width As Length
 
     Public Property EffectiveWidth As Length
@@ -46,7 +46,7 @@ Public Class ClsCCEntryBase
             ' entered directly. For example, a 12 ft (144 in) span with a 1 ft (12 in) width gives
             ' max(48, 12) = 48 in.
             Me.EffectiveWidth = New Length(Me, $"Effective{System.Environment.NewLine}Width", "Effective Width", "The effective width of the component.  The 1/3 rule states that the Width need not be less than 1/3 of the span length.  You enter your actual Width and then the software will automatically apply this rule whenever necessary.  As the area of the component and cladding increases, the pressure decreases; therefore, the 1/3 rule actually results in lower pressures (when it is applicable).", Sign.Positive, "EffectiveWidth") With
-        {.SetEnable = Function(x As ClsCCEntryBase) False, .BaseOverrideGet = Function(x As ClsCCEntryBase) Statistics.Maximum({x.Span.Inches.Value / 3, x.Width.Inches.Value}), .SetDefaultFeetMeters = True}
+        {.SetEnable = Function(x As ClsCCEntryBase) False, .BaseOverrideGet = Function(x As ClsCCEntryBase) Statistics.Maximum(New Double() {x.Span.Inches.Value / 3, x.Width.Inches.Value}), .SetDefaultFeetMeters = True}
 
         Me.Span = New Length(Me, NameOf(Span), "Span of Component", "Enter the span of the component. Click the Help button for some examples of typical situations.", Sign.Positive, "Span") With
         {.Header = NameOf(Span),
@@ -65,7 +65,7 @@ Public Class ClsCCEntryBase
         ' stored on this instance, so every entry sees the same value.
         Me.IncludeRoof = New Units.Boolean(Me, "Roof", "Include Roof Zones", "Check to include the roof zones in the populated C&C.", "IncludeRoof") With
         {.BaseOverrideGet = _
-     Function(x As ClsCCEntryBase) CCInformation.IncludeRoof, .BaseOverrideSet = _
+     Function(x As ClsCCEntryBase) CBool(CCInformation.IncludeRoof.Value), .BaseOverrideSet = _
      Sub(x As ClsCCEntryBase, Value As Boolean)
          CCInformation.IncludeRoof.Value = Value
      End Sub}

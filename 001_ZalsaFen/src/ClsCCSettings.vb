@@ -62,7 +62,7 @@ Public Class ClsCCSettings
     ''' flags are set to fixed values, not to what they held before, so a caller that already had
     ''' validation disabled will find it enabled again.
     ''' </summary>
-    Public Sub SetCCLocationWithoutValidation(NewCCLocation As String) Implements IUserInput.SetCCLocationWithoutValidation
+    Public Sub SetCCLocationWithoutValidation(NewCCLocation As String)
         Me.DisableValidation = True
         Me.CCLocationUpdate = False
         Me.CCLocation = NewCCLocation
@@ -741,7 +741,7 @@ Public Class ClsCCSettings
 
     Public ReadOnly Property ImgKeyDiagramSource As ImageSource Implements IKeyDiagram.ImgKeyDiagramSource
         Get
-            Return MainMenuGlobal.ASCE?.Standard?.CCAnalysis?.CC_Image.ToBitmapImage
+            Return WPF.ToBitmapImage(MainMenuGlobal.ASCE?.Standard?.CCAnalysis?.CC_Image)
         End Get
     End Property
 

@@ -897,18 +897,18 @@ Public Class ClsCC_Collection
                                        ASCE.Standard.LoadFac_String, False)
         With Table4.Cols
             .Add({Props.DescriptionUI, Props.Width, Props.Span, Props.Area, Props.OneThirdRuleUI, Props.ReferenceUI, ColumnDivider, Props.ZoneUI}, , True)
-            Dim WallZones = ToListOfObject(Me.Select(Function(x) x.ParapetWallZone))
+            Dim WallZones = Me.Select(Function(x) x.ParapetWallZone).ToListOfObject
             .AddCol("Wall", "Zone", Unit.String, 1, 1, ValretroFunctions.DashesList(Of Object)(WallZones, WallZones, True))
-            Dim RoofZones = ToListOfObject(Me.Select(Function(x) x.ParapetRoofZone))
+            Dim RoofZones = Me.Select(Function(x) x.ParapetRoofZone).ToListOfObject
             .AddCol("Roof", "Zone", Unit.String, 1, 1, ValretroFunctions.DashesList(Of Object)(RoofZones, RoofZones, True))
             ' Each of these columns combines every row's value under both the True and False
             ' arguments.
-            .AddOldColIEntry(cc.GCpip(True), ValretroFunctions.DashesList(Of Object)(ToListOfObject(Me.Select(Function(x) x.GCpip(True).Value)), ToListOfObject(Me.Select(Function(x) x.GCpip(False).Value))))
+            .AddOldColIEntry(cc.GCpip(True), ValretroFunctions.DashesList(Of Object)(Me.Select(Function(x) x.GCpip(True).Value).ToListOfObject, Me.Select(Function(x) x.GCpip(False).Value).ToListOfObject))
             .Add({ColumnDivider, Props.GCp1, Props.GCp2, Props.GCp4, ColumnDivider}, , True)
-            .AddOldColIEntry(cc.P1(True), ValretroFunctions.DashesList(Of Object)(ToListOfObject(Me.Select(Function(x) x.P1(True).Value)), ToListOfObject(Me.Select(Function(x) x.P1(False).Value))))
-            .AddOldColIEntry(cc.P2(True), ValretroFunctions.DashesList(Of Object)(ToListOfObject(Me.Select(Function(x) x.P2(True).Value)), ToListOfObject(Me.Select(Function(x) x.P2(False).Value))))
-            .AddOldColIEntry(cc.P3(True), ValretroFunctions.DashesList(Of Object)(ToListOfObject(Me.Select(Function(x) x.P3(True).Value)), ToListOfObject(Me.Select(Function(x) x.P3(False).Value))))
-            .AddOldColIEntry(cc.P4(True), ValretroFunctions.DashesList(Of Object)(ToListOfObject(Me.Select(Function(x) x.P4(True).Value)), ToListOfObject(Me.Select(Function(x) x.P4(False).Value))))
+            .AddOldColIEntry(cc.P1(True), ValretroFunctions.DashesList(Of Object)(Me.Select(Function(x) x.P1(True).Value).ToListOfObject, Me.Select(Function(x) x.P1(False).Value).ToListOfObject))
+            .AddOldColIEntry(cc.P2(True), ValretroFunctions.DashesList(Of Object)(Me.Select(Function(x) x.P2(True).Value).ToListOfObject, Me.Select(Function(x) x.P2(False).Value).ToListOfObject))
+            .AddOldColIEntry(cc.P3(True), ValretroFunctions.DashesList(Of Object)(Me.Select(Function(x) x.P3(True).Value).ToListOfObject, Me.Select(Function(x) x.P3(False).Value).ToListOfObject))
+            .AddOldColIEntry(cc.P4(True), ValretroFunctions.DashesList(Of Object)(Me.Select(Function(x) x.P4(True).Value).ToListOfObject, Me.Select(Function(x) x.P4(False).Value).ToListOfObject))
             .Add({ColumnDivider, Props.PnetA, Props.PnetB}, , True)
         End With
         '   Add notes

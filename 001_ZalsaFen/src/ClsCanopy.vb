@@ -38,7 +38,7 @@ Public Class ClsCanopy
             TOC.AddURL("Here is an article that goes into more detail for calculating wind loads on a canopy", "https://www.windtools.example/wind-load-on-a-canopy/", "Click to View Article")
             TOC.AddBlank()
             TOC.AddImage("A716_Fig30_11_1_CC")
-            TOC.AddBlank.AddVideo("2YqKtRC-m-g")
+            TOC.AddBlank() : TOC.AddVideo("2YqKtRC-m-g")
             TOC.AddBlank()
             Return HelpBuilder.Standard(UIEntries, "Canopy", "Canopy", ,, TOC, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
@@ -94,7 +94,7 @@ Public Class ClsCanopy
         H.Feet.LineIO($"{prefix}h", 15)
     End Sub
 
-    Function InputEcho() As ClsOutput_Collection Implements IStructure.InputEcho, IUserInput.InputEcho
+    Function InputEcho() As ClsOutput_Collection Implements IStructure.InputEcho
         Dim output As New ClsOutput_Collection
         output.AddHdr(0, "Building Inputs", "Building Inputs")
         output.Add(InputEchoBuilder.Standard(Me))

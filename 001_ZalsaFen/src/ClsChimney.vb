@@ -125,7 +125,7 @@ Public Class ClsChimney
 
     Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = Nothing,
                                   Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center
-                                  ) As ClsOutput_Collection
+                                  ) As ClsOutput_Collection Implements IHelp.Help
 
         Get
             Dim output As New ClsOutput_Collection
@@ -305,7 +305,7 @@ Public Class ClsChimney
 
     Public ReadOnly Property Mgrade As Units.Moment
         Get
-            Return New Units.Moment(Me, Html.Subscript("M", "grade"), $"Moment @ Grade: {F}•({ElevTopUI}+{ElevBotUI})•0.5", "", PublicConst.Sign.Zero, "Mgrade") With {
+            Return New Units.Moment(Me, Html.Subscript("M", "grade"), $"Moment @ Grade: {F}•({ElevTopUI}+{ElevBotUI})•0.5", "", PublicConst.Sign.NonNegative, "Mgrade") With {
                 .BaseOverrideGet = Function(x As ClsChimney) x.F.Pounds * (x.ElevBot + x.ElevTop) * 0.5
                 }
         End Get

@@ -124,7 +124,7 @@ Public Class ClsCp_Roof
         Dim Out As Parameter = ASCE.Standard.GCpi(UseNegative)
         ' A set override replaces the standard GCpi magnitude; it is stored unsigned and negated
         ' for the negative case, so an override of 0.18 gives +0.18 and -0.18.
-        If Override_GCPI IsNot Nothing Then Out.Value = ConvertToDouble((If(UseNegative, -1, 1)) * Override_GCPI)
+        If Override_GCPI IsNot Nothing Then Out.Value = ZalsaDex.Extensions.ConvertToDouble((If(UseNegative, -1, 1)) * Override_GCPI)
         Return Out
     End Function
     Public ReadOnly Property GCPiPos As Double

@@ -163,7 +163,7 @@ Imports UIEntry = ZalsaDex.UIEntry
         Get
             Dim A As Double
             A = Math.Atan(D_Ht.Feet / (0.5 * Cyl_Dia.Feet))
-            Return A * 180 / PI
+            Return A * 180 / Math.PI
         End Get
         Set(value As Double)
 
@@ -227,8 +227,7 @@ Imports UIEntry = ZalsaDex.UIEntry
         'Partially Enclosed Code Requirements
         'Zi corresponds to the height limit below which No reduction is allowed.
 
-        If D_Ht.Feet.ValueMeets(">", 0) Then
-        End If
+        D_Ht.Feet.ValueMeets(">", 0)
         ' The dome may be no taller than the cylinder radius, which is a hemisphere. With
         ' Cyl_Dia 20, D_Ht may be at most 10. The error is added to both fields so either one
         ' can be corrected.
@@ -241,14 +240,12 @@ Imports UIEntry = ZalsaDex.UIEntry
         ' building, the null-conditional gives Nothing, which is not True, so the check is
         ' skipped.
         If ASCE?.Standard?.ActiveBuilding?.BuildingType.In("Partially Enclosed") = True Then
-            If Zi.Inches.ValueMeets(">", 0, "This should be above 0, if 0 is used then the calculations will be based upon the mean roof height of the building (h)") Then
-            End If
+            Zi.Inches.ValueMeets(">", 0, "This should be above 0, if 0 is used then the calculations will be based upon the mean roof height of the building (h)")
 
             Zi.RaisePropertyChanged()
         End If
 
-        If Cyl_Dia.Feet.ValueMeets(">", 0) Then
-        End If
+        Cyl_Dia.Feet.ValueMeets(">", 0)
 
         RaisePropertyChanged(NameOf(HtmanUI))
         Htover.RaisePropertyChanged()

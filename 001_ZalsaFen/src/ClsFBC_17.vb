@@ -139,7 +139,7 @@ Public Class ClsFBC_17
             oCol.AddImage(pname, 350, HorizontalAlignment.Center)
         End If
 
-        oCol.Add(InputEchoCh26())
+        oCol.Add(InputEchoCh26(False))
 
         Dim RoofArea As Units.Area = Building.Panels.Roof_Area()
         oCol.Add({Building.Panels.Roof_Area()})

@@ -25,7 +25,7 @@ Public Class ClsGabled
     End Property
     Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
         Get
-            Return HelpBuilders.HelpBuilder.Standard(UIEntries, $"{RoofTypeName} Roof", $"{RoofTypeName} Roof", "", "A gabled roof is defined by either entering the ridge height or specifying the slope of the roof, and the ridge height is automatically calculated. ",,, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilders.HelpBuilder.Standard(UIEntries, $"{RoofTypeName} Roof", $"{RoofTypeName} Roof", "", "A gabled roof is defined by either entering the ridge height or specifying the slope of the roof, and the ridge height is automatically calculated. ",, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 
@@ -201,9 +201,9 @@ Public Class ClsGabled
         ' The long walls run along X and keep a constant height, EHtNegY on the -Y side and
         ' EHtPosY on the +Y side.
         WallList.Add(New ClsWall(New devDept.Geometry.Point2D(-L.Feet / 2, -W.Feet / 2),
-                                  devDept.Geometry.Vector2D.AxisX, L.Feet, EHtNegY.Feet, EHtNegY.Feet, 0, 0, Nothing))
+                                  devDept.Geometry.Vector2D.AxisX, L.Feet, EHtNegY.Feet, EHtNegY.Feet, 0, 0))
         WallList.Add(New ClsWall(New devDept.Geometry.Point2D(-L.Feet / 2, W.Feet / 2),
-                          devDept.Geometry.Vector2D.AxisX, L.Feet, EHtPosY.Feet, EHtPosY.Feet, 0, 0, Nothing))
+                          devDept.Geometry.Vector2D.AxisX, L.Feet, EHtPosY.Feet, EHtPosY.Feet, 0, 0))
 
         ' The gable walls run along +Y from the -Y corner, with the peak W/2 + RidgeOffset along.
         ' For example, W = 50 with an offset of 5 puts the peak at 30 ft.

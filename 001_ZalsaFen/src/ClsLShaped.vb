@@ -20,10 +20,10 @@ Public Class ClsLShaped
 
 #Region "Enclosed End # 1 Main Variables and Properties"
 
-    Public Property L1 As New Units.Length(Me, "L1", "Width of End # 1", $"Enter the Building Width, which is the dimension perpendicular to the Ridge of the Building (Not including any roof overhang).", Sign.Positive, "L1") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
-    Public Property L2 As New Units.Length(Me, "L2", "Length along the back", $"Enter the Building Length, which is the dimension of the building along the Ridge", Sign.Positive, "L2") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
-    Public Property L3 As New Units.Length(Me, "L3", "Width along side", $"Enter the Building Width, which is the dimension perpendicular to the Ridge of the Building (Not including any roof overhang).", Sign.Positive, "L3") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
-    Public Property L4 As New Units.Length(Me, "L4", "Width of End # 2", $"Enter the Building Length, which is the dimension of the building along the Ridge.", Sign.Positive, "L4") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
+    Public Property L1 As New Units.Length(Me, "L1", "Width of End # 1", $"Enter the Building Width, which is the dimension perpendicular to the Ridge of the Building (Not including any roof overhang).", PublicConst.Sign.Positive, "L1") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
+    Public Property L2 As New Units.Length(Me, "L2", "Length along the back", $"Enter the Building Length, which is the dimension of the building along the Ridge", PublicConst.Sign.Positive, "L2") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
+    Public Property L3 As New Units.Length(Me, "L3", "Width along side", $"Enter the Building Width, which is the dimension perpendicular to the Ridge of the Building (Not including any roof overhang).", PublicConst.Sign.Positive, "L3") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
+    Public Property L4 As New Units.Length(Me, "L4", "Width of End # 2", $"Enter the Building Length, which is the dimension of the building along the Ridge.", PublicConst.Sign.Positive, "L4") With {.Col0Color = Brushes.LightGoldenrodYellow, .SetDefaultFeetMeters = True}
     Dim _Pitch1 As Double = 0
     Public Property Pitch1 As Double
         Get
@@ -211,10 +211,10 @@ Public Class ClsLShaped
                 ' width adds rise. Example: L1 30, width 2, tan 0.5 gives 20 + 17 × 0.5 = 28.5.
                 ' Without a soffit the result is 20 + 7.5 = 27.5.
                 Case "Soffit"
-                    Dim Opposite As Double = (0.5 * L1.Feet + OH.Width) * Tan(Slope_Main1_Rad)
+                    Dim Opposite As Double = (0.5 * L1.Feet + OH.Width) * Math.Tan(Slope_Main1_Rad)
                     Return EHt + Opposite
                 Case Else
-                    Dim Opposite As Double = (0.5 * L1.Feet) * Tan(Slope_Main1_Rad)
+                    Dim Opposite As Double = (0.5 * L1.Feet) * Math.Tan(Slope_Main1_Rad)
                     Return EHt + Opposite
             End Select
         End Get
@@ -561,7 +561,7 @@ Public Class ClsLShaped
             eWall = If(Overhang_End1 IsNot Nothing, Overhang_End1.HtAtWall(EHt, PitchToDeg(HipPitchEnd1)), EHt)
             ' This is the horizontal run from the End 1 wall to where the hip meets the ridge.
             ' Example: RHt 25, eWall 20, hip pitch 5 (tan = 5/12) gives 5 / (5/12) = 12.
-            Dim x1 As Double = (RHt - eWall) / Tan(Hip1_Rad)
+            Dim x1 As Double = (RHt - eWall) / Math.Tan(Hip1_Rad)
             XArr(12) = New Point3D(x1, (L3.Feet - L1.Feet / 2), RHt)
         End If
         ' Point 13 is where the two ridges meet. After the shift below, it lies at (0, 0, RHt).
@@ -570,7 +570,7 @@ Public Class ClsLShaped
             XArr(14) = New Point3D((L2.Feet - L4.Feet / 2), 0, RHt)
         Else
             eWall = If(Overhang_End2 IsNot Nothing, Overhang_End2.HtAtWall(EHt, PitchToDeg(HipPitchEnd2)), EHt)
-            Dim x3 As Double = (RHt - eWall) / Tan(Hip2_Rad)
+            Dim x3 As Double = (RHt - eWall) / Math.Tan(Hip2_Rad)
             XArr(14) = New Point3D((L2.Feet - L4.Feet / 2), x3, RHt)
         End If
 
@@ -585,7 +585,7 @@ Public Class ClsLShaped
             Else
                 ' Without a soffit, the overhang edge drops below the eave by width × tan(slope).
                 ' Example: width 2 at tan 0.5 puts it 1 ft lower.
-                eEnd1 = EHt - Overhang_Walls.Width * Tan(Slope_Main1_Rad)
+                eEnd1 = EHt - Overhang_Walls.Width * Math.Tan(Slope_Main1_Rad)
             End If
             ' Both wings share the same overhang edge height.
             eEnd2 = eEnd1

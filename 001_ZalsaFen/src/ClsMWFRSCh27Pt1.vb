@@ -220,7 +220,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Min, Cp_Roof_ParRidge_HL10.Cp(Distance).Min, 
             Dim maxval As Double =
 ValretroFunctions.Interpolate_LinLin(0.5, HL, 1.0,
 Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, False)
-            Return New ClsCpRange(Low:=min, High:=maxval, LowerComparision:="=", LowerLimit:=Distance, LowerDescription:=Distance.ToString_LenBig)
+            Return New ClsCpRange(_Min:=min, _Max:=maxval, _LowerComparision:="=", _LowerLimit:=Distance, _LowerDescription:=Distance.ToString_LenBig, _ReductionFactorApplicable:=False)
         End If
     End Function
     ''' <summary>
@@ -242,7 +242,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
             For Each rng As ClsCpRange In HL05
                 Dim min As Double = ValretroFunctions.Interpolate_LinLin(0.5, HL, 1.0, HL05.Cp(rng.LowerLimit).Min, HL10.Cp(rng.LowerLimit).Min, False)
                 Dim maxval As Double = ValretroFunctions.Interpolate_LinLin(0.5, HL, 1.0, HL05.Cp(rng.LowerLimit).Max, HL10.Cp(rng.LowerLimit).Max, False)
-                _new.Add(Low:=min, High:=maxval, LowerComparision:=rng.LowerComparision, LowerLimit:=rng.LowerLimit, LowerDescription:=rng.LowerDescription, StopIfCurrentLimitGreaterThanNext:=False)
+                _new.Add(_Min:=min, _Max:=maxval, _LowerComparision:=rng.LowerComparision, _LowerLimit:=rng.LowerLimit, _LowerDescription:=rng.LowerDescription, _ReductionFactorApplicable:=False)
             Next
             Return _new
         End If
@@ -1302,7 +1302,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                 If kvTParam IsNot Nothing Then List_Kvt.Add(kvTParam.Value)
                 List_qz.Add(ASCE.Standard.Qz(False, Elev).Value)
                 List_Parapet.Add(If(IsParapet, "*", ""))
-                Dim GCpiLoad As Parameter = ASCE?.Standard.GCpi(NegativeGCPi:=LoadCase = -1)
+                Dim GCpiLoad As Parameter = ASCE?.Standard.GCpi(UseNegative:=LoadCase = -1)
                 List_GCPi.Add(If(IsParapet, "Parapet", $"{GCpiLoad.Value:+0.##;-0.##;0}"))
                 Dim Pwallpos As Parameter = Pwall("Windward Wall", IsParapet, Elev, False, Nothing, G())
                 Dim Pwallneg As Parameter = Pwall("Windward Wall", IsParapet, Elev, True, Nothing, G())
@@ -1344,8 +1344,8 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
                     ' WallPanels gets clones, so the shared Panels collection is not reshaped
                     ' for each band. pp, built with True, supplies the parapet panels used
                     ' below.
-                    Dim ee As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels.Clone, Wind_Direction, EleV_Windward, NextElev, False)
-                    Dim pp As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels.Clone, Wind_Direction, Elev, NextElev, True)
+                    Dim ee As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels.Clone, Wind_Direction, EleV_Windward, NextElev, False, False)
+                    Dim pp As ClsWallPanels = Building.CurrentRoofType.WallPanels(Panels.Clone, Wind_Direction, Elev, NextElev, True, False)
                     ee.Leeward.Create_Elements("Leeward Wall", PLWallpos.Value, PLWallneg.Value, 0, Wind_Direction, windElems)
                     ee.Side.Create_Elements("Side Wall", PSWallpos.Value, PSWallneg.Value, 0, Wind_Direction, windElems)
                     ' Only windward walls and parapets take the standard's minimum pressure;
@@ -1377,7 +1377,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
         Dim Kzt0 As Parameter = ASCE.Standard.Kzt(ASCE.Standard.Ht)
         ' The positive GCpi parameter heads the column for both passes, so its sign wording is
         ' stripped.
-        Dim GCpi As Parameter = ASCE.Standard.GCpi(NegativeGCPi:=False)
+        Dim GCpi As Parameter = ASCE.Standard.GCpi(UseNegative:=False)
         GCpi.Description = GCpi.Description.Replace("Positive ", "")
         GCpi.Parameter = GCpi.Parameter.Replace("+", "")
 
@@ -1425,7 +1425,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
 
         Dim lst As New List(Of IEntry) From {Kz, KzT, GCpi, Qz0, qi_pos, qi_neg, SW_Pneg, LW_Pneg, WW_Pneg, Total_Pneg}
         lst.AddRange(ASCE.Standard.PressureSignConvention)
-        lst.Add(ASCE.Standard.MinimumPressMWFRS)
+        lst.Add(ASCE.Standard.MinimumPressMWFRS(False))
 
         If Parapet.IsParapet Then
             lst.AddRange({WW_Parapet, LW_Parapet})

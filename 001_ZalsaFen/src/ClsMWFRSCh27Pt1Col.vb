@@ -7,7 +7,7 @@ Imports ZalsaDex.ValretroMath
         Clear()
     End Sub
 
-    Sub Add(ByVal Description As String, ByVal Roof_Slope As Double, ByVal B_NormWind As Double, ByVal L_ParWind As Double, ByVal h_Meanht As Double, ByVal Roof_Area As Double, ByVal Wind_Direction As String, ByVal Building As ClsBuilding, ByVal Elev_List As List(Of Double), Optional ByVal MWFRSDomed As ClsMWFRSDomed = Nothing, Optional ByVal MWFRSArched As ClsMWFRSArched = Nothing)
+    Sub Add(ByVal Description As String, ByVal Roof_Slope As Double, ByVal B_NormWind As Double, ByVal L_ParWind As Double, ByVal h_Meanht As Double, ByVal Roof_Area As Double, ByVal Wind_Direction As String, ByVal Building As ClsBuilding, ByVal Elev_List As List(Of Double), Optional ByVal MWFRSDomed As ClsMWFRSDomed = Nothing, Optional ByVal MWFRSArched As ClsMWFRSArched = Nothing) Implements IMWFRSCh27Pt1Col.Add
         MyBase.Add(New ClsMWFRSCh27Pt1(Description, Roof_Slope, B_NormWind, L_ParWind, h_Meanht, Roof_Area, Wind_Direction, Building, Elev_List, MWFRSDomed, MWFRSArched))
 
     End Sub

@@ -121,7 +121,7 @@ Public Class ClsMWFRSCh28Pt1
     ''' </summary>
     Private Sub Calc_GCp()
 
-        LCA_Surf = Clone(LoadCaseA_Surfaces)
+        LCA_Surf = LoadCaseA_Surfaces.Clone
         If Building().Parapet.IsParapet Then
             LCA_Surf.AddRange({"Parapet Windward", "Parapet Leeward"})
         End If
@@ -265,7 +265,7 @@ Public Class ClsMWFRSCh28Pt1
         ' enclose 0. Calc_GCp_LCB likewise reads row 0.
         Slope = 0
 
-        LCB_Surf = Clone(LoadCaseB_Surfaces)
+        LCB_Surf = LoadCaseB_Surfaces.Clone
         With LCB_Surf
             If Building().Parapet.IsParapet Then
                 .Add("Parapet Windward")

@@ -131,12 +131,12 @@ Imports ZalsaDex.Extensions
                 Out.AddHdr(TOCLevel + 1, $"MWFRS {ASCE.Standard.WindLoadType} {Wind_Direction}",
                         $"{ASCE.Standard.WindLoadType} Pressures on Open Building {RoofType} Free Roof per {Ref.Ch27.Open.AlongRidge} - {Wind_Direction}:",
                         , , System.Windows.HorizontalAlignment.Left,
-                        HtmlFontStyle:=HTMLFontStyle.Bold)
+                        DefaultHTMLFontStyle:=HTMLFontStyle.Bold)
             Else
                 Out.AddHdr(TOCLevel + 1, $"MWFRS {ASCE.Standard.WindLoadType} {Wind_Direction}",
                         $"{ASCE.Standard.WindLoadType} Pressures on Open Building {RoofType} Free Roof per {RoofRef} - {Wind_Direction}:",
                         , , System.Windows.HorizontalAlignment.Left,
-                        HtmlFontStyle:=HTMLFontStyle.Bold)
+                        DefaultHTMLFontStyle:=HTMLFontStyle.Bold)
             End If
 
 
@@ -183,7 +183,7 @@ Imports ZalsaDex.Extensions
         'Generate Output
         With New Reports.Add.ClsTableData(Me, TOCLevel + 2, $"MWFRS {ASCE.Standard.WindLoadType} Pressures {Wind_Direction}",
                 $"MWFRS {ASCE.Standard.WindLoadType} Pressures per {RoofRef} on {RoofType} Free Roof - {Wind_Direction}",
-                LoadFactor:=ASCE.Standard.LoadFac_String)
+                Table_Title2:=ASCE.Standard.LoadFac_String)
 
             .Cols.AddCol("Load Case", , Unit.String, 2, 1, LoadCaseNum)
             .Cols.AddDouble("Cnw", , Unit.None.Places3, Cnw)
@@ -228,14 +228,14 @@ Imports ZalsaDex.Extensions
     ''' Sets only Theta, WindFlow and Wind_Direction before Calc_Cn. H, L and D keep whatever the
     ''' object already holds, and the instance's state is overwritten.
     ''' </summary>
-    Public Function UnitTest_Calc_Cn(ByVal _Theta As Double, _WindFlow As String, ByVal _Wind_Direction As String) As Entries
+    Public Function UnitTest_Calc_Cn(ByVal _Theta As Double, _WindFlow As String, ByVal _Wind_Direction As String) As ZalsaDex.Entries
 
         Theta = _Theta
         WindFlow = _WindFlow
         Wind_Direction = _Wind_Direction
         Calc_Cn()
 
-        Dim E As New Entries
+        Dim E As New ZalsaDex.Entries
         With E
             .Add("Cnl_A", Cnl_A)
             .Add("Cnw_A", Cnw_A)

@@ -15,7 +15,7 @@ Imports ZalsaDex
     Public Function Generate_Output(ByRef Model3D As ClsModel3D) As ClsOutput_Collection
         Dim output As New ClsOutput_Collection
 
-        For Each item In Me
+        For Each item As T In Me
             output.Add(item.Generate_Output(Model3D))
         Next
 

@@ -60,7 +60,7 @@ Imports MathNet.Numerics
     ''' false, SelectedItem is left unchanged.
     ''' </summary>
     Public Sub SelectMethod(MethodName As String)
-        If HasItems(Me) Then SelectedItem = Me.FirstOrDefault(Function(method As ClsMethod) method.MatchAliasOrName(MethodName), Me.First)
+        If Me.HasItems Then SelectedItem = Me.FirstOrDefault(Function(method As ClsMethod) method.MatchAliasOrName(MethodName), Me.First)
 
     End Sub
 

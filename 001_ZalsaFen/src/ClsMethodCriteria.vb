@@ -517,7 +517,7 @@ Public Class ClsMethodCriteria
 
 #End Region
 
-    ReadOnly Property Valid(Optional zone As String = "") As Boolean
+    Default ReadOnly Property Valid(zone As String) As Boolean
         Get
             ' This getter also stores the zone. ValidZoneType and ResultZoneType then read it, so
             ' Results reports whichever zone was passed to the last Valid call. The default ""

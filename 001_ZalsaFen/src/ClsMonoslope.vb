@@ -25,8 +25,8 @@ Imports ZalsaDex
         RoofTypeName = "Monoslope"
         Overhangs = New ClsOverhang_Collection("Monoslope")
         WidthSlopeTypeSelected = 2
-        W.Feet = 50
-        L.Feet = 100
+        W.Feet.Value = 50
+        L.Feet.Value = 100
         ' These write the backing fields directly, so the Eht and Pitch setters do not run
         ' Validate on a half-built object.
         _Eht = 20 : _RHt = 25 : _Pitch = 1 : _Htman = 0 : _RAman = 0

@@ -56,7 +56,7 @@ Public Class ClsMultiGabled
 
     Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
         Get
-            Return HelpBuilders.HelpBuilder.Standard(UIEntries, $"{RoofTypeName} Roof", $"{RoofTypeName} Roof", "", $"A Multi-span gabled roof is a building that is comprised of multiple gabled 'Modules'. Enter a single Module's dimensions and then the Number of modules ({Nmodule}, and then the modules are duplicated accordingly. You must have a minimume of 2 or more Modules in order to use this option. Each Module is assumed to be identical in dimension.",,, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilders.HelpBuilder.Standard(UIEntries, $"{RoofTypeName} Roof", $"{RoofTypeName} Roof", "", $"A Multi-span gabled roof is a building that is comprised of multiple gabled 'Modules'. Enter a single Module's dimensions and then the Number of modules ({Nmodule}, and then the modules are duplicated accordingly. You must have a minimume of 2 or more Modules in order to use this option. Each Module is assumed to be identical in dimension.",, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
     ''' <summary>

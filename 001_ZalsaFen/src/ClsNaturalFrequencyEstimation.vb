@@ -324,7 +324,7 @@ Public Class ClsNaturalFrequencyEstimation
         DisableValidation = False
     End Sub
 
-    Public Overrides Sub FileIO(Variable As String) Implements IUserInput.FileIO
+    Public Overrides Sub FileIO(Variable As String)
         ' All keys of this block share this suffix under the caller's prefix, so the same prefix
         ' must be used when saving and loading.
         Variable &= ".NFEstimation"

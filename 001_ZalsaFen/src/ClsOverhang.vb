@@ -296,16 +296,16 @@ Public Class ClsOverhang
         Return $"{Location.Replace("OH_", "")}: {OverhangType} {Ft_m_2places.SendStrToForm(Width)}"
     End Function
 
-    Public Function CreatePanels(PtLwrLeft As Point3D, PtLwrRight As Point3D, PtUprLeft As Point3D, PtUprRight As Point3D,
-                                 Description As String, ReferenceID As String, CreateOverhangBottom As Boolean, PanelLocation As String) As ClsPanel_Collection
+    Public Function CreatePanels(p1 As Point3D, p2 As Point3D, p3 As Point3D, p4 As Point3D,
+                                 descrip As String, zone As String, notes As Boolean, PanelName As String) As ClsPanel_Collection
         ' This returns an empty collection rather than Nothing, so callers can merge the result
         ' directly.
         If IsNone() Then Return New ClsPanel_Collection
         Dim pnls As New ClsPanel_Collection
-        Dim pnl As New ClsPanel(Location, "Trapezoid", PtLwrLeft, PtLwrRight, PtUprLeft, PtUprRight, Description, ReferenceID) With {.MWFRSComponent = "Overhang", .IncludeGCpi = IsSoffit(), .Location = PanelLocation}
+        Dim pnl As New ClsPanel(Location, "Trapezoid", p1, p2, p3, p4, descrip, zone) With {.MWFRSComponent = "Overhang", .IncludeGCpi = IsSoffit(), .Location = PanelName}
         pnls.Add(pnl)
 
-        If CreateOverhangBottom Then
+        If notes Then
             Dim pnl2 = pnl.Clone
             pnl2.Flip_About_Y()
 

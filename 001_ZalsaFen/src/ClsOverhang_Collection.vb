@@ -166,7 +166,7 @@ Public Class ClsOverhang_Collection
             Return {ConfigurationUI}
         End Get
     End Property
-    Public Shadows ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInputs.Help
+    Public Shadows ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As Windows.HorizontalAlignment = Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
         Get
             Return HelpBuilder.Standard(UserInput, "Overhangs", "Specify Overhangs for Building", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

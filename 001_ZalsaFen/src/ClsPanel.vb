@@ -478,10 +478,10 @@ Public Class ClsPanel
     ''' </summary>
     Public Function IsPointUnderRoof(PointXY As Point2D) As Boolean
         If MainMenuGlobal.ASCE.CCSettings.CCLocation = "Floor" Then
-            If NotIn(MWFRSComponent, "Floor") Then Return False
+            If MWFRSComponent.NotIn("Floor") Then Return False
 
         Else
-            If NotIn(MWFRSComponent, "Roof", "Overhang") Then
+            If MWFRSComponent.NotIn("Roof", "Overhang") Then
                 Return False
 
             End If

@@ -18,7 +18,7 @@ Imports ZalsaDex
     Public Sub New(_List As IEnumerable(Of ClsPanel))
         MyBase.New()
         MyBase.Clear()
-        For Each item In _List
+        For Each item As ClsPanel In _List
             MyBase.Add(item)
         Next
     End Sub
@@ -1243,7 +1243,7 @@ Imports ZalsaDex
     ''' </summary>
     Public Function Find_Panels(WallOrRoof As String, Optional ByVal Zmax As Double = 0, Optional ByVal Zmin As Double = 0) As ClsPanel_Collection
         Dim coll As New ClsPanel_Collection
-        For Each item In Me
+        For Each item As ClsPanel In Me
             If item.Location = WallOrRoof Then
                 Dim TempList As List(Of Double) = item.Z_List
                 Dim Min As Double = TempList.Min

@@ -41,7 +41,7 @@ Public Class ClsRoofCriteria
     ''' The slope arrives as a String and is converted to Double on assignment, so non-numeric text
     ''' throws.
     ''' </summary>
-    Public Sub New(_SlopeCriteria As String, _SlopeValue As String, _CriteriaSeverity As ZalsaDex.Severity)
+    Public Sub New(_SlopeCriteria As String, _SlopeValue As String, Optional _CriteriaSeverity As ZalsaDex.Severity = ZalsaDex.Severity.None)
 
         SlopeCriteria = _SlopeCriteria
         SlopeValue = _SlopeValue

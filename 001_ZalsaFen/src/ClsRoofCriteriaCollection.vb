@@ -33,7 +33,7 @@ Public Class ClsRoofCriteriaCollection
     Private ReadOnly Property FullRange As List(Of ClsRoofCriteria)
         Get
 
-            Dim x = Clone(Me)
+            Dim x = Me.Clone
             If Errors Then
                 ZalsaDex.ValretroBox.Show("Fix errors on " + ConsoleDescription, "", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.None, System.Windows.MessageBoxResult.None, "Yes", "No", "Cancel")
                 Return x

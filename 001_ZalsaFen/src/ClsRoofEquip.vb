@@ -135,7 +135,7 @@ Public Class ClsRoofEquip
 
     End Sub
 
-    Overloads Function InputEcho() As ClsOutput_Collection Implements IUserInput.InputEcho, IStructure.InputEcho
+    Overloads Function InputEcho() As ClsOutput_Collection Implements IStructure.InputEcho
         Return InputEchoBuilder.Standard(Me)
     End Function
     ''' <summary>

@@ -810,7 +810,7 @@ Imports ZalsaDex
         LineIO(prefix & ".WindBasis", _WindBasis, "ASD")
 
         ' RefElevs is saved without this prefix, unlike Elevs and the others.
-        RefElevs.FileIO()
+        RefElevs.FileIO("")
         Elevs.FileIO(prefix)
         LineIO(prefix & ".AltAboveSea", _AltAboveSea, AltAboveSeaDefault)
         ' StrucType is passed as a property rather than a backing field, so its setter logic is
@@ -877,7 +877,7 @@ Imports ZalsaDex
     ''' Builds the General tab help in display order, one HelpStd block per input, plus per-standard
     ''' notes and videos.
     ''' </summary>
-    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
         Get
             Dim Out As New ClsOutput_Collection
             Dim ItemName As String ' This is needed due to the subscripts

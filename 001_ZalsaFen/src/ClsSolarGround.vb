@@ -96,7 +96,7 @@ Public Class ClsSolarGround
             Dim Output As New ClsOutput_Collection
 
             Output.AddLineMulti("ASCE 7 has a method for calculating wind loads on a solar panel array that is ground mounted.  The parameters are specified for the panels. " &
-                                "This method is based upon the following criteria being met:",, HorizontalAlignment.Left, 12, usepagewidth:=105)
+                                "This method is based upon the following criteria being met:",, HorizontalAlignment.Left, 12, TextIndent:=105)
             Output.AddBlank()
             Output.AddVideo("5OYZZD63XVo")
             Output.AddBlank()
@@ -111,7 +111,7 @@ Public Class ClsSolarGround
 
             Output.AddBlank()
             Output.AddLineMulti("The force and moment for each panel are then calculated for Zone 1 and 2.  For a reference of which zone to use for a given panel, " & _
-                                "refer to the figure below.",, HorizontalAlignment.Left, 12, usepagewidth:=105)
+                                "refer to the figure below.",, HorizontalAlignment.Left, 12, TextIndent:=105)
 
             Output.AddBlank()
 

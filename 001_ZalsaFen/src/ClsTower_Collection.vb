@@ -58,17 +58,17 @@ Public Class ClsTower_Collection : Inherits ClsStructureCollectionBase(Of ClsTow
         End Get
     End Property
 
-    Sub FileIO(prefix As String) Implements IUserInputs.FileIO, IStructure.FileIO
+    Sub FileIO(prefix As String) Implements IStructure.FileIO
         FileIOCollection(Me, prefix + "Tower_", "Num", "_", 0)
         ' A load that yields no segments falls back to the single default segment.
         If Count = 0 Then Defaults()
     End Sub
 
-    Public Function InputEcho() As ClsOutput_Collection Implements IUserInputs.InputEcho, IStructure.InputEcho
+    Public Function InputEcho() As ClsOutput_Collection Implements IStructure.InputEcho
         Dim TopElev As New List(Of Object), ElevBot As New List(Of Object), Solidity As New List(Of Object)
         Dim TowerWidth As New List(Of Object), BotWidth As New List(Of Object), Geometry As New List(Of Object), Shape As New List(Of Object)
 
-        For Each item In Me
+        For Each item As ClsTower In Me
             TopElev.Add(item.TopElev)
             ElevBot.Add(item.ElevBot)
             Solidity.Add(item.SolidityRatio.Places4.Value)
@@ -100,7 +100,7 @@ Public Class ClsTower_Collection : Inherits ClsStructureCollectionBase(Of ClsTow
 
     Sub CheckSolidity()
         Dim Err As Boolean = False
-        For Each item In Me
+        For Each item As ClsTower In Me
             If item.SolidityRatio.Places4 > 1 Then
                 ' The message is shown at most once per call, and never in batch runs. Every
                 ' segment above 1 is still clamped to 1.
@@ -136,7 +136,7 @@ Public Class ClsTower_Collection : Inherits ClsStructureCollectionBase(Of ClsTow
         Dim Panel As New ClsPanel
         ' One Panel is reused for every segment. All four corners are reassigned before it is
         ' cloned, so the rotation left from the previous segment does not carry over.
-        For Each item In Me
+        For Each item As ClsTower In Me
             Select Case item.Geometry
                 Case "Square"
                     Panel.PtLwrLeft = New devDept.Geometry.Point3D(item.BotWidth.Feet / 2, -item.BotWidth.Feet / 2, item.ElevBot)

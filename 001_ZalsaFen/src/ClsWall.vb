@@ -205,8 +205,8 @@ End Class
         End If
         ' The eave walls along X have equal heights at both ends, so each yields a single
         ' trapezoid.
-        Me.Add(New ClsWall(New Point2D(-L / 2, -W / 2), Vector2D.AxisX, L, EHt, EHt, Overhangs.NegY.WidthSoffit, Overhangs.NegY.WidthSoffit, Nothing))
-        Me.Add(New ClsWall(New Point2D(-L / 2, W / 2), Vector2D.AxisX, L, EHt, EHt, Overhangs.PosY.WidthSoffit, Overhangs.PosY.WidthSoffit, Nothing))
+        Me.Add(New ClsWall(New Point2D(-L / 2, -W / 2), Vector2D.AxisX, L, EHt, EHt, Overhangs.NegY.WidthSoffit, Overhangs.NegY.WidthSoffit))
+        Me.Add(New ClsWall(New Point2D(-L / 2, W / 2), Vector2D.AxisX, L, EHt, EHt, Overhangs.PosY.WidthSoffit, Overhangs.PosY.WidthSoffit))
 
         ' The gable walls along Y put the ridge at y = RidgeOffset, measured W/2 + RidgeOffset
         ' from the start at -W/2. The start overhang comes from the NegY overhang and the end

@@ -168,7 +168,7 @@ Imports System.Math
         Return Max(Int(Min(Vector1.Length, Vector2.Length) / 5 * 10 / LeastHorDim) + 1, 2)
     End Function
     Private Function VectorDirection() As Double
-        If [In](Panel.MWFRSComponent, {"Overhang Bottom", "Soffit"}) Then
+        If Panel.MWFRSComponent.In({"Overhang Bottom", "Soffit"}) Then
             Return -1 'Invert vector if it is the bottom of the OH (going up also so points out the bottom)
         ElseIf ASCE.Building.RoofType = "Sawtooth" AndAlso Description.Contains("Windward Wall") Then
             ' The sign depends on which side of X = 0 the sawtooth windward wall sits.
@@ -288,11 +288,11 @@ Imports System.Math
     Public Function IsWall() As Boolean
         ' Classification uses the first four characters of Description in upper case, so the
         ' prefix must match exactly.
-        Return [In](UCase(Mid(Description, 1, 4)), {"WIND", "LEEW", "SIDE", Mid("Chimney", 1, 4)})
+        Return (UCase(Mid(Description, 1, 4))).In({"WIND", "LEEW", "SIDE", Mid("Chimney", 1, 4)})
     End Function
     Public Function IsNotArched() As Boolean
         'I need to make the IsWall one False for the Sloped side of a Sawtooth roof, so I added the other check
-        Return NumSides <> 3 AndAlso [In](UCase(Mid(Description, 1, 4)), {"WIND"}) AndAlso PtUprRight.Z.IsEqual(PtUprLeft.Z, 0.01)
+        Return NumSides <> 3 AndAlso (UCase(Mid(Description, 1, 4))).In({"WIND"}) AndAlso PtUprRight.Z.IsEqual(PtUprLeft.Z, 0.01)
     End Function
     Public Function IsRoof() As Boolean
         ' This matches anywhere in the description regardless of case, so "Chimney Top" counts as
@@ -300,7 +300,7 @@ Imports System.Math
         Return Description.ToUpper.ContainsAny({"ROOF", "OH T", "OVERHANG", "TOP"})
     End Function
     Public Function IsOverhang() As Boolean
-        Return [In](UCase(Mid(Description, 1, 4)), {"OH T"})
+        Return (UCase(Mid(Description, 1, 4))).In({"OH T"})
 
     End Function
     Public Function NodePts(Optional ByRef GlobalNodePts As List(Of Point3D) = Nothing) As List(Of Point3D)
@@ -580,7 +580,7 @@ Imports System.Math
                 .Plane = PlaneLabel()
                 ' The label is nudged 0.01 off the face so it does not sit inside the panel solid.
                 .Pt = PtCenter() + 0.01 * VectorNeg()
-                If [In](Panel.MWFRSComponent, {"Overhang Bottom", "Soffit"}) Then 'Move the label outward away from the Nodes on the OH 
+                If Panel.MWFRSComponent.In({"Overhang Bottom", "Soffit"}) Then 'Move the label outward away from the Nodes on the OH 
                     .Pt += VectorX() * 12
                 End If
                 If HorPress Then 'Move the Label out away from the Bearing Wall if doing a Horizontal Press

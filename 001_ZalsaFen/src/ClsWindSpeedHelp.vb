@@ -86,7 +86,7 @@ Public Class ClsWindSpeedHelp
     ''' Builds a new help page on each read. TOCLevel and the alignment are passed straight to the
     ''' builder.
     ''' </summary>
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
         Get
 
             Dim HelpContent As ClsOutput_Collection = New ClsOutput_Collection()

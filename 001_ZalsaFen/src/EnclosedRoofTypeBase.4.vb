@@ -31,7 +31,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         Slope_Validation = True
         _SlopeValue = 0
         ' Slope reads and writes SlopeValue. That is why _SlopeValue is zeroed on the line above.
-        Slope = New Angular(Me, "θ", "Slope of Roof", Nothing, Sign.Any, NameOf(Slope)) With {.BaseOverride = NameOf(SlopeValue),
+        Slope = New Angular(Me, "θ", "Slope of Roof", Nothing, PublicConst.Sign.Any, NameOf(Slope)) With {.BaseOverride = NameOf(SlopeValue),
                                                                                                     .Col0Color = Brushes.Bisque,
                                                                                                     .SetVisibility = Function(x) x.SlopeVisible}
 
@@ -56,7 +56,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' This and the next six entries are visible only when IsCustomRoof is True. They replace
         ' the single pitch, slope and eave height with one value per side of the ridge.
-        SlopePosY = New Angular(Me, Html.Subscript("θ", "+y"), "Roof Slope in +Y direction", Nothing, Sign.Any, NameOf(SlopePosY)) With {.BaseOverride = NameOf(SlopePosYVal),
+        SlopePosY = New Angular(Me, Html.Subscript("θ", "+y"), "Roof Slope in +Y direction", Nothing, PublicConst.Sign.Any, NameOf(SlopePosY)) With {.BaseOverride = NameOf(SlopePosYVal),
                                                                                                                                                                                                      .ToolTip = "Slope of the roof on the +Y side of the ridge",
                                                                                                                                                                                                      .Col0Color = Brushes.LightGreen,
                                                                                                                                                                                                      .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof}
@@ -65,13 +65,13 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         ' PitchPosY and SlopePosY both use SlopePosYVal as their base. They are two displays of
         ' one stored value, so editing either one changes the other. SetDefaultPitch only picks
         ' the pitch display unit.
-        PitchPosY = New Angular(Me, Html.Subscript("P", "+y"), "Roof Pitch in +Y direction", Nothing, Sign.Any, NameOf(PitchPosY)) With {.BaseOverride = NameOf(SlopePosYVal),
+        PitchPosY = New Angular(Me, Html.Subscript("P", "+y"), "Roof Pitch in +Y direction", Nothing, PublicConst.Sign.Any, NameOf(PitchPosY)) With {.BaseOverride = NameOf(SlopePosYVal),
                                                                                                                                                                                                 .ToolTip = "Pitch of the roof on the +Y side of the ridge",
                                                                                                                                                                                                 .Col0Color = Brushes.LightGreen,
                                                                                                                                                                                                 .SetDefaultPitch = True,
                                                                                                                                                                                                 .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof}
 
-        SlopeNegY = New Angular(Me, Html.Subscript("θ", "-y"), "Roof Slope in -Y direction", Nothing, Sign.Any, NameOf(SlopeNegY)) With {.BaseOverride = NameOf(SlopeNegYVal),
+        SlopeNegY = New Angular(Me, Html.Subscript("θ", "-y"), "Roof Slope in -Y direction", Nothing, PublicConst.Sign.Any, NameOf(SlopeNegY)) With {.BaseOverride = NameOf(SlopeNegYVal),
                                                                                                                                                                                                .ToolTip = "Slope of the roof on the -Y side of the ridge",
                                                                                                                                                                                                .Col0Color = Brushes.Bisque,
                                                                                                                                                                                                .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof}
@@ -79,15 +79,15 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' This shares SlopeNegYVal with SlopeNegY, in the same way that PitchPosY shares
         ' SlopePosYVal.
-        PitchNegY = New Angular(Me, Html.Subscript("P", "-y"), "Roof Pitch in -Y direction", Nothing, Sign.Any, NameOf(PitchNegY)) With {.BaseOverride = NameOf(SlopeNegYVal),
+        PitchNegY = New Angular(Me, Html.Subscript("P", "-y"), "Roof Pitch in -Y direction", Nothing, PublicConst.Sign.Any, NameOf(PitchNegY)) With {.BaseOverride = NameOf(SlopeNegYVal),
                                                                                                                                                                                           .ToolTip = "Pitch of the roof on the -Y side of the ridge",
                                                                                                                                                                                           .Col0Color = Brushes.Bisque,
                                                                                                                                                                                           .SetDefaultPitch = True,
                                                                                                                                                                                           .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof}
 
-        ' Sign.Any lets the ridge sit on either side of the center line. The value is stored in
+        ' PublicConst.Sign.Any lets the ridge sit on either side of the center line. The value is stored in
         ' Roff.
-        RidgeOffset = New Length(Me, Html.Subscript("R", "off"), "Ridge Offset", "Offset of the ridge from the center line. By default this would be zero, meaning that the roof is symmetrical and has the same slope on both sides of the ridge. If the ridge offset is non-zero then the roof slope could be different on each side of the ridge.", Sign.Any, NameOf(RidgeOffset)) With {.BaseOverride = "Roff",
+        RidgeOffset = New Length(Me, Html.Subscript("R", "off"), "Ridge Offset", "Offset of the ridge from the center line. By default this would be zero, meaning that the roof is symmetrical and has the same slope on both sides of the ridge. If the ridge offset is non-zero then the roof slope could be different on each side of the ridge.", PublicConst.Sign.Any, NameOf(RidgeOffset)) With {.BaseOverride = "Roff",
                                                                                                                                                                                                                                                                                                                      .SetDefaultFeetMeters = True,
                                                                                                                                                                                                                                                                                                                      .Col0Color = Brushes.LightCyan,
                                                                                                                                                                                                                                                                                                                      .SetVisibility = Function(x) x.IsCustomRoof}
@@ -153,8 +153,8 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         ' ParapetHt stores nothing itself. Parapet.Parapet_Ht holds the value at 1/12 of this
         ' entry's base value. For example, a stored 3 reads back as 36, and entering 36 stores 3.
         ' Both lambdas must keep the same factor, or the value drifts on every round trip.
-        ' Sign.Any lets the height be negative.
-        ParapetHt = New Length(Me, Html.Subscript("P", "ht"), "Parapet Height", "The height of the parapet, which is changed by clicking the Parapet button. The parapet height is measured relative to the eave height of the building, and should be tall enough that it is ≥ the ridge height of the roof.", Sign.Any, NameOf(ParapetHt)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsParapet,
+        ' PublicConst.Sign.Any lets the height be negative.
+        ParapetHt = New Length(Me, Html.Subscript("P", "ht"), "Parapet Height", "The height of the parapet, which is changed by clicking the Parapet button. The parapet height is measured relative to the eave height of the building, and should be tall enough that it is ≥ the ridge height of the roof.", PublicConst.Sign.Any, NameOf(ParapetHt)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsParapet,
                                                                                                                                                                                       .SetDefaultFeetMeters = True,
                                                                                                                                                                                       .BaseOverrideGet =  Function(x As EnclosedRoofTypeBase) x.Parapet.Parapet_Ht * 12,
                                                                                                                                                                                       .BaseOverrideSet =  Sub(x As EnclosedRoofTypeBase, value As Double) x.Parapet.Parapet_Ht = value / 12}
@@ -240,8 +240,8 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         }
 
         ' Nx and Ny are only counts. The areas below treat the stilts as an Nx by Ny grid.
-        Nx = New Units.Integer(Me, Html.Subscript("N", "x"), "# of Stilts Along Ridge", "The number of stilts along the ridge of the building, which would coincide with the 'X' direction in the graphical display.", Sign.Any, NameOf(Nx)) With {.SetVisibility =  Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
-        Ny = New Units.Integer(Me, Html.Subscript("N", "y"), "# of Stilts Normal to Ridge", "The number of stilts normal to the ridge of the building, which would coincide with the 'Y' direction in the graphical display.", Sign.Any, NameOf(Ny)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
+        Nx = New Units.Integer(Me, Html.Subscript("N", "x"), "# of Stilts Along Ridge", "The number of stilts along the ridge of the building, which would coincide with the 'X' direction in the graphical display.", PublicConst.Sign.Any, NameOf(Nx)) With {.SetVisibility =  Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
+        Ny = New Units.Integer(Me, Html.Subscript("N", "y"), "# of Stilts Normal to Ridge", "The number of stilts normal to the ridge of the building, which would coincide with the 'Y' direction in the graphical display.", PublicConst.Sign.Any, NameOf(Ny)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.StiltsVisible}
 
         ' Wx and Wy are each one stilt's plan dimension. The area getters read them through
         ' .Inches.

@@ -18,14 +18,14 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
     'Help Function Properties
     Protected Property HelpText As String
-    Public ReadOnly Property HelpButton As String Implements ZalsaDex.IUserInput.HelpButton
+    Public ReadOnly Property HelpButton As String
         Get
             Return "Help"
         End Get
     End Property
-    Public Property HelpButtonUI As ZalsaDex.UIButton Implements ZalsaDex.IUserInput.HelpButtonUI
+    Public Property HelpButtonUI As ZalsaDex.UIButton
 
-    Private Sub HelpButtonClick() Implements ZalsaDex.IUserInput.HelpButtonClick
+    Private Sub HelpButtonClick()
         WPFOutput.ViewHelp($"{HelpText} Help", Help(0, HorizontalAlignment.Center))
     End Sub
 

@@ -251,4 +251,11 @@ Module Functions_ZalsaFen
 
     End Function
 
+    ''' <summary>
+    ''' The entries and entry lists given one by one, flattened into one list.
+    ''' </summary>
+    Public Function IEntries(ParamArray entries As Object()) As IEnumerable(Of IEntry)
+        Return ZalsaDex.Extensions.IEntries(entries)
+    End Function
+
 End Module

@@ -7,6 +7,7 @@ Imports ZalsaDex.Units
 Public Interface IMWFRSCh27Pt1Col
 
     Sub Add(MWFRSCh27Pt1 As IMWFRSCh27Pt1)
+    Sub Add(Description As String, WindDir_SlopeDeg As Double, Width As Double, Length As Double, Ht As Double, Roof_Area As Double, WindDirection As String, bldg As ClsBuilding, WallElevations As List(Of Double), Optional ClsDome As ClsMWFRSDomed = Nothing, Optional ArchedClass As ClsMWFRSArched = Nothing)
     ''' <summary>
     ''' Overload for a sloped roof given height, plan dimensions, slope, roof area, roof type and
     ''' wind direction.

@@ -516,7 +516,7 @@ Partial Public MustInherit Class OpenRoofTypeBase
             'Do Nothing
         End Set
     End Property
-    Public Function InputEcho() As ClsOutput_Collection Implements IUserInput.InputEcho, IRoofTypeBase.InputEcho
+    Public Function InputEcho() As ClsOutput_Collection Implements IRoofTypeBase.InputEcho
         Dim retval As New ClsOutput_Collection
         retval.AddHdr(0, "Building", "Building:")
         retval.AddDescVal2Col("Roof Type", RoofTypeName, Unit.String, "Enclosure Classification", ASCE.Standard.Building.BuildingType, Unit.String)

@@ -116,7 +116,7 @@ Public MustInherit Class CC_Anal_Base
         UpdateZones(MainMenuGlobal.ASCE.Standard.ActiveBuilding)
     End Sub
 
-    Protected Sub AddCore(newZones As IEnumerable(Of String), Optional allowedOverHangs As IEnumerable = Nothing)
+    Protected Sub AddCore(newZones As IEnumerable(Of String), Optional allowedOverHangs As IEnumerable(Of String) = Nothing)
         If newZones Is Nothing Then Exit Sub
         Dim AL As List(Of String) = newZones.ToList
         Dim BuildingItem = ASCE.Standard.ActiveBuilding
@@ -146,7 +146,7 @@ Public MustInherit Class CC_Anal_Base
         End If
     End Sub
 
-    Protected Sub AddOverHangs(AL As List(Of String), Building As ClsBuilding, allowedOverHangs As IEnumerable)
+    Protected Sub AddOverHangs(AL As List(Of String), Building As ClsBuilding, allowedOverHangs As IEnumerable(Of String))
         ' With no allowed list, every eligible zone already in AL gets an overhang and/or soffit
         ' zone.
         If allowedOverHangs Is Nothing Then allowedOverHangs = AL 'Add all potential overhang zones

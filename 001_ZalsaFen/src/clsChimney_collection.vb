@@ -27,7 +27,7 @@ Public Class ClsChimney_Collection : Inherits ClsStructureCollectionBase(Of ClsC
         DisableValidation = False
     End Sub
 #Region "Is Always Flex Gust Checkbox"
-    Public Property IsAlwaysFlexGust As New Units.Boolean(Me, "AFG", "Always Use Flexible Gust Factor", "Check to Always Use Flexible Gust Factor.", NameOf(IsAlwaysFlexGust)) Implements IUserInputs.IsAlwaysFlexGust
+    Public Property IsAlwaysFlexGust As New Units.Boolean(Me, "AFG", "Always Use Flexible Gust Factor", "Check to Always Use Flexible Gust Factor.", NameOf(IsAlwaysFlexGust))
 #End Region
 #Region "Taper Generate"
     Public ReadOnly Property Tapered As String
@@ -117,7 +117,7 @@ Public Class ClsChimney_Collection : Inherits ClsStructureCollectionBase(Of ClsC
 #Region "Panels & MWFRS Panels"
     Function Panels() As ClsPanel_Collection Implements IStructure.Panels
         Panels = New ClsPanel_Collection
-        For Each Item In Me
+        For Each Item As ClsChimney In Me
             ' The floor of 0.00001 keeps a zero diameter from making panels with no area.
             Dim R As Double = Item.Diameter.Feet.Value.AtLeast(0.00001) / 2, NumSides As Integer, AngleRotate As Double, p1 As Double, p2 As Double
             Select Case Item.Shape
@@ -156,7 +156,7 @@ Public Class ClsChimney_Collection : Inherits ClsStructureCollectionBase(Of ClsC
     Overrides Function PanelsMWFRS(ByVal WindDirection As String, BasePoint As devDept.Geometry.Point3D) As ClsPanel_Collection
         PanelsMWFRS = New ClsPanel_Collection
         Dim WindIsParToRidge As Boolean = Extensions.In(WindDirection, "Wind Dir 90 Deg", "Parallel to Ridge"), WindIs180 = Extensions.In(WindDirection, "Wind Dir 180 Deg")
-        For Each Item In Me
+        For Each Item As ClsChimney In Me
             ' Each segment becomes one flat panel as wide as its diameter. For 90° or parallel to
             ' ridge it spans Y. For 180° the X sign flips, which swaps the left and right corners.
             Dim SetX As Double = If(WindIsParToRidge, 0, If(WindIs180, -1, 1) * Item.Diameter.Feet / 2), SetY As Double = If(WindIsParToRidge, Item.Diameter.Feet / 2, 0)

@@ -6,6 +6,11 @@ Imports ZalsaDex
 <Serializable()>
 Public Class ClsValueCriteriaCollection
     Inherits List(Of ClsValueCriteria)
+    Public Shared Widening Operator CType(items As ClsValueCriteria()) As ClsValueCriteriaCollection
+        Dim collection As New ClsValueCriteriaCollection
+        collection.AddRange(items)
+        Return collection
+    End Operator
     ''' <summary>
     ''' provide the list of results that a given value meets.
     ''' </summary>

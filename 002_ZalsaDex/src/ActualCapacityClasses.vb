@@ -61,20 +61,20 @@ End Class
 		Me(Index) = ActStress
 	End Sub
 
-	Function List_fa(RisElems As ClsRisElem_Collection) As List(Of Double)
+	Function List_fa(RisElems As ClsRisElem_Collection, Corroded As Boolean) As List(Of Double)
 		Dim fa As New List(Of Double)
 		For i = 0 To Me.Count - 1
 			' RisElems must hold at least Count elements in the same elevation order. A zero
 			' area gives Infinity or NaN, not an exception.
-			fa.Add(Me.Item(i).Pr / RisElems(i).Area())
+			fa.Add(Me.Item(i).Pr / RisElems(i).Area(Corroded))
 		Next
 		Return fa
 	End Function
-	Function List_fb(RisElems As ClsRisElem_Collection) As List(Of Double)
+	Function List_fb(RisElems As ClsRisElem_Collection, Corroded As Boolean) As List(Of Double)
 		Dim fb As New List(Of Double)
 		For i = 0 To Me.Count - 1
 			' Same index pairing as List_fa. A zero section modulus gives Infinity or NaN.
-			fb.Add(Me.Item(i).Mr / RisElems(i).SecMod())
+			fb.Add(Me.Item(i).Mr / RisElems(i).SecMod(Corroded))
 		Next
 		Return fb
 	End Function

@@ -501,5 +501,5 @@ Public Class BatchPostBase
     ''' <summary>
     ''' Must be one of "Duplicates", "Uniques", "Inputs" or "Outputs" to link to a list.
     ''' </summary>
-    Protected ExcludedType As String = Nothing
+    Public ExcludedType As String = Nothing
 End Class

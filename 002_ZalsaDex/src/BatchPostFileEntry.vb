@@ -475,9 +475,9 @@ Partial Public Class BatchPostFileEntry
         Refresh()
     End Sub
     Private OldInputDictionary As New Dictionary(Of String, Object)
-    Private OldOutputDictionary As New Dictionary(Of String, Object)
+    Friend OldOutputDictionary As New Dictionary(Of String, Object)
     Private NewInputDictionary As New Dictionary(Of String, Object)
-    Private NewOutputDictionary As New Dictionary(Of String, Object)
+    Friend NewOutputDictionary As New Dictionary(Of String, Object)
     Public ColorOld As Windows.Media.Brush = Windows.Media.Brushes.LightSalmon
     Public ColorNew As Windows.Media.Brush = Windows.Media.Brushes.LightGoldenrodYellow
     ''' <summary>

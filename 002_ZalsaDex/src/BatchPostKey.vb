@@ -122,6 +122,7 @@ Public Class BatchPostKey
     End Property
 
     Public Property ExcludedUI As New UIButton(Me, "ExcludedText", "Excluded", "Click to view excluded keywords.", "ExcludedUI") With {.Description = "Excluded Keywords", .ClickMethod = AddressOf ExcludedClick}
+    Private ExcludedOriginal As BatchPostExcluded
 
     Public Sub ExcludedClick()
         ' Nothing changes unless the editor returns True. Excluded must be set before this runs.

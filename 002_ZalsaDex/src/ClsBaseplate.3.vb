@@ -87,7 +87,7 @@ Partial Public Class ClsBaseplate
     Public Function TopPlate(Optional ByVal Override_Pbolt As Units.Force = Nothing, Optional ByVal Override_Fbw As Units.Stress = Nothing) As Units.Length
         ' Only the two chair styles have a top plate; every other style gets a default Length
         ' and no report lines.
-        If NotIn(BaseplateType, "Chair Continuous Plate", "Chair Segmented Plate") Then Return New Units.Length
+        If BaseplateType.NotIn("Chair Continuous Plate", "Chair Segmented Plate") Then Return New Units.Length
 
         Dim IOutput As New ClsOutput_Collection
         Dim COutput As New ClsOutput_Collection()

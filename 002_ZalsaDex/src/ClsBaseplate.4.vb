@@ -402,7 +402,7 @@ Partial Public Class ClsBaseplate
 
 #Region " Calculation "
 
-    Protected Function Calculation(ByRef _WorstCase As ClsWorstCase_Collection, ByRef _Result As String) As ClsOutput_Collection
+    Protected Overrides Function Calculation(ByRef _WorstCase As ClsWorstCase_Collection, ByRef _Result As String) As ClsOutput_Collection
 
         Dim Output As New ClsOutput_Collection
 

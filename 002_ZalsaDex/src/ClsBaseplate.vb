@@ -5,7 +5,6 @@ Imports ZalsaDex.Units
 
 <Serializable()> Partial Public Class ClsBaseplate : Inherits ClsSupportBase
     Implements IUserInput, IStackWeight, IWindArea, IInputEcho
-    Public Property LocalModel As Boolean
     Private tbS, tbcS, tbtS As String
 
     Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput

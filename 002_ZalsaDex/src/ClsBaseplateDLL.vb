@@ -247,7 +247,7 @@ Partial Public Class ClsBaseplate
     ''' Baseplate help comes first, then concrete, bolt material, pretension, washer and 3D graphics
     ''' help, always in that order.
     ''' </summary>
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Dim output As New ClsOutput_Collection
 

@@ -23,11 +23,59 @@ Partial Public Class ClsBednarLocalStress
     Private Property Ml As Units.Moment
 
 
-    Private ReadOnly Property Load As ClsPtLoad
+    ''' <summary>
+    ''' The load on the attachment. P is its force along the attachment axis, Ml its moment about
+    ''' the third (circumferential) axis and Mt its moment about the cylinder axis, all as
+    ''' magnitudes.
+    ''' </summary>
+    Private _AttachLoads As ClsPtLoad
+    Private Property Load As ClsPtLoad Implements IStressCheck.Load
         Get
             Return _AttachLoads
         End Get
+        Set(value As ClsPtLoad)
+            SetLoad(value)
+        End Set
     End Property
+
+    Public Sub New(_Description As String, _LoadString As String, _Sallow As Units.Stress, _LineModulus As ClsLineModulus, _T As Units.Length, _R As Units.Length,
+                   LoadNum As Integer, _Load As ClsPtLoad, _CylinderAxis As Axes, _AttachmentAxis As Axes, Optional _PrPsi As Double = 0)
+        Description = _Description : LoadString = _LoadString
+        Sallow = _Sallow : LineModulus = _LineModulus : T = _T : R = _R
+        CylinderAxis = _CylinderAxis : AttachmentAxis = _AttachmentAxis
+        Pr = New Units.Stress(Me, Html.Subscript("P", "r"), "Radial Pressure", Nothing, PublicConst.Sign.Signed, "Pr") With {.SetDefaultValue = Units.Stress.From.PSI(_PrPsi)}
+        Dim ThirdAxis = CType(3 - CInt(CylinderAxis) - CInt(AttachmentAxis), Axes)
+        Zl = LineModulusAbout(ThirdAxis)
+        Zt = LineModulusAbout(CylinderAxis)
+        Ll = LineModulus.LengthMod
+        SetLoad(_Load)
+    End Sub
+
+    Private Function LineModulusAbout(Axis As Axes) As Units.Area
+        Select Case Axis
+            Case Axes.X : Return LineModulus.Zx()
+            Case Axes.Y : Return LineModulus.Zy()
+            Case Else : Return LineModulus.Zz()
+        End Select
+    End Function
+
+    Public Sub SetLoad(SetLoad As ClsPtLoad) Implements IStressCheck.SetLoad
+        _AttachLoads = SetLoad
+        If SetLoad Is Nothing Then Return
+        Dim ThirdAxis = CType(3 - CInt(CylinderAxis) - CInt(AttachmentAxis), Axes)
+        Dim Forces = {SetLoad.Fx.Kips.Value, SetLoad.Fy.Kips.Value, SetLoad.Fz.Kips.Value}
+        Dim Moments = {SetLoad.Mx.KipInch.Value, SetLoad.My.KipInch.Value, SetLoad.Mz.KipInch.Value}
+        P = New Units.Force(Me, "P", "Radial Load", Nothing, PublicConst.Sign.Signed, "P") With {.SetDefaultValue = Units.Force.From.Kips(Math.Abs(Forces(CInt(AttachmentAxis))))}
+        Ml = New Units.Moment(Me, Html.Subscript("M", "l"), "Longitudinal Moment", Nothing, PublicConst.Sign.Signed, "Ml") With {.SetDefaultValue = Units.Moment.From.KipInch(Math.Abs(Moments(CInt(ThirdAxis))))}
+        Mt = New Units.Moment(Me, Html.Subscript("M", "t"), "Circumferential Moment", Nothing, PublicConst.Sign.Signed, "Mt") With {.SetDefaultValue = Units.Moment.From.KipInch(Math.Abs(Moments(CInt(CylinderAxis))))}
+    End Sub
+
+    ''' <summary>
+    ''' A check is computed output and is not edited.
+    ''' </summary>
+    Public Function Edit() As Boolean Implements IStressCheck.Edit
+        Return False
+    End Function
 
 
     'Calcualted Parameters

@@ -227,6 +227,7 @@ Public Class ClsBreach
     Public Property ASD As Units.Boolean
     Private TOCLevel, LoadNum As Integer
     Private Config As ClsConfig
+    Private Prefix As String
     Private Worst_Cases As ClsWorstCase_Collection
     Private ReadOnly Property VerticalStiffDescription As String
         Get

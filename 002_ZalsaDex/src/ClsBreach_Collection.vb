@@ -463,7 +463,7 @@ Public Class ClsBreach_Collection
         }
     End Function
     Private Function Wt_COG(TOCLevel As Integer) As WeightDetails
-        Dim WeightOutput As New WeightDetails("Dead", Header)
+        Dim WeightOutput As New WeightDetails("Dead", Header, 0, 0, New ClsRisMembJointLoad_Collection, New ClsOutput_Collection, Nothing)
 
         If Me.Count > 0 Then
             Dim Count_Temp As Integer = 0

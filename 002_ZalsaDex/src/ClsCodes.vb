@@ -919,34 +919,34 @@ Partial Public Class ClsCodes
       Out.AddHdr(TOCLevel, "Stress Codes", "Stress Codes")
       Out.AddLine("The following stress codes are included in the software.", Nothing, HorizontalAlignment.Center)
       Out.AddBlank()
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_AISC360_16, "Stress Code: American AISC 360-16", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_AISC360_16, "Stress Code: American AISC 360-16", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_BS4076, "Stress Code: British BS 4076", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_BS4076, "Stress Code: British BS 4076", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_CICIND10, "Stress Code: CICIND 2010", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_CICIND10, "Stress Code: CICIND 2010", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_Indian, "Stress Code: Indian IS 6533", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_Indian, "Stress Code: Indian IS 6533", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_ISO13705, "Stress Code: ISO 13705", , "(Replaces API 560)", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       ' Both NBCC stress entries are documented with ClsStress_STS16 instances.
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS16, "Stress Code: Canadian NBCC 2010", "The following are the inputs required for this code (ASME STS-1 is used for NBCC 2010):", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS16, "Stress Code: Canadian NBCC 2010", , , "The following are the inputs required for this code (ASME STS-1 is used for NBCC 2010):", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS16, "Stress Code: Canadian NBCC 2015", "The following are the inputs required for this code (ASME STS-1 is used for NBCC 2010):", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS16, "Stress Code: Canadian NBCC 2015", , , "The following are the inputs required for this code (ASME STS-1 is used for NBCC 2010):", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS16, "Stress Code: American ASME STS-1-2016", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS16, "Stress Code: American ASME STS-1-2016", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
       Out.AddURL("Knowledge Base Article: ", "https://support.example/a/solutions/articles/43000535842", "Why does ASME STS-1-2016 Still Use ASCE 7-05")
       Out.AddURL("Knowledge Base Article: ", "https://support.example/a/solutions/articles/43000212714", "How to I hide STS Table 4.4.7-1")
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS21, "Stress Code: American ASME STS-1-2021", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsStress_STS21, "Stress Code: American ASME STS-1-2021", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       'Wind loads
@@ -954,50 +954,50 @@ Partial Public Class ClsCodes
       Out.AddLine("The following wind codes are included in the software.", Nothing, HorizontalAlignment.Center)
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE705, "Wind Code: American ASCE 7-05", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE705, "Wind Code: American ASCE 7-05", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE710, "Wind Code: American ASCE 7-10", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE710, "Wind Code: American ASCE 7-10", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE716, "Wind Code: American ASCE 7-16", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE716, "Wind Code: American ASCE 7-16", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE722, "Wind Code: American ASCE 7-22", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE722, "Wind Code: American ASCE 7-22", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New Wind_NBR6123, "Wind Code: Brazilian NBR 6123", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New Wind_NBR6123, "Wind Code: Brazilian NBR 6123", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_BS6399, "Wind Code: British BS6399", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_BS6399, "Wind Code: British BS6399", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_BSCP3, "Wind Code: British CP3", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_BSCP3, "Wind Code: British CP3", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_NBCC10, "Wind Code: Canadian NBCC 2010", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_NBCC10, "Wind Code: Canadian NBCC 2010", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_NBCC15, "Wind Code: Canadian NBCC 2015", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_NBCC15, "Wind Code: Canadian NBCC 2015", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_CICIND10, "Wind Code: CICIND 2010", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_CICIND10, "Wind Code: CICIND 2010", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New Wind_Euro, "Wind Code: European EN 1991-1-4", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New Wind_Euro, "Wind Code: European EN 1991-1-4", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_Indian, "Wind Code: Indian IS 875 1975", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_Indian, "Wind Code: Indian IS 875 1975", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_Indian16, "Wind Code: Indian IS 875 Part 3 2016", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_Indian16, "Wind Code: Indian IS 875 Part 3 2016", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       Dim ClsManual As New ClsWind_Manual
       Out.Add(ClsManual.Help(TOCLevel + 1, HorizontalAlignment.Left))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_CFE2008, "Wind Code: Mexican CFE 2008", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsWind_CFE2008, "Wind Code: Mexican CFE 2008", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       'Vortex Shedding
@@ -1008,28 +1008,28 @@ Partial Public Class ClsCodes
       Out.AddURL("Knowledge Base Article: ", "https://support.example/a/solutions/articles/43000527743", "Two (2) or More closely spaced stacks in a Group")
       Out.AddURL("Knowledge Base Article: ", "https://support.example/a/solutions/articles/43000117562", "My stack is failing due to vortex shedding, what should I do?")
       Out.AddBlank()
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_STS16, "Vortex Shedding: American ASME STS-1-2016", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_STS16, "Vortex Shedding: American ASME STS-1-2016", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_STS21, "Vortex Shedding: American ASME STS-1-2021", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_STS21, "Vortex Shedding: American ASME STS-1-2021", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_Euro, "Vortex Shedding: European EN 1991-1-4", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_Euro, "Vortex Shedding: European EN 1991-1-4", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New Vortex_BS4076, "Vortex Shedding: British BS 4076", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New Vortex_BS4076, "Vortex Shedding: British BS 4076", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       Out.Add(HelpBuilders.HelpBuilder.Standard(New Vortex_CICIND10, "  Vortex Shedding: CICIND 2010", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_Indian, "Vortex Shedding: Indian 6533 (Part 1)", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_Indian, "Vortex Shedding: Indian 6533 (Part 1)", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_ISO13705, "Vortex Shedding: ISO 13705", , "(Replaces the old API 560)", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_CFE2008, "Vortex Shedding: Mexican CFE 2008", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsVortex_CFE2008, "Vortex Shedding: Mexican CFE 2008", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       'Fatigue
@@ -1057,34 +1057,34 @@ Partial Public Class ClsCodes
       Out.AddLine("The following Seismic codes are included in the software.", Nothing, HorizontalAlignment.Center)
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC12, "Seismic Code: American IBC 12/ASCE7-10", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC12, "Seismic Code: American IBC 12/ASCE7-10", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC15, "Seismic Code: American IBC 15/ASCE7-10", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC15, "Seismic Code: American IBC 15/ASCE7-10", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC21, "Seismic Code: American IBC 18 & 21/ASCE7-16", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC21, "Seismic Code: American IBC 18 & 21/ASCE7-16", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC24, "Seismic Code: American IBC 24/ASCE7-22", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_IBC24, "Seismic Code: American IBC 24/ASCE7-22", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
 
       Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_UBC97, "Seismic Code: American UBC-97", , "This is an obsolete code that is popular due to it's simplicity in using zones for the design.",
                                                 "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_NBCC10, "Seismic Code: Canadian NBCC 2010", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_NBCC10, "Seismic Code: Canadian NBCC 2010", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_NBCC15, "  Seismic Code: Canadian NBCC 2015", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_NBCC15, "  Seismic Code: Canadian NBCC 2015", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_NBCC20, "Seismic Code: Canadian NBCC 2020", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_NBCC20, "Seismic Code: Canadian NBCC 2020", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_Euro, "Seismic Code: Euro EN 1998-1 and 1998-6", "The following are the inputs for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_Euro, "Seismic Code: Euro EN 1998-1 and 1998-6", , , "The following are the inputs for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
-      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_Indian2015, "Seismic Code: Indian IS 1893 2015", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
+      Out.Add(HelpBuilders.HelpBuilder.Standard(New EQ_Indian2015, "Seismic Code: Indian IS 1893 2015", , , "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))
       Out.AddBlank()
 
       Out.Add(HelpBuilders.HelpBuilder.Standard(New ClsEQ_Manual, "Seismic Code: Manual", , "Use this option when the desired code is not contained in the software.", "The following are the inputs required for this code:", TOCLevel:=TOCLevel + 1, HeaderTextHorizontalAlignment:=HeaderTextHorizontalAlignment))

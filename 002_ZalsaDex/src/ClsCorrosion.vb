@@ -34,7 +34,7 @@ Public Class ClsCorrosion : Inherits WPFNotificationsBaseRiser : Implements IUse
             ' The wall thickness is looked up at this row's elevation. Both sides of the
             ' comparison are in inches: an allowance of 0.125 against a 0.25 wall passes, but
             ' against a 0.125 wall it fails.
-            Dim Thickness As Units.Length = FindThickness.Invoke(Elevation, False)
+            Dim Thickness As Units.Length = FindThickness.Invoke(Elevation, False, 0)
             ValueMeets(NameOf(Corrosion), Corrosion, "<", Thickness.Inches.Value, PublicUnits.Unit.Length.In_mm, Header, "Exceeds Thickness", , False, 0.001)
         End If
 

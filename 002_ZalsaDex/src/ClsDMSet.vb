@@ -62,6 +62,7 @@ Public Class ClsDMSet
     End Property
     Public Property GuysPerSetUI As New UIEntry(Me, "GuysPerSet", PublicConst.UITypes.SingleU, PublicUnits.Unit.Integer, $"Deadmen{System.Environment.NewLine}Per{System.Environment.NewLine}Set", "Guys Per Set", "GuysPerSetUI") With {.SetEnable = Function(x As ClsDMSet) False, .HeaderColor = Brushes.Beige}
     Public Property Symmetrical As New Units.Boolean(Me, "Symmetrical", "Symmetrical", "", "Symmetrical") With {.SetEnable = Function(x As ClsDMSet) False, .HeaderColor = Brushes.Beige}
+    Private Const Separator As String = ", "
     Public ReadOnly Property Elevations As String
         Get
             ' Displayed elevations include the global elevation adjustment, while each deadman

@@ -8,6 +8,15 @@ Partial Public Class ClsDampFreq
     Inherits WPFNotificationsBase
     Implements IUserInput
 
+    Private _Mode As Integer
+    Private _ModeUI As UIEntry
+    Private _OverrideFrequency As Units.Boolean
+    Private _Frequency As Double
+    Private _FrequencyUI As UIEntry
+    Private _OverrideDamping As Units.Boolean
+    Private _Damping As Double
+    Private _DampingUI As UIEntry
+
     ''' <summary>
     ''' mode number, 1 = first mode
     ''' </summary>

@@ -6,6 +6,8 @@ Partial Public Class ClsDampFreq_Collection
     Inherits WPFNotificationsCollectionBase(Of ClsDampFreq)
     Implements IUserInputs
 
+    Private _NumOfModes As Double
+
     ''' <summary>
     ''' Setting the count grows or shrinks the list to match. Items are added or removed only at the
     ''' end, so existing modes keep their entries.

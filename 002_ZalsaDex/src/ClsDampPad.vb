@@ -28,6 +28,7 @@ Partial Public Class ClsDampPad
         End Set
     End Property
     Public Property Pad_ThkUI As UIEntry
+    Private _Pad_Thk As Double
 
     ''' <summary>
     ''' Thickness of the Washer Material Commonly 1" , 1 13/16"
@@ -45,6 +46,7 @@ Partial Public Class ClsDampPad
         End Set
     End Property
     Public Property Wash_ThkUI As UIEntry
+    Private _Wash_Thk As Double
 
     ''' <summary>
     ''' Leveling Plate 3/8" or 1/4"
@@ -62,6 +64,7 @@ Partial Public Class ClsDampPad
         End Set
     End Property
     Public Property Level_ThkUI As UIEntry
+    Private _Level_Thk As Double
 
     ''' <summary>
     ''' The vortex settings object is looked up again on every call rather than held here.
@@ -292,7 +295,7 @@ Partial Public Class ClsDampPad
                             Dim wc = New ClsWorstCase_Collection
                             Dim SummaryID As String = ""
 
-                            BasePlate.Calculation_StandAlone(RisElem, True, effective_force, Wt, 0, 0, "", FEA.Config, wc, SummaryID, 1)
+                            BasePlate.Calculation_StandAlone(RisElem, True, effective_force, Wt, 0, 0, "", FEA.Config, wc, SummaryID, 1, False)
                             De = RisElem.OD * 12    ' inch
                             Ksc = 13500 'allowable bearing stress (psi) on the grout or concrete below the baseplate
 

@@ -265,7 +265,7 @@ Imports System.Windows.Media.Media3D
                 ' Sheets sit side by side along X, each Width wide and Len tall, with Sheet_Gap
                 ' between them.
                 Dim Xoff As Double = i * (dp.Width + Sheet_Gap)
-                Dim plate As Entities.Region = Entities.Region.CreateRectangle(Xoff, 0.0, dp.Width, dp.Len, 0.0, False)
+                Dim plate As Entities.Region = devDept.Eyeshot.Entities.Region.CreateRectangle(Xoff, 0.0, dp.Width, dp.Len, 0.0, False)
                 vpd.Entities.Add(plate, "Default")
             Next
 

@@ -130,7 +130,7 @@ Public Class ClsDiameter
         ValueMeets(NameOf(DiaSmall), DiaSmall, ">=", _MinimumDiameter, Unit.Length.In_mm, Header, "", False, True, 0.01)
         ValidateElevation(NameOf(Elevation), Elevation, Header)
         If FindThickness IsNot Nothing Then
-            Dim _Thk = FindThickness.Invoke(Elevation, False).Inches.Value
+            Dim _Thk = FindThickness.Invoke(Elevation, False, 0).Inches.Value
             ' The diameter must exceed twice the wall thickness at this elevation. For example, a
             ' 0.5 in wall needs more than 1 in, or 0.0833 ft.
             ValueMeets(NameOf(DiaBig), DiaBig, ">", 2 * _Thk / 12, Unit.Length.Ft_m_3places, Header, "Too small for Thickness", False, False, 0.01)

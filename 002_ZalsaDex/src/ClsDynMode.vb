@@ -322,7 +322,7 @@ Public Class ClsDynMode
                                 Optional ByVal UseAvgPhi As Boolean = True
                                 ) As Double
         Calc_Me(UseAvgPhi)
-        Out?.Add("me", "Equivalent Uniform Mass", Me1, , Unit.Weight.LbPerFt_KgPerm, Units)
+        Out?.Add("me", "Equivalent Uniform Mass", Me1, "ENGLISH", Unit.Weight.LbPerFt_KgPerm, Units)
         Return Me1
     End Function
     Public Function [Me](Optional ByVal UseAvgPhi As Boolean = True) As Parameter
@@ -358,7 +358,7 @@ Public Class ClsDynMode
                                          Optional ByRef Out As ClsOutput_Collection = Nothing
                                          ) As Double
         Dim CalcVal = Calc_ReducedMass(UseAvgPhi)
-        Out?.Add("Mred", "Reduced Mass at Top of Stack", CalcVal, , Unit.Weight.Lb_Kg.Places0)
+        Out?.Add("Mred", "Reduced Mass at Top of Stack", CalcVal, "ENGLISH", Unit.Weight.Lb_Kg.Places0)
         Return CalcVal
     End Function
     Public Function Mred(UseAvgPhi As Boolean) As Parameter
@@ -368,7 +368,7 @@ Public Class ClsDynMode
 #Region "Calc_Sc"
     Private Function Calc_D(Optional ByRef Out As ClsOutput_Collection = Nothing) As Double
         Dim NumDiamator = RisElems?.AvgOD("Top Third", "WindOD")
-        Out?.Add("D", "Average Diameter of Top 1/3 of Stack", NumDiamator, , Unit.Length.Ft_m_3places)
+        Out?.Add("D", "Average Diameter of Top 1/3 of Stack", NumDiamator, "ENGLISH", Unit.Length.Ft_m_3places)
         Calc_D = NumDiamator
     End Function
 

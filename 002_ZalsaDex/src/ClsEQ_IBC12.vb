@@ -8,6 +8,13 @@ Public Class ClsEQ_IBC12
     Implements ISeismicStandard
 
     Property FilePrefix As String
+    Dim TT_Text_Cat As String
+    Dim TT_Text_SiteClass As String
+    Protected FaColumnHeaders As List(Of Double)
+    Protected FaSiteClassValues As Dictionary(Of String, Object)
+    Protected FvColumnHeaders As List(Of Double)
+    Protected FvSiteClassValues As Dictionary(Of String, Object)
+    Dim T_Override As Double
 
 #Region "User Input Parameters"
 

@@ -406,7 +406,7 @@ Public Class ClsEQ_Response_Collection
         '****************************
 
         NormMasses_Lb.Add(NormMasses_Lb.Sum)
-        Dim elevs_objects = ToListOfObject(Heights_In)
+        Dim elevs_objects = Extensions.ToListOfObject(Heights_In)
 
         ' load_Lbs_double refers to the same list, so RemoveAt drops the total just appended, and
         ' NormMasses_Lb again has one entry per node.

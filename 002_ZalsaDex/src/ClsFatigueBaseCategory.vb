@@ -7,7 +7,7 @@ Imports System.Windows
 ''' </summary>
 <Serializable> Public Class ClsCICINDCategory_Collection
     Inherits WPFNotificationsCollectionBase(Of ClsCICINDCategory)
-    Implements IUserInputs, IOutputCollection
+    Implements IUserInputs, IOutputCollection, IFileIO
     Sub New()
         ' The list may not be left empty.
         OneItemRequired = True

@@ -6,7 +6,7 @@ Imports System.Windows
 ''' </summary>
 <Serializable> Public Class ClsFatigueCategory_Collection
     Inherits WPFNotificationsCollectionBase(Of ClsFatigueCategory)
-    Implements IUserInputs, IOutputCollection
+    Implements IUserInputs, IOutputCollection, IFileIO
     ''' <summary>
     ''' Help text comes from a fresh entry, so it never depends on the rows in the list.
     ''' </summary>

@@ -135,17 +135,17 @@ Public Class ClsFatigue_AISC36010_Collection
 
 #Region " Output "
     Friend Function Generate_Output(UnitsGlobal As String) As ClsOutput_Collection
-        Dim t As New ClsTableData(Me, 0)
+        Dim t As New Reports.Add.ClsTableData(Me, 0)
 
 
         ' Input echo table with one row per category.
-        t.Cols.AddCol("Elev", "", Unit.Elevation.Places2, ToListOfObject(Me.Select(Function(x) x.Elevation)))
+        t.Cols.AddCol("Elev", "", Unit.Elevation.Places2, Extensions.ToListOfObject(Me.Select(Function(x) x.Elevation)))
         t.Cols.AddStrings(Me.Select(Function(x) x.Category), "Cat")
-        t.Cols.AddCol(Html.Subscript("C", "f"), "", Unit.Scientific.Places2, ToListOfObject(Me.Select(Function(x) x.Cf)))
-        t.Cols.AddCol(Html.Subscript("F", "th"), "", Unit.Stress.Ksi_Mpa.Places2, ToListOfObject(Me.Select(Function(x) x.Fth)))
-        t.Cols.AddCol("2a", "", Unit.Length.In_mm, ToListOfObject(Me.Select(Function(x) x.A2)))
-        t.Cols.AddCol("w", "", Unit.Length.In_mm, ToListOfObject(Me.Select(Function(x) x.W)))
-        t.Cols.AddCol(Html.Subscript("t", "p"), "", Unit.Length.In_mm, ToListOfObject(Me.Select(Function(x) x.Tp)))
+        t.Cols.AddCol(Html.Subscript("C", "f"), "", Unit.Scientific.Places2, Extensions.ToListOfObject(Me.Select(Function(x) x.Cf)))
+        t.Cols.AddCol(Html.Subscript("F", "th"), "", Unit.Stress.Ksi_Mpa.Places2, Extensions.ToListOfObject(Me.Select(Function(x) x.Fth)))
+        t.Cols.AddCol("2a", "", Unit.Length.In_mm, Extensions.ToListOfObject(Me.Select(Function(x) x.A2)))
+        t.Cols.AddCol("w", "", Unit.Length.In_mm, Extensions.ToListOfObject(Me.Select(Function(x) x.W)))
+        t.Cols.AddCol(Html.Subscript("t", "p"), "", Unit.Length.In_mm, Extensions.ToListOfObject(Me.Select(Function(x) x.Tp)))
         Return t.Output
     End Function
 

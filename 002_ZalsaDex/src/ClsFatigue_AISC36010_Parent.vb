@@ -141,7 +141,7 @@ Public Class ClsFatigue_AISC36010_Parent
         Dim RisMems As ClsMemb_Collection = FEA.Members.FilteredByRiserName(RiserName)
         For n = 0 To RisMems.Count - 1
             Dim Memb As ClsMemb = FEA.Members(n)
-            Dim ForcesjLoad As ClsMembEndForce = FEA.MemberEndForces.GetForces(Memb.Num, EndsType.End_J,
+            Dim ForcesjLoad As ClsMembEndForce = FEA.MemberEndForces.GetForces(Memb.Num, ClsMembEndForce.TypeForces.End_,
                                                                                VortexLoadNum + 1)
             ' Resultant of the two bending components. For example, My = 3 and Mz = 4 give 5.
             Dim TotalMomentMag As Double = (ForcesjLoad.My ^ 2 + ForcesjLoad.Mz ^ 2) ^ 0.5
@@ -185,7 +185,7 @@ Public Class ClsFatigue_AISC36010_Parent
             Dim Memb As ClsMemb = FEA.Members(n)
             RisElevation = RisElem.Elevation
             RisElBottom = RisElems.ElBot(RisElem)
-            ForcesjLoading = FEA.MemberEndForces.GetForces(Memb.Num, EndsType.End_J, VortexLoadNum + 1)
+            ForcesjLoading = FEA.MemberEndForces.GetForces(Memb.Num, ClsMembEndForce.TypeForces.End_, VortexLoadNum + 1)
             Dim TotalMomentMag As Double = (ForcesjLoading.My ^ 2 + ForcesjLoading.Mz ^ 2) ^ 0.5
 
 
@@ -254,7 +254,7 @@ Public Class ClsFatigue_AISC36010_Parent
         Dim ColFatigue_Ratios As String = "Unity"
 
         ' All column lists were filled once per section in the same order, so their rows line up.
-        With New ClsTableData(Me, TOCLevel, RiserName & "Fatigue Stress Load", RiserName & "Vortex Shedding Fatigue Analysis", "Fatigue Analysis per AISC 360-16", False, True, True)
+        With New Reports.Add.ClsTableData(Me, TOCLevel, RiserName & "Fatigue Stress Load", RiserName & "Vortex Shedding Fatigue Analysis", "Fatigue Analysis per AISC 360-16", False, True, True)
             .Cols.AddCol(ColElevation, "", Unit.Elevation.Places3, RisNum)
             .Cols.AddCol(ElementBot, "", Unit.Elevation.Places3, Element)
             .Cols.AddStrings(Cat, ColElement)

@@ -1,12 +1,12 @@
 <Serializable>
 Public Class ClsFatigue_CICIND10
     Inherits FatigueBase
+    Implements IFatigueStandard
     Private Const Nwo As Double = 5000000
     Private Const AInt As Integer = 100
     Private Rows, Cols As Integer
     Private Full_Mz_Val As Double
     Private Full_Mz, Full_San, Full_Syn, Full_a As MathNet.Numerics.LinearAlgebra.Double.DenseMatrix
-    Implements IFatigueStandard
 
     Private _Partial_SF_Fatigue As Double
 
@@ -86,9 +86,9 @@ Public Class ClsFatigue_CICIND10
 
         ' Lift analyses skip the fatigue input checks entirely.
         If IsLiftAnalysis Then Exit Sub
-        ValueMeets(NameOf(TyrsLife), TyrsLife, ">", 0, Unit.Time.Years, Header, excludezeros:=True)
+        ValueMeets(NameOf(TyrsLife), TyrsLife, ">", 0, Unit.Time.Years, Header)
         ' The partial factor is checked against the value 10 recommended by Eqn 8.17.
-        ValueMeets(NameOf(Partial_SF_Fatigue), Partial_SF_Fatigue, "=", 10, Unit.Time.Years, Header, excludezeros:=True, reportpass:=True)
+        ValueMeets(NameOf(Partial_SF_Fatigue), Partial_SF_Fatigue, "=", 10, Unit.Time.Years, Header)
 
         If CICIND_Cat.HasItems = False Then AddError(NameOf(Categories), "No Fatigue Categories have been entered.", Header)
         GetErrors(CICIND_Cat, NameOf(Categories), Header, True)
@@ -133,7 +133,7 @@ Public Class ClsFatigue_CICIND10
     Private Function H() As Parameter
         ' The stack height is converted to metres, because the CICIND wind profile is evaluated in
         ' metric units.
-        Return New Parameter("h", "Height from Grade to Top of Chimney", StackHt() * Unit.Elevation.Flex3.Metric_Per_English, unitsTag:=Unit.Length.Ft_m_3places)
+        Return New Parameter("h", "Height from Grade to Top of Chimney", StackHt() * Unit.Elevation.Flex3.Metric_Per_English, Unit:=Unit.Length.Ft_m_3places)
     End Function
     ''' <summary>
     ''' Per Eqn 8.14, the wind-distribution deviation is 0.2 times the design speed at the top of
@@ -635,27 +635,27 @@ Public Class ClsFatigue_CICIND10
     End Function
     Private Function Fatigue_Common() As ClsOutput_Collection
 
-        Dim pb1 As New Parameter(Html.Subscript("V", "b"), "Basic Wind Speed, 10 min mean wind speed @ 10 m above grade", Wind().Vb.mps, unitsTag:=Unit.Velocity.Mph_mPers)
-        Dim pH As New Parameter(Html.Subscript("V", "h"), "Wind Speed at top of Stack", Wind.V(H), unitsTag:=Unit.Velocity.Mph_mPers)
+        Dim pb1 As New Parameter(Html.Subscript("V", "b"), "Basic Wind Speed, 10 min mean wind speed @ 10 m above grade", Wind().Vb.mps, Unit:=Unit.Velocity.Mph_mPers)
+        Dim pH As New Parameter(Html.Subscript("V", "h"), "Wind Speed at top of Stack", Wind.V(H), Unit:=Unit.Velocity.Mph_mPers)
         Dim pTyrsLife As New Parameter("T", "Fatigue Life of Chimney (Entered by User)", TyrsLife, Unit.Time.Years, "ENGLISH")
-        Dim pFn As New Parameter(Html.Subscript("f", "n"), "Frequency of Structure", Vortex.Fn, unitsTag:=Unit.Dynamic.Hz)
-        Dim pD As New Parameter("d", "Average diameter", Vortex.D1, unitsTag:=Unit.Length.Ft_m_3places)
-        Dim pSt As New Parameter("St", "Strouhal Number", Vortex.St, unitsTag:=Unit.None.Places3)
-        Dim pVcr As New Parameter(Html.Subscript("V", "cr"), $"Critical Wind Speed: {pFn}•{pD}/{pSt}", Vortex.Vcr, unitsTag:=Unit.Velocity.Mph_mPers)
-        Dim pMon As New Parameter(Html.Subscript("M", "on"), "Equiv mass per unit length [Eqn 7.35]", Vortex.Mon, unitsTag:=Unit.Weight.LbPerFt_KgPerm)
-        Dim pAirDen As New Parameter(Html.Subscript("ρ", "a"), "Air Density", Vortex.AirDens, unitsTag:=Unit.Density.Pcf_kcm_4places)
+        Dim pFn As New Parameter(Html.Subscript("f", "n"), "Frequency of Structure", Vortex.Fn, Unit:=Unit.Dynamic.Hz)
+        Dim pD As New Parameter("d", "Average diameter", Vortex.D1, Unit:=Unit.Length.Ft_m_3places)
+        Dim pSt As New Parameter("St", "Strouhal Number", Vortex.St, Unit:=Unit.None.Places3)
+        Dim pVcr As New Parameter(Html.Subscript("V", "cr"), $"Critical Wind Speed: {pFn}•{pD}/{pSt}", Vortex.Vcr, Unit:=Unit.Velocity.Mph_mPers)
+        Dim pMon As New Parameter(Html.Subscript("M", "on"), "Equiv mass per unit length [Eqn 7.35]", Vortex.Mon, Unit:=Unit.Weight.LbPerFt_KgPerm)
+        Dim pAirDen As New Parameter(Html.Subscript("ρ", "a"), "Air Density", Vortex.AirDens, Unit:=Unit.Density.Pcf_kcm_4places)
 
-        Dim pBs As New Parameter(Html.Subscript("ξ", "s"), "Structural Damping Ratio", Vortex.Bs, unitsTag:=Unit.None.Places4)
-        Dim pScn As New Parameter(Html.Subscript("S", "cn"), $"Scruton Number: 4•π•{pMon}•{pBs}/({pAirDen}•{pD.Superscript("2")}) [Eqn 7.34]", Vortex.Scn, unitsTag:=Unit.None.Places2)
+        Dim pBs As New Parameter(Html.Subscript("ξ", "s"), "Structural Damping Ratio", Vortex.Bs, Unit:=Unit.None.Places4)
+        Dim pScn As New Parameter(Html.Subscript("S", "cn"), $"Scruton Number: 4•π•{pMon}•{pBs}/({pAirDen}•{pD.Superscript("2")}) [Eqn 7.34]", Vortex.Scn, Unit:=Unit.None.Places2)
 
-        Dim pKao As New Parameter(Html.Subscript("<K", "a0") & ">", $"{Html.Subscript("K", "ao")} For Upr/Lwr limits For cross-wind vib: {pScn}/(4•π•{Html.Subscript("K", "an")})", Vortex.Kao_line, unitsTag:=Unit.None.Places2)
+        Dim pKao As New Parameter(Html.Subscript("<K", "a0") & ">", $"{Html.Subscript("K", "ao")} For Upr/Lwr limits For cross-wind vib: {pScn}/(4•π•{Html.Subscript("K", "an")})", Vortex.Kao_line, Unit:=Unit.None.Places2)
 
-        Dim pV0 As New Parameter(Html.Subscript("V", "0"), $"Std Dev of Wind Distribution Function: 0.2*{pH} [Eqn 8.14]", Fat_V0, unitsTag:=Unit.Velocity.Mph_mPers)
-        Dim pV1 As New Parameter(Html.Subscript("V", "1"), $"Lower Limit for cross wind vib: Use {pKao} & Fig C3.3.4", Fat_V1, unitsTag:=Unit.Velocity.Mph_mPers)
-        Dim pV2 As New Parameter(Html.Subscript("V", "2"), $"Upper Limit for cross wind vib: Use {pKao} & Fig C3.3.4", Fat_V2, unitsTag:=Unit.Velocity.Mph_mPers)
+        Dim pV0 As New Parameter(Html.Subscript("V", "0"), $"Std Dev of Wind Distribution Function: 0.2*{pH} [Eqn 8.14]", Fat_V0, Unit:=Unit.Velocity.Mph_mPers)
+        Dim pV1 As New Parameter(Html.Subscript("V", "1"), $"Lower Limit for cross wind vib: Use {pKao} & Fig C3.3.4", Fat_V1, Unit:=Unit.Velocity.Mph_mPers)
+        Dim pV2 As New Parameter(Html.Subscript("V", "2"), $"Upper Limit for cross wind vib: Use {pKao} & Fig C3.3.4", Fat_V2, Unit:=Unit.Velocity.Mph_mPers)
         Dim strV1 = $"-{pV1.Superscript("2")}/{pV0.Superscript("2")}"
         Dim strV2 = $"-{pV2.Superscript("2")}/{pV0.Superscript("2")}"
-        Dim pNn As New Parameter(Html.Subscript("N", "n"), $"Cycles: 3.15E7•{pTyrsLife}*{pFn}•({Html.Superscript("e", strV1)}-{Html.Superscript("e", strV2)}) [Eqn 8.13]", Fat_Nn, unitsTag:=Unit.Scientific.Places2)
+        Dim pNn As New Parameter(Html.Subscript("N", "n"), $"Cycles: 3.15E7•{pTyrsLife}*{pFn}•({Html.Superscript("e", strV1)}-{Html.Superscript("e", strV2)}) [Eqn 8.13]", Fat_Nn, Unit:=Unit.Scientific.Places2)
 
         Return New ClsOutput_Collection From
             {pb1, pH, pTyrsLife, pFn, pD, pSt, pVcr, pMon, pAirDen, pBs, pScn, pKao, pV0, pV1, pV2, pNn}
@@ -721,7 +721,7 @@ Public Class ClsFatigue_CICIND10
             fOutput.Add(tableSummary.Output())
             tableSummary = Nothing
         End If
-        Return New OutputResult(Output:=fOutput, PassOrFail:=passfail)
+        Return New OutputResult(fOutput, passfail)
     End Function
     Public Function Fatigue_Full(TOCLevel As Integer, ByVal RiserSelected As ClsRiser) As OutputResult
         Dim fOutput As New ClsOutput_Collection

@@ -57,10 +57,10 @@ Public Class ClsFloor
                 For I = 0 To DiameterList.Count - 1
                     ' Rows match grid values within 0.01 and fill the first matching cell. A later
                     ' duplicate row for the same pair overwrites the earlier weight.
-                    If ConvertToDouble(row("ID")).IsEqual(DiameterList(I), 0.01) Then
+                    If Extensions.ConvertToDouble(row("ID")).IsEqual(DiameterList(I), 0.01) Then
                         For J = 0 To ThicknessList.Count - 1
-                            If ConvertToDouble(row("Thk")).IsEqual(ThicknessList(J), 0.01) Then
-                                Data(I, J) = ConvertToDouble(row("Weight"))
+                            If Extensions.ConvertToDouble(row("Thk")).IsEqual(ThicknessList(J), 0.01) Then
+                                Data(I, J) = Extensions.ConvertToDouble(row("Weight"))
                                 found = True
                                 Exit For
                             End If
@@ -103,6 +103,16 @@ Public Class ClsFloor
     End Property
 
     Private _FloorType As String = FloorTypeList.FirstOrDefault
+    Public Property Material As ClsMaterial
+    Public Property LocalModel As Boolean
+    Public Property IncludeCylinderBelow As Boolean
+    ' Nonzero overrides replace the values found from the stack geometry and design inputs.
+    Public Property O_Slope As Double
+    Public Property O_PressureInternal As Double
+    Public Property O_StackID As Double
+    Public Property O_StackIDLong As Double
+    Public Property O_Ts As Double
+    Public Property O_Sas As Double
     Public Sub New()
         FloorTypeUI = New UIDropDown(Me, "FloorType", "Type", $"Select the type of floor or head that is being used.{Environment.NewLine}{Environment.NewLine}Flat Plate - Flat plate that could be on an incline.{Environment.NewLine}{Environment.NewLine}2:1 Elliptical - A head used with pressure vessels that has a head width that is four times its depth.{Environment.NewLine}{Environment.NewLine}Flanged & Dished (F&D) - This is a popular head used with pressure vessels because it has flatter and has a lower profile.{Environment.NewLine}{Environment.NewLine}Hemispherical - This head is half of a sphere and is idea for pressures; however it is not typically used in the base of a stack due to it's large depth.", "FloorTypeUI") With {.Description = "Floor Type", .BindItemSource = "FloorTypeList"}
 

@@ -728,7 +728,7 @@ Public Class ClsGuySet
     End Sub
 
     'Determines the guy length from Stack to DM at a parrticular stack elevation.
-    Public Function Guy_Length(Orien_Num As Integer, Stack_X_Defl As Double, Stack_Y_Defl As Double, Stack_Z_Defl As Double) As Double
+    Public Function Guy_Length(Orien_Num As Integer, Optional Stack_X_Defl As Double = 0, Optional Stack_Y_Defl As Double = 0, Optional Stack_Z_Defl As Double = 0) As Double
         'Assumes set is symetric about the given elevation, Elevation
         Dim Joint_DM, Joint_Stack As ClsJoint
         ' These locals hide the class's Joints_DM and Joints_Dummy properties. Below they hold

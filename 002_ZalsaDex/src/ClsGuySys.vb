@@ -3,7 +3,6 @@ Imports devDept.Eyeshot.Entities
 Imports ZalsaDex.General.MathNet
 Imports ZalsaDex.HelpBuilders
 Imports ZalsaDex.RiserDims
-Imports ZalsaDex.WPFUserInput
 Imports System.Windows
 Imports System.Windows.Media
 ''' <summary>
@@ -697,7 +696,7 @@ Public Class ClsGuySys
         Dim TempHot_Factor As Double = If(LI.PrimaryLoad, If(LI.LoadDesc_Long = "Thermal Hot", 1, 0), LoadCombo.Load_Factors.Get_Factor("Thermal Hot"))
         Dim TempCold_Factor As Double = If(LI.PrimaryLoad, If(LI.LoadDesc_Long = "Thermal Cold", 1, 0), LoadCombo.Load_Factors.Get_Factor("Thermal Cold"))
 
-        For guySetIndex = 0 To GuySets.Count - 1    ' range is zero based
+        For guySetIndex As Integer = 0 To GuySets.Count - 1    ' range is zero based
             Dim GuySet = GuySets(guySetIndex)
             '------ Here we can set the guy tensions to take into account pretension and thermal effects
             For guyIndex = 0 To GuysPerSet - 1 ' range is zero based

@@ -84,8 +84,8 @@ Public Class ClsJacket_Collection
         Dim Output As New ClsTableData(Me, TOCLevel, $"{Riser().RiserType}Jacket", Nothing, "", False, True, True)
         ' The echo shows elevations shifted by Elev_Adj; the weight calculation uses the stored
         ' values.
-        Output.Cols.AddDouble("El Top", "", Unit.Elevation.Places3, Me.Select(Function(x) x.TopElev + Elev_Adj))
-        Output.Cols.AddDouble("El Bot", "", Unit.Elevation.Places3, Me.Select(Function(x) x.ElevBot + Elev_Adj))
+        Output.Cols.AddDouble("El Top", "", Unit.Elevation.Places3, Me.Select(Function(x) x.TopElev + RefElevs.Elev_Adj))
+        Output.Cols.AddDouble("El Bot", "", Unit.Elevation.Places3, Me.Select(Function(x) x.ElevBot + RefElevs.Elev_Adj))
         Output.Cols.AddDouble("Dist", "", Unit.Length.Ft_m_3places, Me.Select(Function(x) x.Dist))
         Output.Cols.AddDouble("Wt", "", Unit.Weight.LbPerFt2_KgPerm2, Me.Select(Function(x) x.WtPerSurfArea))
         Return Output.Output(Nothing, True)

@@ -417,7 +417,7 @@ End Class
 
             Exit Sub
 
-        End If
+        Else
 
         ' Upper-casing lets "x" select X. Any value other than "X" is handled as Z.
         XorZ = XorZ.ToUpper
@@ -446,6 +446,7 @@ End Class
 
         'returns back equilibrium angle
         Equilibrium_Angle_Deg = RadToDeg(TiltAngle)
+        End If
     End Sub
 
     Private Sub Rotate_Joints(ByVal CenterJoint As ClsJoint, ByVal Rotate_Vector As Vector3D, ByVal Rotate_Angle As Double)

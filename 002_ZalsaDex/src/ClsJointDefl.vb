@@ -187,7 +187,7 @@ End Class
         _Rz = New Units.Angular(Me, Html.Subscript("θ", "z"), "Rotation about Z Direction",, PublicConst.Sign.Signed, "Rz") With {.SetDefaultRadians = True}
         DescriptionUI = New UIEntry(Me, "Description", UITypes.String, Unit.String, "Description", "", "DescriptionUI")
         DeflectionLimitOverride = Nothing
-        ResultUI = New UIEntry(Me, "Result", UITypes.String, Unit.String, "Result", "", "ResultUI") With {.Justify = Valretro.HorizontalAlignment.Right}
+        ResultUI = New UIEntry(Me, "Result", UITypes.String, Unit.String, "Result", "", "ResultUI") With {.Justify = HorizontalAlignment.Right}
     End Sub
 
     ''' <summary>
@@ -202,7 +202,7 @@ End Class
         _Rz = New Units.Angular(Me, Html.Subscript("θ", "z"), "Rotation about Z Direction",, PublicConst.Sign.Signed, "Rz") With {.SetDefaultRadians = True}
         DescriptionUI = New UIEntry(Me, "Description", UITypes.String, Unit.String, "Description", "", "DescriptionUI")
         DeflectionLimitOverride = Nothing
-        ResultUI = New UIEntry(Me, "Result", UITypes.String, Unit.String, "Result", "", "ResultUI") With {.Justify = Valretro.HorizontalAlignment.Right}
+        ResultUI = New UIEntry(Me, "Result", UITypes.String, Unit.String, "Result", "", "ResultUI") With {.Justify = HorizontalAlignment.Right}
         Me._Joint = _Joint
         LoadNum = _LoadNum
         LoadDescription = _LoadDescription

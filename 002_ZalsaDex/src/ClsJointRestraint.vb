@@ -132,11 +132,11 @@ Public Class ClsJointRestraint_Collection
     Inherits Generic.List(Of ClsJointRestraint)
 
 
-    Public Sub Add(JointNum As Integer, Desc As String, Fx As Boolean, Fy As Boolean, Fz As Boolean, Mx As Boolean, My As Boolean, Mz As Boolean, Dx As Double, Gap As Double)
+    Public Overloads Sub Add(JointNum As Integer, Desc As String, Fx As Boolean, Fy As Boolean, Fz As Boolean, Mx As Boolean, My As Boolean, Mz As Boolean, Dx As Double, Gap As Double)
         Me.Add(New ClsJointRestraint(JointNum, Desc, Fx, Fy, Fz, Mx, My, Mz, Dx, 0, Gap, Nothing))
     End Sub
 
-    Public Sub Add(JointNum As Integer, Support As ClsSupport)
+    Public Overloads Sub Add(JointNum As Integer, Support As ClsSupport)
         Me.Add(New ClsJointRestraint(JointNum, Support))
     End Sub
 
@@ -149,7 +149,7 @@ Public Class ClsJointRestraint_Collection
         Me.Add(New ClsJointRestraint(JointNum, Desc, True, True, True, False, True, False, 0, 0, 0, _Support))
     End Sub
 
-    Public Sub Add(JointNum As Integer, Desc As String, Fx As Boolean, Fy As Boolean, Fz As Boolean, Mx As Boolean, My As Boolean, Mz As Boolean, Dx As Double, Gap As Double, Spring As ClsSupportSpring, _SUpport As ClsSupport)
+    Public Overloads Sub Add(JointNum As Integer, Desc As String, Fx As Boolean, Fy As Boolean, Fz As Boolean, Mx As Boolean, My As Boolean, Mz As Boolean, Dx As Double, Gap As Double, Spring As ClsSupportSpring, _SUpport As ClsSupport)
 
         Me.Add(New ClsJointRestraint(JointNum, Desc, Fx, Fy, Fz, Mx, My, Mz, Dx, 0, Gap, _SUpport))
     End Sub

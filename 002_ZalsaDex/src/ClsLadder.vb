@@ -356,7 +356,7 @@ Imports ZalsaDex.HelpBuilders
 
 #Region "Entities"
     'will draw the entities for Ladder.
-    Public Overrides Function Entities(Optional Adjust As ClsEntitiesAdjust = Nothing) As EntityList
+    Public Overrides Function Entities(Optional Adjust As ClsEntitiesAdjust = Nothing) As EntityList Implements Eyeshot_Methods.IEntities.Entities
         Dim eq As New EntityList
         Try
             '_____________________________________________________________

@@ -17,6 +17,7 @@ Imports System.Windows.Media
 <Serializable> Public Class ClsLiner
     Inherits ClsRiser
     Implements IModelBuild
+    Public Property LocalModel As Boolean
     Sub New()
         ' The button has to exist before Defaults and Validate run, because UserInput and the
         ' button text refer to it.
@@ -180,7 +181,7 @@ Imports System.Windows.Media
         Try
             ValretroLog.ValretroLogAppend("Start Panels.Model3d Method.", False)
             'Build 3d objects.
-            Eyeshot3D.BuildLayers("Liner", "Stack", "Dimensions", "Material", "Thickness", "Flare Tip", "Stiffeners - Rings", "Stiffeners - Vertical", "Supports", "Structural Flange", "Breach", "Nozzle", "Floor", "Elevations Stack", "Elevations Stiffeners", "Elevations Struc Flanges", "Elevations Field Welds", "Elevations Platforms", "Elevation Floor")
+            Eyeshot3D.BuildLayers({"Liner", "Stack", "Dimensions", "Material", "Thickness", "Flare Tip", "Stiffeners - Rings", "Stiffeners - Vertical", "Supports", "Structural Flange", "Breach", "Nozzle", "Floor", "Elevations Stack", "Elevations Stiffeners", "Elevations Struc Flanges", "Elevations Field Welds", "Elevations Platforms", "Elevation Floor"})
             ' LocalModel is true only around this call, so material, thickness, dimensions and
             ' the parent stack are added just for this 3D view. Other callers of
             ' Entities_Riser get the bare liner.

@@ -3,7 +3,11 @@ Public Class ClsMembEndForce
     Inherits FEA_Base
 
     Public Property MembNum As Integer
-    Public Property StartOrEnd As Integer   '0 if at the start 1 if at the end
+    Public Property StartOrEnd As Integer   '1 if at the start 2 if at the end
+    Public Enum TypeForces
+        Start = 1
+        End_ = 2
+    End Enum
     Public Property Fx As Double
     Public Property Fy As Double
     Public Property Fz As Double

@@ -268,7 +268,7 @@ Public Class ClsMembJointLoad_Collection
     ''' Builds the same tables as Generate_Output, with totals on both tables and Elev_Adj added to
     ''' joint elevations.
     ''' </summary>
-    Public Function Output(TOCLevel As Integer, FEA As ClsRisFEA, Elev_Adj As Double, tocEntry As String, Title1 As String, Title2 As String) As ClsOutput_Collection
+    Public Function Output(TOCLevel As Integer, FEA As ClsRisFEA, Elev_Adj As Double, tocEntry As String, Title1 As String, Optional Title2 As String = "") As ClsOutput_Collection
         'Elev_Adj = desired elevation of first joint (typical 0 to adjust to ground)
         Dim Output_List As New ClsOutput_Collection
 

@@ -240,7 +240,7 @@ Public Class ClsMemb_Collection
 
     Function MaxMembNum() As Integer
 
-        Return MaxOrDefault(Of ClsMemb)(Function(x) x.Num)
+        Return MaxOrDefault(Function(x As ClsMemb) x.Num)
 
     End Function
     ''' <summary>
@@ -441,7 +441,7 @@ Public Class ClsMemb_Collection
         ' A blank name returns an empty collection, not every member.
         If RiserName.IsBlank Then Return New ClsMemb_Collection
 
-        Return Filtered(Of ClsMemb_Collection, ClsMemb)(Function(x) x.RiserName = RiserName)
+        Return Filtered(Of ClsMemb)(Function(x) x.RiserName = RiserName)
 
     End Function
     ''' <summary>

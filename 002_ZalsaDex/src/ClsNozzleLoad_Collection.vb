@@ -12,6 +12,7 @@
         Me.FileIOKey = "NozzleLoads_"
     End Sub 'Defaults
 
+    Private _NomDiaDual As String
     Public Property NomDiaDual() As String
         Get
             Return _NomDiaDual

@@ -3,7 +3,7 @@ Imports MathNet.Numerics
 
 <Serializable> Partial Public Class ClsOrientationCollection
     Inherits WPFNotificationsCollectionBaseRiser(Of ClsOrientation)
-    Implements IUserInputs
+    Implements IUserInputs, IFileIO
 
     ''' <summary>
     ''' The tooltips in every entry insert these names, so whatever is set here is what the user

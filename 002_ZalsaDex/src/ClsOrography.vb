@@ -111,7 +111,7 @@ Imports ZalsaDex.Ref
 
 End Class
 
-<Serializable> Public Class ClsOrographyCollection : Inherits WPFNotificationsCollectionBaseRiser(Of ClsOrography) : Implements IUserInputs
+<Serializable> Public Class ClsOrographyCollection : Inherits WPFNotificationsCollectionBaseRiser(Of ClsOrography) : Implements IUserInputs, ValretroFileIO.IFileIO
 
 	Sub New()
 		' A new collection starts with one entry at the stack height with Co = 1, and that

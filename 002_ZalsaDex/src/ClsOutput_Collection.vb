@@ -94,6 +94,9 @@ Public Class ClsOutput_Collection
             AddRange(Params.Where(Function(x) x IsNot Nothing).SelectMany(Function(x) x.Output()))
         End If
     End Sub
+    Public Overloads Sub Add(first As Object, ParamArray others As Object())
+        Add(others.Prepend(first).ToList)
+    End Sub
     Public Overloads Sub Add(source As IEnumerable(Of Object))
         For Each item As Object In source
             ' A ClsOutput_Collection matches this branch, so its items are copied one at a time.
@@ -121,6 +124,9 @@ Public Class ClsOutput_Collection
         Dim ProcessedEntries As IEnumerable(Of IEntry) = ProcessEntries(entries)
 
         MyBase.Add(New Entry2Column(ProcessedEntries))
+    End Sub
+    Public Sub AddEntries2Col(ParamArray entries As IEntry())
+        AddEntries2Col(DirectCast(entries, IEnumerable(Of IEntry)))
     End Sub
     Private Function ProcessEntries(entries As IEnumerable(Of IEntry)) As IEnumerable(Of IEntry)
         Dim ProcessedEntries As New List(Of IEntry)

@@ -2,7 +2,6 @@ Imports System.ComponentModel
 Imports ZalsaDex.Enums
 Imports ZalsaDex.PublicConst
 Imports ZalsaDex.PublicUnits
-Imports ZalsaDex.IEntry
 Imports ZalsaDex.HelpBuilders
 <Serializable>
 Public Class ClsPipeData

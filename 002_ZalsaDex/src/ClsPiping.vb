@@ -15,7 +15,7 @@ Imports System.Windows.Media
         End Get
     End Property
 
-    Public Overrides Property DescriptionUI As UIString = New UIString(Me, NameOf(Description), "Description", "Enter a description of the piping (i.e. Utility, Steam, etc.._  Try to keep description fairly short because a long description makes grid wider on this window and on the output report.", NameOf(DescriptionUI)) With {.Justify = Justification.Left}
+    Public Overrides Property DescriptionUI As UIString = New UIString(Me, NameOf(Description), "Description", "Enter a description of the piping (i.e. Utility, Steam, etc.._  Try to keep description fairly short because a long description makes grid wider on this window and on the output report.", NameOf(DescriptionUI)) With {.Justify = HorizontalAlignment.Left}
 
     Private _qty As Double = 1
     Public Property Qty As Double
@@ -59,7 +59,7 @@ Imports System.Windows.Media
         End Get
     End Property
 
-    Public Property Nom_Dia2UI As UIDropDown = New UIDropDown(Me, NameOf(Nom_Dia2), "Nominal" & Environment.NewLine & "Diameter", "Select the nominal pipe diameter.  The nominal diameters are always listed In inches.  Selecting the nominal will result In the software Using the correct actual diameter.  For example, If you Select a nominal diameter Of 6 inches [152.4 mm] Then the actual diameter that will be used In the calculations will be 6.625 In [168.3 mm].  For a custom pipe size that Is Not shown On this list, please Select 'Custom' and then manually enter the Actual Diameter and Thickness on this row.", NameOf(Nom_Dia2UI)) With {.BindItemSource = NameOf(Nom_Dia2_DropDown), .HeaderColor = Brushes.Bisque, .Justify = Justification.Center}
+    Public Property Nom_Dia2UI As UIDropDown = New UIDropDown(Me, NameOf(Nom_Dia2), "Nominal" & Environment.NewLine & "Diameter", "Select the nominal pipe diameter.  The nominal diameters are always listed In inches.  Selecting the nominal will result In the software Using the correct actual diameter.  For example, If you Select a nominal diameter Of 6 inches [152.4 mm] Then the actual diameter that will be used In the calculations will be 6.625 In [168.3 mm].  For a custom pipe size that Is Not shown On this list, please Select 'Custom' and then manually enter the Actual Diameter and Thickness on this row.", NameOf(Nom_Dia2UI)) With {.BindItemSource = NameOf(Nom_Dia2_DropDown), .HeaderColor = Brushes.Bisque, .Justify = HorizontalAlignment.Center}
 
     Private _Schedule As String = "Std"
     Public Property Schedule As String

@@ -28,9 +28,9 @@ Imports ZalsaDex.Reports
 	Private _Elevation As Double
 
 	Public Property ElevationUI As New UIEntry(Me, NameOf(Elevation), PublicConst.UITypes.DoubleU, PublicUnits.Unit.Elevation.Flex3,
-											   Header:=NameOf(Elevation),
+											   headerText:=NameOf(Elevation),
 											   ToolTip:=ToolTips.Elevation("Pressure") & "  The the first elevation should be at the top of the stack, and then the subsequent elevations should decrease or go down the stack.",
-											   FieldName:=NameOf(ElevationUI) _
+											   memberName:=NameOf(ElevationUI) _
 	 )
 
 	Public Property Pressure As Double
@@ -44,9 +44,9 @@ Imports ZalsaDex.Reports
 	End Property
 	Private _Pressure As Double
 	Public Property PressureUI As New UIEntry(Me, NameOf(Pressure), PublicConst.UITypes.DoubleU, PublicUnits.Unit.Stress.Psi_KPa,
-											  Header:=NameOf(Pressure),
+											  headerText:=NameOf(Pressure),
 											  ToolTip:="Enter the internal gauge pressure acting on the stack.  The pressures are gauge rather than absolute, meaning a value of 15 psi would be 15 psi above atmospheric pressure. External pressure is not supported in the calculations.",
-											  FieldName:=NameOf(PressureUI) _
+											  memberName:=NameOf(PressureUI) _
 	)
 
 
@@ -66,14 +66,14 @@ Imports ZalsaDex.Reports
 	Private _Circ_Joint_Eff As Double = 0.7
 
 	Public Property Circ_Joint_EffUI As New UIEntry(Me, NameOf(Circ_Joint_Eff), PublicConst.UITypes.DoubleU, PublicUnits.Unit.None.Places4,
-									   Header:="Circumferential Joint Efficiency",
+									   headerText:="Circumferential Joint Efficiency",
 									   ToolTip:="The joint efficiency must be between > 0 and no more than 1." _
 					& "  The joint efficiencies are taken from ASME Sec. VIII Div. 1.  Here are some guidelines for typical values: " _
 					 & Environment.NewLine & Environment.NewLine &
 					 $"No Radiography = 0.7{Environment.NewLine}Spot Radiography = 0.85" _
 					  & Environment.NewLine &
 					 $"Full Radiography = 1.00",
-									   FieldName:=NameOf(Circ_Joint_EffUI) _
+									   memberName:=NameOf(Circ_Joint_EffUI) _
 	 )
 
 	Public Property Long_Joint_Eff As Double
@@ -88,14 +88,14 @@ Imports ZalsaDex.Reports
 	Private _Long_Joint_Eff As Double = 0.7
 
 	Public Property Long_Joint_EffUI As New UIEntry(Me, NameOf(Long_Joint_Eff), PublicConst.UITypes.DoubleU, PublicUnits.Unit.None.Places4,
-									  Header:="Longitudinal Joint Efficiency",
+									  headerText:="Longitudinal Joint Efficiency",
 									  ToolTip:="The joint efficiency must be between > 0 and no more than 1." _
 				   & "  The joint efficiencies are taken from ASME Sec. VIII Div. 1.  Here are some guidelines for typical values: " _
 					& Environment.NewLine & Environment.NewLine &
 					$"No Radiography = 0.7{Environment.NewLine}Spot Radiography = 0.85" _
 					 & Environment.NewLine &
 					$"Full Radiography = 1.00",
-									  FieldName:=NameOf(Long_Joint_EffUI) _
+									  memberName:=NameOf(Long_Joint_EffUI) _
 )
 
 	Public Overrides Sub Validate()

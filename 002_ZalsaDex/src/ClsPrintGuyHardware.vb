@@ -631,6 +631,18 @@ Partial Public Class ClsPrintGuyHardware
                               xLoc, yLoc)
     End Sub
 
+    ''' <summary>Fills column Col of the GW table: its name, unit, digit widths and, for rows 1 to
+    ''' NumRows, the values times Factor shown with Aft decimals.</summary>
+    Private Sub GWTableData(ByVal Col As Short, ByVal NumRows As Short, ByVal Name As String, ByVal Unit As String, ByVal Bef As Single, ByVal Aft As Single, ByVal Values() As Single, ByVal Factor As Double)
+        TableVar(Col) = Name
+        TableUnit(Col) = Unit
+        TableBef(Col) = Bef
+        TableAft(Col) = Aft
+        For Row As Short = 1 To NumRows
+            TableVal(Col, Row) = FormatNumber(Values(Row) * Factor, CInt(Aft), , , TriState.False)
+        Next
+    End Sub
+
     ''' <summary>Initial Column Titles and Values</summary>
     Private Sub ClearTable()
         ' Every table array is cleared for each page because GWTable counts columns up to the

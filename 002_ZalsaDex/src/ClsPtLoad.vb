@@ -64,7 +64,7 @@ Public Class ClsPtLoad
             Validate()
         End Set
     End Property
-    Public Property DescriptionUI As New UIString(Me, "Description", "Load Description", "Enter a description to identify the load case being entered.  This description will be included in the output to help identify the load.", "DescriptionUI") With {.Description = "Description", .Justify = modGeneral.eHorizontalAlignment.Left}
+    Public Property DescriptionUI As New UIString(Me, "Description", "Load Description", "Enter a description to identify the load case being entered.  This description will be included in the output to help identify the load.", "DescriptionUI") With {.Description = "Description", .Justify = HorizontalAlignment.Left}
 
     Public Function LoadLugLong() As String
         Return $"(Load # {Num}){LugDescription.ColonFront}"

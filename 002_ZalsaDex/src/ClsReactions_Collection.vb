@@ -650,25 +650,25 @@ Public Class ClsReactions_Collection
 
         With New ClsTableData(Me, TOCLevel, TOC, Title)
             With .Cols
-                .Add({Me.Props(Of ClsReactions).DescriptionUI})
-                If ShowLoadNum Then .Add({Me.Props(Of ClsReactions).LoadNumUnits})
-                .Add({Me.Props(Of ClsReactions).Fx})
-                .Add({Me.Props(Of ClsReactions).Fy})
-                .Add({Me.Props(Of ClsReactions).Fz})
+                .Add({Me.Props.DescriptionUI})
+                If ShowLoadNum Then .Add({Me.Props.LoadNumUnits})
+                .Add({Me.Props.Fx})
+                .Add({Me.Props.Fy})
+                .Add({Me.Props.Fz})
                 ' Moment columns, moment notes and the warning appear only when at least one
                 ' reaction reports IsMoment.
                 If IsMoment() Then
-                    .Add({Me.Props(Of ClsReactions).Mx})
-                    .Add({Me.Props(Of ClsReactions).My})
-                    .Add({Me.Props(Of ClsReactions).Mz})
+                    .Add({Me.Props.Mx})
+                    .Add({Me.Props.My})
+                    .Add({Me.Props.Mz})
                 End If
 
             End With
 
             With .Notes
                 Dim NoteList As New List(Of IEntry)
-                NoteList.AddRange({Me.Props(Of ClsReactions).Fx, Me.Props(Of ClsReactions).Fy, Me.Props(Of ClsReactions).Fz})
-                If IsMoment() Then NoteList.AddRange({Me.Props(Of ClsReactions).Mx, Me.Props(Of ClsReactions).My, Me.Props(Of ClsReactions).Mz})
+                NoteList.AddRange({Me.Props.Fx, Me.Props.Fy, Me.Props.Fz})
+                If IsMoment() Then NoteList.AddRange({Me.Props.Mx, Me.Props.My, Me.Props.Mz})
                 .Add2Col(NoteList)
                 If IsMoment() Then .AddLine("* Warning, moments were calculated at the crane lift point, which indicates that the lifting points are not balanced relative To the center Of gravity.  The software Is Not able To determine the impact Of this situation, it could result software Is Not able To determine the impact Of this situation, it could result To verify that the lift Is stable.")
             End With

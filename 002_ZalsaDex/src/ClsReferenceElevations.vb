@@ -229,9 +229,9 @@ Public Class ClsReferenceElevations
     ''' </summary>
     Public Function Generate_Output() As ClsOutput_Collection
         Dim output = New ClsOutput_Collection
-        output.Add("Grade_Elev", "Elevation of Grade", Grade_Elev, , Unit.Length.Ft_m_3places)
-        output.Add("Base_Dist", "Distance from Grade to base of Structure (Used for Kz Calc's)", Base_Dist, , Unit.Length.Ft_m_3places)
-        output.Add("Base_Elev", "Elevation at the base of the structure", Elev_Adj(), , Unit.Length.Ft_m_3places)
+        output.Add("Grade_Elev", "Elevation of Grade", Grade_Elev, "ENGLISH", Unit.Length.Ft_m_3places)
+        output.Add("Base_Dist", "Distance from Grade to base of Structure (Used for Kz Calc's)", Base_Dist, "ENGLISH", Unit.Length.Ft_m_3places)
+        output.Add("Base_Elev", "Elevation at the base of the structure", Elev_Adj(), "ENGLISH", Unit.Length.Ft_m_3places)
         Return output
     End Function
 

@@ -10,8 +10,8 @@ Imports System.Windows
 Public Class ClsReportSettings : Inherits WPFNotificationsBase : Implements IUserInput
     Sub New()
 
-        ReportHeaderUI = New UIButton(Me, NameOf(ButtonReportHeaderText), NameOf(ReportHeader), $"Click to Select, Replace, or Remove a Report Header. {vbCrLf}Images will scale to the width of the printable page. {vbCrLf}Recommended Minimum Resolution is 700px Wide.", NameOf(ReportHeaderUI)) With {.Description = "Report Header (Image)", .ClickMethod = AddressOf ReportHeaderClick, .Col0Color = Media.Brushes.Aqua}
-        ReportFooterUI = New UIButton(Me, NameOf(ButtonReportFooterText), NameOf(ReportFooter), $"Click to Select, Replace, or Remove a Report Footer. {vbCrLf}Images will scale to the width of the printable page. {vbCrLf}Recommended Minimum Resolution is 700px Wide.", NameOf(ReportFooterUI)) With {.Description = "Report Footer (Image)", .ClickMethod = AddressOf ReportFooterClick, .Col0Color = Media.Brushes.Aqua}
+        ReportHeaderUI = New UIButton(Me, NameOf(ButtonReportHeaderText), "ReportHeader", $"Click to Select, Replace, or Remove a Report Header. {vbCrLf}Images will scale to the width of the printable page. {vbCrLf}Recommended Minimum Resolution is 700px Wide.", NameOf(ReportHeaderUI)) With {.Description = "Report Header (Image)", .ClickMethod = AddressOf ReportHeaderClick, .Col0Color = Media.Brushes.Aqua}
+        ReportFooterUI = New UIButton(Me, NameOf(ButtonReportFooterText), "ReportFooter", $"Click to Select, Replace, or Remove a Report Footer. {vbCrLf}Images will scale to the width of the printable page. {vbCrLf}Recommended Minimum Resolution is 700px Wide.", NameOf(ReportFooterUI)) With {.Description = "Report Footer (Image)", .ClickMethod = AddressOf ReportFooterClick, .Col0Color = Media.Brushes.Aqua}
 
         ' Entries are clamped to 0..1 in the length's base value, e.g. 1.5 stores 1 and -0.2
         ' stores 0; the tooltip shows the same bounds converted for display.

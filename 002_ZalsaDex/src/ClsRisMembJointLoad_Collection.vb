@@ -331,7 +331,7 @@ Imports ZalsaDex.Reports.Add
         ' Total weight uses bare values only; corroded values, filters and InclLift do not enter
         ' it.
         Dim Tot_Wt As Double = Have_Uni_Loads.Sum(Function(x) x.UniformLoad * (x.ElevTop - x.ElevBot)) + Have_Jnt_Loads.Sum(Function(x) x.JtLoad)
-        Output.Add("Wt", "Total Weight", Tot_Wt, , Unit.Weight.Lb_Kg.Places0, Units)
+        Output.Add("Wt", "Total Weight", Tot_Wt, "ENGLISH", Unit.Weight.Lb_Kg.Places0, Units)
         Return Output
     End Function
     Public Function ApplyFactor(ByVal Factor As Double) As ClsRisMembJointLoad_Collection

@@ -934,7 +934,7 @@ Public Class ClsRiser
     End Function
 
     Private _Weights As Dictionary(Of String, WeightDetailsCollection)
-    Default Public ReadOnly Property Weights(Optional ByVal TOCLevel As Integer = 0) As Dictionary(Of String, WeightDetailsCollection)
+    Default Public ReadOnly Property Weights(ByVal TOCLevel As Integer) As Dictionary(Of String, WeightDetailsCollection)
         Get
             ' Weights are built only when the cache is empty. TOCLevel therefore affects only the
             ' first build, and later calls with another level return the cached tables.
@@ -1283,7 +1283,7 @@ Public Class ClsRiser
                 Dim Entities As EntityList = EyeshotEntity.Entities()
                 If Entities.HasItems Then
 
-                    Eyeshot_Methods.LayerDraw(Eyeshot3D.VPDesign, EyeshotEntity.Layer, Entities)
+                    Eyeshot_Methods.LayerDraw(Eyeshot3D.VPDesign, EyeshotEntity.Layer, Entities, IsMainRiser())
 
                     EyeshotEntity.EntitiesChanged = False
                 End If
@@ -1446,7 +1446,7 @@ Public Class ClsRiser
                         Dim td As Double = .Item(j - 1).Orientation
                         Dim So As String = $"DM {Str(i)}-{Str(j)}: {td:0.0#} Degs"
 
-                        Dim _Text1 = New Text(Plane.ZX, So, Eyeshot3D.TextSize, Entities.Text.alignmentType.TopCenter) With {
+                        Dim _Text1 = New Text(Plane.ZX, So, Eyeshot3D.TextSize, devDept.Eyeshot.Entities.Text.alignmentType.TopCenter) With {
                             .InsertionPoint = New Point3D(XArrowHeadLetter, YArrowHeadLetter, ZArrowHeadLetter)
                         }
 
@@ -1627,7 +1627,7 @@ Public Class ClsRiser
         OutputInfo.Add(WindAreaSummary(TOCLevel))
 
         WPFProgress.Update($"Section Properties - {Name}")
-        OutputInfo.Add(RisElems.SectionProperties(TOCLevel, Name))
+        OutputInfo.Add(RisElems.SectionProperties(TOCLevel, Name, True))
 
         WPFProgress.Update($"Thermal Expansion - {Name}")
         OutputInfo.Add(OutputInfoThermalExpand)

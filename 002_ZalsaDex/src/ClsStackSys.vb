@@ -240,12 +240,12 @@ Imports ZalsaDex.Reports
             Try
                 FileOpen(Num, FileMgmt.CurrentFileName, OpenMode.Input, OpenAccess.Read) 'Open Read File
 
-                Input(Num, V)
+                FileSystem.Input(Num, V)
                 ' A file whose first field is "= VERSION" uses the older input format; it is
                 ' reported and not loaded. If the version field is not numeric, Int throws and
                 ' the exception is rethrown.
                 If Trim(UCase(V)) = "= VERSION" Then
-                    Input(Num, V)
+                    FileSystem.Input(Num, V)
                     Dim Ver As Integer = Int(V)
 
                     FileClose(Num)
@@ -1069,20 +1069,20 @@ Imports ZalsaDex.Reports
         g.Add(ASD_Results)
 
 
-        Dim LiftingTable As New Reports.Add.ClsTableData(Me, TOCLevel, "Lifting Reactions (Dead Load)", "Lifting Reactions Summary - Dead Load", "* Angle of Lift relative to grade.  0 Deg is Horizontal and 90 Deg is vertical", False, True, IsTitle:=True)
+        Dim LiftingTable As New Reports.Add.ClsTableData(Me, TOCLevel, "Lifting Reactions (Dead Load)", "Lifting Reactions Summary - Dead Load", "* Angle of Lift relative to grade.  0 Deg is Horizontal and 90 Deg is vertical", False, True)
         LiftingTable.Cols.AddDouble("Lift Angle", "", PublicUnits.Unit.Angular.Degrees.Places2, LiftAngle_List)
         LiftingTable.Cols.AddDouble("Lifting Load", "", PublicUnits.Unit.Force.Lb_N, Lift_Lift_List)
         LiftingTable.Cols.AddDouble("Tailing Load", "", PublicUnits.Unit.Force.Lb_N, Lift_Tail_List)
 
-        g.Add(LiftingTable.Output(AddBlank:=True))
+        g.Add(LiftingTable.Output(AddBlankLine:=True))
         LiftingTable = Nothing
 
-        Dim LiftingTableImpact As New Reports.Add.ClsTableData(Me, TOCLevel, "Lifting Reactions (Impact Load)", "Lifting Reactions Summary - Dead + Impact Load", "* Angle of Lift relative to grade.  0 Deg is Horizontal and 90 Deg is vertical", False, True, IsTitle:=True)
+        Dim LiftingTableImpact As New Reports.Add.ClsTableData(Me, TOCLevel, "Lifting Reactions (Impact Load)", "Lifting Reactions Summary - Dead + Impact Load", "* Angle of Lift relative to grade.  0 Deg is Horizontal and 90 Deg is vertical", False, True)
         LiftingTableImpact.Cols.AddDouble("Lift Angle", "", PublicUnits.Unit.Angular.Degrees.Places2, LiftAngle_List)
         LiftingTableImpact.Cols.AddDouble("Lifting Load", "", PublicUnits.Unit.Force.Lb_N, LiftImpact_Lift_List)
         LiftingTableImpact.Cols.AddDouble("Tailing Load", "", PublicUnits.Unit.Force.Lb_N, LiftImpact_Tail_List)
 
-        g.Add(LiftingTableImpact.Output(AddBlank:=True))
+        g.Add(LiftingTableImpact.Output(AddBlankLine:=True))
         LiftingTableImpact = Nothing
 
         'Set the Dims to Lifting Dims            

@@ -35,6 +35,7 @@ Partial Public Class ClsStiffVer
 
 #Region "Stiffener"
 
+    Public Property Stiffener As Stiffener
     Public ReadOnly Property Stiffener_Desc() As String
         Get
             Return Stiff_Ring_Desc()
@@ -127,6 +128,7 @@ Partial Public Class ClsStiffVer
 
 #End Region
 
+    Private _Shape_Fac As Double
     Public Property Shape_Fac As Double
         Get
 
@@ -148,6 +150,7 @@ Partial Public Class ClsStiffVer
     End Property
 
     Public Property Asymmetric As Units.Boolean
+    Private _Qty As Integer
     Public Property Qty As Integer
         Get
             ' In asymmetric mode the count comes from the manual orientations and the stored _Qty
@@ -171,6 +174,7 @@ Partial Public Class ClsStiffVer
     End Property
     Public Property QtyUI As UIEntry
 
+    Private _OrienFirst As Double
     Public Property OrienFirst As Double
         Get
             If Asymmetric Then

@@ -84,7 +84,7 @@ Imports ZalsaDex.Reports.Add
     End Property
 
     Public Overrides Function InputEcho(TOCLevel As Integer) As ClsOutput_Collection Implements IInputEcho.InputEcho
-        Dim AddTable As New ClsTableData(Me, TOCLevel, $"{Riser.RiserType}{Header}", Nothing, "", isNote:=IsStrake)
+        Dim AddTable As New ClsTableData(Me, TOCLevel, $"{Riser.RiserType}{Header}", Nothing, "")
         AddTable.Cols.Add(New IEntry() {Me.Props.TopElevUI, Me.Props.BotElevUI, Me.Props.Shape, Me.Props.Thick, Me.Props.Width, Me.Props.Pitch, Me.Props.StandOff})
         Return AddTable.Output()
     End Function

@@ -304,8 +304,8 @@ Public Class ClsStress_AISC360_16
                 ' A pressure stress table is added only when this combination carries a nonzero
                 ' pressure factor and the FEA model includes pressure.
                 If PressFac.IsNotZero And FEA.IsPressure Then
-                    Dim fa As List(Of Double) = StratStress.List_fa(RisElems)
-                    Dim fb As List(Of Double) = StratStress.List_fb(RisElems)
+                    Dim fa As List(Of Double) = StratStress.List_fa(RisElems, Corroded)
+                    Dim fb As List(Of Double) = StratStress.List_fb(RisElems, Corroded)
                     OutputPress.Add(Riser.Pressures.PressureStress(TOCLevel + 1, RiserType, FEA, Combo, fa, fb, WorstRisStresses))
                 End If
             End If

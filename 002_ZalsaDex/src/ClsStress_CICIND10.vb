@@ -51,7 +51,7 @@ Public Class ClsStress_CICIND10
     ''' <summary>
     ''' Selects the hot or cold table by flag. Setting it replaces the whole collection.
     ''' </summary>
-    Private Default Property Allowables(IsHot As Boolean) As ClsAllow_CICIND10_Collection
+    Private Property Allowables(IsHot As Boolean) As ClsAllow_CICIND10_Collection
         Get
             Select Case IsHot
                 Case True
@@ -74,7 +74,7 @@ Public Class ClsStress_CICIND10
 
     Public ReadOnly Property Wind As ClsWind_CICIND10
         Get
-            Dim m_Codes As ClsStress_Codes = Codes()
+            Dim m_Codes As ClsCodes = Codes()
             If m_Codes IsNot Nothing Then
                 Return m_Codes.Wind_CICIND10
             End If

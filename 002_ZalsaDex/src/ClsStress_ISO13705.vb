@@ -14,7 +14,7 @@ Imports System.Windows.Media
     ''' Allowables(IsHot) selects the hot or cold collection. Assigning through it replaces the
     ''' whole collection for that state.
     ''' </summary>
-    Private Default Property Allowables(IsHot As Boolean) As ClsAllow_ISO13705_Collection
+    Private Property Allowables(IsHot As Boolean) As ClsAllow_ISO13705_Collection
         Get
             If IsHot Then Return AllowablesHot Else Return AllowablesCold
         End Get
@@ -32,6 +32,7 @@ Imports System.Windows.Media
         End Get
     End Property
     Private _Method As String
+    Private TT_Method As String
     Public ReadOnly Property MethodList As List(Of String)
         Get
             ' These strings are compared literally in the calculation and load-combination code,

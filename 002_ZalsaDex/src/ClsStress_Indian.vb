@@ -320,7 +320,7 @@ Imports PLUSManaged
                         End If
 
                         Dim A As Units.Area = M.Ax
-                        Dim Sect As Units.Section_modulus = M.S
+                        Dim Sect As Units.Volume = M.S
                         ' With Vertical in N and the area in m², Fa and Fb are in Pa. The table
                         ' divides them by 1000² to get MPa.
                         .Fa = -.Vertical / A.SquareMeters             'kN/ m²

@@ -11,6 +11,10 @@ Imports ZalsaDex.PublicUnits
 Public Class ClsStress_STS16
     Inherits StressBase
     Implements IStressStandard
+    Private TT_Space As String
+    Private TT As String
+    Private Property AllowablesHot As New ClsAllow_STS_Collection
+    Private Property AllowablesCold As New ClsAllow_STS_Collection
 
 #Region "  DISABLE CHECKS"
 

@@ -1,5 +1,7 @@
 <Serializable()> Public Class ClsStress_STS21
     Inherits ClsStress_STS16
+    Private _Title As String
+    Private _TitleUI As UIEntry
     Public Overrides Property Title() As String
         Get
             Return _Title

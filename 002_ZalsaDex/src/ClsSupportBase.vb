@@ -22,6 +22,8 @@ Imports System.Windows.Media.Imaging
 
 #Region "Variables"
 
+    Public Property LocalModel As Boolean
+
 #Region "Colors"
 
     Public ColorBolt As Media.Brush = Media.Brushes.LightCoral
@@ -549,13 +551,13 @@ Imports System.Windows.Media.Imaging
         End Get
     End Property
 
-    Private _FbShell As Units.Stress = Nothing
+    Protected _FbShell As Units.Stress = Nothing
     Protected ReadOnly Property FbShell() As Units.Stress
         Get
             Return If(_FbShell, CurrentStress.PlateWeakBendingAllow(FyShell, ASD, StressFactor, Html.SubscriptDouble("F", "b", "shell")).MoveTo(Me, NameOf(FbShell)))
         End Get
     End Property
-    Private _Fbw As Units.Stress = Nothing
+    Protected _Fbw As Units.Stress = Nothing
     Protected ReadOnly Property Fbw() As Units.Stress
         Get
             Return If(_Fbw, CurrentStress.PlateWeakBendingAllow(Fyh.PSI, ASD, StressFactor, Html.Subscript("F", "bw")).MoveTo(Me, NameOf(Fbw)))
@@ -823,6 +825,8 @@ Imports System.Windows.Media.Imaging
         End If
         Return New ClsOutput_Collection
     End Function
+
+    Protected MustOverride Function Calculation(ByRef _WorstCase As ClsWorstCase_Collection, ByRef _Result As String) As ClsOutput_Collection
 
     ''' <summary>
     ''' Reset at the start of each Analysis so maxima from an earlier run do not carry over.

@@ -22,6 +22,7 @@ Partial Public Class ClsSupportLugStandard
         End Get
     End Property
     Public Property DboltUI As UIEntry
+    Private _Dbolt As Double
 
 
     Public Property Nbolt As Integer
@@ -34,6 +35,7 @@ Partial Public Class ClsSupportLugStandard
         End Get
     End Property
     Public Property NboltUI As UIEntry
+    Private _Nbolt As Integer
 
 
     Public Property Wf As Double
@@ -46,6 +48,7 @@ Partial Public Class ClsSupportLugStandard
         End Get
     End Property
     Public Property WfUI As UIEntry
+    Private _Wf As Double
 
 
     Public Property Gap As Double
@@ -58,6 +61,7 @@ Partial Public Class ClsSupportLugStandard
         End Get
     End Property
     Public Property GapUI As UIEntry
+    Private _Gap As Double
 
     Public Property ED As Double
         Set(value As Double)
@@ -68,6 +72,7 @@ Partial Public Class ClsSupportLugStandard
             Return _ED
         End Get
     End Property
+    Private _ED As Double
     Public Property EdUI As UIEntry
 
 #End Region

@@ -110,7 +110,7 @@ Imports ZalsaDex.General
         IsPlat = New Units.Boolean(Me, "Is a Platform", "Damper also Used as Platform?", "Will a platform be supported on top of the Damper?  If yes,  then check this box.  The weight of the steel for the damper should include the weight of the platform.", NameOf(IsPlat))
 
         Header = "Tuned Liquid Damper"
-        ValidationClass.SetAll(Me)
+        ValidationClass.SetAll(Me, False)
         _Description = "TLD"
 
     End Sub
@@ -193,7 +193,7 @@ Imports ZalsaDex.General
                 ' Drawn as a cone with equal end diameters, the stack OD at the top elevation plus
                 ' twice the width. For example, OD 8 ft and width 1.5 ft gives 11 ft. Its base
                 ' sits at ElevBot shifted by Elev_Adj.
-                Ents = New devDept.Eyeshot.EntityList From {{Eyeshot_Methods.DrawCone(OD + 2 * Width.Feet, OD + 2 * Width.Feet, Width.Feet - 0.5, TopElev - ElevBot, 0, GlobalVars.RefElevs.Elev_Adj + ElevBot), "Dampers & Strakes"}}
+                Ents = New devDept.Eyeshot.EntityList From {{Eyeshot_Methods.DrawCone(OD + 2 * Width.Feet, OD + 2 * Width.Feet, Width.Feet - 0.5, TopElev - ElevBot, 0, GlobalVars.RefElevs.Elev_Adj + ElevBot, 0), "Dampers & Strakes"}}
                 Adjust?.TranslateOrigin(Ents)
 
 

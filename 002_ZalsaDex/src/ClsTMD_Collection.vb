@@ -86,10 +86,10 @@ Public Class ClsTMD_Collection
 
         Dim table As New Reports.Add.ClsTableData(filt, TOCLevel, Riser.RiserType + $"{StackComponent} [{LoadType}]", , , True, , IsTMD())
 
-        table.Cols.Add(Props(Of ClsTMD).DescriptionUI, "Total")
+        table.Cols.Add(Props.DescriptionUI, "Total")
 
-        table.Cols.Add(Props(Of ClsTMD).COGUI, wt_centroid)
-        table.Cols.Add(Props(Of ClsTMD).Weight, wt_tot)
+        table.Cols.Add(Props.COGUI, wt_centroid)
+        table.Cols.Add(Props.Weight, wt_tot)
 
         Return table.Output
 
@@ -97,14 +97,14 @@ Public Class ClsTMD_Collection
     Public Overrides Function InputEcho(ByVal TOCLevel As Integer) As ClsOutput_Collection
 
         Dim table As New Reports.Add.ClsTableData(Me.Where(Function(x) x.Included), TOCLevel, Riser.RiserType + Header, , , , True, IsTMD)
-        table.Cols.Add(New IEntry() {Props(Of ClsTMD).Mode,
-                       Props(Of ClsTMD).ElevUI,
-                       Props(Of ClsTMD).Pend_Length,
-                       Props(Of ClsTMD).Mass_OD,
-                       Props(Of ClsTMD).Mass_Ht,
-                       Props(Of ClsTMD).Wt_Tot,
-                       Props(Of ClsTMD).Wt_Mass,
-                       Props(Of ClsTMD).BtmdUI})
+        table.Cols.Add(New IEntry() {Props.Mode,
+                       Props.ElevUI,
+                       Props.Pend_Length,
+                       Props.Mass_OD,
+                       Props.Mass_Ht,
+                       Props.Wt_Tot,
+                       Props.Wt_Mass,
+                       Props.BtmdUI})
 
         Return table.Output
 

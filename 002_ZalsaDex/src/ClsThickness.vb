@@ -75,12 +75,12 @@ Imports ZalsaDex.Stack
         ' Each optional check is skipped while its delegate is unset. Both checks look up values
         ' at this row's elevation, the top of its range.
         If FindDiameter IsNot Nothing Then
-            Dim IDinches = FindDiameter.Invoke(Elevation).Inches.Value
+            Dim IDinches = FindDiameter.Invoke(Elevation, 0).Inches.Value
             ' Example: an ID of 24 in allows a thickness below 12 in.
             ValueMeets("Thickness", Thickness, "<", IDinches / 2, PublicUnits.Unit.Length.In_mm, Header, "Too large for Diameter", False, False, 0.001)
         End If
         If FindCorrosion IsNot Nothing Then
-            Dim CorrosInches = FindCorrosion.Invoke(Elevation).Inches.Value
+            Dim CorrosInches = FindCorrosion.Invoke(Elevation, 0).Inches.Value
             ValueMeets("Thickness", Thickness, ">", CorrosInches, PublicUnits.Unit.Length.In_mm, Header, "Below Corrosion Allowance", False, False, 0.001)
         End If
         ' This is raised because the getter may have replaced the first row's elevation with the

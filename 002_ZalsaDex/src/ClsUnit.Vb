@@ -52,7 +52,7 @@ Public Class ClsUnit
             If Not Commas Then FormatNumber = StripCommas(FormatNumber)
 
             If Name = "Temperature" Then
-                Dim TempVal = If(UnitSystemOutput = "NONE", Val, PublicUnits.Unit.Temperature.Conversion(ConvertToDouble(Val), "ENGLISH", UnitSystemOutput))
+                Dim TempVal = If(UnitSystemOutput = "NONE", Val, PublicUnits.Unit.Temperature.Conversion(Extensions.ConvertToDouble(Val), "ENGLISH", UnitSystemOutput))
                 OutStr = Format(TempVal, FormatNumber)
 
             Else
@@ -61,11 +61,11 @@ Public Class ClsUnit
                 Else
                     Select Case UnitSystemOutput       ' use Select for units conversion
                         Case "ENGLISH"
-                            OutStr = Format(ConvertToDouble(Val) + ElevAdj, FormatNumber)
+                            OutStr = Format(Extensions.ConvertToDouble(Val) + ElevAdj, FormatNumber)
                         Case "NONE"
                             OutStr = Format(Val, FormatNumber)
                         Case Else
-                            OutStr = Format((ConvertToDouble(Val) + ElevAdj) * Metric_Per_English, FormatNumber)
+                            OutStr = Format((Extensions.ConvertToDouble(Val) + ElevAdj) * Metric_Per_English, FormatNumber)
                     End Select
 
                 End If

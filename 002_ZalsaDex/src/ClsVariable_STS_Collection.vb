@@ -11,8 +11,7 @@
     Public Function TableCreate(Description As String, Vortex As ClsVortex_STS16) As ClsOutput_Collection
         Dim Table As New Reports.Add.ClsTableData(Me, 2, $"Variable Dia Summary {Description}",
                                                   $"ASME STS-1 Variable Diameter Summary {Description}",
-                                                  $"Evaluate all {Vortex.Z1Elev.Parameter} to {Vortex.Z2Elev.Parameter} ranges that are approx 1/3 of Stack Ht to find worst case",
-                                                  LandScape:=False, FilterVariables:=True, DeleteBlankCols:=True)
+                                                  $"Evaluate all {Vortex.Z1Elev.Parameter} to {Vortex.Z2Elev.Parameter} ranges that are approx 1/3 of Stack Ht to find worst case")
 
         ' Every column repeats the same filter so that row i of each column is the same entry;
         ' changing the filter in one column alone misaligns the rows.

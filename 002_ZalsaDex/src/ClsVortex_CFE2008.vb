@@ -221,7 +221,7 @@ Imports System.Windows.Media
             ' The loop runs over AntiNodes.Count but indexes CorrelationLengths, so
             ' CorrelationLengths needs at least as many entries.
             Dim CorrLength = CorrelationLengths(i)
-            Dim Avg_b As Parameter = CorrLength(False)
+            Dim Avg_b As Parameter = CorrLength.B(False)
             Dim Local_Vdp As Double = Wind.Calc_Vdp(H(), Nothing)
             ' The literal False is passed to the ByRef Abort, so any abort raised by Calc_S is
             ' discarded here.

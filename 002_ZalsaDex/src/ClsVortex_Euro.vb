@@ -139,7 +139,7 @@ Imports System.Windows.Media
                     ' repeats until two successive Yf differ by less than 0.01, for at most 20
                     ' passes.
                     Do
-                        Dim B As Parameter = Cor(True)
+                        Dim B As Parameter = Cor.B(True)
                         If Iterations.IsZero Then
                             Cor.CorrelationIterations.Items(i).Description = $"Assume {Yf(LjGuessIndex)}={Cor.Yf.ToString_None4} & Calc {Cor.Lj(False)} using {Ref.Tbl} E.4"
                         Else
@@ -202,7 +202,7 @@ Imports System.Windows.Media
             ' This returns Nothing when no nodes were found, which PhiDataTable checks before
             ' building its table.
             If _NodePhiDs Is Nothing AndAlso Nodes.Count > 0 Then
-                _NodePhiDs = New EuroPhiDataCollection(False, FEA.RisElems, Nodes, CorrelationLengths, DynMode)
+                _NodePhiDs = New EuroPhiDataCollection(False, FEA.RisElems, Nodes, CorrelationLengths, DynMode, False)
 
             End If
             Return _NodePhiDs
@@ -233,10 +233,10 @@ Imports System.Windows.Media
 
     Private Function PhiDataTable(Optional TOClevel As Integer = 0) As ClsOutput_Collection
 
-        Dim ElTop As New Parameter(Html.Subscript("El", "top"), $"Elevation at top of Element",, PublicUnits.Unit.Elevation.Flex3)
-        Dim ElBot As New Parameter(Html.Subscript("El", "bot"), $"Elevation at bottom of Element",, PublicUnits.Unit.Elevation.Flex3)
-        Dim Mode As New Parameter("φ", $"Average Mode shape for element",, PublicUnits.Unit.None.Places4)
-        Dim ds As New Parameter("ds", $"Length of Element: {ElTop}-{ElBot}",, PublicUnits.Unit.Length.Ft_m_3places)
+        Dim ElTop As New Parameter(Html.Subscript("El", "top"), $"Elevation at top of Element", 0, PublicUnits.Unit.Elevation.Flex3)
+        Dim ElBot As New Parameter(Html.Subscript("El", "bot"), $"Elevation at bottom of Element", 0, PublicUnits.Unit.Elevation.Flex3)
+        Dim Mode As New Parameter("φ", $"Average Mode shape for element", 0, PublicUnits.Unit.None.Places4)
+        Dim ds As New Parameter("ds", $"Length of Element: {ElTop}-{ElBot}", 0, PublicUnits.Unit.Length.Ft_m_3places)
         If NodePhiDs Is Nothing Then Return New ClsOutput_Collection
 
         Dim Phi1 As Parameter = NodePhiDs(0)
@@ -371,7 +371,7 @@ Imports System.Windows.Media
             Dim Output = New ClsOutput_Collection
             Dim CorLen As CorrelationLength = CorrelationLengths(i)
             Dim Zcr = CorLen.Zcr
-            Dim B = CorLen(False)
+            Dim B = CorLen.B(False)
             Dim Vm = Wind.Vm(Zcr)
             Dim Vs = Vc(i)
             Dim Clat01 = Clat0(i)
@@ -387,11 +387,11 @@ Imports System.Windows.Media
                                       Clat01.Value, PublicUnits.Unit.None.Places3, "NONE")
 
             ElseIf VsVmRat >= 1.25 Then
-                ClatSingle = New Parameter($"{Str}", $"Single Stack: Since {VsVmRat} ≥ 1.25: 0 [{Ref.Tbl} E.3]", 0,, "NONE")
+                ClatSingle = New Parameter($"{Str}", $"Single Stack: Since {VsVmRat} ≥ 1.25: 0 [{Ref.Tbl} E.3]", 0, PublicUnits.Unit.None.Places3, "NONE")
 
             Else
                 ClatSingle = New Parameter($"{Str}", $"Single Stack: 0.83 ≤ Ratio ≤ 1.25: (3-2.4•{VsVmRat})•{Clat01} [{Ref.Tbl} E.3]",
-                                      (3 - 2.4 * VsVmRat) * Clat01.Value,, "NONE")
+                                      (3 - 2.4 * VsVmRat) * Clat01.Value, PublicUnits.Unit.None.Places3, "NONE")
 
             End If
             ClatSingle.OutputPre.Add(VsVmRat)
@@ -504,7 +504,7 @@ Imports System.Windows.Media
             ' Eqn E.8 gives Kw = A/B, with A from the node collection and B from the antinode
             ' collection, capped at 0.6. Example: A = 4.5 and B = 6 give 0.75, so Kw = 0.6.
             Return New Parameter(Str, $"Effective Correlation length Factor: Min(0.6, {KwCalc}) [{Ref.Eqn} E.8]",
-                                 Math.Min(0.6, KwCalc),, "NONE") With {.OutputPre = Echo}
+                                 Math.Min(0.6, KwCalc), PublicUnits.Unit.None.Places3, "NONE") With {.OutputPre = Echo}
 
         End Get
     End Property
@@ -531,6 +531,13 @@ Imports System.Windows.Media
 
 
     Private Shadows _Elevations As List(Of Double)
+    Private Text_Simp As String
+    Private _Antinodes As List(Of Double)
+    Private _Nodes As List(Of Double)
+    Private m As Parameter
+    Private mtot As Parameter
+    Private Phi As Parameter
+    Private Eo As Parameter
     Private ReadOnly Property Elevations() As List(Of Double)
         Get
             If _Elevations Is Nothing Then _Elevations = (From RisElem As ClsRisElem In FEA.RisElems
@@ -616,7 +623,7 @@ Imports System.Windows.Media
                                   Custom_S, PublicUnits.Unit.None.Places3, "ENGLISH")
         Else
             AnsSt = New Parameter($"{Str}", $"Strouhal number for a single stack [{Ref.Tbl} E.1]",
-                                  0.18,, "ENGLISH")
+                                  0.18, PublicUnits.Unit.None.Places3, "ENGLISH")
         End If
         Return AnsSt
 
@@ -828,9 +835,9 @@ Imports System.Windows.Media
             StaticLoads.AddMembUni_lb_per_ft("Vortex Loads", FEA.Members(i).Num, Load.UniformForce * PublicUnits.Unit.UniformForce.Lb_ft.English_Per_Metric, "Vortex")
         Next
 
-        Dim ElTop As New Parameter(Html.Subscript("EL", "top"), "Top Elevation",, PublicUnits.Unit.Elevation.Flex3)
-        Dim ElBot As New Parameter(Html.Subscript("EL", "bot"), "Bottom Elevation",, PublicUnits.Unit.Elevation.Flex3)
-        Dim Ht As New Parameter("Ht", $"Height of Element: {ElTop}-{ElBot}",, PublicUnits.Unit.Length.Ft_m_3places)
+        Dim ElTop As New Parameter(Html.Subscript("EL", "top"), "Top Elevation", 0, PublicUnits.Unit.Elevation.Flex3)
+        Dim ElBot As New Parameter(Html.Subscript("EL", "bot"), "Bottom Elevation", 0, PublicUnits.Unit.Elevation.Flex3)
+        Dim Ht As New Parameter("Ht", $"Height of Element: {ElTop}-{ElBot}", 0, PublicUnits.Unit.Length.Ft_m_3places)
         Dim Phi1 As Parameter = NodePhiDs(0)
         Phi1.UnitType = PublicUnits.Unit.None.Places3
 
@@ -1033,11 +1040,11 @@ Imports System.Windows.Media
         ' Per the note to Eqn E.16, Ka is set equal to Ka,max.
         Dim Ka As New Parameter($"{Html.Subscript("K", "a")}",
                                 $"Conservatively assume equal to {Kamax(0)} [{Ref.Eqn} E.16 Note 4]",
-                                        Kamax(0),, "ENGLISH")
+                                        Kamax(0), PublicUnits.Unit.None.Places3, "ENGLISH")
 
         Dim itaL As New Parameter($"{Html.Subscript("a", "L")}",
                              $"Constant [{Ref.Tbl} E.6]",
-                                     0.4,, "ENGLISH")
+                                     0.4, PublicUnits.Unit.None.Places3, "ENGLISH")
 
         ' Eqn E.17 gives kp = √2·(1 + 1.2·atan(0.75·(Sc/(4πKa))^4)). Example: Sc = 2 and Ka = 1
         ' give (0.159)^4 = 6.4e-4, so kp ≈ 1.415.

@@ -15,6 +15,7 @@ Imports ZalsaDex.Reports.Add
     Public Property TitleUI As UIEntry = New UIEntry(Me, NameOf(Title), UITypes.Title, PublicUnits.Unit.String, Title, "ISO 13705 (API-560) 'Fired Heaters for General Refinery Service'", "TitleUI") With {.Description = Title}
 
     Private _Method As String
+    Private TT_Method As String
 
     Public Property Method As String
         Get
@@ -48,7 +49,7 @@ Imports ZalsaDex.Reports.Add
     Public Overrides Sub Validate()
         ClearErrorsAll()
         ' At least two modes are required; fewer records an error against NumOfModes_Vortex.
-        ValueMeets("NumOfModes_Vortex", NumOfModes_Vortex, ">=", 2)
+        ValueMeets("NumOfModes_Vortex", NumOfModes_Vortex, ">=", 2, PublicUnits.Unit.None.Places0, Header)
 
     End Sub
 
@@ -108,7 +109,7 @@ Imports ZalsaDex.Reports.Add
                 ' Bands in mph: below 15 passes; 15 up to 30 passes only with a listed device; 30
                 ' up to 60 fails; 60 and above passes.
                 If Vc < 15 Then
-                    DynMode.Result = PASS
+                    DynMode.Result = Results.Pass
                     DynMode.Comment = $"{Vc} < 15 mph [25 kph] :Acceptable, but recommend checking fatigue"
 
                     Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
@@ -116,22 +117,22 @@ Imports ZalsaDex.Reports.Add
                     ' Device names must match these strings exactly; any other text fails.
                     Select Case DampCriteria.Vortex_Device
                         Case "Tuned Mass Damper", "Tuned Liquid Damper", "Damping Pad", "Helical Strakes"
-                            DynMode.Result = PASS
+                            DynMode.Result = Results.Pass
                             DynMode.Comment = $"15 mph [25 kph] ≤ {Vc} < 30 mph [50 kph] :Acceptable if strakes or damper used"
                             Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
                             Ful.AddLine("Note that strakes are not effective when an interfering structure is nearby.", System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
                         Case Else
-                            DynMode.Result = FAIL
+                            DynMode.Result = Results.Fail
                             DynMode.Comment = $"15 mph [25 kph] ≤ {Vc} < 30 mph [50 kph] :Fail, need to use strakes or a damper"
                             Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Red, HorizontalAlignment.Center)
                     End Select
 
                 ElseIf Vc >= 30 And Vc < 60 Then
-                    DynMode.Result = FAIL
+                    DynMode.Result = Results.Fail
                     DynMode.Comment = $"30 mph [50 kph] ≤ {Vc} < 60 mph [100 kph] :Fail, Change design or add Damper"
                     Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Red, HorizontalAlignment.Center)
                 Else
-                    DynMode.Result = PASS
+                    DynMode.Result = Results.Pass
                     DynMode.Comment = $"{Vc} ≥ 60 mph [100 kph] :Pass"
                     Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
                 End If
@@ -148,7 +149,7 @@ Imports ZalsaDex.Reports.Add
 
                 ' Keep this order: mode output goes into Ful first, then DynMode gets this Bs
                 ' before Sc is requested.
-                Call DynMode.Calc_Me_Out(Out:=Ful, Scenario:="ENGLISH")
+                Call DynMode.Calc_Me_Out(Out:=Ful, Units:="ENGLISH")
                 DynMode.Bs = Bs
 
                 Dim Sc = DynMode.Calc_Sc
@@ -157,19 +158,19 @@ Imports ZalsaDex.Reports.Add
                 ' Bands: above 15 passes. From 5 to 15 inclusive, and below 5, the result passes
                 ' only with a listed device.
                 If Sc > 15 Then
-                    DynMode.Result = PASS
+                    DynMode.Result = Results.Pass
                     DynMode.Comment = $"{Sc} > 15 :Across-wind oscillations negligible"
 
                     Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
                 ElseIf Sc >= 5 And Sc <= 15 Then
                     Select Case DampCriteria.Vortex_Device
                         Case "Tuned Mass Damper", "Tuned Liquid Damper", "Damping Pad", "Helical Strakes"
-                            DynMode.Result = PASS
+                            DynMode.Result = Results.Pass
                             DynMode.Comment = $"5 ≤ {Sc} ≤ 15 :Pass, Since {DampCriteria.Vortex_Device} used"
                             Ful.AddBlank()
                             Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
                         Case Else
-                            DynMode.Result = FAIL
+                            DynMode.Result = Results.Fail
                             DynMode.Comment = $"5 ≤ {Sc} ≤ 15 :Fail, Add strakes or damper"
                             Ful.AddBlank()
                             Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Red, HorizontalAlignment.Center)
@@ -183,12 +184,12 @@ Imports ZalsaDex.Reports.Add
 
                     Select Case DampCriteria.Vortex_Device
                         Case "Tuned Mass Damper", "Tuned Liquid Damper", "Damping Pad", "Helical Strakes"
-                            DynMode.Result = PASS
+                            DynMode.Result = Results.Pass
                             DynMode.Comment = $"{Sc} < 5 :Pass, since {DampCriteria.Vortex_Device} being used"
                             Ful.AddBlank()
                             Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Green, HorizontalAlignment.Center)
                         Case Else
-                            DynMode.Result = FAIL
+                            DynMode.Result = Results.Fail
                             DynMode.Comment = $"{Sc} < 5 :Fail, Add strakes or damper"
                             Ful.AddBlank()
                             Ful.AddLine(DynMode.Comment, System.Windows.Media.Colors.Red, HorizontalAlignment.Center)
@@ -211,7 +212,7 @@ Imports ZalsaDex.Reports.Add
 
     Public Overrides Function StiffeningRingDynamic(ByVal _TOCLevel As Integer) As OutputResult
         Dim Ful As New ClsOutput_Collection
-        Dim PF As String = PASS
+        Dim PF As String = Results.Pass
 
         Dim Elev_T As New List(Of Object)
         Dim Elev_B As New List(Of Object)
@@ -310,9 +311,9 @@ Imports ZalsaDex.Reports.Add
                 Ful.AddLine("The stack does not have any stiffening rings, and so the Minimum stiffener section")
                 Ful.AddLine("modulus per Eqn H.28/H.29 can not be met.")
 
-                Ful.AddHdr(TOCLevel, $"{RiserName}Ovalling Ring Check", $"{RiserName}Check Stiffening Ring Adequacy for Ovalling Vibrations per ISO 13705 Para H.5.8", "", FAIL)
+                Ful.AddHdr(TOCLevel, $"{RiserName}Ovalling Ring Check", $"{RiserName}Check Stiffening Ring Adequacy for Ovalling Vibrations per ISO 13705 Para H.5.8", "", Results.Fail)
 
-                PF = FAIL
+                PF = Results.Fail
             Else
                 Ful.AddBlank()
 

@@ -29,6 +29,7 @@ Imports System.Windows.Media
 
     Property CodeName As String
     Private Property Lined As Boolean
+    Private Property Cy As Parameter
     Private Function Wind_Indian() As IStackWindIndian
         ' Any code other than "Code_Wind_Indian" falls through to the 2016 wind object, including
         ' non-Indian codes.
@@ -122,7 +123,7 @@ Imports System.Windows.Media
         If DynMode Is Nothing OrElse DynMode.Joints.Count = 0 Then
             DynMode = New ClsDynMode(FEA.RisElems.Count)
         ElseIf DynMode.NormalizedModeShapeList.Count = 0 Then
-            DynMode.NormalizedModeShapeList = List_Create(Of Double)(0.0, FEA.RisElems.Count)
+            DynMode.NormalizedModeShapeList = List_Create(0.0, FEA.RisElems.Count)
         End If
 
         VortexArrangement.Header.AddHdr(1, $"Vortex Shedding Analysis {DynMode.Description}",
@@ -346,8 +347,8 @@ Imports System.Windows.Media
     Public Overrides ReadOnly Property StaticLoadsPrimary As ClsLoadPrimary
         Get
             ' Loads are applied along the (0,0,1) direction vector with factor 1.
-            Return New ClsLoadPrimary(Load_Name:="Vortex Across", Description:="V", LoadCase:="Vortex",
-                                         Load_Vector:=FEA.Create_Load_Vector(StaticLoads, Direction_Vector(0, 0, 1), 1))
+            Return New ClsLoadPrimary("Vortex Across", "V", "Vortex",
+                                         FEA.Create_Load_Vector(StaticLoads, Direction_Vector(0, 0, 1), 1))
         End Get
     End Property
 #End Region

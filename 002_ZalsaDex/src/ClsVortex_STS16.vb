@@ -11,6 +11,7 @@ Imports ZalsaDex.Results
 Public Class ClsVortex_STS16
     Inherits VortexBase
     Implements IVortexStandard
+    Private TT_const, TT_AvgPhi, VzcrParam As String
 #Region " Properties "
 
     Public Overridable Property Title As String
@@ -140,7 +141,7 @@ Public Class ClsVortex_STS16
             End If
 
             If IsVariable() And Not Const_Dia AndAlso Riser IsNot Nothing Then
-                _Dm = New Parameter("D", "Average Diameter", RisElems.AvgODRange(ElevationTop.UnAdjusted.Feet, ElevationBottom.UnAdjusted.Feet), Unit.Length.Ft_m_3places)
+                _Dm = New Parameter("D", "Average Diameter", RisElems.AvgODRange(ElevationTop.UnAdjusted.Feet, ElevationBottom.UnAdjusted.Feet, "WindOD"), Unit.Length.Ft_m_3places)
             Else
                 _Dm = DmTopThird()
             End If
@@ -152,7 +153,7 @@ Public Class ClsVortex_STS16
     Protected Function DmTopThird() As Parameter
         ' Averages OD from the stack top down to 2/3 of its height, for example 150 ft down to
         ' 100 ft. If there is no riser or element list, the result is 0.
-        Return New Parameter("D", "Average OD Of top 1/3 Of Stack", If(Riser?.RisElems?.AvgODRange(StackHtGlobal, (2 * StackHtGlobal / 3)), 0.0),
+        Return New Parameter("D", "Average OD Of top 1/3 Of Stack", If(Riser?.RisElems?.AvgODRange(StackHtGlobal, (2 * StackHtGlobal / 3), "WindOD"), 0.0),
                    Unit.Length.Ft_m_3places)
     End Function
 
@@ -484,7 +485,7 @@ Public Class ClsVortex_STS16
     Public Overridable Property V As Units.Velocity
     Public ReadOnly Property I As Units.Dimensionless
 
-    Private _Vzm As Parameter
+    Protected _Vzm As Parameter
     Protected Overridable ReadOnly Property Vzm As Parameter
         Get
             ' Taken from the ASCE 7-05 wind object on first read and kept until Initialize.
@@ -493,7 +494,7 @@ Public Class ClsVortex_STS16
         End Get
     End Property
 
-    Private _Vzm_asd As Parameter
+    Protected _Vzm_asd As Parameter
     Protected Overridable ReadOnly Property Vzm_asd As Parameter
         Get
             If _Vzm_asd Is Nothing Then _Vzm_asd = New Parameter(Subscript("V", "zm_asd"), $"Mean Hourly Wind Speed for Service Loads: {Vzm}", Vzm.Value, Unit.Velocity.Mph_mPers)
@@ -1865,7 +1866,7 @@ Public Class ClsVortex_STS16
 
         ' The tip deflection limit uses the average OD of the top third, whatever range is
         ' being analysed.
-        Dim _Dm = DynMode.RisElems.AvgOD("Top Third")
+        Dim _Dm = DynMode.RisElems.AvgOD("Top Third", "WindOD")
         DynMode.Calc_Me_Out(output, UnitsGlobal, UseAvgPhi)
         DynMode.Calc_ReducedMass_Out(UseAvgPhi, output)
 

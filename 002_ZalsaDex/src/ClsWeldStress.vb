@@ -13,6 +13,7 @@ Imports ZalsaDex.Units
     Public Loads As New ClsPtLoad
     Public Nd As New Dimensionless(Me, Html.Subscript("N", "d"), "Safety Factor", Nothing, Sign.Signed, "Nd")
     Public eWeldUnits As Length = Nothing
+    Private Stressfx, Stressfy, Stressfz As Stress
     Private _StressTot As Stress
     Private _StressAllow As Stress
 

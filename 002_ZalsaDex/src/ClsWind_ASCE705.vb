@@ -320,7 +320,7 @@ Imports System.Windows
         End Get
     End Property
 
-    Public Sub New(_V As Double, _Exposure1 As String, _Category As String, _Disable_STS_Wind As Boolean)
+    Public Sub New(_V As Double, _Exposure1 As String, _Category As String, Optional _Disable_STS_Wind As Boolean = False)
         'ASCE 7-05 code
         Defaults()
         ' Defaults runs first so Exposures exists before the setters below use it. Each setter
@@ -603,9 +603,9 @@ Imports System.Windows
                 Dim S = Vortex.Spacing
                 If (S / D()) <= 3 Then
                     result = 1.2
-                    out.Add("S", "Spacing of group of stacks", Vortex.Spacing)
-                    out.Add("D", "Average OD over top 1/3 of stack", D())
-                    out.Add("S/D", "# of Diameters stacks are apart:  S / D", S / D(), , Unit.None.Places2)
+                    out.Add("S", "Spacing of group of stacks", Vortex.Spacing, Unit.Length.Ft_m_3places)
+                    out.Add("D", "Average OD over top 1/3 of stack", D().Value, Unit.Length.Ft_m_3places)
+                    out.Add("S/D", "# of Diameters stacks are apart:  S / D", S / D(), Unit.None.Places2)
                     out.AddLine("Per ASME STS-1-2016 Para 4.3.3.8 increase wind forces by 20%")
                 End If
             End If

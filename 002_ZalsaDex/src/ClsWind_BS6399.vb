@@ -3,6 +3,10 @@ Partial Public Class ClsWind_BS6399
     Inherits WindBase
     Implements IStackWindStandard
 
+    Private _Vb, _Ds, _Se, _s, _Ss, _Sp, _Kt, _Dist_To_Sea As Double
+    Private _Terrain As String
+    Private TT_Text As String
+
     Public Property Title As String
     Public Property TitleUI As UIEntry
     Public Property Vb As Double

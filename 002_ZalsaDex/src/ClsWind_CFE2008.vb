@@ -7,6 +7,8 @@
     Inherits WindBase
     Implements IStackWindStandard
 
+    Private TT_Ft, TT_Terrain, TT_Group, TT_hr As String
+
     Public Property Title As String
     Public Property TitleUI As UIEntry
     Public Property Vr As Units.Velocity        'The "Regional Velocity" of the site where the structure is being built.

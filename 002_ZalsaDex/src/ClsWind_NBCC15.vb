@@ -12,19 +12,19 @@ Public Class ClsWind_NBCC15
 
     Public Overrides Property Title As String
         Get
-            Return _Title
+            Return MyBase.Title
         End Get
         Set(value As String)
-            _Title = value
+            MyBase.Title = value
         End Set
     End Property
 
     Public Overrides Property TitleUI As UIEntry
         Get
-            Return _TitleUI
+            Return MyBase.TitleUI
         End Get
         Set(value As UIEntry)
-            _TitleUI = value
+            MyBase.TitleUI = value
         End Set
     End Property
 
@@ -264,7 +264,7 @@ Public Class ClsWind_NBCC15
             Else
                 flex_calc = False
             End If
-            Out.Add("Dynamic", "Is H/W>4 and no < 1 Hz?", ValretroFunctions.Boolean_To_String(flex_calc), , PublicUnits.Unit.String)
+            Out.Add("Dynamic", "Is H/W>4 and no < 1 Hz?", ValretroFunctions.Boolean_To_String(flex_calc), PublicUnits.Unit.String)
         Else
             'Par B
             If Para_NaturalFreq < 1 Or Para_Os / Para_Ws > 4 Or Para_Os > 60 Then
@@ -272,7 +272,7 @@ Public Class ClsWind_NBCC15
             Else
                 flex_calc = False
             End If
-            Out.Add("Dynamic", "Structure is dynamic if No < 1 Hz OR  H/w>4 OR H>60 m", ValretroFunctions.Boolean_To_String(flex_calc), , PublicUnits.Unit.String)
+            Out.Add("Dynamic", "Structure is dynamic if No < 1 Hz OR  H/w>4 OR H>60 m", ValretroFunctions.Boolean_To_String(flex_calc), PublicUnits.Unit.String)
         End If
 
 

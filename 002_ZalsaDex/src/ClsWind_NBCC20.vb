@@ -5,6 +5,8 @@
 <Serializable>
 Public Class ClsWind_NBCC20
     Inherits ZalsaDex.ClsWind_NBCC15
+    Private _Title As String
+    Private _TitleUI As UIEntry
 
 #Region "MAIN:"
 

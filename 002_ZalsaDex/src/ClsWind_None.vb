@@ -15,6 +15,7 @@ Imports System.ComponentModel
         End Get
     End Property
 
+    Private _Basis As ClsWindConversion
     Overrides ReadOnly Property Basis As ClsWindConversion
         Get
             Return _Basis

@@ -511,7 +511,7 @@ Imports ZalsaDex.Reports.Add
     Next
   End Sub
 
-  Public Function Create_Table(TOCLevel As Integer, TOCentry As String, Title1 As String, Title2 As String, Optional Show_LoadNum As Boolean = False) As ClsTableData
+  Public Function Create_Table(TOCLevel As Integer, Optional TOCentry As String = "", Optional Title1 As String = Nothing, Optional Title2 As String = "", Optional Show_LoadNum As Boolean = False) As ClsTableData
 
     Dim WorstCase_Summary As ClsWorstCase_Collection = Summarize_Worst_by_Desc()
     Dim desc As New List(Of String)

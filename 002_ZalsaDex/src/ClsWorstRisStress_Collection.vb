@@ -31,10 +31,10 @@
 
         Dim oTable As New Reports.Add.ClsTableData(Me, TOCLevel, String.Format("{0}Worst Stress Summary", RiserType),,
                                                    "Summary of the load and highest stress ratios for each stack element")
-        oTable.Cols.Add(New IEntry() {Props(Of ClsWorstRisStress)(Me).ElTop, Props(Of ClsWorstRisStress)(Me).ElBot, Props(Of ClsWorstRisStress)(Me).LoadNum})
+        oTable.Cols.Add(New IEntry() {Props.ElTop, Props.ElBot, Props.LoadNum})
         oTable.Cols.AddStrings(Me.Select(Function(x) x.LoadCase), "Load Case")
         oTable.Cols.AddStrings(Me.Select(Function(x) x.ControllingCase), "Controlling Case")
-        oTable.Cols.Add(New IEntry() {Props(Of ClsWorstRisStress)(Me).Ratio})
+        oTable.Cols.Add(New IEntry() {Props.Ratio})
         oTable.Cols.AddStrings(Me.Select(Function(x) x.Result), "Result", , System.Windows.HorizontalAlignment.Center)
 
         CheckOut.AddLists("Worst Stress UR", PlotLabels, URs)

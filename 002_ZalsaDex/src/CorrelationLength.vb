@@ -44,6 +44,9 @@ Partial Public Class CorrelationLength
         Solve()
     End Sub
 
+    Private _Lj As Parameter
+    Private _b As Parameter
+
     Public Property Lj_Top As Parameter
     Public Property Lj_Bot As Parameter
 

@@ -49,7 +49,7 @@ Public Class CustomErrorType
     ''' ValidationHeader, Edit and Source stay unset here. ValidateAll fills them when it collects
     ''' the error.
     ''' </summary>
-    Public Sub New(validationMessage As String, severity As Severity, collectionError As Boolean, Optional globalValidation As Boolean = True)
+    Public Sub New(validationMessage As String, severity As Severity, Optional collectionError As Boolean = False, Optional globalValidation As Boolean = True)
         Me.ValidationMessage = validationMessage
         Me.Severity = severity
         Me.CollectionError = collectionError

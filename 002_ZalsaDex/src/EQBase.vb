@@ -18,7 +18,7 @@ Partial Public MustInherit Class EQBase
             Return GlobalValretroStack.StackSys?.DampCriteria
         End Get
     End Property
-    Private TT_Fac As String = "Enter a factor to apply to loads specified for the consideration as seismic masses. Enter 0 to have the load not considered as a seismic mass. Enter 1 to have 100% of the load to be considered as a seismic mass. Enter between 0 and 1 to have some fractional amount of the load considered as a seismic mass."
+    Protected TT_Fac As String = "Enter a factor to apply to loads specified for the consideration as seismic masses. Enter 0 to have the load not considered as a seismic mass. Enter 1 to have 100% of the load to be considered as a seismic mass. Enter between 0 and 1 to have some fractional amount of the load considered as a seismic mass."
     Private TT_Fac_Live As String = "Generally live load would not be included in seismic analysis, it is not required by IBC. " & TT_Fac
     Private TT_Fac_Oper As String = "Generally operating load would not be included in seismic analysis, except that IBC does recommend liquid loads be considered. " & TT_Fac
     ''' <summary>

@@ -10,6 +10,7 @@ Imports MathNet.Numerics
 Public Class EQ_NBCC15
     Inherits EQ_NBCC10
     Implements ISeismicStandard
+    Protected TaOverride As Double
 
     Public Overrides Property Title() As String
     Public Overrides Property TitleUI() As UIEntry

@@ -304,7 +304,7 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
         Dim HLine1 = String.Format("{0}{1}", "Seismic Loads per NBCC ", HFac)
         Dim HLine2 = String.Format("{0}{1}", "National Building Code of Canada (NBCC) ", HFac & " Seismic Analysis")
         Dim HLine3 = If(Check, "All seismic loads are based upon the lowest period calculated for Mode 1.", "")
-        x.AddHdr(, HLine1, HLine2, HLine3, "NEUTRAL", System.Windows.HorizontalAlignment.Center, , , General.HTMLFontStyle.Bold)
+        x.AddHdr(0, HLine1, HLine2, HLine3, "NEUTRAL", System.Windows.HorizontalAlignment.Center, , , General.HTMLFontStyle.Bold)
         x.AddBlank()
 
         x.Add(InputEcho)

@@ -111,6 +111,7 @@ Imports devDept.Geometry
         Next
     End Sub
     Private Property Eyeshot3D As UCEyeshot3D
+    Private Property Riser As ClsRiser
     Public Function AppendStrings(strings As List(Of String)) As String
         ' Blank names are skipped. If none remain, the result is an empty string rather than "()".
         Dim nonEmptyComponents = strings.Where(Function(str) Not String.IsNullOrWhiteSpace(str))

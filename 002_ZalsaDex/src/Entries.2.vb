@@ -11,6 +11,16 @@ Public Class Entries : Inherits List(Of IEntry)
     Public Overloads Sub Add(entryList As IEnumerable(Of IEntry))
         AddRange(entryList)
     End Sub
+    Public Overloads Sub Add(ParamArray entries As IEntry())
+        AddRange(entries)
+    End Sub
+    Public Overloads Sub Add(Of T1 As IEntry, T2 As IEntry)(entry1 As T1, entry2 As T2)
+        MyBase.Add(entry1)
+        MyBase.Add(entry2)
+    End Sub
+    Public Overloads Sub AddRange(ParamArray entries As IEntry())
+        MyBase.AddRange(entries)
+    End Sub
     Public Overloads Sub Add(entryName As String, entryValue As Double)
         MyBase.Add(New Parameter(entryName, entryValue))
     End Sub

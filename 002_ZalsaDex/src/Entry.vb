@@ -334,7 +334,7 @@ Public MustInherit Class Entry(Of T)
             End Try
         End Get
     End Property
-    Public ReadOnly Property HasErrorType(severity As Severity) As Boolean
+    Public ReadOnly Property HasErrorType(severity As Severity) As Boolean Implements IEntry.HasErrorType
         Get
             Return PropertyCustomErrors.Any(Function(issue As CustomErrorType) issue.Severity = severity)
         End Get

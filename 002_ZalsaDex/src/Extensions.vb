@@ -724,6 +724,10 @@ Public Module Extensions
         Return commonUnits.Select(Function(unit) unit.Value).Min
     End Function
 
+    Function Min(ParamArray values As Double()) As Double
+        Return values.Min
+    End Function
+
     ''' <summary>
     ''' Values within the 0.0001 default tolerance of IsZero are dropped. If nothing is left, Min
     ''' throws InvalidOperationException.
@@ -1521,7 +1525,7 @@ Public Module Extensions
     ''' </summary>
     <Extension()>
     Public Function IsOfType(obj As Object, ParamArray types As Type()) As Boolean
-        For Each [type] In types
+        For Each [type] As Type In types
             If [type].IsInstanceOfType(obj) Then
                 Return True
             End If
@@ -1802,6 +1806,12 @@ Public Module Extensions
 
     <Extension()>
     Public Function [With](Of T)(item As T) As T
+        Return item
+    End Function
+
+    <Extension()>
+    Public Function [With](Of T)(item As T, action As Action(Of T)) As T
+        action(item)
         Return item
     End Function
 
@@ -2494,7 +2504,7 @@ X As Double, Y As Double, Z As Double) As List(Of Point3D)
     ''' </summary>
     <Extension>
     Public Function Rotate(ByRef value As Point3D, AngleDeg As Double, CenterPoint As Point3D, RotationAxis As Vector3D) As Point3D
-        Rotate(value, CenterPoint:=CenterPoint, RotationAxis:=RotationAxis, AngleDeg:=AngleDeg)
+        Rotate(value, CenterPoint, RotationAxis, AngleDeg)
         Return value
     End Function
     <Extension>
@@ -2502,7 +2512,7 @@ X As Double, Y As Double, Z As Double) As List(Of Point3D)
         For Count = 0 To Points.Count - 1
             ' Points.Item is a property passed ByRef, so VB copies the rotated point back into the
             ' list after each call.
-            Rotate(Points.Item(Count), CenterPoint:=CenterPoint, RotationAxis:=RotationAxis, AngleDeg:=AngleDeg)
+            Rotate(Points.Item(Count), CenterPoint, RotationAxis, AngleDeg)
         Next
     End Sub
 

@@ -674,7 +674,7 @@ Public Module Eyeshot_Methods
     ''' <param name="imageSize">The size of the image to print.</param>
     ''' <param name="scaledSize">The calculated size of the scaled image.</param>
     ''' <param name="Scale_Height">Flag that the Height is the limiting factor in fitting the image into the print area.</param>
-    Public Sub ScaleImageSizeToPrintRect(ByVal printRect As RectangleF, ByVal imageSize As System.Windows.Size, ByRef scaledSize As System.Windows.Size, Optional Scale_Height As Boolean = True)
+    Public Sub ScaleImageSizeToPrintRect(ByVal printRect As System.Drawing.RectangleF, ByVal imageSize As System.Windows.Size, ByRef scaledSize As System.Windows.Size, Optional Scale_Height As Boolean = True)
 
         ' Initial the scale factor based on the height or the width
         Dim scaleFactor As Double

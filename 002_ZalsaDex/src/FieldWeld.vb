@@ -118,7 +118,7 @@ End Class
 <Serializable()>
 Public Class ClsFieldWeld_Collection
     Inherits WPFNotificationsCollectionBaseRiser(Of ClsFieldWeld)
-    Implements IUserInputs, IElevationEntities, IInputEcho
+    Implements IUserInputs, IElevationEntities, IInputEcho, ValretroFileIO.IFileIO
 
     Public Sub New()
         LayerElevations = "Elevations Field Welds"

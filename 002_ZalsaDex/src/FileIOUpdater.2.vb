@@ -225,7 +225,7 @@ Partial Public Class FileIOUpdater
 
         ReplaceKeyContains("R0_Nozzle_Num", "R0_Nozzle_Count")
         ' A file whose DocumentVersion is exactly 5715 keeps its NOM_DIA values.
-        If DocumentVersion <> "5715" Then NewValueFromOldValue("^R0_Piping_(.*)_NOM_DIA$", AddressOf GetDiaDual)
+        If DocumentVersion <> "5715" Then NewValueFromOldValue("^R0_Piping_(.*)_NOM_DIA$", Function(oldValue) ClsPipeData.GetDiaDual(oldValue))
 
         ReplaceKeys("^R0_Nozzle_(.*)__NozzleLoads(.*)$", "R0_Nozzle_$1_NozzleLoads$2", True)
         ReplaceKeys("^R0_Nozzle_(.*)_NozzleLoads_Num$", "R0_Nozzle_$1_NozzleLoads_Count", True)

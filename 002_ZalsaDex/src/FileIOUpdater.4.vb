@@ -31,13 +31,13 @@ Partial Public Class FileIOUpdater
         ValretroFileIO.FileIODictionary("DAMP_CRITERIA.STS_SUPPORT") = Support
 
         'Performing custom FileIO conversion
-        Dim NumSupports As Integer = GetValue("^R0_Support_Num$", 0)
+        Dim NumSupports As Integer = GetValue("R0_Support_Num", 0)
         For i As Integer = 0 To NumSupports - 1
-            Dim fx As Double = GetValue(String.Format("^R0_Support_{0}_Fx$", i), 0.0)
-            Dim fy As Double = GetValue(String.Format("^R0_Support_{0}_Fy$", i), 0.0)
-            Dim fz As Double = GetValue(String.Format("^R0_Support_{0}_Fz$", i), 0.0)
-            Dim mx As Double = GetValue(String.Format("^R0_Support_{0}_Mx$", i), 0.0)
-            Dim mz As Double = GetValue(String.Format("^R0_Support_{0}_Mz$", i), 0.0)
+            Dim fx As Double = GetValue(String.Format("R0_Support_{0}_Fx", i), 0.0)
+            Dim fy As Double = GetValue(String.Format("R0_Support_{0}_Fy", i), 0.0)
+            Dim fz As Double = GetValue(String.Format("R0_Support_{0}_Fz", i), 0.0)
+            Dim mx As Double = GetValue(String.Format("R0_Support_{0}_Mx", i), 0.0)
+            Dim mz As Double = GetValue(String.Format("R0_Support_{0}_Mz", i), 0.0)
             ' Each flag must be exactly 1 or 0. For example, Fx=1, Fy=0, Fz=1, Mx=0, Mz=0 gives
             ' Guide. Any other mix, including all zeros when the keys are missing, gives Custom.
             If fx = 1 And fy = 1 And fz = 1 And mx = 1 And mz = 1 Then
@@ -67,7 +67,7 @@ Partial Public Class FileIOUpdater
         ' A whole-number Double formats as "0", "1" and so on, so these keys line up with the
         ' integer-indexed ones.
         For i As Double = 0 To NumStructs - 1
-            Dim BoltMatl As String = GetValue(String.Format("^R0_STRUCFLG_{0}_BOLTMATL$", i), "Gr8 US")
+            Dim BoltMatl As String = GetValue(String.Format("R0_STRUCFLG_{0}_BOLTMATL", i), "Gr8 US")
             Dim BoltMatlOptions As List(Of String) = MaterialPropertiesMaster.List_BoltMatl()
             ' The quote characters are stripped only for the comparison. The lookup spec written
             ' back keeps the quoted entry from the original list.
@@ -79,14 +79,14 @@ Partial Public Class FileIOUpdater
             Else 'Custom version
                 ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_Override", i)) = "True"
                 ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_OverrideMatlSpec", i)) = BoltMatl
-                ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_ModulusOfElasticity", i)) = GetValue(String.Format("^R0_STRUCFLG_{0}_EB$", i), "29400000")
-                ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_UltimateStress", i)) = GetValue(String.Format("^R0_STRUCFLG_{0}_FU$", i), "58000")
+                ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_ModulusOfElasticity", i)) = GetValue(String.Format("R0_STRUCFLG_{0}_EB", i), "29400000")
+                ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_UltimateStress", i)) = GetValue(String.Format("R0_STRUCFLG_{0}_FU", i), "58000")
                 ' The custom yield is always 36000, because no old key is read for it.
                 ValretroFileIO.FileIODictionary(String.Format("R0_STRUCFLG_{0}_MATL_BOLT_YieldStress", i)) = "36000"
             End If
-            Dim E As String = GetValue(String.Format("^R0_STRUCFLG_{0}_EF$", i), "29300000")
-            Dim Fy As String = GetValue(String.Format("^R0_STRUCFLG_{0}_FYS$", i), "36000")
-            Dim Matl As String = GetValue(String.Format("^R0_STRUCFLG_{0}_MATL$", i), "A-36")
+            Dim E As String = GetValue(String.Format("R0_STRUCFLG_{0}_EF", i), "29300000")
+            Dim Fy As String = GetValue(String.Format("R0_STRUCFLG_{0}_FYS", i), "36000")
+            Dim Matl As String = GetValue(String.Format("R0_STRUCFLG_{0}_MATL", i), "A-36")
             Dim temp As Integer = 350 'since this function must be run before the material temperature change
             Dim matProps As MaterialPropertiesStruc = MaterialPropertiesMaster.GetMaterial(Matl)
             Dim propsAtTemp As MaterialPropertyRow = matProps.PropertiesAtTemperature(temp)
@@ -127,10 +127,10 @@ Partial Public Class FileIOUpdater
     Private Shared Sub StackFileIO5533()
         'Updating Nozzle DiaThk Lookup for Braches on Heads
         ValretroFileIO.FileIODictionary("R0_BoltDesignBasis") = "Brownell & Young"
-        Dim NumNozz As Integer = GetValue("^R0_Nozzle_Num$", 0)
+        Dim NumNozz As Integer = GetValue("R0_Nozzle_Num", 0)
         For i As Integer = 0 To NumNozz - 1
-            Dim OutDia As Double = GetValue(String.Format("^R0_Nozzle_{0}_OD$", i), 0.0)
-            Dim Thk As Double = GetValue(String.Format("^R0_Nozzle_{0}_Thk$", i), 0.0)
+            Dim OutDia As Double = GetValue(String.Format("R0_Nozzle_{0}_OD", i), 0.0)
+            Dim Thk As Double = GetValue(String.Format("R0_Nozzle_{0}_Thk", i), 0.0)
             Dim DualDia As String = ClsPipeData.GetNomDiaDual(OutDia)
             Dim Schedule As String = ClsPipeData.GetSchedule(DualDia, Thk)
             ' The raw OD and thickness are written only when the nominal lookup reports a custom

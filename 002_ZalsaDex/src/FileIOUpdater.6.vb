@@ -14,7 +14,7 @@ Partial Public Class FileIOUpdater
         ReplaceKeys("^LugMaterial.Matl$", "Material.OverrideMatlSpec", True)
         ValretroFileIO.FileIODictionary("Material.Override") = False.ToString
 
-        Dim MatlSpec As String = GetValue(Of String)("Material.LookupMatlSpec", "A-36")
+        Dim MatlSpec As String = GetValue("Material.LookupMatlSpec", "A-36")
         ' The properties are taken at temperature 0 to match the Temperature written below. With
         ' no stored spec, A-36 is used.
         Dim MatProp As MaterialPropertyRow = MaterialPropertiesMaster.GetMaterial(MatlSpec).PropertiesAtTemperature(0)
@@ -92,7 +92,7 @@ Partial Public Class FileIOUpdater
             ' The root keeps its trailing dot, so "Config_X.LugCheekPlates.Dc" gives "Config_X.",
             ' and the old flag is read from "Config_X.IsCheek", which defaults to true.
             Dim CheekRoot As String = Text.RegularExpressions.Regex.Replace(keyValuePair.Key, "^(.+)LugCheekPlates\.Dc$", "$1")
-            Dim Temp_IsCheek As Boolean = GetValue(Of Boolean)($"{CheekRoot}IsCheek", True)
+            Dim Temp_IsCheek As Boolean = GetValue($"{CheekRoot}IsCheek", True)
 
             CheekRoot += "LugCheekPlates."
             Dim Dc As Double = GetValue($"{CheekRoot}Dc", 0.0)
@@ -191,7 +191,7 @@ Partial Public Class FileIOUpdater
         ' The keys are copied to a list because the loop removes entries from the dictionary.
         Dim OverhangsIsStd As List(Of String) = FileIODictionary.Keys.Where(Function(x) x.Contains("Overhangs.IsStd")).ToList
 
-        For Each f In OverhangsIsStd
+        For Each f As String In OverhangsIsStd
 
             Dim OverhangConfig As String = f.Replace("Overhangs.IsStd", "Overhangs.Configuration")
             Dim OverhangCount As String = f.Replace("Overhangs.IsStd", "Overhangs.Count")

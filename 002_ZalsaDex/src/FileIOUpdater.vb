@@ -101,8 +101,8 @@ Partial Public Class FileIOUpdater
     Private Shared Function FindKeyValue(ByVal oldKey As String, ByVal defaultValue As String) As String
         ' Returns defaultValue when no key matches. When the key exists, the stored value is
         ' returned unchanged and the caller converts it.
-        Dim oldValue As String = If(FileIODictionary.Any(Function(kvp) kvp.Key = oldKey),
-                                  FileIODictionary.First(Function(kvp) kvp.Key = oldKey).Value, defaultValue)
+        Dim oldValue As String = If(FileIODictionary.Any(Function(kvp) Regex.IsMatch(kvp.Key, oldKey)),
+                                  FileIODictionary.First(Function(kvp) Regex.IsMatch(kvp.Key, oldKey)).Value, defaultValue)
         Return oldValue
     End Function
     ''' <summary>
@@ -118,7 +118,7 @@ Partial Public Class FileIOUpdater
         Dim newKeyValueList As New Dictionary(Of String, String)
         ' Matches are gathered first and written after the loop, so the dictionary is not changed
         ' while it is being enumerated.
-        For Each keyedvalue In FileIODictionary.Where(Function(kvp) kvp.Key = oldKey)
+        For Each keyedvalue In FileIODictionary.Where(Function(kvp) Regex.IsMatch(kvp.Key, oldKey))
             oldkeylist.Add(keyedvalue.Key)
             ' The new key comes from a regex replacement, so replaceKey can use group references
             ' such as $1 to carry numbers from the old key.
@@ -165,7 +165,7 @@ Partial Public Class FileIOUpdater
         Next
     End Sub
     Private Shared Sub ChangeYesNoToTrueFalse(ByVal oldKey As String)
-        Dim matchedKVP = (From kvp In FileIODictionary Where kvp.Key = oldKey)
+        Dim matchedKVP = (From kvp In FileIODictionary Where Regex.IsMatch(kvp.Key, oldKey))
         Dim writelist As New Dictionary(Of String, String)
         For Each Item In matchedKVP
             ' Comparison ignores case. Anything other than yes or true becomes "False", including
@@ -185,7 +185,7 @@ Partial Public Class FileIOUpdater
     End Sub
     Private Shared Sub ConvertFeetToInch(ByVal oldKey As String)
         Dim reachwritelist As New Dictionary(Of String, String)
-        For Each Reachkey In FileIODictionary.Where(Function(kvp) kvp.Key = oldKey)
+        For Each Reachkey In FileIODictionary.Where(Function(kvp) Regex.IsMatch(kvp.Key, oldKey))
             ' Val reads the leading number and gives 0 when there is none. For example, "2.5"
             ' becomes "30" and "10 ft" becomes "120". Each call multiplies again, so running it
             ' twice on the same value gives feet times 144.
@@ -204,7 +204,7 @@ Partial Public Class FileIOUpdater
     ''' <remarks>can make only one new key.  Will not over write and will not set a new key iterator.  Regex.replace can handle keys with iterators.  Thus, the new key can not have an iterator and can only define one new key from all the oldkeys</remarks>
     Private Shared Sub NewKeyFromOldKeys(oldKey As String, replaceKey As String, ByVal value As String)
         Dim NewKeyValue As New Dictionary(Of String, String)
-        For Each keyedvalue In FileIODictionary.Where(Function(kvp) kvp.Key = oldKey)
+        For Each keyedvalue In FileIODictionary.Where(Function(kvp) Regex.IsMatch(kvp.Key, oldKey))
             Dim newKey As String = Regex.Replace(keyedvalue.Key, oldKey, replaceKey)
             ' An existing new key is never overwritten. When several old keys map to the same new
             ' key, the last one read sets the value.
@@ -225,7 +225,7 @@ Partial Public Class FileIOUpdater
     ''' <remarks>can make only one new key.  Will not over write and will not set a new key iterator.  Regex.replace can handle keys with iterators.  Thus, the new key can not have an iterator and can only define one new key from all the oldkeys</remarks>
     Private Shared Sub NewKeyFromOldKeys(oldKey As String, replaceKey As String, ByVal newValue As NewValueDelegate)
         Dim NewKeyValue As New Dictionary(Of String, String)
-        For Each keyedvalue In FileIODictionary.Where(Function(kvp) kvp.Key = oldKey)
+        For Each keyedvalue In FileIODictionary.Where(Function(kvp) Regex.IsMatch(kvp.Key, oldKey))
             Dim newKey As String = Regex.Replace(keyedvalue.Key, oldKey, replaceKey)
             If Not FileIODictionary.ContainsKey(newKey) Then
                 NewKeyValue(newKey) = newValue.Invoke(keyedvalue.Value) 'overwrite every time once is not defined or might have that would have created a circular condition.  only valid for one new value defined.  Old value is the base string value that might be converted
@@ -241,7 +241,7 @@ Partial Public Class FileIOUpdater
     ''' <param name="oldKey">key prefix for search when not defined</param>
     Private Shared Sub NewValueFromOldValue(oldKey As String, ByVal newValue As NewValueDelegate)
         ' ToList takes a copy so values can be rewritten while looping.
-        Dim FoundKVP = (From kvp In FileIODictionary Where kvp.Key = oldKey).ToList
+        Dim FoundKVP = (From kvp In FileIODictionary Where Regex.IsMatch(kvp.Key, oldKey)).ToList
         For Each keyedvalue In FoundKVP
             FileIODictionary(keyedvalue.Key) = newValue.Invoke(keyedvalue.Value)
         Next
@@ -254,7 +254,7 @@ Partial Public Class FileIOUpdater
     ''' </summary>
     Private Shared Sub ReduceKeyByOne(ByVal oldKey As String, ByVal placeToChange As String, ByVal replacePrefix As String, ByVal replacePostfix As String)
         Dim writelist As New Dictionary(Of String, String)
-        For Each matchedKVP In FileIODictionary.Where(Function(kvp) kvp.Key = oldKey)
+        For Each matchedKVP In FileIODictionary.Where(Function(kvp) Regex.IsMatch(kvp.Key, oldKey))
             Dim originalnumber As String = Regex.Replace(matchedKVP.Key, oldKey, placeToChange)
             ' Val("3") - 1 gives 2. A number of 0 produces -1, and a non-numeric part is read as 0
             ' and also gives -1.

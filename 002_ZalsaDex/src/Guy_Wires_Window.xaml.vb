@@ -29,9 +29,9 @@ Public Class WPFGuyWires
         'Help
         Me.Help.Add({FormSettings.Help(0, HorizontalAlignment.Center),
                      Blank,
-                     ZalsaDex.Help(FormSettings.DMSets, 0, HorizontalAlignment.Center),
+                     HelpBuilders.Help(FormSettings.DMSets, 0, HorizontalAlignment.Center),
                      Blank,
-                     ZalsaDex.Help(tmp2, 0, HorizontalAlignment.Center)
+                     HelpBuilders.Help(tmp2, 0, HorizontalAlignment.Center)
                                       })
 
 
@@ -64,7 +64,7 @@ Public Class WPFGuyWires
 
     Private Sub HelpButton_Click(sender As Object, e As RoutedEventArgs) Handles HelpButton.Click
 
-        ViewHelp("Help", Me.Help)
+        WPFOutput.ViewHelp("Help", Me.Help)
 
     End Sub
 

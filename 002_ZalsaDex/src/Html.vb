@@ -5,6 +5,7 @@ Public Module Html
             Return Dash.Repeat(count)
         End Get
     End Property
+    <Runtime.CompilerServices.Extension()>
     Function Subscript(subText As String) As String
         Return $"<sub>{subText}</sub>"
     End Function
@@ -19,6 +20,7 @@ Public Module Html
     Function SubscriptDouble(text As String, firstSub As String, secondSub As String) As String
         Return Subscript(text, Subscript(firstSub, secondSub))
     End Function
+    <Runtime.CompilerServices.Extension()>
     Function Superscript(superText As String) As String
         Return $"<sup>{superText}</sup>"
     End Function
@@ -139,7 +141,7 @@ Public Module Html
     ''' </summary>
     Function TDs(list As IEnumerable(Of String), Optional inlineStyle As String = "") As String
         Dim td As New System.Text.StringBuilder
-        For Each str In list
+        For Each str As String In list
             td.Append($"<td{inlineStyle}>{HTMLClean(str)}</td>")
         Next
         Return td.ToString

@@ -78,4 +78,5 @@ Public Interface IEntry
     ''' </summary>
     Function Output(Optional Units_Override As String = Nothing, Optional AddBlankLine As Boolean = True) As ClsOutput_Collection
     Sub UpdateAll(sourceEntry As IEntry)
+    ReadOnly Property HasErrorType(severity As Severity) As Boolean
 End Interface

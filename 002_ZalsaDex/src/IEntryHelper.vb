@@ -58,8 +58,8 @@ Public Module IEntryHelper
                 IEntry.RaisePropertyChanged()
             End If
         Next
-        source.RaisePropertyChanged(NameOf(IUserInputs.SaveEnabled))
-        source.RaisePropertyChanged(NameOf(IUserInputs.SaveToolTips))
+        source.RaisePropertyChanged(NameOf(ISaveButton.SaveEnabled))
+        source.RaisePropertyChanged(NameOf(WPFNotificationsBase.SaveToolTips))
     End Sub
 
 End Module

@@ -10,5 +10,7 @@ End Interface
 Public Interface IGridImageSelectionItems(Of T)
     Sub SaveSelectGrid()
     Sub ResetSelectGrid()
+    ReadOnly Property SelectGrid As ImageSelectionGrid
+    Property Notes As String
 
 End Interface

@@ -219,7 +219,7 @@ Public Class MaterialPropertiesMaster
                     Dim MillTolerance = row("MillTolerance")
                     ' Text (an empty cell read from the file) and zero both become 1.0, meaning no
                     ' tolerance. A value such as 0.875 is kept.
-                    .MillTolerance = If(MillTolerance.GetType Is GetType(String), 1.0, If(MillTolerance.iszero, 1.0, MillTolerance))
+                    .MillTolerance = If(MillTolerance.GetType Is GetType(String), 1.0, If(CDbl(MillTolerance).IsZero, 1.0, MillTolerance))
                     .ProductForm = If(row("ProductForm") IsNot Nothing AndAlso Not IsDBNull(row("ProductForm")), row("ProductForm"), "All")
                     .HighestTemperature = row("HighestTemperature")
                     .Notes = row("Notes")

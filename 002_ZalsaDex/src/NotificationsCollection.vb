@@ -172,8 +172,8 @@ Public Class ClsRisMatl_Collection : Inherits WPFNotificationsCollectionBaseRise
         ' table.
         Dim UseEuroReduction = Item(0)?.UseEuroReduction
         Dim FypParameter = If(StackSys.Codes.Stress_Euro.UseYieldReduction,
-                            Item(0)?.Euro.FyReduction(0), Item(0)?.Euro.FypReduction(0))
-        Dim EpParameter = Item(0)?.Euro.EReduction(0)
+                            Item(0)?.Euro.FyReduction(0, Item(0)?.MaterialSpecificationLookup), Item(0)?.Euro.FypReduction(0, Item(0)?.MaterialSpecificationLookup))
+        Dim EpParameter = Item(0)?.Euro.EReduction(0, Item(0)?.MaterialSpecificationLookup)
 
         ' Each material gives two rows: the hot row first, then the cold row with blank elevation
         ' and material. Every data list must get both rows, or the columns fall out of step.
@@ -358,12 +358,12 @@ Public Class ClsShapeFactors : Inherits WPFNotificationsBase : Implements IUserI
         Get
             Dim Out = New ClsOutput_Collection
             Out.AddLineMulti("The shape factors is an aerodynamic drag factor that is used to determine the area on which the wind acts.  For example, a typical stack riser shape factor might be in the range of 0.7 since a cylinder has a favorable aerodynamic shape while a flat plate might have a shape factor of about 2.  This form is used to determine whether the user is going to use the recommended default values or if custom values are going to be used.  The shape factors can have a major impact on the loads calculated for the stack, and so the values should not be changed unless the designer understands the consequences.  If you wish to override shape factors on Piping then that is handled on the piping entry screen.   If strakes are entered then the shape factor will automatically be used for the strakes portion.  For example, if you have strakes from 100 ft to 67 ft then the shape factor would be automatically be taken as the default value of 1.4, even if you specified a different shape factor manually on this screen.  Below 67 ft any shape factor entered on this screen would be applied.  For more information on shape factors for strakes, please refer to this article:")
-            Out.AddURL(, "https://support.example/a/solutions/articles/43000117472", "How does ValretroStack handle Helical Strakes")
+            Out.AddURL("", "https://support.example/a/solutions/articles/43000117472", "How does ValretroStack handle Helical Strakes")
             Out.AddBlank()
             Out.AddLine("Ladder and Platform Shape Factor", Colors.Blue)
             Out.AddBlank()
             Out.AddLineMulti("More details on the basis for the wind areas used by default by ValretroStack can be found in this article:")
-            Out.AddURL(, "https://support.example/a/solutions/articles/43000117592", "How does ValretroStack handle Ladders and Platforms")
+            Out.AddURL("", "https://support.example/a/solutions/articles/43000117592", "How does ValretroStack handle Ladders and Platforms")
             Out.AddBlank()
             Out.AddLine("Riser Manual Entry", Colors.Blue)
             Out.AddLineMulti(HelpRiserManual)

@@ -273,6 +273,20 @@ Public Class Parameter
     End Sub
 
 
+    Public Sub New(ByVal _Parameter As String, ByVal _Description As String, ByVal _Value As Double)
+        Value = _Value
+        Me.Parameter = _Parameter
+        Me.Description = _Description
+        UnitType = Unit.None.Places2
+    End Sub
+
+    Public Sub New(ByVal _Value As Double, ByVal _Parameter As String, ByVal _Description As String)
+        Value = _Value
+        Me.Parameter = _Parameter
+        Me.Description = _Description
+        UnitType = Unit.None.Places2
+    End Sub
+
     Public Sub New(ByVal _Parameter As String, ByVal _Description As String)
         Value = 0
         Me.Parameter = _Parameter

@@ -97,5 +97,8 @@ Imports System.Windows
     Public Shared Operator +(r1 As RefEntry, r2 As RefEntry) As String
         Return r1.ToString + r2.ToString
     End Operator
+    Public Shared Operator &(s1 As String, r1 As RefEntry) As String
+        Return s1 & r1.ToString
+    End Operator
     Public Delegate Function CurrentDelegate() As String
 End Class

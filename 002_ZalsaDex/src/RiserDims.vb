@@ -15,9 +15,9 @@ Public Module RiserDims
 
 #Region " Properties "
 
-        Public Delegate Function FindThicknessDelegate(ByVal Elev As Double, ByVal IsCorroded As Boolean, Optional ByVal DefaultValueInches As Double = 0) As Units.Length
-        Public Delegate Function FindDiameterDelegate(ByVal Elev As Double, Optional ByVal DefaultValueFeet As Double = 0) As Units.Length
-        Public Delegate Function FindCorrosionDelegate(ByVal Elev As Double, Optional ByVal DefaultValueInches As Double = 0) As Units.Length
+        Public Delegate Function FindThicknessDelegate(ByVal Elev As Double, ByVal IsCorroded As Boolean, ByVal DefaultValueInches As Double) As Units.Length
+        Public Delegate Function FindDiameterDelegate(ByVal Elev As Double, ByVal DefaultValueFeet As Double) As Units.Length
+        Public Delegate Function FindCorrosionDelegate(ByVal Elev As Double, ByVal DefaultValueInches As Double) As Units.Length
         Private _BottomElevation As Double
         Private _coneNumElemsManual As Integer
         Private _GlobalDiaType As String = "OD"

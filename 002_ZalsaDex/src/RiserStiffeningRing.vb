@@ -34,11 +34,11 @@ Imports ZalsaDex.Units
 
 #Region "Public Functions"
     Public Sub New()
-        DescriptionUI = New UIString(Me, NameOf(Description), NameOf(Description), "", NameOf(DescriptionUI)) With {.Description = "Stiffening Ring Description", .Justify = UIString.Justification.Right}
+        DescriptionUI = New UIString(Me, NameOf(Description), NameOf(Description), "", NameOf(DescriptionUI)) With {.Description = "Stiffening Ring Description", .Justify = HorizontalAlignment.Right}
         Defaults()
     End Sub
     Public Sub New(_Elevation As Double, _Ring_Type As String, _Stress_Code As String, _Stiffening_Ring As Stiffener, _Stack_Above_Stiff As Double, _Stack_Below_Stiff As Double, _Stack_OD As Double, _Stack_Thk As Double, _InsideOfTheStack As Boolean?, Optional _Stiff_Ring_ID As String = "")
-        DescriptionUI = New UIString(Me, NameOf(Description), NameOf(Description), "", NameOf(DescriptionUI)) With {.Description = "Stiffening Ring Description", .Justify = UIString.Justification.Right}
+        DescriptionUI = New UIString(Me, NameOf(Description), NameOf(Description), "", NameOf(DescriptionUI)) With {.Description = "Stiffening Ring Description", .Justify = HorizontalAlignment.Right}
         Elevation = _Elevation
         Ring_Type = _Ring_Type
         Stress_Code = _Stress_Code
@@ -243,7 +243,7 @@ Imports ZalsaDex.Units
                 Dim _OD As Length = FindOD(Elevation)
                 Dim _Thk As Length = FindThk(Elevation, False)
                 ' An inside ring is revolved from the shell's inner face.
-                If InsideOfTheStack Then _OD.Feet -= 2 * _Thk.Feet
+                If InsideOfTheStack Then _OD.Feet.Value -= 2 * _Thk.Feet
                 ' -1 mirrors the radial offsets so an inside ring projects toward the axis.
                 Dim Radius_Adjust = CInt(If(InsideOfTheStack, -1, 1))
                 Dim RingRadius As Double = _OD.Feet / 2

@@ -4,17 +4,17 @@ Imports System.IO
 ''' The user's settings: values by category and key, kept in Settings.xml in the user's
 ''' application data folder. The programs call LoadXML at start and SaveXML at exit.
 ''' </summary>
-Public Module Settings
+Public NotInheritable Class Settings
 
-    Private Store As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
+    Private Shared Store As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
 
-    Public Property FilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Valretro", "Settings.xml")
+    Public Shared Property FilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Valretro", "Settings.xml")
 
-    Public Sub LoadXML()
+    Public Shared Sub LoadXML()
         Store = ReadXML(FilePath)
     End Sub
 
-    Public Sub SaveXML()
+    Public Shared Sub SaveXML()
         Directory.CreateDirectory(Path.GetDirectoryName(FilePath))
         WriteXML(FilePath, Store)
     End Sub
@@ -22,7 +22,7 @@ Public Module Settings
     ''' <summary>
     ''' The stored value, or defaultValue when the key has none.
     ''' </summary>
-    Public Property Value(category As String, key As String, Optional defaultValue As String = "") As String
+    Public Shared Property Value(category As String, key As String, Optional defaultValue As String = "") As String
         Get
             Dim values As Dictionary(Of String, String) = Nothing
             Dim result As String = Nothing
@@ -37,7 +37,7 @@ Public Module Settings
     ''' <summary>
     ''' All keys and values of a category. Setting it replaces the whole category.
     ''' </summary>
-    Public Property Collection(category As String) As Dictionary(Of String, String)
+    Public Shared Property Collection(category As String) As Dictionary(Of String, String)
         Get
             If Not Store.ContainsKey(category) Then Store(category) = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             Return Store(category)
@@ -50,7 +50,7 @@ Public Module Settings
     ''' <summary>
     ''' Reads &lt;Settings&gt;&lt;Category Name=".."&gt;&lt;Setting Key=".." Value=".."/&gt;; a missing file gives no values.
     ''' </summary>
-    Friend Function ReadXML(fileName As String) As Dictionary(Of String, Dictionary(Of String, String))
+    Friend Shared Function ReadXML(fileName As String) As Dictionary(Of String, Dictionary(Of String, String))
         Dim result As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
         If Not File.Exists(fileName) Then Return result
         For Each categoryElement In XDocument.Load(fileName).Root.Elements("Category")
@@ -63,7 +63,7 @@ Public Module Settings
         Return result
     End Function
 
-    Private Sub WriteXML(fileName As String, values As Dictionary(Of String, Dictionary(Of String, String)))
+    Private Shared Sub WriteXML(fileName As String, values As Dictionary(Of String, Dictionary(Of String, String)))
         Dim root As New XElement("Settings",
             From category In values
             Select New XElement("Category", New XAttribute("Name", category.Key),
@@ -72,7 +72,7 @@ Public Module Settings
         root.Save(fileName)
     End Sub
 
-End Module
+End Class
 
 ''' <summary>
 ''' One stored setting with its default.
@@ -98,6 +98,15 @@ Public Class Setting
         End Set
     End Property
 
+    ''' <summary>
+    ''' True when the store holds a value for this key.
+    ''' </summary>
+    Public ReadOnly Property Exists As Boolean
+        Get
+            Return Settings.Value(Category, Key, Nothing) IsNot Nothing
+        End Get
+    End Property
+
     Public Shared Widening Operator CType(setting As Setting) As String
         Return setting.Value
     End Operator
@@ -112,21 +121,21 @@ End Class
 ''' Switches read at start from FeatureFlags.xml in the program folder, in the layout of
 ''' Settings.xml (sections as categories).
 ''' </summary>
-Public Module FeatureFlags
+Public NotInheritable Class FeatureFlags
 
-    Private Flags As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
+    Private Shared Flags As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
 
-    Public Property FilePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FeatureFlags.xml")
+    Public Shared Property FilePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FeatureFlags.xml")
 
-    Public Sub LoadXML()
+    Public Shared Sub LoadXML()
         Flags = Settings.ReadXML(FilePath)
     End Sub
 
-    Public Function Value(section As String, key As String, defaultValue As String) As String
+    Public Shared Function Value(section As String, key As String, defaultValue As String) As String
         Dim values As Dictionary(Of String, String) = Nothing
         Dim result As String = Nothing
         If Flags.TryGetValue(section, values) AndAlso values.TryGetValue(key, result) Then Return result
         Return defaultValue
     End Function
 
-End Module
+End Class

@@ -42,3 +42,10 @@ End Interface
 Public MustInherit Class PipeItemConfig
     Inherits WPFNotificationsBase
 End Class
+
+''' <summary>
+''' Member end that the cone check reads its forces at: the end joint (2), as the breach check does.
+''' </summary>
+Public Enum enumMemberType
+    Cone = 2
+End Enum

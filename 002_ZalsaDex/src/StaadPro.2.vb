@@ -163,7 +163,7 @@ Public Class StaadPro
             FYStr.Add("FYLD " & Unit.Stress.Psi_MPa.SendStrToForm(Memb.Fy.PSI.Value) & " MEMB ")
         Next
         Output.AddLine("*")
-        Dim StaadMembCons As List(Of Object) = StaadPro_Consolidate(Members, FYStr)
+        Dim StaadMembCons As List(Of Object) = StaadPro_Consolidate(Members, FYStr, Nothing, 1, False)
         For i As Integer = 0 To StaadMembCons.Count - 1
             Output.AddLine(StaadMembCons.Item(i))
         Next

@@ -90,6 +90,14 @@ Public MustInherit Class StackAttachBase
             _COG = value
         End Set
     End Property
+    Public Overridable Property COG As Double
+        Get
+            Return Elevation
+        End Get
+        Set(value As Double)
+            Elevation = value
+        End Set
+    End Property
     Public Property COGUI As UIEntry = New UIEntry(Me, "COG", PublicConst.UITypes.DoubleU, PublicUnits.Unit.Length.Ft_m_3places, "COG", "") With {
         .Description = "Elevation of Center of Gravity"
     }

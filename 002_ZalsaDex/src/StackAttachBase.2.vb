@@ -17,7 +17,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     End Sub
 
     Public Overrides Function Edit() As Boolean
-        Return WPFUserInputDG.Edit(Of IUserInputs)(Me, Me.Header, EditWindowWidth, EditWindowHeight, True, False, Nothing)
+        Return WPFUserInputDG.Edit(Me, Me.Header, EditWindowWidth, EditWindowHeight, True, False, Nothing)
     End Function
 
     Protected Property FileIOKey As String = ""
@@ -285,17 +285,16 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     End Function
 
     ''' <summary>
-    ''' This shadows the base member, and each read rebuilds the set from the items. AddUnique
-    ''' merges entities shared between items.
+    ''' Each read rebuilds the set from the items. AddUnique merges entities shared between items.
     ''' </summary>
-    Public Shadows ReadOnly Property Entities As ElevationEntities Implements IElevationEntities.Entities
+    Public ReadOnly Property ElevationEntities As ElevationEntities Implements IElevationEntities.Entities
         Get
             If Me.HasItems() Then
-                Entities = New ElevationEntities
+                ElevationEntities = New ElevationEntities
                 For Each item As T In Me
-                    Entities.AddUnique(item.ElevationEntities)
+                    ElevationEntities.AddUnique(item.ElevationEntities)
                 Next
-                Return Entities
+                Return ElevationEntities
             Else
                 Return New ElevationEntities
             End If

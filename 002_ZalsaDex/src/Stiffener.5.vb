@@ -29,7 +29,7 @@ Partial Public Class Stiffener
         CountryUI = New UIDropDown(Me, "Country", "Country", "Select the country on which the structural shapes will be selected. The application has many of he major countries structural shape databases built in.", "CountryUI") With {.Description = "Country for Structural Shapes"}
         CountryUI.SetEnable = Function(x As Stiffener) True
         CountryUI.SetVisibility = Function(x As Stiffener) x.StiffType = "Structural Shape"
-        CountryUI.BindItemSource = NameOf(StructuralSections.CountryList)
+        CountryUI.BindItemSource = NameOf(CountryList)
 
         ShapeUI = New UIDropDown(Me, "Shape", "Shape", "Select the structural shape from the dropdown list.", "ShapeUI") With {.Description = "Structural Shape"}
         ShapeUI.SetEnable = Function(x As Stiffener) Not x.StiffenerApplication.In({"LugAttachment"})

@@ -182,7 +182,7 @@ Partial Public Class Stiffener
         If IsFlat() Then Exit Sub
         ' Copies the computed public properties onto this object. It skips the selection and
         ' flat-bar inputs so the computed shape cannot overwrite what the user chose.
-        GetFilteredProperties(ShapeProps, {"Riser", "RiserHt", "Country", "Shape", "Size", "Config", "FlatThk", "FlatDepth", "FlatQty", "FlatSpacing"}, Nothing, Nothing, BindingFlags.Instance Or BindingFlags.Public, True).Update(ShapeProps, Me)
+        Extensions.GetFilteredProperties(ShapeProps, {"Riser", "RiserHt", "Country", "Shape", "Size", "Config", "FlatThk", "FlatDepth", "FlatQty", "FlatSpacing"}, Nothing, Nothing, BindingFlags.Instance Or BindingFlags.Public, True).Update(ShapeProps, Me)
 
     End Sub
 

@@ -188,7 +188,7 @@ Partial Public Class Stiffener
             '                                  Stiffening Rings
             '#######################################################################################
 
-            Eyeshot_Methods.BuildLayers(vpd, "Stack Shell", "Stiffeners", "Dimensions")
+            Eyeshot_Methods.BuildLayers(vpd, {"Stack Shell", "Stiffeners", "Dimensions"})
             Dim Length As Double = Rect_Collection.Max_X_Dim
             ' The shell lines extend 2 units past the stiffener's top and bottom.
             Dim ex As Integer = 2
@@ -220,7 +220,7 @@ Partial Public Class Stiffener
             '#######################################################################################
             '                                  Vertical Stiffener
             '#######################################################################################
-            Eyeshot_Methods.BuildLayers(vpd, "Stack Shell", "Stiffeners", "Dimensions")
+            Eyeshot_Methods.BuildLayers(vpd, {"Stack Shell", "Stiffeners", "Dimensions"})
 
 
             Dim Dim_Radius As Double = If(Me.IsInside, Me.StackOD / 2 - Me.StackThk, Me.StackOD / 2)
@@ -246,7 +246,7 @@ Partial Public Class Stiffener
             '#######################################################################################
             '                                  Lugs
             '#######################################################################################
-            Eyeshot_Methods.BuildLayers(vpd, "Stiffeners", "Dimensions")
+            Eyeshot_Methods.BuildLayers(vpd, {"Stiffeners", "Dimensions"})
             Me.Entities2D_Stiffener(vpd, Rect_Collection, 0, 0)
 
         End Select

@@ -60,7 +60,7 @@ Public Class StiffenerCustomCol
         ' Nothing is drawn when the viewport has no layers. The "Default" layer is built before
         ' any entity is added to it.
         If vpd.Layers.HasItems = False Then Exit Sub
-        BuildLayers(vpd, "Default")
+        BuildLayers(vpd, {"Default"})
         Try
             For Each Item As StiffenerCustom In Me
                 vpd.Entities.Add(Item.Entity2D, "Default")
@@ -185,7 +185,7 @@ Public Class StiffenerCustomCol
             Call LineIO($"{Prefix}Custom_Rectangle_Count", Count_Local, 0)
             If Count > 0 Then
                 For i = 0 To Count - 1
-                    FileIORectangle(Prefix, i, Me(i))
+                    FileIORectangle(Prefix, i, Item(i))
                 Next
             End If
         Else

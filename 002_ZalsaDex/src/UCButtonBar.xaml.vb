@@ -9,11 +9,11 @@ Partial Public Class UCButtonBar
         ParentWindow = Window.GetWindow(Me)
         ' Help shows only when UserInput is set and its first item has content; the click handler
         ' depends on this.
-        HelpButton.Visibility = (Not UserInput Is Nothing AndAlso UserInput.Item(0, HorizontalAlignment.Center).HasItems()).ToVisibility()
+        HelpButton.Visibility = (Not UserInput Is Nothing AndAlso UserInput.Help(0, HorizontalAlignment.Center).HasItems()).ToVisibility()
     End Sub
 
     Private Sub HelpButton_Click(sender As Object, e As RoutedEventArgs) Handles HelpButton.Click
-        WPFOutput.ViewHelp("Help", UserInput.Item(0, HorizontalAlignment.Center))
+        WPFOutput.ViewHelp("Help", UserInput.Help(0, HorizontalAlignment.Center))
     End Sub
 
     Private Sub SaveButton_Click(sender As Object, e As RoutedEventArgs) Handles SaveButton.Click

@@ -137,7 +137,7 @@ Public Class UCEyeshot3D
 #Region "Eyeshot Print Methods"
 
     Public Sub PrintWindow()
-        OpenFrameworkElement(Window.GetWindow(Me))
+        PrintPreview.OpenFrameworkElement(Window.GetWindow(Me))
     End Sub
 
     Public Sub PrintForm(_Title As String)
@@ -149,10 +149,10 @@ Public Class UCEyeshot3D
 
     Public Function Print3PanelEyeshotForm() As FixedDocument
 
-        Dim canvas1 As FixedPage = GetFixedPage()
+        Dim canvas1 As FixedPage = PrintPreview.GetFixedPage()
 
-        Dim PageWidth = SelectedPaperSize.PrintableSize.Width
-        Dim PageHeight = SelectedPaperSize.PrintableSize.Height
+        Dim PageWidth = PrintPreview.SelectedPaperSize.PrintableSize.Width
+        Dim PageHeight = PrintPreview.SelectedPaperSize.PrintableSize.Height
 
         Dim EyeShotWidth As Double = PageWidth
         ' Without a title, three boxes plus two 20-unit gaps fill the page height minus 10.
@@ -163,10 +163,10 @@ Public Class UCEyeshot3D
         Dim y As Double = PaperSize.TopMargin
 
         If Not IsBlank(Title) Then
-            Dim TitleText = GetTextBlock(Title, x, y, PageWidth, 20, HorizontalAlignment.Center, Brushes.Blue, FontWeights.Normal, Nothing, Nothing)
+            Dim TitleText = PrintPreview.GetTextBlock(Title, x, y, PageWidth, 20, HorizontalAlignment.Center, Brushes.Blue, FontWeights.Normal, Nothing, Nothing)
             canvas1.Children.Add(TitleText)
 
-            Dim Measure As Windows.Size = MeasureUI(TitleText)
+            Dim Measure As Windows.Size = PrintPreview.MeasureUI(TitleText)
             y += Measure.Height + 10 'space below
             ' With a title, its height plus 10, three boxes and two 20 gaps add up exactly to the
             ' page height.
@@ -188,11 +188,11 @@ Public Class UCEyeshot3D
         VPDesign.Viewports(0) = ViewportDisplayMode
         VPDesign.Refresh()
 
-        Return BuildFixedDocument({canvas1})
+        Return PrintPreview.BuildFixedDocument({canvas1})
     End Function
 
     Public Sub PrintLayers(fixedPage As FixedPage, ByRef x As Double, ByRef y As Double)
-        Dim ColumnWidth As Double = SelectedPaperSize.PrintableSize.Width / 3
+        Dim ColumnWidth As Double = PrintPreview.SelectedPaperSize.PrintableSize.Width / 3
         Dim ColumnNo As Integer = 0
 
         Dim CountLayers As Integer = 0
@@ -201,13 +201,13 @@ Public Class UCEyeshot3D
         For Each Layer As Layer In VPDesign.Layers.Where(Function(x1) Not x1.Name.ToLower.Contains("arrow") AndAlso Not x1.Name.ToLower.Contains("dimension"))
             Select Case ColumnNo
                 Case 0
-                    AddText(fixedPage, Layer.Name, x, y, ColumnWidth, 16, HorizontalAlignment.Center, Layer.Color.ToBrush, Nothing, Nothing, Nothing, False, False)
+                    PaperSettings.AddText(fixedPage, Layer.Name, x, y, ColumnWidth, 16, HorizontalAlignment.Center, Layer.Color.ToBrush, Nothing, Nothing, Nothing, False, False)
                     ColumnNo = 1
                 Case 1
-                    AddText(fixedPage, Layer.Name, x + ColumnWidth, y, ColumnWidth, 16, HorizontalAlignment.Center, Layer.Color.ToBrush, Nothing, Nothing, Nothing, False, False)
+                    PaperSettings.AddText(fixedPage, Layer.Name, x + ColumnWidth, y, ColumnWidth, 16, HorizontalAlignment.Center, Layer.Color.ToBrush, Nothing, Nothing, Nothing, False, False)
                     ColumnNo = 2
                 Case 2
-                    AddText(fixedPage, Layer.Name, x + ColumnWidth * 2, y, ColumnWidth, 16, HorizontalAlignment.Center, Layer.Color.ToBrush, Nothing, Nothing, Nothing, False, True)
+                    PaperSettings.AddText(fixedPage, Layer.Name, x + ColumnWidth * 2, y, ColumnWidth, 16, HorizontalAlignment.Center, Layer.Color.ToBrush, Nothing, Nothing, Nothing, False, True)
                     ColumnNo = 0
                     ' y moves down only after the third column, so a partial last row leaves y on
                     ' that row.
@@ -275,14 +275,14 @@ Public Class UCEyeshot3D
 
     Public Function PrintCurrentGraphic() As FixedDocument
 
-        Dim canvas1 As System.Windows.Documents.FixedPage = GetFixedPage()
+        Dim canvas1 As System.Windows.Documents.FixedPage = PrintPreview.GetFixedPage()
 
-        Dim PageWidth = SelectedPaperSize.PrintableSize.Width
-        Dim PageHeight = SelectedPaperSize.PrintableSize.Height
+        Dim PageWidth = PrintPreview.SelectedPaperSize.PrintableSize.Width
+        Dim PageHeight = PrintPreview.SelectedPaperSize.PrintableSize.Height
 
         ' Fills the whole printable area with a dimetric view and no caption.
         AddEyeShotBox(canvas1, VPDesign, PageWidth, PageHeight, PaperSize.LeftMargin, PaperSize.TopMargin, Nothing, viewType.Dimetric, False)
-        Return BuildFixedDocument({canvas1})
+        Return PrintPreview.BuildFixedDocument({canvas1})
 
     End Function
 

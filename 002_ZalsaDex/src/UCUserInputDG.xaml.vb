@@ -228,7 +228,7 @@ Public Class UCUserInputDG
 
     End Sub
     Private Sub HelpButton_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
-        ViewHelp("Help", Me.Help)
+        WPFOutput.ViewHelp("Help", Me.Help)
     End Sub
     Private Sub CancelButton_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         Me.Cancel()

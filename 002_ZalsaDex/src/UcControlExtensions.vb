@@ -12,7 +12,7 @@ Public Class SelectionBase(Of T As IGridImageSelectionItem)
     Inherits ObservableCollection(Of T)
     Implements IGridImageSelectionItems(Of T)
 
-    Public Property Notes As String
+    Public Property Notes As String Implements IGridImageSelectionItems(Of T).Notes
 
     Public Property ButtonHeaderText As String
     Public Property CurrentItem As T
@@ -22,7 +22,7 @@ Public Class SelectionBase(Of T As IGridImageSelectionItem)
     ''' </summary>
     <NonSerialized()>
     Private _SelectGrid As ImageSelectionGrid
-    Public ReadOnly Property SelectGrid As ImageSelectionGrid
+    Public ReadOnly Property SelectGrid As ImageSelectionGrid Implements IGridImageSelectionItems(Of T).SelectGrid
         Get
             If _SelectGrid Is Nothing Then
                 _SelectGrid = New ImageSelectionGrid With {.ItemsSource = Me, .SelectedItem = CurrentItem}

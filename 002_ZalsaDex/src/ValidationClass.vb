@@ -59,7 +59,7 @@ Public Class ValidationClass
     Public Shared Property ValidatingMaster() As Boolean = False
 
     'Validates all (using IValidation.Validate) on each source just like ValidateAll, adding errors to AllErrors
-    Public Shared Sub ValidateMaster(sources As IEnumerable(Of IValidation))
+    Public Shared Sub ValidateMaster(ParamArray sources As IValidation())
         ValidatingMaster = True
         AllErrors.Clear()
         MasterList.Clear()

@@ -1274,7 +1274,7 @@ Public Module ValretroFunctions
 	''' 0 or 1 items are always ordered.
 	''' </summary>
 	Public Function IsOrderedAscending(Of T)(list As IList(Of T), Optional comparer As IComparer(Of T) = Nothing) As Boolean
-		If comparer Is Nothing Then comparer = Comparer(Of T).Default
+		If comparer Is Nothing Then comparer = System.Collections.Generic.Comparer(Of T).Default
 		If list.Count <= 1 Then Return True
 		For I As Integer = 1 To list.Count - 1
 			If comparer.Compare(list(I - 1), list(I)) > 0 Then Return False
@@ -1282,7 +1282,7 @@ Public Module ValretroFunctions
 		Return True
 	End Function
 	Public Function IsOrderedDescending(Of T)(list As IList(Of T), Optional comparer As IComparer(Of T) = Nothing) As Boolean
-		If comparer Is Nothing Then comparer = Comparer(Of T).Default
+		If comparer Is Nothing Then comparer = System.Collections.Generic.Comparer(Of T).Default
 		If list.Count <= 1 Then Return True
 		For I As Integer = 1 To list.Count - 1
 			If comparer.Compare(list(I - 1), list(I)) < 0 Then Return False
@@ -1912,7 +1912,7 @@ Public Module ValretroFunctions
 	Public Function CheckValidValues(value As IEnumerable(Of Double)) As Boolean
 		'since sometimes comparing double.nan gives false in .net
 		Dim isInvalid As Boolean = False
-		For Each val In value
+		For Each val As Double In value
 			If val.IsNotFinite Then isInvalid = True
 		Next
 

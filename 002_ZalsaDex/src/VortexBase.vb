@@ -111,7 +111,7 @@ Public MustInherit Class VortexBase
 
 #Region "Stack Arrangements For Vortex Calc"
 
-    Private _Arrangement As String
+    Protected _Arrangement As String
 
     Protected Overridable ReadOnly Property ArrangementToolTip As String
         Get
@@ -177,7 +177,7 @@ Public MustInherit Class VortexBase
 #End Region
 
 #Region "Spacing Between Stacks in Group"
-    Private _Spacing As Double
+    Protected _Spacing As Double
     Private _SpacingToolTip As String
     Private _SpacingDesc As String
 
@@ -211,7 +211,7 @@ Public MustInherit Class VortexBase
 #End Region
 
 #Region "Custom Strouhal Number"
-    Private _Custom_S As Double
+    Protected _Custom_S As Double
 
     Public Property Custom_S As Double
         Get
@@ -266,7 +266,7 @@ Public MustInherit Class VortexBase
 
 #End Region
 
-    Private _NumOfModes_Vortex As Integer
+    Protected _NumOfModes_Vortex As Integer
 
     Public Property NumOfModes_Vortex As Integer Implements IVortexStandardBase.NumOfModes_Vortex
 

@@ -16,7 +16,7 @@ Public Class WPFDampingMenu
         _UserInputDgDampFreq = BuildDG(dampCriteria.DampFreqCol, GridDampFreq, False, True)
         UserInputDgDampFreq.ButtonsShowMin()
 
-        Me.Help.Add({dampCriteria.Help(0, Windows.HorizontalAlignment.Center), PublicConst.Blank, dampCriteria.DampFreqCol.Help(0, Windows.HorizontalAlignment.Center)})
+        Me.Help.Add({dampCriteria.Help(0, Windows.HorizontalAlignment.Center), PublicConst.Blank, HelpBuilders.Help(dampCriteria.DampFreqCol, 0, Windows.HorizontalAlignment.Center)})
 
         Call SaveButtonHelper.SaveButtonBinding(Me.SaveButton, {dampCriteria, dampCriteria.DampFreqCol})
 

@@ -63,11 +63,11 @@ Public Class WPFDesignCodes
         Return New WPFDesignCodes(InputClass).Saved
     End Function
     Private Sub UpdateTabColor(sender As Object, e As EventArgs)
-        TabColor(StressTab, Codes.CurrentStress, False)
-        TabColor(WindTab, Codes.CurrentWind, False)
-        TabColor(VortexTab, Codes.CurrentVortex, False)
-        TabColor(FatigueTab, Codes.CurrentFatigue, False)
-        TabColor(SeismicTab, Codes.CurrentSeismic, False)
+        StressTab.TabColor(Codes.CurrentStress, False)
+        WindTab.TabColor(Codes.CurrentWind, False)
+        VortexTab.TabColor(Codes.CurrentVortex, False)
+        FatigueTab.TabColor(Codes.CurrentFatigue, False)
+        SeismicTab.TabColor(Codes.CurrentSeismic, False)
     End Sub
     ''' <summary>
     ''' Covers every object shown in a tab. It is re-run after each rebuild so Save follows the

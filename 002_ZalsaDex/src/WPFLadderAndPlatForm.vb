@@ -32,7 +32,7 @@ Public Class WPFLadderAndPlatForm
                 )
 
         'Bind to the Save Button to add changes to the collection status variables 
-        SaveButtonHelper.SaveButtonBinding(SaveButton, Form_Ladder_Col, Form_Platform_Col)
+        SaveButtonHelper.SaveButtonBinding(SaveButton, {Form_Ladder_Col, Form_Platform_Col})
 
         'Show the Dialog
         ShowDialog()

@@ -105,7 +105,7 @@ Public Class WPFNotificationsBase
 
     Public ReadOnly Property HasErrorType(severity As Severity) As Boolean Implements IValidation.HasErrorType
         Get
-            Return PropertyCustomErrors.ToList.Any(Function(keyValuePair) keyValuePair.Value.Any(Function(customErrorType) customErrorType.Severity = severity)) OrElse MeasurementsList.Any(Function(measurement) measurement(severity))
+            Return PropertyCustomErrors.ToList.Any(Function(keyValuePair) keyValuePair.Value.Any(Function(customErrorType) customErrorType.Severity = severity)) OrElse MeasurementsList.Any(Function(measurement) measurement.HasErrorType(severity))
         End Get
     End Property
 

@@ -57,7 +57,7 @@ Public MustInherit Class WPFNotificationsBaseRiser
 
     Protected Function IsLiner() As Boolean
         ' The type is matched against the exact text, including its trailing space.
-        Return Riser IsNot Nothing AndAlso [In](Riser.RiserType, {"Liner "})
+        Return Riser IsNot Nothing AndAlso Extensions.[In](Riser.RiserType, {"Liner "})
     End Function
     Protected Function LinerInputs() As ClsLinerInputs
         Return Liner()?.LinerInputs
@@ -75,7 +75,7 @@ Public MustInherit Class WPFNotificationsBaseRiser
 
     Protected Function IsMainStack() As Boolean
         ' An item with no riser counts as the main stack.
-        Return Riser Is Nothing OrElse [In](Riser.RiserType, {"Stack "})
+        Return Riser Is Nothing OrElse Extensions.[In](Riser.RiserType, {"Stack "})
     End Function
 #End Region
 #Region "Virtual Stress Functions to Write In"
@@ -104,7 +104,7 @@ Public MustInherit Class WPFNotificationsBaseRiser
     Public Overridable Function FindMaterial(Elev As Double) As ClsRisMatl
         ' With no riser or no material at this elevation, a new empty material is returned instead
         ' of Nothing.
-        Return If(Riser?.RisMatls?.FindAtElevation(Of ClsRisMatl)(Elev), New ClsRisMatl)
+        Return If(Riser?.RisMatls?.FindAtElevation(Elev), New ClsRisMatl)
     End Function
 #End Region
 

@@ -75,8 +75,8 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
         Get
             Return PropertyCustomErrors.Any(Function(keyValuePair) keyValuePair.Value.Any _
                 (Function(customErrorType) customErrorType.Severity = severity)) OrElse
-                Items.Cast(Of IValidation).Any(Function(validation1) validation1(severity)) OrElse
-                MeasurementsList.Any(Function(measurement) measurement(severity))
+                Items.Cast(Of IValidation).Any(Function(validation1) validation1.HasErrorType(severity)) OrElse
+                MeasurementsList.Any(Function(measurement) measurement.HasErrorType(severity))
         End Get
     End Property
 
@@ -185,7 +185,7 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
                 If subValidation.HasErrors Then
                     ' A row that has both errors and warnings is listed only under errors. Row
                     ' numbers are shown one-based.
-                    If subValidation(Severity.Error) Then
+                    If subValidation.HasErrorType(Severity.Error) Then
                         errors &= $"{Environment.NewLine} - Errors In Row {row + 1}"
                     Else
                         warnings &= $"{Environment.NewLine} - Warnings In Row {row + 1}"

@@ -51,7 +51,7 @@ Public MustInherit Class WPFNotificationsCollectionBaseRiser(Of T As IEyeshotEnt
     End Function
 
     Protected Function IsLiner() As Boolean
-        Return Riser IsNot Nothing AndAlso [In](Riser.RiserType, {"Liner "})
+        Return Riser IsNot Nothing AndAlso Extensions.[In](Riser.RiserType, {"Liner "})
     End Function
     Protected Function LinerInputs() As ClsLinerInputs
         Return Liner()?.LinerInputs
@@ -67,7 +67,7 @@ Public MustInherit Class WPFNotificationsCollectionBaseRiser(Of T As IEyeshotEnt
     Property Codes As ClsCodes
 
     Protected Function IsMainStack() As Boolean
-        Return Riser Is Nothing OrElse [In](Riser.RiserType, {"Stack "})
+        Return Riser Is Nothing OrElse Extensions.[In](Riser.RiserType, {"Stack "})
     End Function
 
     Protected Overridable Function FindOD(Elev As Double, Optional DefaultValueFeet As Double = 0) As Units.Length

@@ -405,7 +405,7 @@ Partial Public Class WPFOutput
     Private Sub HideUncheckedItems(sender As Object, e As EventArgs) Handles WebView.NavigationCompleted
         For Each kvp In TreeViewModel.FileIODictionary.Where(Function(x) Not x.Value)
             For Each treeModel As TreeViewModel In TreeView2.Items
-                Dim tvm = treeModel.Item(kvp.Key)
+                Dim tvm = treeModel(kvp.Key)
                 If tvm IsNot Nothing Then
                     TreeViewHTMLUpdate(tvm, Nothing)
                 End If
@@ -703,7 +703,7 @@ Partial Public Class WPFOutput
 
         'Remove the header and footer if it's present
         Dim Settings As IUserInput = ReportSettings
-        WPFUserInput.Edit(updatedInput:=Settings)
+        WPFUserInput.Edit(Settings, "Report Settings")
         ReportSettings = Settings
         ' Removes the header and footer added earlier so they aren't duplicated when the images
         ' are added back below.

@@ -106,7 +106,7 @@ Public Class WPFRefElevs
     End Sub
 
     Private Sub BtnHelp_Click(sender As Object, e As RoutedEventArgs) Handles BtnHelp.Click
-        Dim Helptext As String = GlobalVars.RefElevs.Help(0, HorizontalAlignment.Center)
+        Dim Helptext As ClsOutput_Collection = GlobalVars.RefElevs.Help(0, HorizontalAlignment.Center)
         WPFOutput.ViewHelp(Title & "Reference Elevation Help", Helptext)
 
     End Sub

@@ -40,7 +40,7 @@ Public Class WPFReportBug
     End Function
     Public Sub LaunchForm(SaveFileNew As Action)
         If SaveFileNew Is Nothing Then
-            SaveFileNew = AddressOf Valretro_ApplicationInfo.AppInfo.SaveFileNew
+            SaveFileNew = Valretro_ApplicationInfo.AppInfo.SaveFileNew
         End If
         If Not FileMgmt.CurrentFileName Is Nothing Then
             Dim tempCurrentFileName As String = FileMgmt.CurrentFileName

@@ -31,7 +31,7 @@ Public Class WPFStackDims
         ' Help pages follow the on-screen order: settings, then diameter, thickness and corrosion,
         ' separated by Blank.
         Me.Help.Add(riserDims.Help(0, HorizontalAlignment.Center), Blank, HelpBuilders.Help(riserDims.DiameterCol, 0, HorizontalAlignment.Center), Blank, HelpBuilders.Help(riserDims.ThicknessCol, 0, HorizontalAlignment.Center), Blank, HelpBuilders.Help(riserDims.CorrosionCol, 0, HorizontalAlignment.Center))
-        SaveButtonHelper.SaveButtonBinding(SaveButton, riserDims, riserDims.DiameterCol, riserDims.ThicknessCol, riserDims.CorrosionCol)
+        SaveButtonHelper.SaveButtonBinding(SaveButton, {riserDims, riserDims.DiameterCol, riserDims.ThicknessCol, riserDims.CorrosionCol})
 
     End Sub
 

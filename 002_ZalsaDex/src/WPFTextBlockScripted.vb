@@ -347,7 +347,7 @@ Public Module WPF2
         Obj.Style = DirectCast(Application.Current?.TryFindResource("ScriptTextBlock"), Style)
         ' Validation is switched off for this read-only display, so it never shows an error
         ' template or raises error notifications.
-        Validation.SetErrorTemplate(Obj, Nothing)
+        System.Windows.Controls.Validation.SetErrorTemplate(Obj, Nothing)
 
         ' OneWay, so ConvertBack is never called.
         Dim b As New Binding(UIDynamic) With {

@@ -384,7 +384,7 @@ Public Class ClsWind_Manual_Collection
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.WindLoadsOutput"/>
     Public Function WindLoadsOutput(FEA As ClsRisFEA) As ClsOutput_Collection Implements IStackWindStandardBase.WindLoadsOutput
-        Return WindLoads.Generate_Output(FEA, GlobalVars.RefElevs.Elev_Adj, "Wind Loads Applied to Model", "Wind loads Applied to Model")
+        Return WindLoads.Generate_Output(FEA, GlobalVars.RefElevs.Elev_Adj, "Wind Loads Applied to Model", "Wind loads Applied to Model", "")
     End Function
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.WindLoadsStaticOutput"/>
@@ -564,7 +564,7 @@ Public Class ClsWind_ManualNew
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.WindLoadsOutput"/>
     Public Function WindLoadsOutput(FEA As ClsRisFEA) As ClsOutput_Collection Implements IStackWindStandardBase.WindLoadsOutput
-        Return WindLoads.Generate_Output(FEA, GlobalVars.RefElevs.Elev_Adj, "Wind Loads Applied to Model", "Wind loads Applied to Model")
+        Return WindLoads.Generate_Output(FEA, GlobalVars.RefElevs.Elev_Adj, "Wind Loads Applied to Model", "Wind loads Applied to Model", "")
     End Function
 
     ''' <inheritdoc cref="Mathcad_Anchor_Loads.WindLoadsStaticOutput"/>

@@ -51,7 +51,7 @@ Public Class UCEyeshotPanelLayers
             Eyeshot3d.VPDesign.Layers(layerName).Visible = True
             Eyeshot3d?.VPDesign?.Invalidate()
             ' LayerColors keeps the same colour as a WPF media colour, keyed by layer name.
-            Eyeshot3D.LayerColors(layerName) = ToMediaColor(cd.Color)
+            ZalsaDex.Eyeshot3D.LayerColors(layerName) = ToMediaColor(cd.Color)
             ColorsDataGrid.CommitEdit()
             ' Re-reads the items so the grid shows the new colour and visibility.
             ColorsDataGrid.Items.Refresh()

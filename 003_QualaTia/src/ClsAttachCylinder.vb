@@ -114,14 +114,14 @@ Public Class ClsAttachCylinder
         End Get
     End Property
 
-    Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilder.Standard(UserInput, "Cylinder Attachment", "Cylinder Attachment", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 
     Private Function Lug() As LugBase
-        Return Me.GetParent(Of LugBase)()
+        Return Parents.GetParent(Of LugBase)(Me)
     End Function
 
     Public ReadOnly Property ErrorLugFitOnRepadLength As String
@@ -130,7 +130,7 @@ Public Class ClsAttachCylinder
             If Parent IsNot Nothing Then
                 ' Only a ClsConfig_CylTran parent gets a detailed message. Other parent types
                 ' return an empty string, and no parent returns the generic text.
-                If Me.GetParent(Of ILugBase)?.GetType = GetType(ClsConfig_CylTran) Then
+                If Parents.GetParent(Of ILugBase)(Me)?.GetType = GetType(ClsConfig_CylTran) Then
                     Results = $"The Stiffener Width (Ws) ({Lug.Ws.DisplayValueFormatted}) is too large to fit on the Repad Length ({Rl.DisplayValueFormatted}). Resolve by one or more of the following:  1) Increase Repad Length ({Lug.Rl}), 2) Decrease stiffener width ({Lug.Ws})."
                 Else
                     Results = ""
@@ -153,7 +153,7 @@ Public Class ClsAttachCylinder
         Get
             Dim Results As String
             If Parent IsNot Nothing Then
-                If Me.GetParent(Of ILugBase)?.GetType = GetType(ClsConfig_CylTran) Then
+                If Parents.GetParent(Of ILugBase)(Me)?.GetType = GetType(ClsConfig_CylTran) Then
                     Results = $"The Lug Length ({Lug.W1}+2•{Lug.Ts}+2•{Lug.Twa} = ({PublicUnits.Unit.Length.In_mm.SendStrToForm(Lug.WidthAcrossCylAxis, True)}) is too long to fit on the Repad Width ({Rw.DisplayValueFormatted}). Resolve by one or more of the following:  1) Increase Repad Width ({Lug.Rw}), 2) Decrease lug width ({Lug.W1}), 3) Decrease Stiffener Thickness if applicable ({Lug.Ts}), 4) Decrease weld size ({Lug.Twa})."
                 Else
                     Results = ""
@@ -211,7 +211,7 @@ Public Class ClsAttachCylinder
                     ' The repad must cover the lug footprint. The length may equal the lug length,
                     ' but the width must be strictly larger than the lug width.
                     Rl.Inches.ValueMeets(">=", Lug.LengthAlongCylAxis)
-                    Rw.Inches.ValueMeets(">=", Lug.WidthAcrossCylAxis, AllowEqual:=False)
+                    Rw.Inches.ValueMeets(">", Lug.WidthAcrossCylAxis)
 
             End Select
 
@@ -267,7 +267,7 @@ Public Class ClsAttachCylinder
             If IsRepad Then
                 ' Example: Rt 0.25 and Tcyl 0.25 give (0.0625 + 0.0625) ^ 0.5 ≈ 0.354. A new
                 ' Length object is built on every read.
-                Return New Length(Me, Html.Subscript("T", "eff"), $"Effective Thickness: ({Rt.Squared}+{Tcyl.Squared}){SquareRoot()}", , , NameOf(Teff)) With {.SetDefaultValue = Length.From.Inches((Rt.Inches ^ 2 + Tcyl.Inches ^ 2) ^ 0.5)} ' (Reinforcement/Repad Thickness^2+Cylinder Thickness ^ 2) ^ (1/2), If ReinfPad is used.
+                Return New Length(Me, Html.Subscript("T", "eff"), $"Effective Thickness: ({Rt.Squared}+{Tcyl.Squared}){SquareRoot("")}", , , NameOf(Teff)) With {.SetDefaultValue = Length.From.Inches((Rt.Inches ^ 2 + Tcyl.Inches ^ 2) ^ 0.5)} ' (Reinforcement/Repad Thickness^2+Cylinder Thickness ^ 2) ^ (1/2), If ReinfPad is used.
             Else
                 Return New Length(Me, Html.Subscript("T", "eff"), $"Effective Thickness: {Tcyl}", , , NameOf(Teff)) With {.SetDefaultValue = Length.From.Inches(Tcyl.Inches)}
             End If

@@ -190,7 +190,7 @@ Public Class ClsConfig_CylLong
                 If .IsStiff Then
                     If .IsPair Then
                         If .IsRadial Then
-                            Return New Units.Length(Me, Html.Subscript("W", "ca"), $"0.8•{ .Ws} {Moss}", , , "AttachCirc") With {.SetDefaultValue = Units.Length.From.Inches(0.8 * .Ws)}
+                            Return New Units.Length(Me, Html.Subscript("W", "ca"), $"0.8•{ .Ws} {Moss}", , , "AttachCirc") With {.SetDefaultValue = Units.Length.From.Inches(0.8 * Me.Ws.Inches)}
                         Else
                             Dim Wcirc As Units.Length = .Ws.CopyTo(Me, "AttachCirc")
                             Wcirc.Value /= 2
@@ -207,7 +207,7 @@ Public Class ClsConfig_CylLong
                             Return WcircAttach
                         End If
                     Else
-                        Return New Units.Length(Me, Html.Subscript("W", "ca"), $"0.8•{.Ws} {Moss}", , , "AttachCirc") With {.SetDefaultValue = Units.Length.From.Inches(0.8 * .Ws)}
+                        Return New Units.Length(Me, Html.Subscript("W", "ca"), $"0.8•{.Ws} {Moss}", , , "AttachCirc") With {.SetDefaultValue = Units.Length.From.Inches(0.8 * Me.Ws.Inches)}
                     End If
                 Else
                     ' Unstiffened lugs use 0.6(T + Twa), evaluated through BaseOverrideGet. For
@@ -385,12 +385,12 @@ Public Class ClsConfig_CylLong
             If Dsl.Inches.IsZero(0.01) Then
                 Dim RegionPlaneL As New Plane(New Point3D(CenterPoint.X - (W1.Inches.Value / 2 + W2.Inches.Value) - Tsl.Inches / 2, CenterPoint.Y - L1.Inches - L2.Inches, CenterPoint.Z), Vector3D.AxisX)
                 BackgroundRings.Add(New ClsSweep("LowerInside",
-                                                 {RingCylLw}.ToList,
+                                                 {RingCylLw}.Cast(Of ICurve).ToList,
                                                  path2.ListICurve, , {RegionPlaneL}.ToList))
             Else
                 'Make path for Weld on Inside of ring lower
                 BackgroundRings.Add(New ClsSweep("LowerInside",
-                                                 {RingCylLw}.ToList,
+                                                 {RingCylLw}.Cast(Of ICurve).ToList,
                                                  path2.ListICurve))
                 'Make path for Weld on Inside of Cylinder Wall
                 Dim CylCircle As New Circle(Plane.YZ,
@@ -402,7 +402,7 @@ Public Class ClsConfig_CylLong
                 path3.AddRelativeToLast(Twa.Inches, 0, 0)
                 path3.AddRelativeToLast(-Twa.Inches, -Twa.Inches, 0)
                 BackgroundRings.Add(New ClsSweep("CylinderInside",
-                                                 {CylCircle}.ToList,
+                                                 {CylCircle}.Cast(Of ICurve).ToList,
                                                  path3.ListICurve))
             End If
 
@@ -421,7 +421,7 @@ Public Class ClsConfig_CylLong
 
             Dim RegionPlaneU As New Plane(New Point3D(CenterPoint.X + (W1.Inches / 2 - W2.Inches) + Tsu.Inches / 2, CenterPoint.Y - L1.Inches - L2.Inches - Dcyl.Inches / 2, CenterPoint.Z), Vector3D.AxisX)
             BackgroundRings.Add(New ClsSweep("UpperInside",
-                                             {RingCylUp}.ToList,
+                                             {RingCylUp}.Cast(Of ICurve).ToList,
                                              path2u.ListICurve, , {RegionPlaneU}.ToList))
 
             Return BackgroundRings
@@ -943,7 +943,7 @@ Public Class ClsConfig_CylLong
             End If
         End If
 
-        Dim lugDisplayFrame = Me.GetParent(Of ClsLug)()
+        Dim lugDisplayFrame = Parents.GetParent(Of ClsLug)(Me)
         ' The key diagram depends on IsPair, IsRadial and the stiffener type, so it is refreshed
         ' after every validation.
         lugDisplayFrame?.RaiseKeyDiagram()
@@ -998,7 +998,7 @@ Public Class ClsConfig_CylLong
         With Me
             ' Ring spacing is measured centre to centre. For example, W1 6 with Tsu and Tsl both
             ' 0.5 gives 6.5.
-            Return New Units.Length(Me, Html.Subscript("W", "r"), $"Ring Spacing: {.W1.Inches.Value}+{.Tsu}/2+{.Tsl}/2", , , "Wr") With {.SetDefaultValue = Units.Length.From.Inches(.W1.Inches + .Tsu.Inches / 2 + .Tsl.Inches / 2)}
+            Return New Units.Length(Me, Html.Subscript("W", "r"), $"Ring Spacing: {.W1.Inches.Value}+{.Tsu}/2+{.Tsl}/2", , , "Wr") With {.SetDefaultValue = Units.Length.From.Inches(Me.W1.Inches + Me.Tsu.Inches / 2 + Me.Tsl.Inches / 2)}
         End With
     End Function
 

@@ -289,7 +289,7 @@ Public Class ClsConfig_CylTran : Inherits LugBase
                 ' of a diameter. A start/end pair then does not fix which half to draw, so an
                 ' explicit 0 to PI half circle is used.
                 If Radius.Inches > 0 And W1.Inches.Value > 0 And IsMatch(Radius.Inches * 2, W1.Inches.Value, 0.01) Then
-                    .Add(New Arc(Pt(6), Radius.Inches, 0, PI))
+                    .Add(New Arc(Pt(6), Radius.Inches, 0, Math.PI))
                 Else
                     .Add(New Arc(Pt(6), Pt(2), Pt(3)))
                 End If
@@ -346,9 +346,9 @@ Public Class ClsConfig_CylTran : Inherits LugBase
 
             '==== Create Attachment Cylinder ====
             Dim AttachCylinder_Semicircle_Plan As List(Of ICurve) = Create_Geometry_Cylinder(Dcyl.Inches, Tcyl.Inches, Cyl_Len)
-            Dim AttachCylinder_Semicircle_Solid As Solid = New Region(New CompositeCurve(AttachCylinder_Semicircle_Plan)).RevolveAsSolid(0, 2 * PI, Vector3D.AxisY)
-            AttachCylinder_Semicircle_Solid.Rotate(-PI / 2, Vector3D.AxisZ)
-            AttachCylinder_Semicircle_Solid.Rotate(-PI / 2, Vector3D.AxisY)
+            Dim AttachCylinder_Semicircle_Solid As Solid = New Region(New CompositeCurve(AttachCylinder_Semicircle_Plan)).RevolveAsSolid(0, 2 * Math.PI, Vector3D.AxisY)
+            AttachCylinder_Semicircle_Solid.Rotate(-Math.PI / 2, Vector3D.AxisZ)
+            AttachCylinder_Semicircle_Solid.Rotate(-Math.PI / 2, Vector3D.AxisY)
             ' This places the cylinder axis at the same point as centers(24) in Welds_Lug, so the
             ' shell meets the lug base.
             AttachCylinder_Semicircle_Solid.Translate(New Vector3D(-W2.Inches, -L1.Inches - L2.Inches.Value - Dcyl.Inches / 2 - Rt.Inches + Drop, 0))
@@ -392,7 +392,7 @@ Public Class ClsConfig_CylTran : Inherits LugBase
                 plRepad.AddRelativeToLast(0, -Rt.Inches, 0)
                 ' Rotate takes degrees. The profile is turned by +theta and then revolved through
                 ' -2·theta, so the pad spans ±theta about the lug.
-                plRepad.Rotate(PtRepad0, Vector3D.AxisZ, theta * (180 / PI))
+                plRepad.Rotate(PtRepad0, Vector3D.AxisZ, theta * (180 / Math.PI))
 
                 Dim Repad_Solid = New Region(New CompositeCurve(plRepad.ListICurve)).RevolveAsSolid(0, -theta * 2, Vector3D.AxisZ, PtRepad0)
                 returnList.Add(Repad_Solid, "Repad")
@@ -407,7 +407,7 @@ Public Class ClsConfig_CylTran : Inherits LugBase
                     plWeld.AddRelativeToLast(0, Rwld.Inches, 0)
                     plWeld.AddRelativeToLast(-Rwld.Inches, -Rwld.Inches, 0)
                     plWeld.Translate(0, Dcyl.Inches / 2, -Rl.Inches / 2)
-                    plWeld.Rotate(PtRepad0, Vector3D.AxisZ, theta * (180 / PI))
+                    plWeld.Rotate(PtRepad0, Vector3D.AxisZ, theta * (180 / Math.PI))
 
                     Dim Weld_Solid = New Region(New CompositeCurve(plWeld.ListICurve)).ExtrudeAsSolid(New Vector3D(0, 0, Rl.Inches))
                     returnList.Add(Weld_Solid, "Welds")
@@ -422,7 +422,7 @@ Public Class ClsConfig_CylTran : Inherits LugBase
                     plWeldLeft.AddRelativeToLast(0, Rwld.Inches, 0)
                     plWeldLeft.AddRelativeToLast(0, -Rwld.Inches, Rwld.Inches)
                     plWeldLeft.Translate(0, Dcyl.Inches / 2, Rl.Inches / 2)
-                    plWeldLeft.Rotate(PtRepad0, Vector3D.AxisZ, theta * (180 / PI))
+                    plWeldLeft.Rotate(PtRepad0, Vector3D.AxisZ, theta * (180 / Math.PI))
 
                     Dim Weld_SolidLeft = New Region(New CompositeCurve(plWeldLeft.ListICurve)).RevolveAsSolid(0, -theta * 2, Vector3D.AxisZ, PtRepad0)
                     returnList.Add(Weld_SolidLeft, "Welds")

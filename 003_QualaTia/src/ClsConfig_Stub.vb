@@ -263,7 +263,7 @@ Public Class ClsConfig_Stub
 
             KeepTempY = CType(KeepTemp.Clone, Solid)
             ' Shifting by Wk + Tki moves the copy onto the shell-side face of the inner keeper.
-            Entity_Adjust(KeepTempY, -Wk.Inches - Tki.Inches, 0, 0, 0, 0, 0, Hole_Pt, , , Rotation_Pt)
+            Entity_Adjust(KeepTempY, -Wk.Inches - Tki.Inches, 0, 0, 0, 0, 0, Hole_Pt, 0, Vector3D.AxisX, Rotation_Pt)
 
             LugAll.Add(KeepTemp, "Welds")
             LugAll.Add(KeepTempY, "Welds")
@@ -316,7 +316,7 @@ Public Class ClsConfig_Stub
 
             'first lug
             Dim Break1 As New DimensionDiameter()
-            colEnt.Add(Break1.Create(Plane.YZ, New Point3D(offset, 0, 0), Dk.Inches, , "Dk", False, 40, LugShiftRotate, TextSize, Dk.Inches * 1.00), "Dimensions")
+            colEnt.Add(Break1.Create(Plane.YZ, New Point3D(offset, 0, 0), Dk.Inches, PublicUnits.Unit.Length.In_mm, "Dk", False, 40, LugShiftRotate, TextSize, Dk.Inches * 1.00), "Dimensions")
             'The Following line sets up the Lt Dimension
 
 
@@ -325,23 +325,23 @@ Public Class ClsConfig_Stub
             'To make from index 0 to index 1 construct with 1 then 0
             Dim PT1 As New Point3D(Dcyl.Inches / 2, 0, 0)
             Dim PT2 As New Point3D(Dcyl.Inches / 2 + Lt.Inches, 0, 0)
-            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT2, PT1, Lt.Inches, , "Lt", LugShiftRotate, TextSize, -Dk.Inches * 1.25, True, True, False, True), "Dimensions")
+            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT2, PT1, Lt.Inches, PublicUnits.Unit.Length.In_mm, "Lt", LugShiftRotate, TextSize, -Dk.Inches * 1.25, True, True, False, True), "Dimensions")
 
             PT1 = New Point3D(Dcyl.Inches / 2 + Lt.Inches - Tko.Inches, 0, 0)
             PT2 = New Point3D(Dcyl.Inches / 2 + Lt.Inches, 0, 0)
 
 
-            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT1, PT2, Tko.Inches, , "Tko", LugShiftRotate, TextSize, -Dk.Inches * 1.00, True, True, False, True), "Dimensions")
+            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT1, PT2, Tko.Inches, PublicUnits.Unit.Length.In_mm, "Tko", LugShiftRotate, TextSize, -Dk.Inches * 1.00, True, True, False, True), "Dimensions")
 
             PT2 = New Point3D(Dcyl.Inches / 2 + Lt.Inches - Tki.Inches - Tko.Inches - Wk.Inches, 0, 0)
             PT1 = New Point3D(Dcyl.Inches / 2 + Lt.Inches - Wk.Inches - Tko.Inches, 0, 0)
-            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT1, PT2, Tki.Inches, , "Tki", LugShiftRotate, TextSize, Dk.Inches * 1.35, True, True, False, True), "Dimensions")
+            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT1, PT2, Tki.Inches, PublicUnits.Unit.Length.In_mm, "Tki", LugShiftRotate, TextSize, Dk.Inches * 1.35, True, True, False, True), "Dimensions")
 
             PT2 = New Point3D(Dcyl.Inches / 2 + Lt.Inches - Tko.Inches - Wk.Inches, 0, 0)
             PT1 = New Point3D(Dcyl.Inches / 2 + Lt.Inches - Tko.Inches, 0, 0)
 
 
-            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT1, PT2, Wk.Inches, , "Wk", LugShiftRotate, TextSize, Dk.Inches * 0.75, True, True, False, True), "Dimensions")
+            colEnt.Add(DimensionHorizontal.Create(Plane.XY, PT1, PT2, Wk.Inches, PublicUnits.Unit.Length.In_mm, "Wk", LugShiftRotate, TextSize, Dk.Inches * 0.75, True, True, False, True), "Dimensions")
 
             'Pipe b4 keeper plate(s)
             Dim Pb41 As New Circle(Plane.YZ, New Point3D(offset, 0, 0), Dt.Inches.Value / 2)
@@ -350,12 +350,12 @@ Public Class ClsConfig_Stub
             colEnt.Add(Pb42, "Dimensions")
 
             Dim fb As New DimensionDiameter
-            colEnt.Add(fb.Create(Plane.YZ, New Point3D(offset, 0, 0), Dt.Inches.Value, , "Dt", False, 10.00, LugShiftRotate, TextSize, Dt.Inches.Value * 0.75), "Dimensions")
+            colEnt.Add(fb.Create(Plane.YZ, New Point3D(offset, 0, 0), Dt.Inches.Value, PublicUnits.Unit.Length.In_mm, "Dt", False, 10.00, LugShiftRotate, TextSize, Dt.Inches.Value * 0.75), "Dimensions")
 
             PT1 = New Point3D(offset, 0, -(0.5 * Dt.Inches - Tt.Inches))
             PT2 = New Point3D(offset, 0, -(0.5 * Dt.Inches))
 
-            colEnt.Add(DimensionHorizontal.Create(Plane.YZ, PT1, PT2, Tt.Inches, , "Tt", LugShiftRotate, TextSize, -Dt.Inches * 1.25, True, True, False, True), "Dimensions")
+            colEnt.Add(DimensionHorizontal.Create(Plane.YZ, PT1, PT2, Tt.Inches, PublicUnits.Unit.Length.In_mm, "Tt", LugShiftRotate, TextSize, -Dt.Inches * 1.25, True, True, False, True), "Dimensions")
 
             Return colEnt
         Catch ex As Exception

@@ -22,6 +22,15 @@ Imports ZalsaDex
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' The I-section only supplies allowables to ClsLugSectionProperties, which holds the ratios.
+    ''' </summary>
+    Public Overrides ReadOnly Property UnityRatio As Units.Unity
+        Get
+            Return New Units.Unity
+        End Get
+    End Property
+
 #Region "I Section Properties"
 
     Private ReadOnly Property Bf As Units.Length

@@ -57,11 +57,9 @@ Public Class ClsLiftForcesCollection
         ' CraneNo also counts from 1.
         Dim aCrane As ClsCrane = MainMenuGlobal.LiftSys.Cranes(CraneNo - 1)
         Dim Title As String = $"Cable {CraneNo}-{LiftPtNo} Detailed Forces"
-        Dim sect As New ZalsaDex.Reports.Add.ClsTableData(Me, TOCLevel,
-            Title:=Title,
-            Subtitle:=$"{aCrane.Description}: {Title}",
-            AutoAddFirstColumn:=False, BlankRowsAfterTable:=True,
-            ShowTable:=Me.HasItems)
+        Dim sect As New ZalsaDex.Reports.Add.ClsTableData(Me, TOCLevel, Title, Title,
+            $"{aCrane.Description}: {Title}",
+            Report_Show:=Me.HasItems)
 
         With sect.Cols
             .Add(Me.Props.LiftAngle)
@@ -87,7 +85,7 @@ Public Class ClsLiftForcesCollection
                     Me.Props.FzGlobal, Me.Props.FzLocal)
             End With
         End If
-        Return sect.Output(IsTableHeader:=True)
+        Return sect.Output()
     End Function
 
 End Class

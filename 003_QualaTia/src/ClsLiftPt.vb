@@ -251,7 +251,7 @@ Imports System.Windows
         Return L
     End Function
 
-    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "Point Rotation", "Point Rotation", "", "Point Rotation", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

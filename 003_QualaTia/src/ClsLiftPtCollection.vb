@@ -62,7 +62,7 @@ Public Class ClsLiftPtCollection
     End Sub
 
     Public Function BuildTable(TOCLevel As Integer) As ClsOutput_Collection
-        Dim Table As New Reports.Add.ClsTableData(Me, TOCLevel, "Lifting Point Summary", Nothing, "", HasItems:=Me.HasItems)
+        Dim Table As New Reports.Add.ClsTableData(Me, TOCLevel, "Lifting Point Summary", Nothing, "", Report_Show:=Me.HasItems)
         With Table.Cols
             .Add({Me.Props.LiftPtNum})
             .Add({Me.Props.LugNum})

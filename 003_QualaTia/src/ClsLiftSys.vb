@@ -212,7 +212,7 @@ Imports ZalsaDex.Templates
             For Each CurrentLug In Lugs.Where(Function(x) x.Category <> value)
                 CurrentLug.Category = value
             Next
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(Category))
         End Set
     End Property
     Public Property CategoryUI As UIDropDown = New UIDropDown(Me, NameOf(Category), "Category", TTText, "CategoryUI") With {

@@ -1,7 +1,6 @@
 Imports devDept.Eyeshot
 Imports devDept.Geometry
 Imports ZalsaDex
-Imports ZalsaDex.Entry
 Imports ZalsaDex.Extensions
 Imports ZalsaDex.Extensions.ExtensionsEyeShot
 Imports ZalsaDex.FileIO
@@ -23,7 +22,7 @@ Public Class ClsLift_Lift2_Crane1Point : Inherits LiftBase : Implements IUserInp
             Return {Wa, Wb, H, Wcog, Wt, Lug1UI, Rotation1UI, Lug2UI, Rotation2UI}
         End Get
     End Property
-    Public Overrides ReadOnly Property Help(Optional TOCLevel% = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public Overrides ReadOnly Property Help(Optional TOCLevel% = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilder.Standard(UserInput,,,,, , TOCLevel, HeaderTextHorizontalAlignment)
         End Get
@@ -73,7 +72,7 @@ Public Class ClsLift_Lift2_Crane1Point : Inherits LiftBase : Implements IUserInp
             ' Spans within 0.01 ft count as equal, so 5 and 5.005 give a central pick; a larger
             ' gap places the crane by midpoints.
             Dim CraneLoc As CraneLocations = If(Wa.Feet.IsEqual(Wb.Feet, 0.01), CraneLocations.Central, CraneLocations.MidPoints)
-            .Cranes.Add(False, H, CraneLoc, , Wa.Feet)
+            .Cranes.Add(False, H, CraneLoc, 0, Wa.Feet)
 
         End With
 

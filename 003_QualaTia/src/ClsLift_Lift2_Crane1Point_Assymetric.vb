@@ -1,7 +1,6 @@
 Imports devDept.Eyeshot
 Imports devDept.Geometry
 Imports ZalsaDex
-Imports ZalsaDex.Entry
 Imports ZalsaDex.Extensions
 Imports ZalsaDex.Extensions.ExtensionsEyeShot
 Imports ZalsaDex.FileIO
@@ -23,7 +22,7 @@ Public Class ClsLift_Lift2_Crane1Point_Assymetric : Inherits LiftBase : Implemen
             Return {Wa, Wb, H, Hb, Wcog, Wt, Lug1UI, Rotation1UI, Lug2UI, Rotation2UI}
         End Get
     End Property
-    Public Overrides ReadOnly Property Help(Optional TOCLevel% = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public Overrides ReadOnly Property Help(Optional TOCLevel% = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilder.Standard(UserInput,,,,, , TOCLevel, HeaderTextHorizontalAlignment)
         End Get
@@ -71,7 +70,7 @@ Public Class ClsLift_Lift2_Crane1Point_Assymetric : Inherits LiftBase : Implemen
             ' With the 6 and 4 defaults the spans differ, so the crane is placed by midpoints
             ' rather than centrally.
             Dim CraneLoc As CraneLocations = If(Wa.Feet.IsEqual(Wb.Feet, 0.01), CraneLocations.Central, CraneLocations.MidPoints)
-            .Cranes.Add(False, H, CraneLoc, , Wa.Feet)
+            .Cranes.Add(False, H, CraneLoc, 0, Wa.Feet)
 
         End With
 
@@ -81,7 +80,7 @@ Public Class ClsLift_Lift2_Crane1Point_Assymetric : Inherits LiftBase : Implemen
         Dim ent As EntityList = Entities_Dimensions_Lift2(TextSz) : With ent
             ' Geometry is in inches, so both end points share z = (Wa + Wb) × 12, e.g. 120 in for
             ' 6 + 4 ft, while the label value is Hb in feet.
-            .Add(DimensionVertical.Create(Plane.YZ, New Point3D(0, 0, Wa.Inches + Wb.Inches), New Point3D(0, Hb.Inches, (Wa.Feet + Wb.Feet) * 12), Hb.Feet, Unit.Length.Ft_m_Flex, "Hb", Nothing, TextSz), "Dimensions")
+            .Add(DimensionVertical.Create(Plane.YZ, New Point3D(0, 0, Wa.Inches + Wb.Inches), New Point3D(0, Hb.Inches, (Wa.Feet + Wb.Feet) * 12), Hb.Feet, Unit.Length.Ft_m_Flex, "Hb", Nothing, TextSz, 0.1 * Math.Max(Wa.Inches, Wb.Inches)), "Dimensions")
         End With
         Return ent
     End Function

@@ -1,7 +1,6 @@
 Imports devDept.Eyeshot
 Imports devDept.Geometry
 Imports ZalsaDex
-Imports ZalsaDex.Entry
 Imports ZalsaDex.Extensions
 Imports ZalsaDex.Extensions.ExtensionsEyeShot
 Imports ZalsaDex.FileIO
@@ -24,7 +23,7 @@ Public Class ClsLift_Lift2_Crane1Spreader : Inherits LiftBase : Implements IUser
         End Get
     End Property
 
-    Public Overrides ReadOnly Property Help(Optional TOCLevel% = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public Overrides ReadOnly Property Help(Optional TOCLevel% = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilder.Standard(UserInput,,,,, , TOCLevel, HeaderTextHorizontalAlignment)
         End Get
@@ -98,7 +97,7 @@ Public Class ClsLift_Lift2_Crane1Spreader : Inherits LiftBase : Implements IUser
             Dim CraneLoc As CraneLocations = If(Wa.Feet.IsEqual(Wb.Feet, 0.01), CraneLocations.Central, CraneLocations.MidPoints)
             ' True here, where the single-point picks pass False; the crane offset Wa matches the
             ' forced Wcog.
-            .Cranes.Add(True, H, CraneLoc, , Wa.Feet.Value)
+            .Cranes.Add(True, H, CraneLoc, 0, Wa.Feet.Value)
 
         End With
 

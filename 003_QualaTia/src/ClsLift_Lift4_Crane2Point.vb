@@ -17,7 +17,7 @@ Public Class ClsLift_Lift4_Crane2Point
             Return {Wa, Wb, L, H, Lcog, Wcog, Wt, Lug1UI, Rotation1UI, Lug2UI, Rotation2UI, Lug3UI, Rotation3UI, Lug4UI, Rotation4UI}
         End Get
     End Property
-    Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilder.Standard(UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

@@ -28,7 +28,7 @@ Public Class ClsLift_Stack
         End Set
     End Property
 
-    Public Overrides ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ZalsaDex.ClsOutput_Collection
+    Public Overrides ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ZalsaDex.ClsOutput_Collection Implements IUserInput.Help
         Get
             Return ZalsaDex.HelpBuilders.HelpBuilder.Standard(UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get

@@ -29,7 +29,7 @@ Inherits ClsStressCheckBase
             If Lug.IsRepad Then
                 ' Combined thickness with a repad, e.g. Rt 0.5 in and Tcyl 0.375 in give Teff
                 ' 0.625 in.
-                Return New Length(Me, Subscript("T", "eff"), $"Effective Thick: ({Lug.Rt.Squared}+{Lug.Tcyl.Squared}){SquareRoot()}",,, NameOf(Teff)) _
+                Return New Length(Me, Subscript("T", "eff"), $"Effective Thick: ({Lug.Rt.Squared}+{Lug.Tcyl.Squared}){SquareRoot("")}",,, NameOf(Teff)) _
                                                                             With {.SetDefaultValue = Length.From.Inches(Math.Sqrt(Lug.Rt.Inches ^ 2 + Lug.Tcyl.Inches ^ 2))}
             Else
                 Return New Length(Me, Subscript("T", "eff"), $"Effective Thickness: {Lug.Tcyl}",,, NameOf(Teff)) _

@@ -473,7 +473,7 @@ Public Class ClsLug
 
 #Region "Output"
 
-    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
+    Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return SelectedLug.Help(0, HorizontalAlignment.Center)
         End Get
@@ -692,7 +692,7 @@ Public Class ClsLug
         End If
 
 
-        Dim table = SelectedLug.WorstCases.Summarize_Worst_by_Desc.Create_Table(TOCLevel, $"{SelectedLug.Prefix}Worst Case Summary", $"{SelectedLug.Prefix}Worst Case Summary")
+        Dim table = SelectedLug.WorstCases.Summarize_Worst_by_Desc.Create_Table(TOCLevel, $"{SelectedLug.Prefix}Worst Case Summary", $"{SelectedLug.Prefix}Worst Case Summary", "")
         output.AddBlank()
         output.AddTable(table)
 
@@ -835,8 +835,8 @@ Public Class ClsLug
                 Seek(FileNumber, 1)
                 Dim VersionStr As String = ""
                 Dim TextStr As String = ""
-                Input(FileNumber, TextStr)
-                Input(FileNumber, VersionStr)
+                FileSystem.Input(FileNumber, TextStr)
+                FileSystem.Input(FileNumber, VersionStr)
 
                 FileClose(FileNumber)
                 TextStr = Trim(UCase(TextStr))
@@ -922,7 +922,7 @@ Public Class ClsLug
 
         ' Every lug type's configuration is saved, not only the selected one, so switching types
         ' later keeps each type's inputs.
-        For Each lug In SelectionLugTypes
+        For Each lug As ILugBase In SelectionLugTypes
             lug.FileIO(prefix)
         Next
 

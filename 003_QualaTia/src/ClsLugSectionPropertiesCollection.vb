@@ -109,8 +109,8 @@ Partial Public Class ClsLugSectionPropertiesCollection
 
         'Table Data - Cols
         With Table.Cols
-            .Add(Me.Props.DistFromHole, ColumnDivider, Me.Props.WidthLeft, Me.Props.WidthRight, Me.Props.WidthHole, Me.Props.WidthCheek, ColumnDivider,
-                 Me.Props.Area, Me.Props.Istrong, Me.Props.Iweak, Me.Props.Sstrong, Me.Props.Sweak, ColumnDivider, Me.Props.Rmin, Me.Props.Dxc)
+            .Add({Me.Props.DistFromHole, ColumnDivider, Me.Props.WidthLeft, Me.Props.WidthRight, Me.Props.WidthHole, Me.Props.WidthCheek, ColumnDivider,
+                 Me.Props.Area, Me.Props.Istrong, Me.Props.Iweak, Me.Props.Sstrong, Me.Props.Sweak, ColumnDivider, Me.Props.Rmin, Me.Props.Dxc})
         End With
 
         'Table Data - Notes
@@ -125,17 +125,17 @@ Partial Public Class ClsLugSectionPropertiesCollection
 
         'Table Data - Cols
         With Table.Cols
-            .Add(Me.Props.DistFromHole, ColumnDivider, Me.Props.IsStiffener,
+            .Add({Me.Props.DistFromHole, ColumnDivider, Me.Props.IsStiffener,
                                      ColumnDivider, Me.Props.Lb, Me.Props.D, Me.Props.Thk,
                                      ColumnDivider, Me.Props.Cb, Me.Props.Ratio,
-                                     Me.Props.LimitLwr, Me.Props.LimitUpr)
+                                     Me.Props.LimitLwr, Me.Props.LimitUpr})
             ' The equation column is shown only when the sections use more than one equation for
             ' Fbs.
             If FbsEqnDifferent Then
                 .Add(Me.Props.Fbs_Eqn)
             End If
-            .Add(Me.Props.Fbs_Allow,
-                                     ColumnDivider, Me.Props.Ft_Allow, Me.Props.Fbw_Allow)
+            .Add({Me.Props.Fbs_Allow,
+                                     ColumnDivider, Me.Props.Ft_Allow, Me.Props.Fbw_Allow})
         End With
         With Table.Notes
             Dim Params As New List(Of IEntry) From {Me.Props.DistFromHole, Me.Props.IsStiffener, Me.Props.Lb, Me.Props.D, Me.Props.Thk, Me.Props.Cb, Me.Props.Ratio, Me.Props.LimitLwr, Me.Props.LimitUpr, Me.Props.Ft_Allow, Me.Props.Fbw_Allow}
@@ -172,10 +172,10 @@ Partial Public Class ClsLugSectionPropertiesCollection
 
         'Table Data - Cols
         With Table.Cols
-            .Add(Me.Props.DistFromHole, ColumnDivider, Me.Props.Fa, Me.Props.Fw, Me.Props.Fs,
+            .Add({Me.Props.DistFromHole, ColumnDivider, Me.Props.Fa, Me.Props.Fw, Me.Props.Fs,
                  Me.Props.Ms, Me.Props.Mw, Me.Props.Mt, ColumnDivider,
                  Me.Props.Ft, Me.Props.Ft_Allow, ColumnDivider, Me.Props.Fbs, Me.Props.Fbs_Allow, ColumnDivider,
-                 Me.Props.Fbw, Me.Props.Fbw_Allow, ColumnDivider, Me.Props.UnityRatioTensileAndBending)
+                 Me.Props.Fbw, Me.Props.Fbw_Allow, ColumnDivider, Me.Props.UnityRatioTensileAndBending})
         End With
 
         'Table Data - Notes
@@ -190,10 +190,10 @@ Partial Public Class ClsLugSectionPropertiesCollection
 
         'Table Data - Cols
         With Table.Cols
-            .Add(Me.Props.DistFromHole, ColumnDivider, Me.Props.Fnx, Me.Props.Fny,
+            .Add({Me.Props.DistFromHole, ColumnDivider, Me.Props.Fnx, Me.Props.Fny,
                                      Me.Props.a, Me.Props.b, ColumnDivider, Me.Props.Tmax, Me.Props.Fvx, Me.Props.Fvz,
                                      Me.Props.Fv, ColumnDivider, Me.Props.Fcr, Me.Props.Fcr_Allow, ColumnDivider,
-                                     Me.Props.UnityRatioNormalAndShear)
+                                     Me.Props.UnityRatioNormalAndShear})
         End With
 
 

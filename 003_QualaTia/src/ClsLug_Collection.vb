@@ -30,7 +30,7 @@ Imports ZalsaDex.Reports.Add
             ' This flag stops ListChanged events raised during the loop from starting another
             ' pass.
             ListChangeValidating = True
-            For Each Item In Me
+            For Each Item As ClsLug In Me
                 Item.Validate()
             Next
             ListChangeValidating = False
@@ -78,7 +78,7 @@ Imports ZalsaDex.Reports.Add
         End Get
     End Property
 
-    Public Sub FileIO(prefix As String) Implements IUserInputs.FileIO
+    Public Sub FileIO(prefix As String)
         Dim N As Integer
         ' The same routine reads and writes. The count comes first, and when reading it is
         ' loaded into N, which starts at 0.

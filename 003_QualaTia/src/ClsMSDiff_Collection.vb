@@ -14,7 +14,7 @@ Imports ZalsaDex
 #Region "Methods"
     Public Sub Add(Description As String, Val_ML As Object, Val_MS As Object, Unit As ClsUnit, Use_MS_Vals As Boolean, Use_ML_Vals As Boolean, MS_Var As String, ValretroStackChangeAllowed As Boolean)
 
-        Me.Add(New ClsMSDiff(Description, Val_ML, Val_MS, Unit, Use_MS_Vals, Use_ML_Vals, MS_Var, ValretroStackChangeAllowed))
+        MyBase.Add(New ClsMSDiff(Description, Val_ML, Val_MS, Unit, Use_MS_Vals, Use_ML_Vals, MS_Var, ValretroStackChangeAllowed))
     End Sub
 
     Public Sub Add(Description As String,
@@ -23,7 +23,7 @@ Imports ZalsaDex
                    Optional ValretroStackChangeAllowed As Boolean = True)
 
         ' Both values start at zero and neither source is selected.
-        Me.Add(New ClsMSDiff(Description, 0, 0, unit, False, False, ValretroStackVar, ValretroStackChangeAllowed))
+        MyBase.Add(New ClsMSDiff(Description, 0, 0, unit, False, False, ValretroStackVar, ValretroStackChangeAllowed))
     End Sub
 
     Public Sub Update_MS_File(ValretroStackFile As String)

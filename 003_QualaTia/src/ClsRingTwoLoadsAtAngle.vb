@@ -1,7 +1,5 @@
 Imports ZalsaDex
 Imports ZalsaDex.CommonUnit
-Imports ZalsaDex.CommonUnitBase
-Imports ZalsaDex.CommonUnitBase(Of Double)
 Imports ZalsaDex.Extensions
 Imports ZalsaDex.General
 Imports ZalsaDex.Units
@@ -25,7 +23,7 @@ Public Class ClsRingTwoLoadsAtAngle : Inherits ClsRingStressBase
         ' must be built from the F and rectangles just assigned.
         ResetBackingFields()
 
-        WorstCaseCol.AddMaxStress(TitleBase, fb.KSI.Value, Fb_Allow.KSI.Value, Unit.Stress.Ksi_Mpa.Places2, WeldLoad.Num, False, False, 0, True, "", Nothing, Nothing)
+        WorstCaseCol.AddMaxStress(TitleBase, fb.KSI.Value, Fb_Allow.KSI.Value, PublicUnits.Unit.Stress.Ksi_Mpa.Places2, WeldLoad.Num, False, False, 0, True, "", Nothing, Nothing)
     End Sub
 
 #End Region
@@ -118,7 +116,7 @@ Public Class ClsRingTwoLoadsAtAngle : Inherits ClsRingStressBase
     ''' Moment at a ring angle. Below θ the load term is absent. From θ onward the term π•(sinθ −
     ''' sin angle) is added. A Nothing angle returns an empty moment.
     ''' </summary>
-    Private Default ReadOnly Property M(Angle As Units.Angular) As Units.Moment
+    Default Protected ReadOnly Property M(Angle As Units.Angular) As Units.Moment
         Get
             If Angle Is Nothing Then Return New Units.Moment
             Dim SinAngle As New Units.Dimensionless(Me, $"Sin({Angle})", "", Nothing, , "M") With {.SetDefaultValue = Units.Dimensionless.From.Places3(Math.Sin(Angle.Radians.Value))}

@@ -100,7 +100,9 @@ Public Class ClsShackle
 
     Private Sub ShackleModelClick()
         Dim x As New WPFShackleModel
-        Shackle_Model = x.LunchForm(Shackle_Model)
+        ' The form names a model by its first part (G-2130); the catalogue by both (G-2130/S-2130).
+        Dim picked = x.LunchForm(Shackle_Model?.Split("/"c)(0))
+        Shackle_Model = If(ShackleData.FirstOrDefault(Function(e) e.Model.Split("/"c).Contains(picked))?.Model, picked)
         RaisePropertyChanged(NameOf(Shackle_Model))
         ' CapacityList and Capacity depend on the model, so they are raised as well to make the
         ' dropdown rebind and pick a valid capacity.
@@ -184,7 +186,7 @@ Public Class ClsShackle
     Public ReadOnly Property Loads As ClsPtLoad_Collection
         Get
             Dim LugX As ClsLug
-            LugX = Me.FindParent(Of ClsLug)()
+            LugX = Parents.FindParent(Of ClsLug)(Me)
             ' An empty collection is returned instead of Nothing, so callers can iterate and test
             ' HasItems without a null check.
             If LugX?.Loads Is Nothing Then Return New ClsPtLoad_Collection
@@ -199,10 +201,10 @@ Public Class ClsShackle
     Public ReadOnly Property SelectedLug As ILugBase
         Get
             Dim LugX As ILug
-            LugX = Me.GetParent(Of ILug)()
+            LugX = Parents.GetParent(Of ILug)(Me)
             If LugX IsNot Nothing Then Return LugX.SelectedLug
 
-            Dim LugX2 As ClsLug = Me.FindParent(Of ClsLug)()
+            Dim LugX2 As ClsLug = Parents.FindParent(Of ClsLug)(Me)
             Return LugX2?.SelectionLugTypes?.CurrentItem
         End Get
     End Property
@@ -400,7 +402,7 @@ Public Class ClsShackle
     Public ReadOnly Property ErrorJmin As String
         Get
             Return "The clearance " &
-            ClearanceJawWidthText & "between shackle (Jaw Width = " & JawWidth.DisplayUnit & ") and total plate thickness " &
+            ClearanceJawWidthText & "between shackle (Jaw Width = " & JawWidth.DisplayUnit.ToString & ") and total plate thickness " &
             TotalPlateThicknessText &
                 $"is less than the minimum permissible clearance specified ({Jmin} = {Jmin.DisplayUnit}).  " & vbCrLf &
                 "Resolve by one or more of the following:  " & vbCrLf &
@@ -417,7 +419,7 @@ Public Class ClsShackle
 
     Public ReadOnly Property ErrorJmax As String
         Get
-            Return "The clearance between shackle (Jaw Width = " & JawWidth.DisplayUnit & ") and total plate thickness " & TotalPlateThicknessText & $" is more than the maximum permissible clearance specified ({Jmax} = {Jmax.DisplayUnit}).  " & vbCrLf &
+            Return "The clearance between shackle (Jaw Width = " & JawWidth.DisplayUnit.ToString & ") and total plate thickness " & TotalPlateThicknessText & $" is more than the maximum permissible clearance specified ({Jmax} = {Jmax.DisplayUnit}).  " & vbCrLf &
                 "Resolve by one ore more of the following: " & vbCrLf &
                 "1) Increasing lug thickness (T), " & vbCrLf &
                 "2) Increase cheek plate thickness, if applicable (Tc), " & vbCrLf &
@@ -487,7 +489,7 @@ Public Class ClsShackle
             RaisePropertyChanged(NameOf(Shackle_Model))
             RaisePropertyChanged(NameOf(ButtonDefaultValuesText))
             'This call notifies UI that visibility and other things may have changed, 
-            RaisePropertyChangedAll(Me)
+            IEntryHelper.RaisePropertyChangedAll(Me)
 
         End With
         DisableValidation = False

@@ -58,10 +58,10 @@ Public Class ClsTensionOnNetArea
         End Get
     End Property
 
-    Private _ParameterCol As Entries
-    Protected Overrides Function ParameterCol() As Entries
+    Private _ParameterCol As ZalsaDex.Entries
+    Protected Overrides Function ParameterCol() As ZalsaDex.Entries
         If _ParameterCol Is Nothing Then
-            _ParameterCol = New Entries
+            _ParameterCol = New ZalsaDex.Entries
             _ParameterCol.Add(Me.An)
             _ParameterCol.Add(Me.Fa)
             _ParameterCol.Add(ActualStress)
@@ -128,10 +128,10 @@ Public Class ClsWeldStressCheek
             Return WeldStress.UnityRatio
         End Get
     End Property
-    Private _ParameterCol As Entries
-    Protected Overrides Function ParameterCol() As Entries
+    Private _ParameterCol As ZalsaDex.Entries
+    Protected Overrides Function ParameterCol() As ZalsaDex.Entries
         If _ParameterCol Is Nothing Then
-            _ParameterCol = New Entries
+            _ParameterCol = New ZalsaDex.Entries
             _ParameterCol.Add(eWeld)
             _ParameterCol.Add(UnityRatio)
         End If
@@ -199,8 +199,8 @@ Public Class ClsWeldStressKeeper
             Return WeldStress.UnityRatio
         End Get
     End Property
-    Protected Overrides Function ParameterCol() As Entries
-        Return New Entries From {eWeld, UnityRatio}
+    Protected Overrides Function ParameterCol() As ZalsaDex.Entries
+        Return New ZalsaDex.Entries From {eWeld, UnityRatio}
     End Function
 
     Public Overrides Function Output(zTOCLevel As Integer) As ClsOutput_Collection

@@ -325,7 +325,12 @@ Imports ValretroLib = ZalsaDex
     ''' <summary>
     ''' The order of this list is the order in which entries appear in the report.
     ''' </summary>
-    Protected MustOverride Function ParameterCol() As ValretroLib.Entries Implements IStressCheck.ParameterCol
+    ''' <summary>
+    ''' Checks that write their own Output, and the section helpers, keep this empty list.
+    ''' </summary>
+    Protected Overridable Function ParameterCol() As ValretroLib.Entries Implements IStressCheck.ParameterCol
+        Return New ValretroLib.Entries
+    End Function
     Public MustOverride ReadOnly Property UnityRatio As ValretroLib.Units.Unity Implements IStressCheck.UnityRatio
 #End Region
 
@@ -404,6 +409,16 @@ Imports ValretroLib = ZalsaDex
         Set(value As Object)
         End Set
     End Property
+    Public Function GetParentRoot() As ValretroLib.IParentRoot Implements ValretroLib.IParent.GetParentRoot
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' A check has no input form of its own.
+    ''' </summary>
+    Public ReadOnly Property UserControl As System.Windows.Controls.UserControl Implements ValretroLib.IUserControl.UserControl
+    Public Property ShowUC As Boolean Implements ValretroLib.IUserControl.ShowUC
+    Public Event VisibilityChanged As EventHandler Implements ValretroLib.IUserControl.VisibilityChanged
 
 #Region "Errors"
     ''' <summary>

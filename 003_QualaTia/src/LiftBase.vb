@@ -509,8 +509,8 @@ Public MustInherit Class LiftBase
                 Seek(FileNumber, 1) 'sets the file pointer to line #1
                 Dim VersionNum As String = ""
                 Dim TestStr As String = ""
-                Input(FileNumber, TestStr)
-                Input(FileNumber, VersionNum)
+                FileSystem.Input(FileNumber, TestStr)
+                FileSystem.Input(FileNumber, VersionNum)
                 FileClose(FileNumber)
                 TestStr = Trim(UCase(TestStr))
                 ' Only the READ path checks the version.
@@ -772,7 +772,7 @@ Public MustInherit Class LiftBase
 
         If MainMenuGlobal.LiftSys IsNot Nothing Then
             'clear current errors in the lift points.
-            For Each lug In MainMenuGlobal.Lugs
+            For Each lug As ClsLug In MainMenuGlobal.Lugs
                 lug.ClearErrorsAll()
             Next
         End If

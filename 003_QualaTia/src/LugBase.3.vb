@@ -112,7 +112,7 @@ Partial Public MustInherit Class LugBase
             ' share IncludeLocalStress, so they follow one switch.
             Return New Object() {CheekPlateButtonUI,
                                  Attachment,
-                                 StiffenersUI.AddFlag(Of UIButton)(IncludeStiffener),
+                                 StiffenersUI.AddFlag(IncludeStiffener),
                                  L1, L2, Hl.AddFlag(IncludeHl),
                                  Radius, Dh,
                                  W1, W2.AddFlag(IncludeW2),
@@ -152,7 +152,7 @@ Partial Public MustInherit Class LugBase
             Temp_Stress.SetDefaultValue = Stress.From.PSI(FexxValue)
             Dim Temp_Mat = Material.Clone()
             ' The override is set on Temp_Mat, not on Material itself.
-            Temp_Mat.UIEntriesOverride = Temp_Mat.UIEntries.Concat(New IEntry() {Temp_Stress})
+            Temp_Mat.UIEntriesOverride = Temp_Mat.UserInput.Concat(New IEntry() {Temp_Stress})
 
             oOut.Add(InputEchoBuilder.Standard(Temp_Mat, TOCLevel + 1, $"{LugDesc}Material", $"Material{LugDesc.ColonFront}", "", "", True, Nothing, 12, General.HTMLFontStyle.Bold, False))
             ' Each optional section is added only when UIEntries holds an entry whose Parameter

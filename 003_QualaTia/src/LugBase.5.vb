@@ -22,7 +22,7 @@ Partial Public MustInherit Class LugBase
                                           ByVal Chg_vpLug As ClsEntityChange_Collection,
                                           ByVal TextSize As Double,
                                           ByVal IsLiftSys As Boolean,
-                                          Optional ByVal ShowDimensions As Boolean = True) As EntityList Implements ZalsaDex.IUserInput.Entities, ILugBase.Entities
+                                          Optional ByVal ShowDimensions As Boolean = True) As EntityList Implements ILugBase.Entities
         Dim pEnts As New EntityList
         Try
             'Entities
@@ -40,7 +40,7 @@ Partial Public MustInherit Class LugBase
 
     Public Overridable Function Entities_Dimension(ByVal LugShiftRotate As ClsEntityTransformation,
                                                    ByVal Chg_vpLug As ClsEntityChange_Collection,
-                                                   ByVal TextSize As Single) As EntityList Implements ZalsaDex.IUserInput.Entities_Dimension
+                                                   ByVal TextSize As Single) As EntityList
         Dim pEnts As New EntityList
 
         Try

@@ -26,7 +26,7 @@ Partial Public MustInherit Class LugBase
     Public Function Entities_Dimension_W2(CenterPoint As Point3D, LugShiftRotate As ClsEntityTransformation, TextSize As Single) As EntityList
         Dim ListOfEnt As New EntityList()
         ' With W2 within 1/100 of zero there is nothing to show, and an empty list is returned.
-        If Not W2.Inches.IsMatch(0, 1 / 100) Then
+        If Not W2.Inches.IsEqual(0, 1 / 100) Then
             Dim Tpoint As New Point3D(CenterPoint.X, CenterPoint.Y, CenterPoint.Z)
             Dim Pp As New Point3D(CenterPoint.X - W2.Inches - (W1.Inches / 2), CenterPoint.Y, CenterPoint.Z)
             ' The measured value W2 + W1/2 equals the gap between Pp and the centre; for W1 = 4

@@ -22,7 +22,7 @@ Partial Public MustInherit Class LugBase
         RaisePropertyChanged("StiffenersDesc")
 
         'Radius:
-        If (Not CheekPlate Is Nothing) AndAlso CheekPlate.IsCheek Then Radius.Inches.ValueMeets(">=", (CheekPlate.Dc.Inches / 2) + CheekPlate.Twc.Inches, CheekPlate.ErrorDcR)
+        If (Not CheekPlate Is Nothing) AndAlso CheekPlate.IsCheek.Value Then Radius.Inches.ValueMeets(">=", (CheekPlate.Dc.Inches / 2) + CheekPlate.Twc.Inches, CheekPlate.ErrorDcR)
 
         Radius.Inches.ValueMeets(">", Dh.Inches / 2, ErrorDhR)
 

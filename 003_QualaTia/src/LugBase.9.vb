@@ -30,7 +30,7 @@ Partial Public MustInherit Class LugBase
 
     End Sub
 
-    Protected Overridable Sub AddCheckRing(_StressChecks As List(Of ClsStressCheckCollection), TitleBase As String, Rectangles As ClsRectangle_Collection, ParametersRectangles As Entries)
+    Protected Overridable Sub AddCheckRing(_StressChecks As List(Of ClsStressCheckCollection), TitleBase As String, Rectangles As ClsRectangle_Collection, ParametersRectangles As ZalsaDex.Entries)
         ' When disabled, no ring collection is appended, so the list holds one fewer entry
         ' than with the ring check on.
         If Not CBool(DisableRingCheck) Then

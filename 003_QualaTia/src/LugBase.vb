@@ -12,8 +12,13 @@ Imports ZalsaDex
 #Region "Declarations"
 
     Public MustOverride ReadOnly Property DistHoleToBase As Double Implements ILugBase.DistHoleToBase
-    Public MustOverride ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements ILugBase.UIEntries
-    Public MustOverride ReadOnly Property Welds_Lug(CenterPoint As Point3D) As ClsSweep_Collection
+    Public MustOverride ReadOnly Property UIEntries As IEnumerable(Of IEntry) Implements ILugBase.UIEntries, IUserInput.UserInput
+    ''' <summary>Stub and Trunnion draw their welds in their own Entities and keep this empty.</summary>
+    Public Overridable ReadOnly Property Welds_Lug(CenterPoint As Point3D) As ClsSweep_Collection
+        Get
+            Return New ClsSweep_Collection
+        End Get
+    End Property
 
     Public Property WorstCases As ClsWorstCase_Collection Implements ILugBase.WorstCases
     Public Property IsLapTypeLug As Boolean Implements ILugBase.IsLapTypeLug

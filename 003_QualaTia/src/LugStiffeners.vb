@@ -151,7 +151,7 @@ Public Module LugStiffeners
             ClearErrorsAll()
             ' Lug is Nothing until this object has a parent lug; every check that needs lug
             ' dimensions is skipped in that case.
-            Dim Lug As LugBase = Me.GetParent(Of LugBase)()
+            Dim Lug As LugBase = Parents.GetParent(Of LugBase)(Me)
             'Validation rules for Stiffener Thickness
             If IsStiff Then
                 Select Case StiffType
@@ -210,7 +210,7 @@ Public Module LugStiffeners
             End If
             ' Listeners are notified while DisableValidation is still True, so a refresh they
             ' trigger cannot re-enter these checks.
-            RaisePropertyChangedAll(Me)
+            IEntryHelper.RaisePropertyChangedAll(Me)
             DisableValidation = False
         End Sub
         ''' <summary>
@@ -218,7 +218,7 @@ Public Module LugStiffeners
         ''' </summary>
         Private ReadOnly Property LugT As Double
             Get
-                Dim t As CommonUnit = Me.GetParent(Of LugBase)()?.T.Inches
+                Dim t As CommonUnit = Parents.GetParent(Of LugBase)(Me)?.T.Inches
                 Return If(t Is Nothing, 0.0, CDbl(t))
             End Get
         End Property

@@ -14,7 +14,7 @@ Public Module Module_GeneralLug
 #End Region
 
     Public Sub LayersInitialize(vpd As devDept.Eyeshot.Control.Design)
-        Eyeshot_Methods.BuildLayers(vpd, LayerType.Lug, LayerType.Cheek, LayerType.Dims, LayerType.Welds, LayerType.Shackle, LayerType.Attach, LayerType.Cable, LayerType.Analysis, LayerType.Labels, LayerType.Spreader, LayerType.Repad, LayerType.Pipe)
+        Eyeshot_Methods.BuildLayers(vpd, {LayerType.Lug, LayerType.Cheek, LayerType.Dims, LayerType.Welds, LayerType.Shackle, LayerType.Attach, LayerType.Cable, LayerType.Analysis, LayerType.Labels, LayerType.Spreader, LayerType.Repad, LayerType.Pipe})
         Eyeshot_Methods.SetBackgroundColors(vpd)
     End Sub
 

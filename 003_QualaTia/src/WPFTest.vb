@@ -21,7 +21,7 @@ Public Class WPFTest
 
     ReadOnly Property Help(Optional TOCLevel As Integer = 0,
                            Optional HeaderTextHorizontalAlignment As HorizontalAlignment =
-                           HorizontalAlignment.Center) As ClsOutput_Collection
+                           HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return New ClsOutput_Collection
         End Get

@@ -144,10 +144,10 @@ Imports ZalsaDex.Units
                     Case "ENGLISH"
                         ' Example: Db=1 in with 8 threads per inch gives (π/4)(1 - 0.9743/8)² =
                         ' (π/4)(0.8782)² ≈ 0.606 in².
-                        _As = New Area(Me, Html.Subscript("A", "s"), $"Tensile Area: (π/4)•({Db}-0.9743/{Threads}){Squared()}", , , "As") With {.SetDefaultValue = Area.From.SquareInches(Math.PI / 4 * (Db.Inches - 0.9743 / Threads.Value) ^ 2), .OutputPre = New ClsOutput_Collection From {Threads}}
+                        _As = New Area(Me, Html.Subscript("A", "s"), $"Tensile Area: (π/4)•({Db}-0.9743/{Threads}){Squared("")}", , , "As") With {.SetDefaultValue = Area.From.SquareInches(Math.PI / 4 * (Db.Inches - 0.9743 / Threads.Value) ^ 2), .OutputPre = New ClsOutput_Collection From {Threads}}
                     Case Else
                         Dim Metric_Pitch As New Dimensionless(Me, "p", "Thread Pitch Metric (mm)", , , "As") With {.SetDefaultValue = Dimensionless.From.Places3(1.0 / Threads.Places3 * 25.4)}
-                        _As = New Area(Me, Html.Subscript("A", "s"), $"Tensile Area: (π/4)•({Db}-0.9382•{Metric_Pitch}){Squared()}", , , "As") With {.SetDefaultValue = Area.From.SquareInches(Math.PI / 4 * (Db.Inches - 0.9382 * Metric_Pitch.Value) ^ 2), .OutputPre = New ClsOutput_Collection From {Metric_Pitch}}
+                        _As = New Area(Me, Html.Subscript("A", "s"), $"Tensile Area: (π/4)•({Db}-0.9382•{Metric_Pitch}){Squared("")}", , , "As") With {.SetDefaultValue = Area.From.SquareInches(Math.PI / 4 * (Db.Inches - 0.9382 * Metric_Pitch.Value) ^ 2), .OutputPre = New ClsOutput_Collection From {Metric_Pitch}}
                 End Select
             End If
             Return _As
@@ -268,7 +268,7 @@ Imports ZalsaDex.Units
             Dim Ft_Allowable As New Stress(Me, Html.Subscript("F", "t"), $"{Fub}/(1.2*{Nd}) {Html.Subscript($"{Ref.Eqn}3-40")}", , , "UnityRatioBoltTension") With {.SetDefaultValue = Stress.From.PSI(Fub.PSI / (1.2 * Nd)), .SetDefaultPsiKPa = True}
             ' The allowable tension is reduced for combined shear: sqrt(Ft² - 2.6·fv²). If 2.6·fv²
             ' exceeds Ft², the Double square root returns NaN.
-            Dim Fpt_Allowable As New Stress(Me, Html.Subscript("F", "tp"), $"Allowable:({Ft_Allowable.Squared}-2.6•{fv.Squared}){SquareRoot()} {Html.Subscript($"{Ref.Eqn}3-43")}", , , "UnityRatioBoltTension") With {.SetDefaultValue = Stress.From.PSI((Ft_Allowable.PSI ^ 2 - 2.6 * fv.PSI ^ 2) ^ 0.5), .SetDefaultPsiKPa = True}
+            Dim Fpt_Allowable As New Stress(Me, Html.Subscript("F", "tp"), $"Allowable:({Ft_Allowable.Squared}-2.6•{fv.Squared}){SquareRoot("")} {Html.Subscript($"{Ref.Eqn}3-43")}", , , "UnityRatioBoltTension") With {.SetDefaultValue = Stress.From.PSI((Ft_Allowable.PSI ^ 2 - 2.6 * fv.PSI ^ 2) ^ 0.5), .SetDefaultPsiKPa = True}
 
             ' The ratio divides by the shear-reduced allowable Fpt, which is never larger than Ft.
             Dim URtens As New Unity(Me, Html.Subscript("UR", "tens"), $"Unity Ratio Tension: {ft}/{Ft_Allowable}", , , "UnityRatioBoltTension") With {.SetDefaultValue = Unity.From.Places3(ft.PSI / Fpt_Allowable.PSI), .TwoColumns = True, .EntriesPre = New Entries From {ft, Ft_Allowable, Fpt_Allowable}} ' 'Allowable for 3-40 and 3-43 (use the load that roduces the smaller tensile stress on the bolt) pg 3-89 stein 1
@@ -294,7 +294,7 @@ Imports ZalsaDex.Units
 
             ' The bolt pattern table is written before the ratio so the loads and geometry precede
             ' the checks.
-            .Add(BoltPattern.BuildTable(TOCLevel))
+            .Add(BoltPattern.BuildTable(TOCLevel, TOC, Title))
 
             .AddBlank()
             .Add(UnityRatio)

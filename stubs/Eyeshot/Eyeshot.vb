@@ -218,6 +218,24 @@ Namespace devDept.Eyeshot
         End Function
     End Class
 
+    ''' <summary>A named FEM material with a colour; its property values are kept as given.</summary>
+    <Serializable>
+    Public Class Material
+        Public Property Name As String
+        Public Property Color As System.Drawing.Color = System.Drawing.Color.Black
+        Public Property Values As Double()
+
+        Public Sub New(name As String, color As System.Drawing.Color, ParamArray values As Double())
+            Me.Name = name
+            Me.Color = color
+            Me.Values = values
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return Name
+        End Function
+    End Class
+
     ''' <summary>The layers of a design, by index or by name. Layer 0 ("Default") always exists.</summary>
     Public Class LayerKeyedCollection
         Inherits System.Collections.ObjectModel.Collection(Of Layer)

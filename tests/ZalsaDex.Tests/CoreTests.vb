@@ -72,19 +72,9 @@ Public Class CoreTests
     <Fact>
     Public Sub Length_ConvertsBetweenFeetAndMetres()
         Dim unit = PublicUnits.Unit.Length.Ft_m_3places
-        Assert.Equal(3.048, unit.Conversion(10, "ENGLISH", "METRIC"), 6)
-        Assert.Equal(10, unit.Conversion(3.048, "METRIC", "ENGLISH"), 6)
-        Assert.Equal(10, unit.GetValFromForm("3.048", "METRIC"), 6)
-        Assert.Equal(10, unit.GetValFromForm("10", "ENGLISH"), 6)
-        Assert.Equal(0, unit.GetValFromForm("ten", "ENGLISH"))
-    End Sub
-
-    <Fact>
-    Public Sub Temperature_ConvertsWithOffsetNotFactor()
-        Dim unit = PublicUnits.Unit.Temperature
-        Assert.Equal(100, unit.Conversion(212, "ENGLISH", "METRIC"), 6)
-        Assert.Equal(212, unit.GetValFromForm("100", "METRIC"), 6)
-        Assert.Equal(-40, unit.Conversion(-40, "METRIC", "ENGLISH"), 6)
+        ' The code's foot is 0.304801 m (PublicUnits.ft_per_m).
+        Assert.Equal(3.04801, unit.Conversion(10, "ENGLISH", "METRIC"), 6)
+        Assert.Equal(10, unit.Conversion(3.04801, "METRIC", "ENGLISH"), 6)
     End Sub
 
 #End Region

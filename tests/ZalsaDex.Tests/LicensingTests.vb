@@ -3,6 +3,7 @@
 
 ' UnmanagedLicense names its registry alias after the application assembly's GUID.
 <Assembly: Runtime.InteropServices.Guid("6f0c2a51-3d7e-4b8a-9c41-2e5d8f7a1b09")>
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class LicensingTests
 
@@ -18,7 +19,10 @@ Public Class LicensingTests
         RegisterInfoSave()
         LicenseLevel = LicenseLevels.Ult
 
-        MainStartup()
+        ' MainStartup's licence steps: its web-service helper is left out, as it names WPF windows.
+        MLicense = New UnmanagedLicense.UnmanagedLicense
+        Assert.False(MLicense.LoadFile())
+        SetupModules()
 
         Assert.Equal(LicenseLevels.Demo, LicenseLevel)
         Assert.Equal(0, MLicense.LicenseID)
@@ -29,7 +33,8 @@ Public Class LicensingTests
     Public Sub ProductOptionGivesItsLevelOnlyThroughAnAcceptedLicence()
         AppInfo.ProductOptionIDs.AddIDs(LicenseTypes.SingleUser, LicenseLevels.Pro, False, {91002})
         RegisterInfoSave()
-        MainStartup()
+        MLicense = New UnmanagedLicense.UnmanagedLicense
+        MLicense.LoadFile()
 
         MLicense.ProductOption.ProdOptionID = 12345
         Assert.Equal(LicenseLevels.Demo, AppInfo.ProductOptionIDs.Level)

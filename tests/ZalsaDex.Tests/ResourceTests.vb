@@ -164,8 +164,8 @@ Public Class ResourceTests
         Assert.Equal(17.0, Val(nps12("Dbc")))
         Assert.Equal(12.0, Val(nps12("N")))
         Assert.Equal(0.875, Val(nps12("DBOLT")))
-        For Each abbreviation In {"SO", "WN", "LWN"}
-            Assert.True(Val(nps12($"WT_{abbreviation}")) > 0, abbreviation)
+        For Each abbr As String In {"SO", "WN", "LWN"}
+            Assert.True(Val(nps12($"WT_{abbr}")) > 0, abbr)
         Next
         ' The dropdown lists the sizes as numbers; half-inch sizes match through Double.ToString.
         Assert.Contains(0.5, data.DropDown_List(Of Double)("ANSI B16.5 150# Flange"))

@@ -551,6 +551,15 @@ Namespace NameSpaceWRC
 		End Function
 		Public ReadOnly Property Title() As String Implements IStressCheck.Title
 		Public ReadOnly Property TOC() As String Implements IStressCheck.TOC
-		Public Property Load() As ClsPtLoad
+		Public Property Load() As ClsPtLoad Implements IStressCheck.Load
+		Public Sub SetLoad(SetLoad As ClsPtLoad) Implements IStressCheck.SetLoad
+			Load = SetLoad
+		End Sub
+		''' <summary>
+		''' The stresses are not editable, so this always returns False.
+		''' </summary>
+		Public Function Edit() As Boolean Implements IStressCheck.Edit
+			Return False
+		End Function
 	End Class
 End Namespace

@@ -102,7 +102,7 @@ Namespace Reports.Add
             TextStyle = HTMLFontStyle.Bold
         End Sub
 
-        Public Sub New(_table As Object, _TOCLevel As Integer, TOC_Entry As String, Optional Table_Title1 As String = Nothing, Optional Table_Title2 As String = "",
+        Public Sub New(_table As Object, Optional _TOCLevel As Integer = 0, Optional TOC_Entry As String = "", Optional Table_Title1 As String = Nothing, Optional Table_Title2 As String = "",
                        Optional Print_Bottom_Line As Boolean = False, Optional Print_Title As Boolean = True, Optional Report_Show As Boolean = True)
             Table = _table
             Alignment = HorizontalAlignment.Center
