@@ -965,7 +965,7 @@ Imports System.Windows.Media
             Output.AddHdr(1, "Error hd < 0.25 or hd > 4", "Error: hd < 0.25 OR hd > 4 and so the limits of the procedure are exceeded", "The calculations will still be performed, but the designer should evaluate the applicability", "FAIL",, Colors.Red)
             Output.AddBlank()
         End If
-        If Bin.Group AndAlso Sd_Ratio > 1.25 Then
+        If CBool(Bin.Group) AndAlso Sd_Ratio > 1.25 Then
             Output.AddHdr(1, "Error SD > 1.25", "Error: SD > 1.25 and so the limits of the procedure are exceeded", "The calculations will still be performed, but the designer should evaluate the applicability", "FAIL",, Colors.Red)
             Output.AddBlank()
         End If

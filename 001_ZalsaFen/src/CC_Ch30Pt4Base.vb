@@ -162,11 +162,11 @@ Imports ZalsaDex.XMLResources
                     ' Factors are interpolated on mean roof height and held constant up to 15 ft.
                     ' Example: 25 ft in Exposure B lies halfway between 0.692 and 0.713, giving
                     ' 0.7025, stored to three places.
-                    EAF = ASCE.Standard.Building.Ht.InterpolateLinLin({(0, 0.677), (15, 0.677), (20, 0.692), (30, 0.713), (40, 0.729), (50, 0.741), (60, 0.751),
+                    EAF = ValretroFunctions.InterpolateLinLin(ASCE.Standard.Building.Ht, {(0, 0.677), (15, 0.677), (20, 0.692), (30, 0.713), (40, 0.729), (50, 0.741), (60, 0.751),
                                (70, 0.76), (80, 0.768), (90, 0.775), (100, 0.781), (110, 0.786), (120, 0.792), (130, 0.796),
                                (140, 0.801), (150, 0.805), (160, 0.809)})
                 Case "D"
-                    EAF = ASCE.Standard.Building.Ht.InterpolateLinLin({(0, 1.214), (15, 1.214), (20, 1.201), (30, 1.183), (40, 1.171), (50, 1.161), (60, 1.154),
+                    EAF = ValretroFunctions.InterpolateLinLin(ASCE.Standard.Building.Ht, {(0, 1.214), (15, 1.214), (20, 1.201), (30, 1.183), (40, 1.171), (50, 1.161), (60, 1.154),
                                (70, 1.147), (80, 1.141), (90, 1.137), (100, 1.132), (110, 1.128), (120, 1.125), (130, 1.121),
                                (140, 1.118), (150, 1.116), (160, 1.113)})
                 ' Exposure C, and any other letter, takes 1.0.

@@ -9,7 +9,7 @@ Public Class ClsChimney
 
     Implements IUserInput
     Implements ValretroFileIO.IFileIO
-    Implements IElevationRange
+    Implements IElevationRange, IElevation
 
     Sub New()
         Shape = "Round Moderately Smooth"
@@ -33,7 +33,7 @@ Public Class ClsChimney
     End Sub
 
 #Region "All the properties of the class"
-    Public Property ElevTop As Double Implements IElevationRange.TopElev
+    Public Property ElevTop As Double Implements IElevationRange.TopElev, IElevation.Elevation
         Set(value As Double)
             _ElevTop = value
             Validate()

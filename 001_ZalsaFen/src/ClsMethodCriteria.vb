@@ -203,7 +203,7 @@ Public Class ClsMethodCriteria
     Public Property ChannelingAllowed As Boolean
     Private ReadOnly Property IsChanneling() As Boolean
         Get
-            Return ((MainMenuGlobal.ASCE IsNot Nothing AndAlso ActiveBuilding IsNot Nothing) AndAlso MainMenuGlobal.ASCE.Settings.IsChanneling)
+            Return ((MainMenuGlobal.ASCE IsNot Nothing AndAlso ActiveBuilding IsNot Nothing) AndAlso CBool(MainMenuGlobal.ASCE.Settings.IsChanneling))
         End Get
     End Property
     Public ReadOnly Property ValidNoChanneling As Boolean

@@ -131,8 +131,8 @@ Public Class MainWindow
     Public Sub UpdateTabColor()
         ' Tab colouring is skipped while a file is being created or loaded.
         If Not DisableGlobalValidation Then
-            TabColor(TabStructure, ASCE.Standard.Structures.CurrentItem)
-            TabColor(TabSolarBuilding, ASCE.Standard.Building)
+            TabStructure.TabColor(ASCE.Standard.Structures.CurrentItem)
+            TabSolarBuilding.TabColor(ASCE.Standard.Building)
         End If
     End Sub
 

@@ -103,7 +103,7 @@ Public Class WPFWindAnalysisIssues
         Warnings.Children.Clear()
         errorsAdded.Clear()
 
-        ZalsaDex.ValidationClass.ValidateMaster({MainMenuGlobal.ASCE, MainMenuGlobal.ASCE.Standards.CurrentItem, MainMenuGlobal.ASCE.Standard.Structure})
+        ZalsaDex.ValidationClass.ValidateMaster(MainMenuGlobal.ASCE, MainMenuGlobal.ASCE.Standards.CurrentItem, MainMenuGlobal.ASCE.Standard.Structure)
 
         Dim Counters As Integer = 1
 

@@ -49,3 +49,10 @@ End Class
 Public Enum enumMemberType
     Cone = 2
 End Enum
+
+''' <summary>
+''' An elevation at which a list of elevation items is broken out; ListBreakPoints holds those in use.
+''' </summary>
+Public Class BreakPoint
+    Public Shared Property ListBreakPoints As New List(Of BreakPoint)
+End Class

@@ -206,6 +206,8 @@ Public Module ValretroFileIO
 
         Dim removeList As New List(Of T)
 
+        Dim tempBreakOuts As List(Of BreakPoint) = BreakPoint.ListBreakPoints
+
         For Index As Integer = 0 To list.Count - 1
             Dim itm = list(Index)
             Dim newTopElev As Double = itm.TopElev

@@ -225,12 +225,9 @@ Public Class ClsConfig_Chan
 
 #Region "Stress Analysis"
 
-	<NonSerialized>
-	Private _StressChecks As List(Of ClsStressCheckCollection)
 	Protected Overrides ReadOnly Property StressChecks As List(Of ClsStressCheckCollection)
 		Get
-			' Built once on first access and reused. The field is not serialized, so the checks
-			' are rebuilt after loading.
+			' Built once on first access and reused until StressChecksReset clears the field.
 			If _StressChecks Is Nothing Then
 				_StressChecks = MyBase.StressChecks
 				' Adds the local stress check to the base checks.

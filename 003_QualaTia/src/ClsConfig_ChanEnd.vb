@@ -233,12 +233,9 @@ Public Class ClsConfig_ChanEnd
 
 #Region "Stress Analysis"
 
-	<NonSerialized>
-	Private _StressChecks As List(Of ClsStressCheckCollection)
 	Protected Overrides ReadOnly Property StressChecks As List(Of ClsStressCheckCollection)
 		Get
-			' Built once on first access. The field is not serialized, so the checks are rebuilt
-			' after loading.
+			' Built once on first access and reused until StressChecksReset clears the field.
 			If _StressChecks Is Nothing Then
 				_StressChecks = MyBase.StressChecks
 				AddCheckLocalStress(_StressChecks)

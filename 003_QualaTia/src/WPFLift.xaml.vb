@@ -338,8 +338,8 @@ Class WPFLift
 
     Private Sub UpdateTabColor(sender As Object, e As EventArgs)
 
-        TabColor(TabLifting, MainMenuGlobal.LiftSys.SelectedLift)
-        TabColor(TabLug, MainMenuGlobal.LiftSys.Lugs)
+        TabLifting.TabColor(MainMenuGlobal.LiftSys.SelectedLift)
+        TabLug.TabColor(MainMenuGlobal.LiftSys.Lugs)
 
     End Sub
 

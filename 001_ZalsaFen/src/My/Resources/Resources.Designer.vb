@@ -1995,6 +1995,16 @@ Namespace My.Resources
         End Property
         
         '''<summary>
+        '''  Looks up a localized resource of type System.Drawing.Icon similar to (Icon).
+        '''</summary>
+        Friend ReadOnly Property shortcut_key_blue_49990() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("shortcut_key_blue_49990", resourceCulture)
+                Return CType(obj,System.Drawing.Icon)
+            End Get
+        End Property
+        
+        '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
         Friend ReadOnly Property MWFRS() As System.Drawing.Bitmap
