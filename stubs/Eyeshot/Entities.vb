@@ -1099,6 +1099,12 @@ Namespace devDept.Eyeshot.Entities
         Inherits BodyEntity
     End Class
 
+    ''' <summary>A mesh edge: the indices of its two vertices.</summary>
+    Public Structure IndexLine
+        Public V1 As Integer
+        Public V2 As Integer
+    End Structure
+
     ''' <summary>A triangle mesh (vertices kept; no triangulation is built).</summary>
     <Serializable>
     Public Class Mesh
@@ -1124,7 +1130,7 @@ Namespace devDept.Eyeshot.Entities
 
         Public Property MeshNature As natureType = natureType.Plain
         Public Property EdgeStyle As edgeStyleType = edgeStyleType.Sharp
-        Public Property Edges As Integer(,) = New Integer(-1, 1) {}
+        Public Property Edges As IndexLine() = New IndexLine() {}
 
         Public Sub New()
         End Sub
