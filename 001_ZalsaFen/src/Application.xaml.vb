@@ -109,7 +109,7 @@ Class Application
     ''' Setting Handled keeps the application running instead of letting the exception terminate it.
     ''' Only exceptions raised on the dispatcher thread reach this handler.
     ''' </summary>
-    Private Sub App_DispatcherUnhandledException(sender As Object, e As System.Windows.Threading.DispatcherUnhandledExceptionEventArgs) Handles Me.DispatcherUnhandledException
+    Private Sub App_DispatcherUnhandledException(sender As Object, e As System.Windows.Threading.DispatcherUnhandledExceptionEventArgs)
         Dim excep As Exception = e.Exception
         ShowMessage(excep)
         ValretroLogStop()

@@ -113,7 +113,7 @@ Public Class ClsASCE7_22
 
         MWFRSCh27Pt1Col = New A722_MWFRSCh27Pt1Col
         MWFRSCh28Pt1 = New A722_MWFRSCh28Pt1(My.Resources.A710_Fig28_4_1, "LoadCaseA", "LoadCaseB", New List(Of String) From {"1", "2", "3", "4", "1E", "2E", "3E", "4E"}, New List(Of String) From {"1", "2", "3", "4", "5", "6", "1E", "2E", "3E", "4E", "5E", "6E"})
-        MWFRSCh28Pt2 = New ClsMWFRSCh28Pt2(My.Resources.A716_Fig28_5_1, New List(Of Double) From {85, 90, 95, 100, 105, 110, 115, 120, 125, 130, 140, 150, 160, 180, 200})
+        MWFRSCh28Pt2 = New ClsMWFRSCh28Pt2(My.Resources.A716_Fig28_5_1, New List(Of Double) From {85, 90, 95, 100, 105, 110, 115, 120, 125, 130, 140, 150, 160, 170, 180, 190, 200})
         MWFRSSolidSign = New A716_MWFRS_SolidSign
         CCAnalysis = New ClsA722_CC_Anal
     End Sub

@@ -25,7 +25,7 @@ Public Class ClsBin
     End Property
 
     Private _enclosureType As String
-    Private _Roof_Type As String
+    Protected _Roof_Type As String
     Private _Roughness As String
 
 #Region "Section 1: Inputs"

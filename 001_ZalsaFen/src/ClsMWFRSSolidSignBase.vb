@@ -127,7 +127,7 @@ Imports System.Windows.Media
         '29.6-3 when Lr > 0 -------------------
         '-----------------------------------------
         'Additional reduction factor for return corner per FBC 2017 Figure 31-4 M500.13.4
-        Dim ch29 = Ref.Ch29.SolidSign
+        Dim ch29 As New Ref.Ch29.SolidSign
         Dim Rlr As Double
         Dim LrStr = Subscript("L", "r")
 

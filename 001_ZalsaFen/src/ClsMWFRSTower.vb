@@ -135,7 +135,7 @@ Public Class ClsMWFRSTower
 
                         ' The round-member factor reduces Cf before the force is computed. The
                         ' diagonal factor then scales the resulting normal force.
-                        Dim Fn As Entry(Of Double) = ASCE.Standard.ForceOther(Elev, _Cf * Round_Reduction_Factor, Af)
+                        Dim Fn As Parameter = ASCE.Standard.ForceOther(Elev, _Cf * Round_Reduction_Factor, Af)
                         Dim Fd As Double = Fn * Square_Diag_Factor
 
                         List_Top_Width.Add(.TopWidth.Feet.Value)
@@ -178,7 +178,7 @@ Public Class ClsMWFRSTower
             Dim z_ As Double = ASCE.Standard.Kz(, , Debris_Elev)
             Dim qz_ As Double = ASCE.Standard.Qz(, Debris_Elev)
 
-            Dim Fn As Entry(Of Double) = ASCE.Standard.ForceOther(Debris_Elev, Round_Reduction_Factor * Square_Diag_Factor, Af)
+            Dim Fn As Parameter = ASCE.Standard.ForceOther(Debris_Elev, Round_Reduction_Factor * Square_Diag_Factor, Af)
             Dim Fd As Double = Fn * Square_Diag_Factor
 
             List_TopElev.Add(Debris_Elev)

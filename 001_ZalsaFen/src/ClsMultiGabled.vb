@@ -77,9 +77,9 @@ Public Class ClsMultiGabled
         ' is used. Otherwise the roof edge is at Eht.
         Dim HtEaveEdge As Double = If(Overhangs.Y.OverhangType = "Soffit", Overhangs.Y.HtAtWall(Eht, SlopeValue), Eht)
         'Walls
-        RetVal.Add_Wall_GabledEnd("Wall_-X", Overhangs, L.Feet / 2, RHt, Eht, Wmodule.Feet)
+        RetVal.Add_Wall_GabledEnd("Wall_-X", Overhangs, L.Feet / 2, RHt, Eht, Wmodule.Feet, 0)
         ' Everything up to the loop describes one module only, Wmodule wide and centred at y = 0.
-        RetVal.Add_Wall_GabledEnd("Wall_+X", Overhangs, L.Feet / 2, RHt, Eht, Wmodule.Feet)
+        RetVal.Add_Wall_GabledEnd("Wall_+X", Overhangs, L.Feet / 2, RHt, Eht, Wmodule.Feet, 0)
 
         'Roof
         RetVal.Add_Roof_Trap("Roof_-Y", RHt, HtEaveEdge, 0, -Wmodule.Feet / 2, L.Feet / 2, L.Feet / 2, L.Feet / 2, L.Feet / 2)
@@ -134,7 +134,7 @@ Public Class ClsMultiGabled
                                               L,
                                               PublicUnits.Unit.Length.Ft_m_3places,
                                               ValueText,
-                                              EntityTransformation, TextSize:=TextSize, Offset:=-0.25 * W.Feet, ShowLines:=True, LeftWitness:=True, Filled:=False, LeftArrow:=True),
+                                              EntityTransformation, TextSz:=TextSize, TextLoc:=-0.25 * W.Feet),
                   "Dimensions")
 
             'Left Width 
@@ -142,14 +142,14 @@ Public Class ClsMultiGabled
                                                      New devDept.Geometry.Point3D(L.Feet / 2, -Wmodule.Feet / 2, Helev),
                                                   New devDept.Geometry.Point3D(L.Feet / 2, Wmodule.Feet / 2, Helev),
                                               Wmodule.Feet,
-                                              PublicUnits.Unit.Length.Ft_m_3places, LabelText, EntityTransformation, TextSize:=TextSize, Offset:=0.2 * L.Feet, ShowLines:=True, LeftWitness:=True, Filled:=True, LeftArrow:=True),
+                                              PublicUnits.Unit.Length.Ft_m_3places, LabelText, EntityTransformation, TextSz:=TextSize, TextLoc:=0.2 * L.Feet),
                                               "Dimensions")
             'Total Width
             RetVal.Add(DimensionHorizontal.Create(devDept.Geometry.Plane.YX,
                                                      New devDept.Geometry.Point3D(L.Feet / 2, -Wmodule.Feet / 2, Helev),
                                                   New devDept.Geometry.Point3D(L.Feet / 2, +W.Feet - Wmodule.Feet / 2, Helev),
                                               W,
-                                                  EntityTransformation, TextSize:=TextSize, Offset:=0.4 * L.Feet, ShowLines:=True, LeftWitness:=True, Filled:=True, LeftArrow:=True),
+                                                  EntityTransformation, TextSz:=TextSize, TextLoc:=0.4 * L.Feet),
                                               "Dimensions")
 
             'EHt (LeftHt)
@@ -161,7 +161,7 @@ Public Class ClsMultiGabled
                                                      New devDept.Geometry.Point3D(L.Feet / 2, Wmodule.Feet / 2, Helev),
                                                   New devDept.Geometry.Point3D(L.Feet / 2, Wmodule.Feet / 2, Helev + LeftHt),
                                                   LeftHt, PublicUnits.Unit.Length.Ft_m_3places, "EHt",
-                                                  EntityTransformation, TextSize:=TextSize, Offset:=0.3 * Wmodule.Feet, ShowLines:=True, LeftWitness:=True, Filled:=True),
+                                                  EntityTransformation, TextSz:=TextSize, TextLoc:=0.3 * Wmodule.Feet),
                                                   "Dimensions")
             ' A ridge dimension is drawn only when the ridge stands above the eave, so a flat roof
             ' does not get a duplicate height label.
@@ -170,7 +170,7 @@ Public Class ClsMultiGabled
                                                      New devDept.Geometry.Point3D(L.Feet / 2, -Wmodule.Feet / 2, Helev),
                                                       New devDept.Geometry.Point3D(L.Feet / 2, 0, Helev + RHt),
                                                      RHt, PublicUnits.Unit.Length.Ft_m_3places, "RHt",
-                                                     EntityTransformation, TextSize:=TextSize, Offset:=-0.5 * Wmodule.Feet, ShowLines:=True, LeftWitness:=True, Filled:=True),
+                                                     EntityTransformation, TextSz:=TextSize, TextLoc:=-0.5 * Wmodule.Feet),
                                                   "Dimensions")
             End If
             'Helev
@@ -180,7 +180,7 @@ Public Class ClsMultiGabled
                                                      New devDept.Geometry.Point3D(L.Feet / 2, Wmodule.Feet / 2, 0),
                                                   New devDept.Geometry.Point3D(L.Feet / 2, Wmodule.Feet / 2, Helev),
                                               Helev, PublicUnits.Unit.Length.Ft_m_3places, "Helev",
-                                              EntityTransformation, TextSize:=TextSize, Offset:=0.15 * Wmodule.Feet, ShowLines:=True, LeftWitness:=True, Filled:=True),
+                                              EntityTransformation, TextSz:=TextSize, TextLoc:=0.15 * Wmodule.Feet),
                                               "Dimensions")
             End If
 

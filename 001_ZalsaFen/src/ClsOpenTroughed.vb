@@ -40,7 +40,7 @@ Public Class ClsOpenTroughed
 		Dim w As Double = ASCE.Standard.Building.CurrentRoofType.WidthNorm_To_Ridge
 
 		R.Add(DimensionHorizontal.Create(Plane.XY, New Point3D(-L / 2, -w / 2, 0), New Point3D(L / 2, -w / 2, 0), L, Unit.Length.Ft_m_3places, Me.L_Var, T, TextSize, -0.25 * w, , True, , True), "Dimensions")
-		R.Add(DimensionHorizontal.Create(Plane.YX, New Point3D(L / 2, -w / 2, 0), New Point3D(L / 2, w / 2, 0), w, Unit.Length.Ft_m_3places, Me.W_Var, T, TextSize, 0.25 * L, , True, True, , True), "Dimensions")
+		R.Add(DimensionHorizontal.Create(Plane.YX, New Point3D(L / 2, -w / 2, 0), New Point3D(L / 2, w / 2, 0), w, Unit.Length.Ft_m_3places, Me.W_Var, T, TextSize, 0.25 * L, , True, True), "Dimensions")
 		Dim E As Double = ASCE.Standard.Building.EHt
 		Dim H As Double = ASCE.Standard.Building.RHt
 		' The EHt line ends at Y 0 because the centre valley is this roof's low point.

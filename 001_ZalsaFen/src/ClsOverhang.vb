@@ -270,7 +270,7 @@ Public Class ClsOverhang
         Header = "Overhang"
 
         ' This check runs only for a width of exactly zero.
-        If IsNotNone() AndAlso Width.IsZero() Then ValueMeets(NameOf(Width), Width, ">", 0.0, Ft_m_3places, Header, beStrict:=True)
+        If IsNotNone() AndAlso Width.IsZero() Then ValueMeets(NameOf(Width), Width, ">", 0.0, Ft_m_3places, Header)
 
         'Custom Overhangs should only be available on Custom Roofs
         Dim CustomOverhang As Boolean? = MainMenuGlobal.ASCE?.Building?.CurrentRoofType?.IsCustomRoof()

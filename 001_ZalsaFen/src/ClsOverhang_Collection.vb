@@ -220,7 +220,7 @@ Public Class ClsOverhang_Collection
         ' take a soffit. The change is made on a clone, so the source row keeps "Soffit". If the
         ' location has no row at all, the test is Nothing and no conversion happens.
         If overhang?.OverhangType = "Soffit" AndAlso Not GetOverhang(Location)?.IsSoffitVisible Then
-            Dim SoffitAsOverhang = overhang.Clone(Of ClsOverhang)
+            Dim SoffitAsOverhang = overhang.Clone
             SoffitAsOverhang.OverhangType = "Overhang"
             SoffitAsOverhang.Parent = Me
             Return SoffitAsOverhang

@@ -2707,7 +2707,7 @@ Public Class ClsPanel
             'Return True if Edge is Equal to Dominant Direction
 
             If Panels Is Nothing Then Return False
-            Return IsEqual(Panels.FilterPanelsByMWFRSComponent("Wall").WindwardDimension(WindVector),
+            Return IsEqual(Panels.FilterPanelsByMWFRSComponent({"Wall"}).WindwardDimension(WindVector),
                                    If(IsNotZero(Abs(WindVector.X)), PtLwrLeft.X(), PtLwrLeft.Y()))
         End If
 
@@ -2720,7 +2720,7 @@ Public Class ClsPanel
                 ' Overhang bottoms and soffits compare the wall windward dimension with their
                 ' largest coordinate on the wind axis when X+Y is above 0, and with their smallest
                 ' otherwise, within 0.01.
-                Dim dblWindward As Double = Panels.FilterPanelsByMWFRSComponent("Wall").WindwardDimension(WindVector)
+                Dim dblWindward As Double = Panels.FilterPanelsByMWFRSComponent({"Wall"}).WindwardDimension(WindVector)
                 Dim IsNormalToXAxis As Boolean = IsNotZero(Abs(WindVector.X))
                 Dim ListOrderedPoints As IOrderedEnumerable(Of Point3D) = Points().OrderBy(Function(pt) If(IsNormalToXAxis, pt.X, pt.Y))
                 Dim MultiplyByThis As Integer = If(WindVector.X + WindVector.Y > 0, 1, -1)

@@ -1282,7 +1282,7 @@ Imports ZalsaDex
         For Each wall In walls
             pts.AddRange(wall.Points)
         Next
-        Return pts.Average
+        Return ZalsaDex.Extensions.Average(pts)
     End Function
 
 

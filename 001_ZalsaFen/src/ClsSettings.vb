@@ -110,7 +110,7 @@ Imports ZalsaDex
             ' The help sub-items are always built from the ASCE 7-05 exposure types, whatever
             ' standard is active.
             Dim eTypes As ExposureTypes = New ExposureTypes("ASCE 7-05")
-            Return eTypes.Help
+            Return eTypes.Help(2)
         End Get
     End Property
     Public Property ExposureUI As UIButton = New UIButton(Me, "ExposureButton", "Exposure", "", "ExposureUI") With {
@@ -565,7 +565,7 @@ Imports ZalsaDex
     ''' Validate() runs after the form returns, whether or not the elevations changed.
     ''' </summary>
     Sub ElevTypeClick()
-        GenElevs.LaunchForm(Elevs, "Enter Elevations for MWFRS Windward Wall")
+        GenElevs.LaunchForm(Elevs, "Enter Elevations for MWFRS Windward Wall", False)
         Validate()
     End Sub
     Const SelectedTopographyDefault As String = "None"

@@ -270,7 +270,7 @@ Public Class ClsStepped
 			.AddAbsolute(_L / 2, -_W / 2, 0)
 		End With
 
-		PanelLL = PanelLL.Move(CenterPoint.X, CenterPoint.Y)
+		PanelLL = PanelLL.Move(CenterPoint.X, CenterPoint.Y, 0)
 
 		Dim PanelUL As List(Of devDept.Geometry.Point3D) = PanelLL.Clone.Move(0, 0, Ht)
 		Dim PanelBaseNegY As List(Of devDept.Geometry.Point3D) = PanelLL.Clone.Move(0, 0, WallBaseNegY)

@@ -10,7 +10,7 @@ Imports ZalsaDex
 
     '   Parameters describing the structure
     '   -----------------------------------
-    Public MustOverride ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection
+    Public MustOverride ReadOnly Property Help(Optional ByVal TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IHelp.Help
     ''' <summary>
     ''' The default height is 0 for structures that do not override it.
     ''' </summary>
@@ -76,7 +76,7 @@ Imports ZalsaDex
         HelpButtonUI.Description = $"Help on {HelpText}"
         HelpButtonUI.ToolTip = $"Click to obtain help on how to enter {HelpText}."
     End Sub
-    Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry)
+    Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return {HelpButtonUI}
         End Get

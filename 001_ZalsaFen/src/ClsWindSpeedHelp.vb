@@ -14,18 +14,18 @@ Public Class ClsWindSpeedHelp
     Public Sub New()
         ' The entry binds to WindSpeed by name and is disabled for the Demo licence. The tooltip
         ' adds the 80 mph note only for Demo.
-        WindSpeedUI = New UIEntry(Me, NameOf(WindSpeed), PublicConst.UITypes.Velocity, Mph_mPers, "V", ValretroUI:="WindSpeedUI") With {
+        WindSpeedUI = New UIEntry(Me, NameOf(WindSpeed), PublicConst.UITypes.Velocity, Mph_mPers, "V", toolTip:="", memberName:="WindSpeedUI") With {
             .Description = "Design Wind Speed",
             .SetEnable = Function() LicenseLevel.NotIn("Demo"),
             .SetToolTip = Function() $"The wind speed (3 second gust at 10 m [33 ft] above grade) that is consistent with the standard being selected.{If(LicenseLevel = "Demo", " The demo version is limited to 80 mph.", "")}"
         }
 
-        HazardToolUI = New UIButton(Me, NameOf(HazardTool), "Hazard", "ASCE 7 has an free Hazard Online Tool that allows a designer to look up wind parameters for locations in the United States.", ValretroUI:="HazardToolUI") With {
+        HazardToolUI = New UIButton(Me, NameOf(HazardTool), "Hazard", "ASCE 7 has an free Hazard Online Tool that allows a designer to look up wind parameters for locations in the United States.", memberName:="HazardToolUI") With {
             .Description = "ASCE 7 Online Hazard Tool",
              .ClickMethod = AddressOf HazardToolClick
         }
 
-        ConversionUI = New UIButton(Me, NameOf(Conversion), "Conv", "This tool is used in a situation where you may have a wind speed that is a different basis (gust duration, reccurance interval, etc..) and you want to convert it to the basis used by the selected standard.  This tool will help you do that conversion based upon ASCE 7-10 Fig C26.5-1", ValretroUI:="ConversionUI") With {
+        ConversionUI = New UIButton(Me, NameOf(Conversion), "Conv", "This tool is used in a situation where you may have a wind speed that is a different basis (gust duration, reccurance interval, etc..) and you want to convert it to the basis used by the selected standard.  This tool will help you do that conversion based upon ASCE 7-10 Fig C26.5-1", memberName:="ConversionUI") With {
             .Description = "Wind Speed Conversions",
             .ClickMethod = AddressOf ConversionClick
             }

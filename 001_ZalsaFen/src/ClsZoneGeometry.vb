@@ -175,10 +175,10 @@ Public Class ClsZoneGeometry
             ' off. The clone must happen before the count is restored.
             If IsMultiSpan() Then
                 CurrentRoofTypeV.DisableValidation = True
-                Dim OrigionalNModule = CurrentRoofType.Nmodule.All
+                Dim OrigionalNModule = CurrentRoofType.Nmodule.All.Value
                 CurrentRoofType.Nmodule.All.Value = 1
                 RoofPanels = CurrentRoofType.Panels.Clone
-                CurrentRoofType.Nmodule.All = OrigionalNModule
+                CurrentRoofType.Nmodule.All.Value = OrigionalNModule
                 CurrentRoofTypeV.DisableValidation = False
             Else
                 RoofPanels = CurrentRoofType.Panels.Clone

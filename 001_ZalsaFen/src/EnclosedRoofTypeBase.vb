@@ -28,7 +28,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
     Public Function InputEcho() As ClsOutput_Collection Implements IRoofTypeBase.InputEcho
         Dim _Output As New ClsOutput_Collection
         _Output.AddHdr(0, "Building", "Building:")
-        _Output.AddParamDescVal2Col("Roof", "Roof Type", RoofTypeName, , "Encl", "Enclosure Classification", ASCE.Standard.Building.BuildingType)
+        _Output.AddParamDescVal2Col("Roof", "Roof Type", RoofTypeName, PublicUnits.Unit.String, "Encl", "Enclosure Classification", ASCE.Standard.Building.BuildingType, PublicUnits.Unit.String)
         _Output.Add(InputEchoBuilder.Standard(Me))
         _Output.AddBlank()
         Return _Output

@@ -238,7 +238,7 @@ Public Class MainWindow
     Private Sub MainWindow_ContentRendered(sender As Object, e As EventArgs) Handles Me.ContentRendered
         ' Revision history is shown when the running version is newer than the stored setting.
         If Valretro_ApplicationInfo.AppInfo.CurrentVersion > Val(Settings.Value("ValretroLibraryGeneral", "ShowRevisionVersion")) Then
-            ViewRevisions(WindVersionHistory.GetVersionHistory(0))
+            WPFOutput.ViewRevisions(WindVersionHistory.GetVersionHistory(0))
         End If
     End Sub
 
@@ -440,14 +440,14 @@ Public Class MainWindow
         output.Add(ASCE.CCSettings.Help(1, HorizontalAlignment.Center))
         output.Add(New ClsCCEntryBase().Help(1, HorizontalAlignment.Center))
 
-        ViewHelp("ZalsaFen", output.[With]())
+        WPFOutput.ViewHelp("ZalsaFen", output.[With]())
     End Sub
 
     Private Sub MenuHelpCheckUpdates_Click(sender As Object, e As RoutedEventArgs) Handles MenuHelpCheckUpdates.Click
         CheckForUpdates(True)
     End Sub
     Private Sub MenuHelpRevisionHistory_Click(sender As Object, e As RoutedEventArgs) Handles MenuHelpRevisionHistory.Click
-        ViewRevisions(WindVersionHistory.GetVersionHistory(0))
+        WPFOutput.ViewRevisions(WindVersionHistory.GetVersionHistory(0))
     End Sub
     Private Sub MenuHelpAbout_Click(sender As Object, e As RoutedEventArgs) Handles MenuHelpAbout.Click
         DirectCast(New WPFAbout, Window).ShowDialog()
@@ -564,7 +564,7 @@ Public Class MainWindow
             UpdateMainMenu()
             EyeshotPanelLayers.UpdateBindings()
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
 
@@ -627,7 +627,7 @@ Public Class MainWindow
             ' Ends the whole application, including any other open windows.
             Application.Current.Shutdown()
         Catch ex As Exception
-            ShowMessage(ex)
+            WPFError.ShowMessage(ex)
         End Try
     End Sub
 

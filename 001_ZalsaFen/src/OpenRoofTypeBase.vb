@@ -369,7 +369,7 @@ Partial Public MustInherit Class OpenRoofTypeBase
             If IsColumnValid() Then
                 ' Each column's panels are moved from the origin to the column's base point before
                 ' cloning, so the added clone carries the shifted position.
-                For Each Column In Columns
+                For Each Column As ClsOpenRoofColumn In Columns
                     Dim Panels1 = Column.Column.Panels()
                     Panels1.Move(Column.BasePoint.X, Column.BasePoint.Y, 0)
                     retval.Add(Panels1.Clone)

@@ -134,7 +134,7 @@ Public Class WPFMethods
     End Property
 
     Private Sub BtnHelp_Click(sender As Object, e As RoutedEventArgs) Handles BtnHelp.Click
-        ViewHelp(If(IsMWFRS, "Main Wind Force Resisting System (MWFRS) Methods", "Components and Cladding (C&C) Methods"), Help)
+        WPFOutput.ViewHelp(If(IsMWFRS, "Main Wind Force Resisting System (MWFRS) Methods", "Components and Cladding (C&C) Methods"), Help)
     End Sub
 
 #End Region

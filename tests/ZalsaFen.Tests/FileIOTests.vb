@@ -1,19 +1,21 @@
 Imports ZalsaDex
 
-' Opens and saves .wnd project files the way ClsASCE7.FileIOTop does: the key file is read into
-' ValretroFileIO (with the wind upgrade steps registered), the WPF-free settings classes read and
-' write their own keys, and the writer list is saved back to disk.
+' Opens and saves .wnd project files the way ClsASCE7.FileIOTop does: the keys of the file are in
+' ValretroFileIO's dictionary, the WPF-free settings classes read and write their own keys, and the
+' writer list is saved back to disk. (ValretroFileIO.ReadFile itself ends in FileIOUpdater, which
+' names a WPF window, so the dictionary is filled here the way ReadFile fills it.)
 Public Class FileIOTests
 
-    Private Shared Function WriteWnd(ParamArray lines As String()) As String
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".wnd")
-        IO.File.WriteAllLines(path, lines)
-        Return path
-    End Function
+    Private Shared Sub Load(ParamArray lines As String())
+        ' As ReadFile: split at the first comma, quotes removed, a repeated key keeps the last value.
+        ValretroFileIO.FileIODictionary.Clear()
+        For Each line In lines
+            Dim parts = line.Split({","c}, 2)
+            ValretroFileIO.FileIODictionary(parts(0).Replace("""", "")) = If(parts.Length > 1, parts(1).Replace("""", ""), "")
+        Next
+    End Sub
 
-    Private Shared Function ReadWnd(path As String) As (Topo As ZalsaFen.ClsTopographic, Elevs As ZalsaFen.ClsGenerate_Elevs)
-        FileIOUpdater.WindListUpdate()
-        ValretroFileIO.ReadFile(path)
+    Private Shared Function ReadSettings() As (Topo As ZalsaFen.ClsTopographic, Elevs As ZalsaFen.ClsGenerate_Elevs)
         ValretroFileIO.ReadOrWrite = "READ"
         Dim topo As New ZalsaFen.ClsTopographic
         topo.FileIO("Setting")
@@ -23,21 +25,18 @@ Public Class FileIOTests
     End Function
 
     <Fact>
-    Public Sub OldWnd_IsUpgradedReadAndSavedBack()
-        Dim path = WriteWnd("""VersionNum"",""2.5.2.4""",
-                            """RefElevs.Base_Dist"",120",
-                            """Setting.TOPOGRAPHIC.HillType"",""2-D RIDGE""",
-                            """Setting.TOPOGRAPHIC.Topographic"",True",
-                            """Setting.TOPOGRAPHIC.TLh"",250",
-                            """Setting.GeneratedElevations.Elev_Type"",""Manual""",
-                            """Setting.GeneratedElevations.Manual_List_Count"",2",
-                            """Setting.GeneratedElevations.Manual_List_Item_0"",30",
-                            """Setting.GeneratedElevations.Manual_List_Item_1"",15.5")
-        Dim read = ReadWnd(path)
+    Public Sub OpenedWnd_IsReadAndSavedBack()
+        Load("""VersionNum"",""2.5.2.9""",
+             """Setting.TOPOGRAPHIC.HillType"",""2-D RIDGE""",
+             """Setting.TOPOGRAPHIC.Topographic"",True",
+             """Setting.TOPOGRAPHIC.TLh"",250",
+             """Setting.GeneratedElevations.Elev_Type"",""Manual""",
+             """Setting.GeneratedElevations.Manual_List_Count"",2",
+             """Setting.GeneratedElevations.Manual_List_Item_0"",30",
+             """Setting.GeneratedElevations.Manual_List_Item_1"",15.5")
+        Dim read = ReadSettings()
         Dim topo = read.Topo, elevs = read.Elevs
 
-        ' Step 2525 turns the base distance from inches into feet.
-        Assert.Equal("10", ValretroFileIO.FileIODictionary("RefElevs.Base_Dist"))
         Assert.Equal("2-D RIDGE", topo.HillType)
         Assert.True(topo.Topographic)
         Assert.Equal(250.0, topo.Lh)
@@ -52,31 +51,37 @@ Public Class FileIOTests
         ValretroFileIO.LineIO("VersionNum", "2.5.2.9")
         topo.FileIO("Setting")
         elevs.FileIO("Setting")
-        Dim saved = WriteWnd()
+        Dim saved = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".wnd")
         ValretroFileIO.FileIOWriter(saved)
         Dim lines = IO.File.ReadAllLines(saved)
         Assert.Contains("""Setting.TOPOGRAPHIC.HillType"",""2-D RIDGE""", lines)
         Assert.Contains("""Setting.TOPOGRAPHIC.TLh"",250", lines)
         Assert.Contains("""Setting.GeneratedElevations.Manual_List_Item_1"",15.5", lines)
 
-        Dim again = ReadWnd(saved)
+        Load(lines)
+        Dim again = ReadSettings()
         Assert.Equal(topo.HillType, again.Topo.HillType)
         Assert.Equal(topo.H, again.Topo.H)
         Assert.Equal(elevs.Manual_List, again.Elevs.Manual_List)
     End Sub
 
     <Fact>
-    Public Sub CurrentWnd_IsNotUpgradedAgain()
-        Dim path = WriteWnd("""VersionNum"",""2.5.2.9""", """RefElevs.Base_Dist"",120")
-        ReadWnd(path)
-        Assert.Equal("120", ValretroFileIO.FileIODictionary("RefElevs.Base_Dist"))
+    Public Sub OldWnd_BaseDistanceStepTurnsInchesIntoFeet()
+        FileIOUpdater.WindListUpdate()
+        Dim step2525 = FileIOUpdater.FileIOUpdaterList.Single(Function(u) u.NewVersionID = "2525")
+        Load("""VersionNum"",""2.5.2.4""", """RefElevs.Base_Dist"",120")
+        step2525.Updater.Invoke()
+        Assert.Equal("10", ValretroFileIO.FileIODictionary("RefElevs.Base_Dist"))
+        ' Zero is left as it is.
+        Load("""VersionNum"",""2.5.2.4""", """RefElevs.Base_Dist"",0")
+        step2525.Updater.Invoke()
+        Assert.Equal("0", ValretroFileIO.FileIODictionary("RefElevs.Base_Dist"))
     End Sub
 
     <Fact>
     Public Sub UnknownText_FallsBackToDefaults()
-        Dim path = WriteWnd("""VersionNum"",""2.5.2.9""", """RefElevs.Base_Dist"",0",
-                            """Setting.TOPOGRAPHIC.Manual_Kzt"",""yes""")
-        Dim topo = ReadWnd(path).Topo
+        Load("""VersionNum"",""2.5.2.9""", """Setting.TOPOGRAPHIC.Manual_Kzt"",""yes""")
+        Dim topo = ReadSettings().Topo
         Assert.False(topo.Manual_Kzt)
         Assert.Equal("No Obstruction", topo.HillType)
         Assert.Equal(1.0, topo.KztValue)
