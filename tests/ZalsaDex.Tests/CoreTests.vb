@@ -65,6 +65,27 @@ Public Class CoreTests
         Assert.Equal({"""height"",20", """Name"",""New""", """Other"",1"}, IO.File.ReadAllLines(file))
     End Sub
 
+    <Fact>
+    Public Sub OldStk_TmdStepRenamesKeysByPattern()
+        ' The 5615 step renames keys with regular expressions, moving a trailing index forward.
+        FileIOUpdater.StackListUpdate()
+        Dim step5615 = FileIOUpdater.FileIOUpdaterList.Single(Function(u) u.NewVersionID = "5615")
+        ValretroFileIO.FileIODictionary.Clear()
+        ValretroFileIO.FileIODictionary("R0_TMD_Num") = "1"
+        ValretroFileIO.FileIODictionary("R0_TMD_Mass_0") = "100"
+        ValretroFileIO.FileIODictionary("R0_T_Len_0") = "5"
+        ValretroFileIO.FileIODictionary("R0_Steel_Weight") = "3"
+
+        step5615.Updater.Invoke()
+
+        Dim keys = ValretroFileIO.FileIODictionary
+        Assert.Equal("1", keys("R0_TMD_Count"))
+        Assert.Equal("100", keys("R0_TMD_0_Mass"))
+        Assert.Equal("5", keys("R0_TMD_0_Len"))
+        Assert.Equal("3", keys("R0_TLD_Steel_Weight"))
+        Assert.False(keys.ContainsKey("R0_TMD_Num") OrElse keys.ContainsKey("R0_TMD_Mass_0") OrElse keys.ContainsKey("R0_Steel_Weight"))
+    End Sub
+
 #End Region
 
 #Region "Units"
