@@ -520,8 +520,7 @@ Public Class ClsMethodCriteria
     Default ReadOnly Property Valid(zone As String) As Boolean
         Get
             ' This getter also stores the zone. ValidZoneType and ResultZoneType then read it, so
-            ' Results reports whichever zone was passed to the last Valid call. The default ""
-            ' replaces any earlier zone.
+            ' Results reports whichever zone was passed to the last Valid call.
             ZoneType = zone
             Dim Criteria = {ValidStructureType,
                            ValidBuildingType,

@@ -58,7 +58,7 @@ Imports ZalsaDex.General
     ''' Steel weight per foot of height: three strips of Width•Thick running along a helix whose
     ''' length per unit height is √(1 + (π•Dm/Pitch)²), Dm being the diameter at mid-width of the
     ''' strake. Example: OD 6 ft, width 0.6 ft, thickness 0.25 in, pitch 30 ft, no stand-off gives
-    ''' Dm = 6.6 ft, a helix factor of 1.11 and 3•0.6•(0.25/12)•1.11•490 = 20.4 lb/ft.
+    ''' Dm = 6.6 ft, a helix factor of 1.22 and 3•0.6•(0.25/12)•1.22•490 = 22.3 lb/ft.
     ''' </summary>
     Public Overrides Property WtUniformValue As Double
         Get

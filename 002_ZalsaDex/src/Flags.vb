@@ -1,5 +1,5 @@
 ''' <summary>
-''' Feature switches. SecurityLibrary.SetupModules sets them from the licence level.
+''' Feature switches. SecurityLibrary sets them from the licence level whenever LicenseLevel is set.
 ''' </summary>
 Public Module Flags
 

@@ -6,30 +6,23 @@ Public Class ValretroObject
 End Class
 
 ''' <summary>
-''' Section heading shown above a property.
+''' Names the section heading of a property. Nothing reads the text, so it is not kept.
 ''' </summary>
 <AttributeUsage(AttributeTargets.Property)>
 Public Class HeaderAttribute
     Inherits Attribute
-    Public ReadOnly Property Text As String
     Public Sub New(text As String)
-        Me.Text = text
     End Sub
 End Class
 
 ''' <summary>
-''' Marks a property whose values come from a catalogue table, looked up by key column.
+''' Marks a property whose values come from a catalogue table, looked up by key column. Nothing
+''' reads the table and column names, so they are not kept.
 ''' </summary>
 <AttributeUsage(AttributeTargets.Property)>
 Public Class DynamicPropertyWithCollection
     Inherits Attribute
-    Public ReadOnly Property TableName As String
-    Public ReadOnly Property KeyColumn As String
-    Public ReadOnly Property ValueColumn As String
     Public Sub New(tableName As String, keyColumn As String, valueColumn As String)
-        Me.TableName = tableName
-        Me.KeyColumn = keyColumn
-        Me.ValueColumn = valueColumn
     End Sub
 End Class
 

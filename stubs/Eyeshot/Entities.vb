@@ -152,11 +152,6 @@ Namespace devDept.Eyeshot.Entities
             Return CType(p.Clone(), Point3D)
         End Function
 
-        Protected Shared Function CloneVector(v As Vector3D) As Vector3D
-            If v Is Nothing Then Return Nothing
-            Return CType(v.Clone(), Vector3D)
-        End Function
-
         Protected Shared Function ClonePlane(p As Plane) As Plane
             If p Is Nothing Then Return Nothing
             Return CType(p.Clone(), Plane)
