@@ -4,9 +4,9 @@ Partial Public Class Stiffener
     Inherits ShapeProperties
     Implements IUserInput
 
-Public Property ChgViewport As New ClsEntityChange_Collection
+    Public Property ChgViewport As New ClsEntityChange_Collection
 
-''' <summary>
+    ''' <summary>
     ''' Shows the Configuration dropdown for a stiffening ring unless the type is Custom, and for a
     ''' vertical stiffener unless the custom shape is a bar pivot type. Any other application hides
     ''' it. The result comes from this instance's fields, not from the argument. It returns True or
@@ -48,7 +48,7 @@ Public Property ChgViewport As New ClsEntityChange_Collection
 
     End Sub
 
-''' <summary>
+    ''' <summary>
     ''' Supplies the flat bar quantity override. A lug attachment or stiffening ring always gets 1,
     ''' and any other application gets NaN.
     ''' </summary>
@@ -63,12 +63,12 @@ Public Property ChgViewport As New ClsEntityChange_Collection
         End Select
     End Function
 
-''' <summary>
+    ''' <summary>
     ''' Shown only for stiffening rings. The shell width entry below depends on it.
     ''' </summary>
     Public Property ShellWidthOverride As Units.Boolean = New Units.Boolean(Me, "WidthOverride", "Shell Width Override", ShellWidthOverrideTT, "ShellWidthOverride") With {.SetVisibility = Function(x As Stiffener) x.StiffenerApplication = "Stiffening Ring"}
 
-Public Property UseSummaryUI As Boolean = True
+    Public Property UseSummaryUI As Boolean = True
     Public Property Title As String = "Stiffener Entry"
 
 End Class

@@ -197,7 +197,7 @@ Partial Public Class Stiffener
 
     ''' <summary>
     ''' Shown only for "Flat Bar(s)" when FlatQtyValid is true. Reads of the value go through
-    ''' GetFlatQty. FlatSpacing below appears only when FlatQty.All is greater than 1, so one bar
+    ''' FQGet. FlatSpacing below appears only when FlatQty.All is greater than 1, so one bar
     ''' needs no spacing. For example, 3 bars show the spacing entry and 1 bar hides it.
     ''' </summary>
     <Category("Flat Bars")>

@@ -44,8 +44,7 @@ Partial Public Class Stiffener
 
         ConfigUI = New UIDropDown(Me, "Config", "Configuration", "Select the configuration of the stiffener with respect to the component to which it is attached.", "ConfigUI") With {.Description = "Configuration of Shape"}
         ConfigUI.SetEnable = Function(x As Stiffener) True
-        ' The configuration list is shown only when the base country, shape and size have more
-        ' than one configuration to choose from.
+        ' The configuration list is shown only when ConfigList holds more than one configuration.
         ConfigUI.SetVisibility = Function(x As Stiffener) x.ConfigList.Count > 1
         ConfigUI.BindItemSource = NameOf(ConfigList)
 

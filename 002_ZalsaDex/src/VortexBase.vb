@@ -336,15 +336,15 @@ Public MustInherit Class VortexBase
     Protected Property TOCLevel As Integer
     Public Property ShowAllCases As Units.Boolean Implements IVortexStandardBase.ShowAllCases
 
-    ''' <summary>
-    ''' The TOCLevel parameter shadows the property of the same name.
-    ''' </summary>
     Public Overridable ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
             Return UIEntries
         End Get
     End Property
     Public Overridable ReadOnly Property UIEntries As IEnumerable(Of IEntry)
+    ''' <summary>
+    ''' The TOCLevel parameter shadows the property of the same name.
+    ''' </summary>
     Public Overridable ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
             Return HelpBuilders.HelpBuilder.Standard(UserInput, "", "", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
