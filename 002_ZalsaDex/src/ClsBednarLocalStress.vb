@@ -44,12 +44,18 @@ Partial Public Class ClsBednarLocalStress
         Sallow = _Sallow : LineModulus = _LineModulus : T = _T : R = _R
         CylinderAxis = _CylinderAxis : AttachmentAxis = _AttachmentAxis
         Pr = New Units.Stress(Me, Html.Subscript("P", "r"), "Radial Pressure", Nothing, PublicConst.Sign.Signed, "Pr") With {.SetDefaultValue = Units.Stress.From.PSI(_PrPsi)}
-        Dim ThirdAxis = CType(3 - CInt(CylinderAxis) - CInt(AttachmentAxis), Axes)
-        Zl = LineModulusAbout(ThirdAxis)
+        Zl = LineModulusAbout(ThirdAxis())
         Zt = LineModulusAbout(CylinderAxis)
         Ll = LineModulus.LengthMod
         SetLoad(_Load)
     End Sub
+
+    ''' <summary>
+    ''' The axis that is neither the cylinder's nor the attachment's.
+    ''' </summary>
+    Private Function ThirdAxis() As Axes
+        Return CType(3 - CInt(CylinderAxis) - CInt(AttachmentAxis), Axes)
+    End Function
 
     Private Function LineModulusAbout(Axis As Axes) As Units.Area
         Select Case Axis
@@ -62,11 +68,10 @@ Partial Public Class ClsBednarLocalStress
     Public Sub SetLoad(SetLoad As ClsPtLoad) Implements IStressCheck.SetLoad
         _AttachLoads = SetLoad
         If SetLoad Is Nothing Then Return
-        Dim ThirdAxis = CType(3 - CInt(CylinderAxis) - CInt(AttachmentAxis), Axes)
         Dim Forces = {SetLoad.Fx.Kips.Value, SetLoad.Fy.Kips.Value, SetLoad.Fz.Kips.Value}
         Dim Moments = {SetLoad.Mx.KipInch.Value, SetLoad.My.KipInch.Value, SetLoad.Mz.KipInch.Value}
         P = New Units.Force(Me, "P", "Radial Load", Nothing, PublicConst.Sign.Signed, "P") With {.SetDefaultValue = Units.Force.From.Kips(Math.Abs(Forces(CInt(AttachmentAxis))))}
-        Ml = New Units.Moment(Me, Html.Subscript("M", "l"), "Longitudinal Moment", Nothing, PublicConst.Sign.Signed, "Ml") With {.SetDefaultValue = Units.Moment.From.KipInch(Math.Abs(Moments(CInt(ThirdAxis))))}
+        Ml = New Units.Moment(Me, Html.Subscript("M", "l"), "Longitudinal Moment", Nothing, PublicConst.Sign.Signed, "Ml") With {.SetDefaultValue = Units.Moment.From.KipInch(Math.Abs(Moments(CInt(ThirdAxis()))))}
         Mt = New Units.Moment(Me, Html.Subscript("M", "t"), "Circumferential Moment", Nothing, PublicConst.Sign.Signed, "Mt") With {.SetDefaultValue = Units.Moment.From.KipInch(Math.Abs(Moments(CInt(CylinderAxis))))}
     End Sub
 
