@@ -107,7 +107,7 @@ Partial Public Class ClsBaseplate
 
         ' 99 stands in for parts this type does not have, so they can never be the thinnest part
         ' joined.
-        Dim MaxFwT1Tb = New Double() {Tstk.Inches.Value, If(IsGusset, Tg.Inches.Value, 99), If({"Chair Continuous Plate", "Chair Segmented Plate"}.In(BaseplateType), TT.Inches.Value, 99), Tb.Inches.Value}.Min()
+        Dim MaxFwT1Tb = New Double() {Tstk.Inches.Value, If(IsGusset, Tg.Inches.Value, 99), If({"Chair Continuous Plate", "Chair Segmented Plate"}.Contains(BaseplateType), TT.Inches.Value, 99), Tb.Inches.Value}.Min()
         Fw.Inches.ValueMeets("<=", MaxFwT1Tb, "Weld should not be greater than the thinnest part joined.", False, False, 0.01)
 
         Fw.Inches.ValueMeets(">=", FilletWeldDims.MinimumSize, "", False, True, 0.01)
@@ -118,14 +118,14 @@ Partial Public Class ClsBaseplate
         Tb.Inches.ValueMeets(">=", 0.5, $"The baseplate thickness ({Tb.DisplayUnit}) is typically ≥ {From.Inches(0.5).DisplayUnit}. If it was intentionally made this thin then  please disregard this warning.", False, True, 0.01)
 
         'Top plate thickness
-        If {"Chair Continuous Plate", "Chair Segmented Plate"}.In(BaseplateType) Then
+        If {"Chair Continuous Plate", "Chair Segmented Plate"}.Contains(BaseplateType) Then
             TT.Inches.ValueMeets(">", 0, "", True, False, 0.01)
             TT.Inches.ValueMeets("<=", 3, $"Typically the top plate thickness ({TT.DisplayUnit}) would be no greater than {From.Inches(3).DisplayUnit}.  It can be difficult To source material that exceeds this thickness.", False, True, 0.01)
             TT.Inches.ValueMeets(">=", 0.5, $"The baseplate thickness ({TT.DisplayUnit}) is typically ≥ {From.Inches(0.5).DisplayUnit}. If it was intentionally made this thin then  please disregard this warning.", False, True, 0.01)
         End If
 
         'Gussets Spacing (Wg) : For the case of 2 Gussets per chair, distance between gussets is measured from center line to center line relative to bolt circle.  It is currently set to measured from edge to edge.
-        If {"Chair Continuous Plate", "Chair Segmented Plate", "Single Baseplate with Gussets"}.In(BaseplateType) Then
+        If {"Chair Continuous Plate", "Chair Segmented Plate", "Single Baseplate with Gussets"}.Contains(BaseplateType) Then
             If NumGusset = 2 Then
 
                 ' Chord across half the angle between neighbouring bolts, less both gusset
@@ -144,7 +144,7 @@ Partial Public Class ClsBaseplate
         End If
 
         'Gusset Thickness
-        If {"Chair Continuous Plate", "Chair Segmented Plate", "Single Baseplate with Gussets"}.In(BaseplateType) Then
+        If {"Chair Continuous Plate", "Chair Segmented Plate", "Single Baseplate with Gussets"}.Contains(BaseplateType) Then
             Tg.Inches.ValueMeets(">", 0, "", True, False, 0.01)
             Tg.Inches.ValueMeets(">=", 0.25, $"The gusset thickness ({Tg.DisplayUnit})Is typically ≥ {From.Inches(0.25).DisplayUnit}.  It can be thinner, but it's not common.", False, True, 0.01)
             Tg.Inches.ValueMeets("<=", 1, $"The gusset thickness ({Tg.DisplayUnit}) is typically less than {From.Inches(1).DisplayUnit}.  It can be larger, but it's not common.", False, True, 0.01)
@@ -152,7 +152,7 @@ Partial Public Class ClsBaseplate
 
         'Creates Minimum Gusset Height
         Dim MinGHdue2ODStk As Length = From.Inches(0.5 * (OD.Inches - Dstk.Inches))
-        If {"Chair Continuous Plate", "Chair Segmented Plate"}.In(BaseplateType) Then
+        If {"Chair Continuous Plate", "Chair Segmented Plate"}.Contains(BaseplateType) Then
             Hg.Inches.ValueMeets(">=", 12, $"Typically the chair height ({Hg.DisplayUnit}) is ≥ {From.Inches(12).DisplayUnit}.  It can be shorter, but it doesn't transfer the loads into the shell as efficiently and so the local stress increases.", False, True, 0.01)
             Hg.Inches.ValueMeets("<=", 24, $"Typically the chair height ({Hg.DisplayUnit}) is ≤ {From.Inches(24).DisplayUnit}.  Increasing the height of the chair helps transfer the loads into the cylindrical shell more efficiently and reduce local stress, but it also requires a longer projection on the anchor bolts.", False, True, 0.01)
         ElseIf BaseplateType = "Single Baseplate with Gussets" Then
@@ -192,7 +192,7 @@ Partial Public Class ClsBaseplate
     Public Overridable Sub UpdateWindArea() Implements IWindArea.UpdateWindArea
         ' Wind area is added only for types with gussets or a chair, and only when their height is
         ' above Encl_Elev.
-        If Not {"None", "Single Baseplate"}.In(BaseplateType) AndAlso OD.Inches.Value > 0 AndAlso Hg.Feet > RefElevs.Encl_Elev Then
+        If Not {"None", "Single Baseplate"}.Contains(BaseplateType) AndAlso OD.Inches.Value > 0 AndAlso Hg.Feet > RefElevs.Encl_Elev Then
 
             ' Adds to Attach rather than assigning it, so area already attached to the element by
             ' other items is kept. Only elements whose top is at or below the chair or gusset
@@ -204,7 +204,7 @@ Partial Public Class ClsBaseplate
     End Sub
     Public Function OutputWindArea(TOCLevel As Integer) As ClsOutput_Collection Implements IWindArea.OutputWindArea
         ' An empty collection means no table is produced for types without added area.
-        If {"None", "Single Baseplate"}.In(BaseplateType) OrElse OD.Inches.Value <= 0 Then Return New ClsOutput_Collection
+        If {"None", "Single Baseplate"}.Contains(BaseplateType) OrElse OD.Inches.Value <= 0 Then Return New ClsOutput_Collection
 
         Dim myTable As New ClsTableData(Me, TOCLevel, $"{Riser.RiserType}Wind Area: {Header}", Nothing, "", False, True, True)
         ' This filter also drops elements with a bottom below elevation 0, and it has no Encl_Elev
