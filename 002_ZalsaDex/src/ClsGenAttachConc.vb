@@ -152,7 +152,7 @@ Public Class ClsGenAttachConc
 #Region "DocxIO"
     Public Overrides Sub FileIO(Prefix As String)
         ValretroFileIO.LineIO(Prefix & "DESC", _Description, "")
-        ValretroFileIO.LineIO(Prefix & "ELEV", _Elevation, 0.0R)
+        ValretroFileIO.LineIO(Prefix & "ELEV", Elevation, 0.0R)
         ' Only AreaTotal is saved, in square feet, and the weight in pounds, so the stored numbers
         ' do not depend on the active unit system.
         AreaTotal.SquareFeet.LineIO(Prefix & "AREA", 0.0R)

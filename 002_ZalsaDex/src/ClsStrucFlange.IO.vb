@@ -334,7 +334,7 @@ Partial Public Class ClsStrucFlange
         StandardFlange.FileIO(prefix)
         ' Key names are the prefix plus a fixed name, so each flange's values are told apart by
         ' its prefix.
-        ValretroFileIO.LineIO(prefix & "ELEV", _Elevation, 0)
+        ValretroFileIO.LineIO(prefix & "ELEV", Elevation, 0)
         ValretroFileIO.LineIO(prefix & "NBOLT", _nboltValue, 8)
 
         Dbolt.Inches.LineIO(prefix & "DBOLT", 0.75)

@@ -324,7 +324,7 @@ Public MustInherit Class StackAttachDiscrete
     ''' <summary>
     ''' Shadows hides the base Elevation only for calls through this type or IElevation, which is
     ''' re-implemented here. Code holding a StackAttachBase reference still reaches the base
-    ''' property and its _COG.
+    ''' property and its _COG, which the setter keeps at the same value.
     ''' </summary>
     Public Overridable Shadows Property Elevation As Double Implements IElevation.Elevation
         Get
@@ -332,6 +332,7 @@ Public MustInherit Class StackAttachDiscrete
         End Get
         Set(value As Double)
             _Elevation = value
+            MyBase.Elevation = value
             ' The base Validate runs directly so the shown elevation checks apply.
             MyBase.Validate()
         End Set
