@@ -104,6 +104,11 @@ Imports ZalsaDex.General
         Return If(Included.Value AndAlso IsTMD(), New Double() {Elevation}, New Double() {})
     End Function
 
+    ''' <summary>The mass wider than the riser element, times its shape factor, as OutputWindArea reports it.</summary>
+    Public Overrides Sub UpdateWindArea()
+        If Included.Value AndAlso IsTMD() Then RiserElems.ForEach(Sub(x) x.WindAreas.Attach += (Mass_OD.Feet - x.OD) * x.WindAreas.Cf_Riser)
+    End Sub
+
     Public Overrides Property WeightValue As Double
         Get
             Return If(Included, Wt_Tot.Lb.Value, 0.0)
@@ -292,7 +297,7 @@ Imports ZalsaDex.General
     ''' <summary>
     ''' Updates the mass ring height and diameter and the weights for the mode.
     ''' </summary>
-    Private Sub Update_Weights(DynMode As ClsDynMode)
+    Public Sub Update_Weights(DynMode As ClsDynMode)
         Mass_Ht.Inches.Value = Calc_Mass_Ht(DynMode)
         Mass_OD.Inches.Value = Calc_Mass_OD(DynMode)
         Wt_Mass.Lb.Value = Calc_ma(DynMode)
@@ -455,51 +460,51 @@ Imports ZalsaDex.General
     End Sub
 
     ''' <summary>
-    ''' Keys are the prefix plus the member names; ModeType holds Included, lengths are in inches,
-    ''' weights in lb.
+    ''' Keys are the prefix plus the names the file updater gives older files (u for MassRatio, Dr
+    ''' for Drod, …); ModeType holds Included, lengths are in inches, weights in lb.
     ''' </summary>
     Public Overrides Sub FileIO(prefix As String)
         Included.All.LineIO($"{prefix}ModeType", False)
         LineIO($"{prefix}Elev", Elevation, 0.0)
-        LineIO($"{prefix}MassRatio", MassRatio, 0.02)
-        LineIO($"{prefix}Nsprings", Nsprings, 4)
-        LineIO($"{prefix}Nsup", Nsup, 4)
-        Fn_Lwr.Places3.LineIO($"{prefix}Fn_Lwr", 0.9)
-        Fn_Upr.Places3.LineIO($"{prefix}Fn_Upr", 1.1)
-        LineIO($"{prefix}Bstruc", Bstruc, 0.002)
+        LineIO($"{prefix}u", MassRatio, 0.02)
+        LineIO($"{prefix}Nsp", Nsprings, 4)
+        LineIO($"{prefix}Nsu", Nsup, 4)
+        Fn_Lwr.Places3.LineIO($"{prefix}Fl", 0.9)
+        Fn_Upr.Places3.LineIO($"{prefix}Fu", 1.1)
+        LineIO($"{prefix}Bs", Bstruc, 0.002)
         IsChainAbove.All.LineIO($"{prefix}ChainAbove", False)
         IsChainBelow.All.LineIO($"{prefix}ChainBelow", False)
         Pend_Length.Inches.LineIO($"{prefix}Pend_Length", 48.0)
-        Dcoil.Inches.LineIO($"{prefix}Dcoil", 10.0)
-        Ncoils.Places1.LineIO($"{prefix}Ncoils", 0.0)
-        Drod.Inches.LineIO($"{prefix}Drod", 0.5)
-        Tmass.Inches.LineIO($"{prefix}Tmass", 1.0)
-        Cutout_Width.Inches.LineIO($"{prefix}Cutout_Width", 2.0)
-        LineIO($"{prefix}Nstiff", Nstiff, 2)
-        Dstiff.Inches.LineIO($"{prefix}Dstiff", 4.0)
-        Tstiff.Inches.LineIO($"{prefix}Tstiff", 1.0)
-        Langle.Inches.LineIO($"{prefix}Langle", 4.0)
-        Tangle.Inches.LineIO($"{prefix}Tangle", 0.375)
-        LineIO($"{prefix}Spfac", Spfac, 1.5)
-        LineIO($"{prefix}Tblock", Tblock, 1.0)
-        LineIO($"{prefix}Lblock", Lblock, 4.0)
+        Dcoil.Inches.LineIO($"{prefix}Dc", 10.0)
+        Ncoils.Places1.LineIO($"{prefix}Nc", 0.0)
+        Drod.Inches.LineIO($"{prefix}Dr", 0.5)
+        Tmass.Inches.LineIO($"{prefix}Tm", 1.0)
+        Cutout_Width.Inches.LineIO($"{prefix}CO", 2.0)
+        LineIO($"{prefix}Ns", Nstiff, 2)
+        Dstiff.Inches.LineIO($"{prefix}Ds", 4.0)
+        Tstiff.Inches.LineIO($"{prefix}Ts", 1.0)
+        Langle.Inches.LineIO($"{prefix}La", 4.0)
+        Tangle.Inches.LineIO($"{prefix}Ta", 0.375)
+        LineIO($"{prefix}S", Spfac, 1.5)
+        LineIO($"{prefix}Tb", Tblock, 1.0)
+        LineIO($"{prefix}Lb", Lblock, 4.0)
         Dtube.Inches.LineIO($"{prefix}Dtube", 6.0)
         Wtube.Inches.LineIO($"{prefix}Wtube", 4.0)
         Ttube.Inches.LineIO($"{prefix}Ttube", 0.25)
-        Repad_Wid.Inches.LineIO($"{prefix}Repad_Wid", 8.0)
-        Repad_Thk.Inches.LineIO($"{prefix}Repad_Thk", 0.375)
+        Repad_Wid.Inches.LineIO($"{prefix}Rw", 8.0)
+        Repad_Thk.Inches.LineIO($"{prefix}Rt", 0.375)
         LineIO($"{prefix}Fy_Mass", Fy_Mass, 36000.0)
         LineIO($"{prefix}Fy_Angle", Fy_Angle, 36000.0)
         LineIO($"{prefix}Fy_Tube", Fy_Tube, 46000.0)
         LineIO($"{prefix}Fy_Rods", Fy_Rods, 36000.0)
-        ZCost_Mass.Places2.LineIO($"{prefix}ZCost_Mass", 2.5)
-        ZCost_Sup.Places2.LineIO($"{prefix}ZCost_Sup", 6.0)
+        ZCost_Mass.Places2.LineIO($"{prefix}Cm", 2.5)
+        ZCost_Sup.Places2.LineIO($"{prefix}Cs", 6.0)
         LineIO($"{prefix}Profit_margin", Profit_margin, 0.25)
         Mass_Ht.Inches.LineIO($"{prefix}Mass_Ht", 0.0)
         Mass_OD.Inches.LineIO($"{prefix}Mass_OD", 0.0)
         Wt_Mass.Lb.LineIO($"{prefix}Wt_Mass", 0.0)
-        Wt_Tot.Lb.LineIO($"{prefix}Wt_Tot", 0.0)
-        LineIO($"{prefix}Btmd", Btmd, 0.0)
+        Wt_Tot.Lb.LineIO($"{prefix}Wt", 0.0)
+        LineIO($"{prefix}Bm", Btmd, 0.0)
     End Sub
 
     ''' <summary>

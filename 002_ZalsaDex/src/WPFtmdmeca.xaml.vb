@@ -273,6 +273,7 @@ Public Class WPFtmdmeca
                     .Pend_Length.Inches.Value = PendLen
                     .Dcoil.Inches.Value = Dcoil
                     .Ncoils.Places1.Value = .Optimize_Ncoils(dynMode)
+                    .Update_Weights(dynMode)
 
                     Dim fa_fao_ratio As Double = .Calc_fa_fao_ratio(dynMode)
                     Dim ma As Double = .Calc_ma(dynMode)
