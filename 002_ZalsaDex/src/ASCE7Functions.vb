@@ -234,13 +234,13 @@ Public Class ASCE7Functions
 
     ''' <summary>
     ''' Average shell weight per foot (lb/ft) of the riser elements between YBot and YTop (ft),
-    ''' used when the model has no FEA members. Density is in pcf, OD and thickness in inches.
+    ''' used when the model has no FEA members. Density is in pcf, OD in feet, thickness in inches.
     ''' </summary>
     Private Shared Function Calc_Mass_of_Members(ByVal Riser As ClsRiser, ByVal YTop As Double, ByVal YBot As Double) As Double
         Dim Total_Weight As Double = 0
         For Each RisElem As ClsRisElem In Riser.RisElems
             Dim Overlap As Double = Math.Min(YTop, RisElem.Elevation) - Math.Max(YBot, Riser.RisElems.ElBot(RisElem))
-            If Overlap > 0 Then Total_Weight += Overlap * Math.PI / 4 * ((RisElem.OD / 12) ^ 2 - ((RisElem.OD - 2 * RisElem.Thk) / 12) ^ 2) * RisElem.Dens
+            If Overlap > 0 Then Total_Weight += Overlap * Math.PI / 4 * (RisElem.OD ^ 2 - (RisElem.OD - 2 * RisElem.Thk / 12) ^ 2) * RisElem.Dens
         Next
         Return Total_Weight / (YTop - YBot)
     End Function

@@ -511,7 +511,7 @@ Imports System.Windows
     Protected Function D() As Parameter
         ' A near-zero override gives the average OD of the whole stack, or 1.0 when there are no
         ' elements. B and L below both equal D because the section is round.
-        Return New Parameter("D", "Structure Depth", If(Doverride.IsZero(0.0001), If(RisElems.Count > 0, RisElems.AvgOD("Whole Stack", "OD"), 1.0), Doverride), Unit.Length.Ft_m_3places, "ENGLISH")
+        Return New Parameter("D", "Structure Depth", If(Doverride.IsZero(0.0001), If(RisElems.Count > 0, RisElems.AvgOD("Whole Stack", "WindOD"), 1.0), Doverride), Unit.Length.Ft_m_3places, "ENGLISH")
     End Function
 
     Public Function B() As Parameter
