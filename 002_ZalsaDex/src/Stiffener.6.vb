@@ -77,8 +77,8 @@ Partial Public Class Stiffener
 		.ClickMethod = AddressOf ElevationsButtonsClick}
 		' This is offered only for stiffening rings and vertical stiffeners.
 		IsInside = New [Boolean](Me, "Inside", "Is Stiffener Inside Cylinder", "Check if the stiffener is inside of the cylindrical shell, and uncheck if it is outside. Typically stiffeners are on the outside, but in some rare instances they may be inside.", NameOf(IsInside)) With {.SetVisibility = Function(x As Stiffener) Not x.StiffType.In({"None"}) AndAlso x.StiffenerApplication.In({"Stiffening Ring", "Vertical Stiffener"})}
-		' The shell width override applies only to rings.
-		ShellWidthOverride = New [Boolean](Me, "WidthOverride", "Shell Width Override", ShellWidthOverrideTT, "ShellWidthOverride") With {.SetVisibility = Function(x As Stiffener) x.IsRing}
+		' Skirts never show the shell width override.
+		ShellWidthOverride = New [Boolean](Me, "WidthOverride", "Shell Width Override", ShellWidthOverrideTT, "ShellWidthOverride") With {.SetVisibility = Function(x As Stiffener) Not x.IsSkirt}
 		' The width entry appears only for a ring with the override checked.
 		ShellWidthUI = New UIEntry(Me, NameOf(ShellWidth), UITypes.DoubleU, Unit.Length.In_mm, NameOf(ShellWidth), "The shell width to be used in the section properties calculation.", NameOf(ShellWidthUI)) With {
 		.Description = "Shell Width Considered", .SetVisibility = Function(x As Stiffener) x.IsRing And x.ShellWidthOverride}

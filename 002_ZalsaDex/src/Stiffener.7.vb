@@ -56,6 +56,12 @@ Partial Public Class Stiffener
         End Get
     End Property
 
+    Private ReadOnly Property IsSkirt As Boolean
+        Get
+            Return StiffenerApplication.In("Skirt")
+        End Get
+    End Property
+
 
 #Region " Stiffener Type "
 
