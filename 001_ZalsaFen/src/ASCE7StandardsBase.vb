@@ -1612,9 +1612,9 @@ Public MustInherit Class ASCE7StandardsBase
     End Function
 
     Protected Overridable Function MWFRSSolidSignOutput() As ClsOutput_Collection
-        Dim SolidSign716 As New A716_MWFRS_SolidSign
-        SolidSign716.SetAll(DirectCast(Structures.CurrentItem, ClsSolidSign))
-        Return SolidSign716.Generate_Output
+        Dim SolidSign As ClsMWFRSSolidSignBase = MWFRSSolidSign
+        SolidSign.SetAll(DirectCast(Structures.CurrentItem, ClsSolidSign))
+        Return SolidSign.Generate_Output
     End Function
 
     Protected Overridable Function MWFRSSolarRoof() As ClsOutput_Collection
