@@ -13,7 +13,9 @@ Public Class ClsBuilding
             Return CurrentRoofType.KeyDiagram
         End Get
     End Property
+    <NonSerialized>
     Private _UserControlEnglish As Controls.UserControl
+    <NonSerialized>
     Private _UserControlMetric As Controls.UserControl
     Public Overrides ReadOnly Property UserControl As Controls.UserControl
 
