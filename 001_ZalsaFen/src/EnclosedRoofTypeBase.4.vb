@@ -85,7 +85,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
                                                                                                                                                                                           .SetDefaultPitch = True,
                                                                                                                                                                                           .SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsCustomRoof}
 
-        ' PublicConst.Sign.Any lets the ridge sit on either side of the center line. The value is stored in
+        ' Sign.Any lets the ridge sit on either side of the center line. The value is stored in
         ' Roff.
         RidgeOffset = New Length(Me, Html.Subscript("R", "off"), "Ridge Offset", "Offset of the ridge from the center line. By default this would be zero, meaning that the roof is symmetrical and has the same slope on both sides of the ridge. If the ridge offset is non-zero then the roof slope could be different on each side of the ridge.", PublicConst.Sign.Any, NameOf(RidgeOffset)) With {.BaseOverride = "Roff",
                                                                                                                                                                                                                                                                                                                      .SetDefaultFeetMeters = True,
@@ -153,7 +153,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
         ' ParapetHt stores nothing itself. Parapet.Parapet_Ht holds the value at 1/12 of this
         ' entry's base value. For example, a stored 3 reads back as 36, and entering 36 stores 3.
         ' Both lambdas must keep the same factor, or the value drifts on every round trip.
-        ' PublicConst.Sign.Any lets the height be negative.
+        ' Sign.Any lets the height be negative.
         ParapetHt = New Length(Me, Html.Subscript("P", "ht"), "Parapet Height", "The height of the parapet, which is changed by clicking the Parapet button. The parapet height is measured relative to the eave height of the building, and should be tall enough that it is ≥ the ridge height of the roof.", PublicConst.Sign.Any, NameOf(ParapetHt)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.IsParapet,
                                                                                                                                                                                       .SetDefaultFeetMeters = True,
                                                                                                                                                                                       .BaseOverrideGet =  Function(x As EnclosedRoofTypeBase) x.Parapet.Parapet_Ht * 12,

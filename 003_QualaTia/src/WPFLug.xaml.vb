@@ -89,7 +89,7 @@ Partial Public Class WPFLug
 
                 ' A folder path is accepted as well as a file path.
                 If IO.File.Exists(FilePath) Or IO.Directory.Exists(FilePath) Then
-                    ' LoadFile takes no path. It reads whichever file ZalsaDex.FileMgmt.CurrentFileName
+                    ' LoadFile takes no path. It reads whichever file FileMgmt.CurrentFileName
                     ' names, so that must be set first, as here and in the recent-files menu.
                     ZalsaDex.FileMgmt.CurrentFileName = FilePath
                     LoadFile()

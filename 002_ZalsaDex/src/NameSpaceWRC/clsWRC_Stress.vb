@@ -25,8 +25,8 @@ Namespace NameSpaceWRC
     End Sub
 
     ''' <summary>
-    ''' Returns only -1 or 1. The membrane components (Np, Nx) share one rule; every other component falls to the
-    ''' bending rule.
+    ''' Returns only -1 or 1. The membrane components (Np, Nx) share one rule; every other
+    ''' component falls to the bending rule.
     ''' </summary>
     Function Sign() As Double
 
