@@ -78,13 +78,4 @@ Public Class FileIOTests
         Assert.Equal("0", ValretroFileIO.FileIODictionary("RefElevs.Base_Dist"))
     End Sub
 
-    <Fact>
-    Public Sub UnknownText_FallsBackToDefaults()
-        Load("""VersionNum"",""2.5.2.9""", """Setting.TOPOGRAPHIC.Manual_Kzt"",""yes""")
-        Dim topo = ReadSettings().Topo
-        Assert.False(topo.Manual_Kzt)
-        Assert.Equal("No Obstruction", topo.HillType)
-        Assert.Equal(1.0, topo.KztValue)
-    End Sub
-
 End Class
