@@ -5,7 +5,7 @@ Imports com.softwarekey.Client.Licensing
 ''' when there is none), opens a network seat for a floating licence and sets LicenseLevel. The level
 ''' comes from the licence's product option only while that licence is in force (valid, or holding a
 ''' network seat); otherwise a registered copy runs as Demo and an unregistered one is None, which
-''' opens the License Manager. Flags follow LicenseLevel.
+''' opens the License Manager; a copy still at None after it ends. Flags follow LicenseLevel.
 ''' </summary>
 Public Module SecurityLibrary
 
@@ -86,10 +86,20 @@ Public Module SecurityLibrary
     End Sub
 
     ''' <summary>
-    ''' Apart from MainStartup so that the licence steps before it name no window.
+    ''' Apart from MainStartup so that the licence steps before it name no window. At start the dialog
+    ''' is the program's only window: the program is kept alive while it is open, and the window the
+    ''' program opens after start still ends it when that closes. The level is then set again, and the
+    ''' program ends at None, as closing the dialog at None does. Reached again from WPFLicense.New
+    ''' through MainStartup, while a License Manager is open, it does nothing.
     ''' </summary>
     Private Sub OpenLicenseManager()
+        If Application.Current.Windows.OfType(Of WPFLicense).Any() Then Exit Sub
+        Dim Mode As ShutdownMode = Application.Current.ShutdownMode
+        Application.Current.ShutdownMode = ShutdownMode.OnExplicitShutdown
         WPFLicense.Edit()
+        Application.Current.ShutdownMode = Mode
+        SetupModules()
+        If LicenseLevel = LicenseLevels.None Then ExitApplication()
     End Sub
 
     ''' <summary>
