@@ -1,8 +1,9 @@
 ' Stand-in for devDept Eyeshot (CAD control and renderer, not to be had here): namespace devDept.Eyeshot.Entities.
 ' Entities keep what they are given (points, planes, sizes, text, colour, layer) and Translate/Rotate/
 ' Scale/TransformBy apply the transform to the stored points. Solids, regions and meshes made by
-' extrude/revolve/sweep only keep sample points of their profile (enough for a bounding box); no
-' boolean, meshing, drawing or rendering is done. Also here (namespace devDept.Geometry): Triangle area and
+' extrude/revolve/sweep only keep sample points of their profile (enough for a bounding box); of the
+' booleans only Region.Intersection is done (planar outlines, one of them convex); no meshing, drawing or
+' rendering is done. Also here (namespace devDept.Geometry): Triangle area and
 ' centroid, and Utility.ConvexHull (keeps the points as a mesh; no hull is computed).
 Option Strict Off
 Imports System.Collections.Generic
@@ -964,10 +965,65 @@ Namespace devDept.Eyeshot.Entities
             Return New Region(New Circle(plane, center, radius), plane)
         End Function
 
-        ''' <summary>Boolean intersection is not computed: the regions' extents are not combined.</summary>
+        ''' <summary>
+        ''' Overlap of two regions, in the first one's plane: every contour of one region is clipped
+        ''' (Sutherland-Hodgman) by the other's outline, which must be a single convex contour; the
+        ''' clipped holes stay holes. None when the regions share no area.
+        ''' </summary>
         Public Shared Function Intersection(a As Region, b As Region) As Region()
             If a Is Nothing OrElse b Is Nothing Then Return New Region() {}
-            Return {CType(a.Clone(), Region)}
+            Dim pl = a.Plane
+            Dim Outlines = Function(r As Region) r.ContourList.Select(Function(c) Outline(c, pl)).ToList()
+            Dim subject = Outlines(a), clip = Outlines(b)
+            If Not IsConvex(clip) Then
+                subject = clip
+                clip = Outlines(a)
+            End If
+            If Not IsConvex(clip) Then Throw New NotSupportedException("Region.Intersection: neither region is one convex contour.")
+            Dim parts = subject.Select(Function(c) ClipConvex(c, clip(0))).ToList()
+            If Math.Abs(SignedArea(parts(0))) - parts.Skip(1).Sum(Function(c) Math.Abs(SignedArea(c))) <= 0.000000001 Then Return New Region() {}
+            Return {New Region(parts.Where(Function(c) c.Count > 2).Select(Function(c) CType(New LinearPath(c.Concat({c(0)}).Select(Function(p) pl.PointAt(p))), ICurve)), pl)}
+        End Function
+
+        ''' <summary>A contour's points in plane coordinates, without the closing repeat of the first.</summary>
+        Private Shared Function Outline(c As ICurve, pl As Plane) As List(Of Point2D)
+            Dim pts = c.GetPointsByLength(256).Select(Function(p) pl.Project(p)).ToList()
+            If pts.Count > 1 AndAlso Math.Abs(pts(0).X - pts.Last.X) < 0.000000001 AndAlso Math.Abs(pts(0).Y - pts.Last.Y) < 0.000000001 Then pts.RemoveAt(pts.Count - 1)
+            Return pts
+        End Function
+
+        Private Shared Function IsConvex(contours As List(Of List(Of Point2D))) As Boolean
+            If contours.Count <> 1 Then Return False
+            Dim c = contours(0), n = c.Count
+            Return Enumerable.Range(0, n).Select(Function(i) Turn(c(i), c((i + 1) Mod n), c((i + 2) Mod n))).Where(Function(t) Math.Abs(t) > 0.000000000001).Select(Function(t) Math.Sign(t)).Distinct().Count() <= 1
+        End Function
+
+        ''' <summary>Cross product of a→b and a→p: positive when p lies left of the line a→b.</summary>
+        Private Shared Function Turn(a As Point2D, b As Point2D, p As Point2D) As Double
+            Return (b.X - a.X) * (p.Y - a.Y) - (b.Y - a.Y) * (p.X - a.X)
+        End Function
+
+        Private Shared Function SignedArea(c As List(Of Point2D)) As Double
+            Return Enumerable.Range(0, c.Count).Sum(Function(i) Turn(Point2D.Origin, c(i), c((i + 1) Mod c.Count))) / 2
+        End Function
+
+        ''' <summary>The part of a polygon inside a convex polygon (Sutherland-Hodgman).</summary>
+        Private Shared Function ClipConvex(subject As List(Of Point2D), clip As List(Of Point2D)) As List(Of Point2D)
+            Dim s = Math.Sign(SignedArea(clip))
+            If s = 0 Then Return New List(Of Point2D)
+            Dim res = subject
+            For i = 0 To clip.Count - 1
+                Dim e0 = clip(i), e1 = clip((i + 1) Mod clip.Count)
+                Dim input = res
+                res = New List(Of Point2D)
+                For k = 0 To input.Count - 1
+                    Dim p = input(k), q = input((k + 1) Mod input.Count)
+                    Dim sp = s * Turn(e0, e1, p), sq = s * Turn(e0, e1, q)
+                    If sp >= 0 Then res.Add(p)
+                    If (sp >= 0) <> (sq >= 0) Then res.Add(New Point2D(p.X + (q.X - p.X) * sp / (sp - sq), p.Y + (q.Y - p.Y) * sp / (sp - sq)))
+                Next
+            Next
+            Return res
         End Function
 
         Friend Function ProfilePoints() As List(Of Point3D)
