@@ -158,9 +158,10 @@ Namespace devDept.Eyeshot.Control
         Public Sub UpdateBoundingBox()
         End Sub
 
-        ''' <summary>Removes every entity.</summary>
+        ''' <summary>Removes every entity and every layer but the default one.</summary>
         Public Sub Clear()
             Entities.Clear()
+            Layers.Clear()
         End Sub
 
         ''' <summary>No picking without a renderer: always -1.</summary>
