@@ -100,16 +100,8 @@ Namespace devDept.Eyeshot.Entities
             TransformBy(New Rotation(angleInRadians, axis, center))
         End Sub
 
-        Public Overridable Sub Scale(factor As Double)
-            TransformBy(New Scaling(factor))
-        End Sub
-
         Public Sub Scale(sx As Double, sy As Double, sz As Double)
             TransformBy(New Scaling(sx, sy, sz))
-        End Sub
-
-        Public Sub Scale(center As Point3D, factor As Double)
-            TransformBy(New Scaling(center, factor))
         End Sub
 
         ''' <summary>Nothing to regenerate in this stand-in.</summary>

@@ -146,12 +146,6 @@ Namespace devDept.Eyeshot
             Next
         End Sub
 
-        Public Sub Scale(factor As Double)
-            For Each e In Me
-                e.Scale(factor)
-            Next
-        End Sub
-
         Public Sub Regen(Optional tolerance As Object = Nothing)
             For Each e In Me
                 e.Regen(0)
@@ -202,7 +196,6 @@ Namespace devDept.Eyeshot
         Public Property Name As String
         Public Property Color As System.Drawing.Color = System.Drawing.Color.Black
         Public Property Visible As Boolean = True
-        Public Property Locked As Boolean
 
         Public Sub New(name As String)
             Me.Name = name
@@ -274,11 +267,6 @@ Namespace devDept.Eyeshot
 
         Public Overloads Function Contains(name As String) As Boolean
             Return Item(name) IsNot Nothing
-        End Function
-
-        Public Overloads Function Remove(name As String) As Boolean
-            Dim l = Item(name)
-            Return l IsNot Nothing AndAlso MyBase.Remove(l)
         End Function
 
         ''' <summary>Clears the collection down to the default layer 0.</summary>

@@ -381,12 +381,6 @@ Namespace devDept.Geometry
             End Get
         End Property
 
-        Public Shared Shadows ReadOnly Property Zero As Vector3D
-            Get
-                Return New Vector3D(0, 0, 0)
-            End Get
-        End Property
-
         Public ReadOnly Property Length As Double
             Get
                 Return Math.Sqrt(X * X + Y * Y + Z * Z)
@@ -490,18 +484,6 @@ Namespace devDept.Geometry
             End Get
         End Property
 
-        Public ReadOnly Property Min As Double
-            Get
-                Return Math.Min(X, Math.Min(Y, Z))
-            End Get
-        End Property
-
-        Public ReadOnly Property Diagonal As Double
-            Get
-                Return Math.Sqrt(X * X + Y * Y + Z * Z)
-            End Get
-        End Property
-
         Public Overrides Function ToString() As String
             Return $"{X}, {Y}, {Z}"
         End Function
@@ -534,17 +516,6 @@ Namespace devDept.Geometry
                 Return New Vector3D(X, Y, Z)
             End Get
         End Property
-
-        ''' <summary>Signed distance of a point from the plane.</summary>
-        Public Function DistanceTo(p As Point3D) As Double
-            Dim l = Math.Sqrt(X * X + Y * Y + Z * Z)
-            If l = 0 Then Return 0
-            Return (X * p.X + Y * p.Y + Z * p.Z + D) / l
-        End Function
-
-        Public Function Clone() As PlaneEquation
-            Return New PlaneEquation(X, Y, Z, D)
-        End Function
     End Class
 
     ''' <summary>A plane: origin and orthonormal axes (AxisZ is the normal).</summary>
@@ -698,11 +669,6 @@ Namespace devDept.Geometry
             Translate(v.X, v.Y, v.Z)
         End Sub
 
-        Public Sub Flip()
-            AxisY = -AxisY
-            AxisZ = -AxisZ
-        End Sub
-
         ''' <summary>Plane coordinates (along AxisX, AxisY) of a point.</summary>
         Public Function Project(p As Point3D) As Point2D
             Dim v = New Vector3D(Origin, p)
@@ -716,10 +682,6 @@ Namespace devDept.Geometry
 
         Public Function PointAt(u As Double, v As Double) As Point3D
             Return Origin + AxisX * u + AxisY * v
-        End Function
-
-        Public Function DistanceTo(p As Point3D) As Double
-            Return Vector3D.Dot(New Vector3D(Origin, p), AxisZ)
         End Function
 
         ''' <summary>Same origin and axes (within 1e-9).</summary>
@@ -777,12 +739,6 @@ Namespace devDept.Geometry
             Set(value As Double)
                 m(row, col) = value
             End Set
-        End Property
-
-        Public ReadOnly Property Matrix As Double(,)
-            Get
-                Return CType(m.Clone(), Double(,))
-            End Get
         End Property
 
         Public Sub Identity()
@@ -912,12 +868,6 @@ Namespace devDept.Geometry
                 Next
             Next
         End Sub
-
-        Public Function Inverse() As Transformation
-            Dim t = CType(Clone(), Transformation)
-            t.Invert()
-            Return t
-        End Function
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Return New Transformation(m)

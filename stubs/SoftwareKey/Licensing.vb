@@ -43,9 +43,7 @@ Namespace com.softwarekey.Client.Licensing
     End Class
 
     Public Class SystemIdentifierAlgorithm
-        Public ReadOnly Property Type As String
         Public Sub New(type As String)
-            _Type = type
         End Sub
     End Class
 
