@@ -12,6 +12,7 @@ Imports ZalsaDex.PublicUnits
 <Serializable>
 Public Class Parameter
     Inherits Entry(Of Double)
+    Implements IComparable(Of Parameter)
 
     ''' <summary>
     ''' Records an error, or a warning when Warning is True, if Value fails the comparison; a pass
@@ -583,7 +584,7 @@ Public Class Parameter
     ''' Nothing sorts before every instance. Values compare by Double.CompareTo, where NaN sorts
     ''' lowest.
     ''' </summary>
-    Public Function CompareTo(ByVal other As Parameter) As Integer
+    Public Function CompareTo(ByVal other As Parameter) As Integer Implements IComparable(Of Parameter).CompareTo
         If other Is Nothing Then
             Return 1
         End If

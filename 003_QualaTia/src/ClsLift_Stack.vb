@@ -134,8 +134,14 @@ Public Class ClsLift_Stack
 
         LS.LiftAngleIncrement = Increment
     End Sub
+    Private _ValretroStackComparison As ClsMSDiff_Collection
+    Private _ValretroStackComparisonLugID As String
     Public Overrides ReadOnly Property ValretroStackComparison As ClsMSDiff_Collection
         Get
+            ' Built once and kept, so the refresh, the dialog and the read-back share one list; it is
+            ' built again only when the lift lug's type, which decides the offset row, changes.
+            If _ValretroStackComparison IsNot Nothing AndAlso _ValretroStackComparisonLugID = Lug1Selected?.SelectedID Then Return _ValretroStackComparison
+            _ValretroStackComparisonLugID = Lug1Selected?.SelectedID
             Dim diffs = MyBase.ValretroStackComparisionBase
             ' With no lift lug selected no offset row is added; trunnion and vertical lugs both
             ' compare against "Lift.UprLongOffset".
@@ -145,6 +151,7 @@ Public Class ClsLift_Stack
                 Case "Lug_Cylinder_Vertical" : diffs.Add("Lifting Offset from Top of Cylinder to Hole Ctr", ZalsaDex.PublicUnits.Unit.Length.In_mm, "Lift.UprLongOffset", True)
             End Select
 
+            _ValretroStackComparison = diffs
             Return diffs
         End Get
     End Property

@@ -325,9 +325,6 @@ Imports ValretroLib = ZalsaDex
     ''' <summary>
     ''' The order of this list is the order in which entries appear in the report.
     ''' </summary>
-    ''' <summary>
-    ''' Checks that write their own Output, and the section helpers, keep this empty list.
-    ''' </summary>
     Protected Overridable Function ParameterCol() As ValretroLib.Entries Implements IStressCheck.ParameterCol
         Return New ValretroLib.Entries
     End Function

@@ -638,13 +638,13 @@ Public MustInherit Class LiftBase
         RaisePropertyChanged(NameOf(Wt.Lb))
         Lcog.Feet.Value = ValretroStackComparison.GetQualaTiaValue("Lift.COG")
         If StackLiftLug IsNot Nothing Then
-            StackLiftLug.Dcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Lift_Dcyl")
-            StackLiftLug.Tcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Lift_Tcyl")
+            StackLiftLug.AttachCylinder.Dcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Lift_Dcyl")
+            StackLiftLug.AttachCylinder.Tcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Lift_Tcyl")
             StackLiftLug.Hl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.UprLongOffset")
         End If
         If StackTailLug IsNot Nothing Then
-            StackTailLug.Dcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Tail_Dcyl")
-            StackTailLug.Tcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Tail_Tcyl")
+            StackTailLug.AttachCylinder.Dcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Tail_Dcyl")
+            StackTailLug.AttachCylinder.Tcyl.Inches.Value = ValretroStackComparison.GetQualaTiaValue("Lift.Tail_Tcyl")
             StackTailLug.TailOffset = ValretroStackComparison.GetQualaTiaValue("Lift.LwrRadOffset")
         End If
     End Sub

@@ -57,8 +57,8 @@ Partial Public MustInherit Class LugBase
     Private _LugSectionProperties As ClsLugSectionPropertiesCollection
     Property LugSectionProperties As ClsLugSectionPropertiesCollection
         Get
-            ' Built lazily on first read and kept until ClearBackingFields (also run when L1 or L2
-            ' is set) or the setter replaces it.
+            ' Built lazily on first read and kept until ClearBackingFields or the setter replaces
+            ' it; a later change to the lug dimensions does not refresh it.
             If _LugSectionProperties Is Nothing Then
                 _LugSectionProperties = New ClsLugSectionPropertiesCollection(Me, Nothing, Nothing, "Tensile & Bending")
             End If
@@ -69,7 +69,7 @@ Partial Public MustInherit Class LugBase
         End Set
     End Property
 
-    Private _ShackleData As ClsShackleData
+    Private _ShackleData As New ClsShackleData
     Private _Loads As ClsPtLoad_Collection
 
     ReadOnly Property LocalStressBasisList As IEnumerable(Of String)
@@ -255,8 +255,7 @@ Partial Public MustInherit Class LugBase
     End Property
     ReadOnly Property ShackleSelected As ClsShackleEntry
         Get
-            ' With no shackle, the lookup falls back to a fixed catalog entry. ShackleData must be
-            ' set before this is read.
+            ' With no shackle, the lookup falls back to a fixed catalog entry.
             If Not Shackle Is Nothing Then
                 Return ShackleData.FindShackle(Shackle.Capacity, Shackle.Shackle_Model)
             End If

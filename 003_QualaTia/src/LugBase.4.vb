@@ -674,13 +674,12 @@ Partial Public MustInherit Class LugBase : Inherits WPFNotificationsBase : Imple
     Public Property DbValue As Double
 
     ''' <summary>
-    ''' The section properties run along L1 and L2, so a new length drops the cached ones.
+    ''' Run on every write of L1 or L2, after which the entry stores the value itself; the base
+    ''' does nothing more.
     ''' </summary>
     Protected Overridable Sub SetL1(val As Double)
-        ClearBackingFields()
     End Sub
     Protected Overridable Sub SetL2(val As Double)
-        ClearBackingFields()
     End Sub
 
     Public Sub New()

@@ -20,7 +20,7 @@ Imports ZalsaDex
         End Get
     End Property
 
-    Public Property WorstCases As ClsWorstCase_Collection Implements ILugBase.WorstCases
+    Public Property WorstCases As New ClsWorstCase_Collection Implements ILugBase.WorstCases
     Public Property IsLapTypeLug As Boolean Implements ILugBase.IsLapTypeLug
 
     Public Property GridSelectItem As GridSelectImageSettings Implements IGridImageSelectionItem.GridSelectItem

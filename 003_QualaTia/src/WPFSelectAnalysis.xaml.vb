@@ -107,8 +107,8 @@ Public Class WPFSelectAnalysis
                 Dim Tcyl As Double = If(LiftSys.Lift_Stack.ValretroStackLift.Lift_Tcyl > 0, LiftSys.Lift_Stack.ValretroStackLift.Lift_Tcyl, 1 / 4)
                 Dim Hl As Double = If(LiftSys.Lift_Stack.ValretroStackLift.UprLongOffset > 0, LiftSys.Lift_Stack.ValretroStackLift.UprLongOffset, 1 / 2)
                 With UprLugItem.SelectedLug
-                    .Dcyl.Inches.Value = Dcyl
-                    .Tcyl.Inches.Value = Tcyl
+                    .AttachCylinder.Dcyl.Inches.Value = Dcyl
+                    .AttachCylinder.Tcyl.Inches.Value = Tcyl
                     .Hl.Feet.Value = Hl
                 End With
                 ' The description follows the lug type taken from the stack file's LiftID.
@@ -128,8 +128,8 @@ Public Class WPFSelectAnalysis
                 ' out. For example, with the default 36 in diameter, Hl2 = 36 / 2 + 0.5 = 18.5 in.
                 Dim Hl2 As Double = If(LiftSys.Lift_Stack.ValretroStackLift.LwrRadOffset > 0, LiftSys.Lift_Stack.ValretroStackLift.LwrRadOffset, Dcyl2 / 2.0R + 0.5R)
                 With LwrLugItem.SelectedLug
-                    .Dcyl.Inches.Value = Dcyl2
-                    .Tcyl.Inches.Value = Tcyl2
+                    .AttachCylinder.Dcyl.Inches.Value = Dcyl2
+                    .AttachCylinder.Tcyl.Inches.Value = Tcyl2
                     .Hl.Inches.Value = Hl2
                 End With
                 LwrLugItem.Description = "Tailing Lug"
