@@ -1,46 +1,39 @@
-Imports System.Data
-Imports System.Resources
-
-' Reads the shipped shackle catalogue (QualaTia's My.Resources.Shackle_Data) as ClsShackleData and
-' ClsShackle load it: DataSet.ReadXml, first table, one row per shackle. The lookups themselves
-' (FindShackle, ShackleSelected) call ZalsaDex extensions whose module builds WPF values, so they
-' do not run under Mono and have no test here.
+' The shackle catalogue as ClsShackleData reads it. FindShackle itself compares through a ZalsaDex
+' extension whose module builds WPF values, so it does not run under Mono; the reader behind it
+' (ClsShackleData.GetDataTable into ClsShackleEntryCollection) does, and is called here as it stands.
 Public Class ShackleTests
 
-    Private Shared Function Catalogue() As DataTable
-        Dim res As New ResourceManager("QualaTia.Resources", GetType(QualaTia.ClsShackleData).Assembly)
-        Dim ds As New DataSet
-        ds.ReadXml(New StringReader(res.GetString("Shackle_Data")))
-        Return ds.Tables(0)
-    End Function
-
     <Fact>
-    Public Sub Catalogue_HoldsTheLugDefaultShackle()
-        ' The lug default: 12 t bolt type anchor shackle, 1-1/4 in.
-        Dim row = Catalogue().Rows.Cast(Of DataRow)().Single(Function(r) CStr(r("Model")) = "G-2130/S-2130" AndAlso CDbl(r("capacity_tons")) = 12)
-        Assert.Equal(2.03, CDbl(row("Jaw_Width")), 3)
-        Assert.Equal(1.38, CDbl(row("pin_size")), 3)
-        Assert.Equal(4.69, CDbl(row("Inside_Depth")), 3)
-    End Sub
+    Public Sub Catalogue_HasRowsForEveryModelThePickerOffers()
+        Dim data As New QualaTia.ClsShackleData
+        GetType(QualaTia.ClsShackleData).GetMethod("GetDataTable", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(data, Nothing)
+        Dim entries = CType(GetType(QualaTia.ClsShackleData).GetProperty("ShackleData", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), QualaTia.ClsShackleEntryCollection)
 
-    <Fact>
-    Public Sub Catalogue_CapacityTextMatchesTonsForTheLookup()
-        ' FindShackle compares Val(capacity text without "Tons") with capacity_tons within 0.01, and
-        ' the loaders cut the text at the first "T"; every row must survive both and be unique.
-        Dim numeric = {"Jaw_Width", "Inside_Dia", "Inside_Depth", "shackle_dia", "boss_size", "fillet_rad", "pin_shoulder_dia",
-                       "pin_shoulder", "pin_length", "pin_holesize", "pin_size", "pinhead_fillet", "clevis_pin_length", "capacity_tons"}
+        ' FindShackle takes the first entry within 0.01 t of Val(capacity text) whose Model matches,
+        ' so every row must give back its own tons and no pair may repeat.
         Dim keys As New HashSet(Of String)
-        For Each r As DataRow In Catalogue().Rows
-            Dim cap = CStr(r("Capacity"))
-            If cap.Contains("Ton") Then cap = cap.Split("T"c)(0)
-            Assert.Equal(CDbl(r("capacity_tons")), Val(cap.Trim), 2)
-            For Each c In numeric
-                Assert.True(CDbl(r(c)) >= 0, c)
-            Next
-            Assert.True(keys.Add($"{Val(cap)}|{r("Model")}"), $"{cap} {r("Model")} repeats")
+        For Each e In entries
+            Assert.Equal(e.CapacityTons, Val(e.Cap.Trim), 2)
+            Assert.True(keys.Add($"{e.CapacityTons}|{e.Model}"), $"{e.Cap} {e.Model} repeats")
+            ' The 3D shackle needs a body, pin and eye, and a bow no narrower than the jaw.
+            Assert.True(e.JawWidth > 0 AndAlso e.PinSize > 0 AndAlso e.ShackleDia > 0 AndAlso e.BossSize > 0 AndAlso e.InsideDepth > e.JawWidth / 2, $"{e.Cap} {e.Model}")
+            Assert.True(e.InsideDia >= e.JawWidth, $"{e.Cap} {e.Model}")
         Next
+        ' The lug's default shackle.
         Assert.Contains("12|G-2130/S-2130", keys)
-        Assert.Contains("3.25|G-213/S-213", keys)
+
+        ' The picker names a model by its first part (G-2130); ShackleModelClick maps it to the
+        ' catalogue model that carries that part.
+        Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until dir Is Nothing OrElse Directory.Exists(Path.Combine(dir.FullName, "003_QualaTia"))
+            dir = dir.Parent
+        Loop
+        Dim xaml = XDocument.Load(Path.Combine(dir.FullName, "003_QualaTia", "src", "WPFShackleModel.xaml"))
+        Dim offered = xaml.Descendants().Where(Function(x) x.Name.LocalName = "RadioButton").Select(Function(x) CStr(x.Attribute("Content"))).ToList
+        Assert.Equal(11, offered.Count)
+        For Each m In offered
+            Assert.True(entries.Any(Function(e) e.Model.Split("/"c).Contains(m.Trim)), $"no catalogue rows for {m}")
+        Next
     End Sub
 
 End Class
