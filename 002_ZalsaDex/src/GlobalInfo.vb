@@ -33,6 +33,11 @@ Public Module GlobalInfo
         AppInfo.AppPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & AppInfo.Name
         AppInfo.SetVersion(info.Version.Major, info.Version.Minor, info.Version.Build, info.Version.Revision)
         AppInfo.Copyright = info.Copyright.Remove(0, 18)
+        ' The About window shows these; the two versions are the ones SetVersion just made.
+        AppInfo.ShortVersion = AppInfo.CurrentVersion.ToString
+        AppInfo.LongVersion = AppInfo.CurrentVersionString
+        AppInfo.Year = Now.Year.ToString
+        AppInfo.Company = info.CompanyName
 
         'Need to set the Default Folder to the location of the executable file in case for loading settings before
         'Loading new executables and needing to create Process strings.

@@ -82,6 +82,18 @@ Public Module Valretro_ApplicationInfo
         Public Property Name As String                          ' Whole App Name ie. Duct Leakage Tester
         Public Property Copyright As String
         Public Property Description As String                       ' Sometimes talks a little about app
+        Public Property ShortVersion As String
+        Public Property LongVersion As String
+        Public Property Year As String
+        Public Property Company As String
+        Public Property Address As String
+        Public Property DescriptionText1 As String
+        Public Property DescriptionText2 As String
+        Public Property DescriptionText3 As String
+        Public Property DescriptionText4 As String
+        Public Property DescriptionText5 As String
+        Public Property WebSiteURL1 As String
+        Public Property WebSiteURL2 As String
         Public Property UpdateVersionCheck As String                ' Used for version Updates..
         Public ReadOnly Property GUID As String
             Get
