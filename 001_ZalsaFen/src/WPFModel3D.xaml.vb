@@ -24,6 +24,7 @@ Public Class WPFModel3D
     Public Sub New()
         InitializeComponent()
         AddHandler EyeShotMWFRSSettings.ExecutePrintCurrentMethod, AddressOf PrintDocument
+        AddHandler EyeShotMWFRSSettings.ExecutePrintAllMethod, AddressOf PrintAllDocument
         EyeshotToolBar.Eyeshot3d = Eyeshot3D
         ' Model rebuilds are routed to MWFRS_3DModel, so they always use this window's direction
         ' and pressure selection.
@@ -40,8 +41,9 @@ Public Class WPFModel3D
     End Sub
 
     Private Sub Window_Closed(sender As Object, e As EventArgs) Handles Me.Closed
-        ' This detaches the print handler added in New.
+        ' This detaches the print handlers added in New.
         RemoveHandler EyeShotMWFRSSettings.ExecutePrintCurrentMethod, AddressOf PrintDocument
+        RemoveHandler EyeShotMWFRSSettings.ExecutePrintAllMethod, AddressOf PrintAllDocument
     End Sub
 
     Public Sub LaunchForm()
@@ -238,7 +240,30 @@ Public Class WPFModel3D
     Private Sub PrintDocument(sender As Object, e As EventArgs)
         PrintPreview.OpenFixedDelegate(AddressOf PrintCurrentDocument, Windows.Window.GetWindow(Me))
     End Sub
+    ''' <summary>
+    ''' One page per visible direction and pressure, each checked in turn so its handler rebuilds
+    ''' the model and reactions; the buttons checked before are checked again afterwards.
+    ''' </summary>
+    Private Sub PrintAllDocument(sender As Object, e As EventArgs)
+        PrintPreview.OpenFixedDelegate(AddressOf PrintAllDocuments, Windows.Window.GetWindow(Me))
+    End Sub
+    Private Function PrintAllDocuments() As FixedDocument
+        Dim Checked = {RdNormtoRidge, RdParToRidge, RdNormToEave, RdParToRidge1, RdPos, RdNeg, RdMin}.Where(Function(x) x.IsChecked).ToList
+        Dim Pages As New List(Of FixedPage)
+        For Each RdDir In {RdNormtoRidge, RdParToRidge, RdNormToEave, RdParToRidge1}.Where(Function(x) x.Visibility = Visibility.Visible)
+            RdDir.IsChecked = True
+            For Each RdPress In {RdPos, RdNeg, RdMin}.Where(Function(x) x.Visibility = Visibility.Visible)
+                RdPress.IsChecked = True
+                Pages.Add(PrintCurrentPage())
+            Next
+        Next
+        Checked.ForEach(Sub(x) x.IsChecked = True)
+        Return PrintPreview.BuildFixedDocument(Pages)
+    End Function
     Private Function PrintCurrentDocument() As FixedDocument
+        Return PrintPreview.BuildFixedDocument({PrintCurrentPage()})
+    End Function
+    Private Function PrintCurrentPage() As FixedPage
         Dim FixPage As FixedPage
 
         FixPage = PrintPreview.GetFixedPage()
@@ -370,7 +395,7 @@ Public Class WPFModel3D
         Eyeshot3D.PrintLayers(FixPage, Left, Top)
 
 
-        Return PrintPreview.BuildFixedDocument({FixPage})
+        Return FixPage
     End Function
 
     Private Function GetSubHeader() As String

@@ -53,8 +53,9 @@ Public Class UCEyeShotMWFRSSettings
     Private Sub ButtonPrintCurrent_Click(sender As Object, e As RoutedEventArgs) Handles ButtonPrintCurrent.Click
         RaiseEvent ExecutePrintCurrentMethod(Me, EventArgs.Empty)
     End Sub
+    Public Event ExecutePrintAllMethod As EventHandler
     Private Sub ButtonPrintAll_Click(sender As Object, e As RoutedEventArgs) Handles ButtonPrintAll.Click
-
+        RaiseEvent ExecutePrintAllMethod(Me, EventArgs.Empty)
     End Sub
 
     Private Sub ButtonCancel_Click(sender As Object, e As RoutedEventArgs) Handles ButtonCancel.Click
