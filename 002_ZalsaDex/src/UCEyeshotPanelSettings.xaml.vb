@@ -15,6 +15,10 @@ Partial Public Class UCEyeshotPanelSettings
     ''' </summary>
     Public Property Eyeshot3d As UCEyeshot3D
     Public Property EyeshotPanelLayers As UCEyeshotPanelLayers
+    ''' <summary>
+    ''' Set by WPFUserInputEyeshot.xaml; the panel has no floating button, so the value is only kept.
+    ''' </summary>
+    Public Property ButtonFloating_Visibility As Visibility
 
 #End Region 'Public Properties
 

@@ -9,6 +9,10 @@ Imports System.Windows.Controls.Primitives
 Imports System.Windows.Controls
 
 Public Class UCEyeshotPanelLayers
+    ''' <summary>
+    ''' Set by WPFUserInputEyeshot.xaml; the panel has no floating button, so the value is only kept.
+    ''' </summary>
+    Public Property ButtonFloating_Visibility As Visibility
     Private _Eyeshot3D As UCEyeshot3D
     Public Property Eyeshot3d As UCEyeshot3D
 
