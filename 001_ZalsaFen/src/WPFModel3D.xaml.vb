@@ -400,7 +400,7 @@ Public Class WPFModel3D
 
     Private Function GetSubHeader() As String
 
-        Dim WindDir As String = If(RdNormtoRidge.IsChecked, CStr(RdNormtoRidge.Content), If(RdParToRidge.IsChecked, CStr(RdParToRidge.Content), CStr(RdNormToEave.Content)))
+        Dim WindDir As String = If(RdNormtoRidge.IsChecked, CStr(RdNormtoRidge.Content), If(RdParToRidge.IsChecked, CStr(RdParToRidge.Content), If(RdNormToEave.IsChecked, CStr(RdNormToEave.Content), CStr(RdParToRidge1.Content))))
         ' This local PressType hides the property. It holds the radio label shown in the header,
         ' not a key like "+GCPi".
         Dim PressType As String = If(RdPos.IsChecked, CStr(RdPos.Content), If(RdNeg.IsChecked, CStr(RdNeg.Content), CStr(RdMin.Content)))
