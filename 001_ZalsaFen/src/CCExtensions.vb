@@ -54,9 +54,4 @@ Public Module CCExtensions
     Public Function AddRelative(ByVal value As Generic.List(Of devDept.Geometry.Point2D), ByVal X As Double) As Generic.List(Of devDept.Geometry.Point2D)
         Return value.AddRelative(X, 0)
     End Function
-
-    <Runtime.CompilerServices.Extension>
-    Public Function InAny(ByVal value As String, ByVal ParamArray collectionValues As String()) As Boolean
-        Return value.InAny(DirectCast(collectionValues, Generic.IEnumerable(Of String)))
-    End Function
 End Module

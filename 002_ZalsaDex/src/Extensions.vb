@@ -1501,6 +1501,11 @@ Public Module Extensions
     End Function
 
     <Extension()>
+    Public Function InAny(value As String, ParamArray collectionValues As String()) As Boolean
+        Return value.InAny(DirectCast(collectionValues, IEnumerable(Of String)))
+    End Function
+
+    <Extension()>
     Public Function IsType(Of T1)(obj As Object) As Boolean
         Return TypeOf obj Is T1
     End Function
