@@ -3,7 +3,7 @@ Imports System.Windows
 Imports System.Windows.Media
 Imports Eyeshot
 Imports ZalsaDex.Overlap_Dwgs
-Imports MigraDocCore.Rendering
+Imports MigraDoc.Rendering
 Imports Eyeshot.Control
 
 ''' <summary>

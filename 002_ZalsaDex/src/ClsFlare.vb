@@ -4,8 +4,8 @@ Imports devDept.Eyeshot.Translators
 Imports devDept.Geometry
 Imports devDept.Graphics
 
-Imports MigraDocCore.DocumentObjectModel
-Imports MigraDocCore.Rendering
+Imports MigraDoc.DocumentObjectModel
+Imports MigraDoc.Rendering
 
 <Serializable>
 Public Class ClsFlare

@@ -7,7 +7,7 @@ Imports ZalsaDex.PublicUnits
 Imports ZalsaDex.Reports.Add
 Imports ZalsaDex.ReportsOld
 Imports ZalsaDex.Units
-Imports PdfSharpCore.Drawing
+Imports PdfSharp.Drawing
 Imports SautinSoft.Document
 Imports System.CodeDom
 Imports System.Windows

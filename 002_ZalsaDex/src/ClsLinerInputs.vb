@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports devDept.Eyeshot.Translators
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 ''' <summary>
 ''' Liner layout inputs: count, ring radius, optional centre liner and the first angle.
 ''' </summary>

@@ -421,7 +421,7 @@ Public Class ClsOutput_Collection
             line.HTMLLineAdd(SB)
         Next
     End Sub
-    Public Sub PDFAdd(document As MigraDocCore.DocumentObjectModel.Document, Optional byPass As Boolean = False)
+    Public Sub PDFAdd(document As MigraDoc.DocumentObjectModel.Document, Optional byPass As Boolean = False)
         For Each line In Me.Where(Function(x) If(byPass, True, x.Print))
             line.PDFLineAdd(document)
         Next

@@ -1,7 +1,7 @@
 Imports System.Text
 Imports ClosedXML.Excel
-Imports MigraDocCore.DocumentObjectModel
-Imports MigraDocCore.DocumentObjectModel.Tables
+Imports MigraDoc.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel.Tables
 Imports PLUSManaged
 Imports ssvLibrary
 

@@ -1,7 +1,7 @@
 Imports System.Text
 Imports System.Windows
 Imports System.Windows.Controls
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports PLUSManaged
 Imports ssvLibrary
 

@@ -1,5 +1,5 @@
 Imports System.Windows.Media
-Imports PdfSharpCore.Pdf.Security
+Imports PdfSharp.Pdf.Security
 Imports System.Windows
 Imports ZalsaDex.PublicUnits
 Imports ZalsaDex.Reports.Add

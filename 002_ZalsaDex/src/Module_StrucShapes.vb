@@ -1,12 +1,12 @@
 Imports System.Math
 Imports System.Web
 Imports PdfSharp
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports MigraDoc.RtfRendering
-Imports MigraDocCore.Rendering
-Imports MigraDocCore.DocumentObjectModel.Tables
-Imports MigraDocCore.DocumentObjectModel.Styles
-Imports MigraDocCore.Rendering.Extensions
+Imports MigraDoc.Rendering
+Imports MigraDoc.DocumentObjectModel.Tables
+Imports MigraDoc.DocumentObjectModel.Styles
+Imports MigraDoc.Rendering.Extensions
 Imports System.Windows
 Imports System.Windows.Controls
 Imports ZalsaDex.Units

@@ -3,8 +3,10 @@ Imports System.Text.RegularExpressions
 Public Module PDFMaker
 
     Public Property WorkSheetCounter As Integer = 1
-    Public Sub Build(ByVal document As MigraDocCore.DocumentObjectModel.Document, ByVal pdfFileName As String)
-        Dim renderer As New MigraDocCore.Rendering.PdfDocumentRenderer() With {.Document = document}
+    Public Sub Build(ByVal document As MigraDoc.DocumentObjectModel.Document, ByVal pdfFileName As String)
+        ' The package's core build finds the Windows fonts (Courier New) only when told to.
+        PdfSharp.Fonts.GlobalFontSettings.UseWindowsFontsUnderWindows = True
+        Dim renderer As New MigraDoc.Rendering.PdfDocumentRenderer() With {.Document = document}
         renderer.RenderDocument()
         renderer.PdfDocument.Save(pdfFileName)
     End Sub
@@ -38,10 +40,10 @@ Public Module PDFMaker
         End Try
     End Sub
 
-    Public Function CreateDocument() As MigraDocCore.DocumentObjectModel.Document
+    Public Function CreateDocument() As MigraDoc.DocumentObjectModel.Document
 
         ' Create a new MigraDoc document
-        Dim document As New MigraDocCore.DocumentObjectModel.Document
+        Dim document As New MigraDoc.DocumentObjectModel.Document
         document.Info.Title = $"{Valretro_ApplicationInfo.AppInfo.Name} Report"
         document.Info.Author = "Valretro Enterprises"
         document.Info.Subject = $"{Valretro_ApplicationInfo.AppInfo.Name} Report Created by Valretro Enterprises"
@@ -56,12 +58,12 @@ Public Module PDFMaker
         Dim TopMargin As Double = Val(MasterReportSettings.ReportInfo.ReportMarginTop.Value)
         Dim BottomMargin As Double = Val(MasterReportSettings.ReportInfo.ReportMarginBottom.Value)
 
-        sec.PageSetup.TopMargin = MigraDocCore.DocumentObjectModel.Unit.FromInch(TopMargin)
-        sec.PageSetup.BottomMargin = MigraDocCore.DocumentObjectModel.Unit.FromInch(BottomMargin)
+        sec.PageSetup.TopMargin = MigraDoc.DocumentObjectModel.Unit.FromInch(TopMargin)
+        sec.PageSetup.BottomMargin = MigraDoc.DocumentObjectModel.Unit.FromInch(BottomMargin)
         ' Fixed side margins on a Letter page leave 8.5 - 1.2 = 7.3 in of text width.
-        sec.PageSetup.LeftMargin = MigraDocCore.DocumentObjectModel.Unit.FromInch(0.6)
-        sec.PageSetup.RightMargin = MigraDocCore.DocumentObjectModel.Unit.FromInch(0.6)
-        sec.PageSetup.PageFormat = MigraDocCore.DocumentObjectModel.PageFormat.Letter
+        sec.PageSetup.LeftMargin = MigraDoc.DocumentObjectModel.Unit.FromInch(0.6)
+        sec.PageSetup.RightMargin = MigraDoc.DocumentObjectModel.Unit.FromInch(0.6)
+        sec.PageSetup.PageFormat = MigraDoc.DocumentObjectModel.PageFormat.Letter
 
         Return document
 
@@ -111,9 +113,9 @@ Public Module PDFMaker
         ''' Defines the styles used in the document.
         ''' </summary>
         ''' <param name="document">The document to which the styles should be added.</param>
-        Public Shared Sub DefineStyles(ByVal document As MigraDocCore.DocumentObjectModel.Document)
+        Public Shared Sub DefineStyles(ByVal document As MigraDoc.DocumentObjectModel.Document)
             ' Get the predefined style Normal.
-            Dim style As MigraDocCore.DocumentObjectModel.Style = document.Styles("Normal")
+            Dim style As MigraDoc.DocumentObjectModel.Style = document.Styles("Normal")
             ' Because all styles are derived from Normal, the next line changes the 
             ' font of the whole document. Or, more exactly, it changes the font of
             ' all styles and paragraphs that do not redefine the font.
@@ -140,58 +142,58 @@ Public Module PDFMaker
 
             ' create the headers for valretro reports 
             style = document.Styles.AddStyle("ValretroHeader1", "Normal")
-            style.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+            style.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
             style.Font.Size = 16
             style.Font.Bold = True
-            style.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+            style.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
             style.ParagraphFormat.PageBreakBefore = False
             style.ParagraphFormat.KeepWithNext = True
 
             style = document.Styles.AddStyle("ValretroHeader2", "Normal")
-            style.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+            style.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
             style.Font.Size = 14
             style.Font.Bold = True
-            style.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+            style.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
             style.ParagraphFormat.PageBreakBefore = False
             style.ParagraphFormat.KeepWithNext = True
 
             style = document.Styles.AddStyle("ValretroHeader3", "Normal")
-            style.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+            style.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
             style.Font.Size = 12
             style.Font.Bold = True
-            style.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+            style.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
             style.ParagraphFormat.PageBreakBefore = False
             style.ParagraphFormat.KeepWithNext = True
 
             style = document.Styles.AddStyle("ValretroHeader4", "Normal")
-            style.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+            style.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
             style.Font.Size = 12
             style.Font.Bold = True
-            style.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+            style.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
             style.ParagraphFormat.PageBreakBefore = False
             style.ParagraphFormat.KeepWithNext = True
 
             style = document.Styles.AddStyle("ValretroHeader5", "Normal")
-            style.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+            style.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
             style.Font.Size = 12
             style.Font.Bold = True
-            style.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+            style.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
             style.ParagraphFormat.PageBreakBefore = False
             style.ParagraphFormat.KeepWithNext = True
 
             ' Create a new style called TextBox based on style Normal
             style = document.Styles.AddStyle("TextBox", "Normal")
-            style.ParagraphFormat.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Justify
+            style.ParagraphFormat.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Justify
             style.ParagraphFormat.Borders.Width = 2.5
             style.ParagraphFormat.Borders.Distance = "3pt"
-            style.ParagraphFormat.Shading.Color = MigraDocCore.DocumentObjectModel.Colors.SkyBlue
+            style.ParagraphFormat.Shading.Color = MigraDoc.DocumentObjectModel.Colors.SkyBlue
 
             ' Create a new style called TOC based on style Normal
             style = document.Styles.AddStyle("TOC", "Normal")
             ' A right-aligned tab at 16 cm with a dot leader fits inside the 7.3 in (about 18.5
             ' cm) text width.
-            style.ParagraphFormat.AddTabStop("16cm", MigraDocCore.DocumentObjectModel.TabAlignment.Right, MigraDocCore.DocumentObjectModel.TabLeader.Dots)
-            style.ParagraphFormat.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
+            style.ParagraphFormat.AddTabStop("16cm", MigraDoc.DocumentObjectModel.TabAlignment.Right, MigraDoc.DocumentObjectModel.TabLeader.Dots)
+            style.ParagraphFormat.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
 
         End Sub
     End Class

@@ -6,8 +6,8 @@ Imports Color = System.Windows.Media.Color
 Imports Colors = System.Windows.Media.Colors
 Imports ClosedXML.Excel
 Imports ZalsaDex.General
-Imports MigraDocCore.DocumentObjectModel
-Imports MigraDocCore.DocumentObjectModel.Tables
+Imports MigraDoc.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel.Tables
 
 <Serializable()>
 Public MustInherit Class ReportItem
@@ -259,8 +259,8 @@ Public MustInherit Class ReportItem
     Protected Sub AddLink(ByVal para As Paragraph, ByVal link As String, ByVal text As String)
         Dim link_text As FormattedText = MakeFormattedText(text)
         link_text.Underline = Underline.Single
-        link_text.Font.Color = MigraDocCore.DocumentObjectModel.Colors.Blue
-        Dim link_item As MigraDocCore.DocumentObjectModel.Hyperlink = para.AddHyperlink(link, HyperlinkType.Url)
+        link_text.Font.Color = MigraDoc.DocumentObjectModel.Colors.Blue
+        Dim link_item As MigraDoc.DocumentObjectModel.Hyperlink = para.AddHyperlink(link, HyperlinkType.Url)
         link_item.Add(link_text)
     End Sub
 
@@ -303,10 +303,10 @@ Public MustInherit Class ReportItem
             End If
             If level.Count >= 3 Then
                 If level(2) = "-"c Then
-                    fText.Size = New MigraDocCore.DocumentObjectModel.Unit(6)
+                    fText.Size = New MigraDoc.DocumentObjectModel.Unit(6)
                 End If
                 If level(2) = "+"c Then
-                    fText.Size = New MigraDocCore.DocumentObjectModel.Unit(9)
+                    fText.Size = New MigraDoc.DocumentObjectModel.Unit(9)
                 End If
             End If
 
@@ -425,19 +425,19 @@ Public MustInherit Class ReportItem
     Public Sub AddColumn(ByVal table As Table, ByVal px As Double, Optional ByVal alignment As ParagraphAlignment = ParagraphAlignment.Left, Optional rightBorder As Double = 0)
         ' Converts pixels to points. For example, 200 px becomes 150 pt. AddColumn2 takes points
         ' directly.
-        Dim c1 = table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromPoint(px * 0.75))
+        Dim c1 = table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromPoint(px * 0.75))
         c1.Format.Alignment = alignment
         ' The border width is in points. Zero leaves the border untouched.
         If (rightBorder).IsNotZero Then
-            c1.Borders.Right.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(rightBorder)
+            c1.Borders.Right.Width = MigraDoc.DocumentObjectModel.Unit.FromPoint(rightBorder)
         End If
     End Sub
 
     Public Sub AddColumn2(ByVal table As Table, ByVal pt As Double, Optional ByVal alignment As ParagraphAlignment = ParagraphAlignment.Left, Optional rightBorder As Double = 0)
-        Dim c1 = table.AddColumn(MigraDocCore.DocumentObjectModel.Unit.FromPoint(pt))
+        Dim c1 = table.AddColumn(MigraDoc.DocumentObjectModel.Unit.FromPoint(pt))
         c1.Format.Alignment = alignment
         If (rightBorder).IsNotZero Then
-            c1.Borders.Right.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(rightBorder)
+            c1.Borders.Right.Width = MigraDoc.DocumentObjectModel.Unit.FromPoint(rightBorder)
         End If
     End Sub
 
@@ -465,8 +465,8 @@ Public MustInherit Class ReportItem
         Return para
     End Function
 
-    Protected Function PDFColor(ByVal originalColor As Color) As MigraDocCore.DocumentObjectModel.Color
-        Dim targetColor = New MigraDocCore.DocumentObjectModel.Color(originalColor.A, originalColor.R, originalColor.G, originalColor.B)
+    Protected Function PDFColor(ByVal originalColor As Color) As MigraDoc.DocumentObjectModel.Color
+        Dim targetColor = New MigraDoc.DocumentObjectModel.Color(originalColor.A, originalColor.R, originalColor.G, originalColor.B)
         Return targetColor
     End Function
 

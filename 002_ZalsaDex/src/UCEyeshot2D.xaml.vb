@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Documents
 Imports System.Windows.Media
 Imports devDept.Eyeshot
-Imports MigraDocCore.Rendering
+Imports MigraDoc.Rendering
 
 <Serializable>
 Public Class UCEyeshot2D

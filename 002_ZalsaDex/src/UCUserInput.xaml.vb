@@ -5,7 +5,7 @@ Imports System.ComponentModel
 Imports System.Globalization
 Imports MathNet.Numerics
 Imports devDept.CustomDrawing
-Imports MigraDocCore.DocumentObjectModel.Fields
+Imports MigraDoc.DocumentObjectModel.Fields
 Imports DataFormats = System.Windows.DataFormats
 Imports ZalsaDex.PublicConst
 

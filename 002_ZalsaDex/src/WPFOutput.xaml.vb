@@ -1,7 +1,7 @@
 Imports ClosedXML.Excel
 Imports System.ComponentModel
 Imports System.Text
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports SautinSoft.PdfFocus
 Imports System.IO
 Imports Microsoft.Web.WebView2.Core
@@ -460,7 +460,7 @@ Partial Public Class WPFOutput
     Private Sub SavePDF(fileName As String)
         Try
             'Create the PDF
-            Dim MigraFormat As MigraDocCore.DocumentObjectModel.Document = PDFMaker.CreateDocument()
+            Dim MigraFormat As MigraDoc.DocumentObjectModel.Document = PDFMaker.CreateDocument()
             Output.PDFAdd(MigraFormat, False)
             PDFMaker.Build(MigraFormat, fileName)
         Catch ex As Exception

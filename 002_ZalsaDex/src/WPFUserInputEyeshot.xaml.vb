@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Data
 Imports ZalsaDex.Utils
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports Ookii.Dialogs.Wpf
 Imports System.Windows.Media.Effects
 

@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports ClosedXML.Excel
-Imports MigraDocCore.DocumentObjectModel
-Imports MigraDocCore.DocumentObjectModel.Tables
-Imports MigraDocCore.Rendering
+Imports MigraDoc.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel.Tables
+Imports MigraDoc.Rendering
 Imports Ookii.Dialogs.Wpf
 Imports System.Net.Mail
 Imports System.IO.Compression
@@ -16,7 +16,7 @@ Imports System.Drawing
 Imports System.Runtime.CompilerServices
 Imports ZalsaDex.Utilities.WPFandUI
 Imports Parameter2 = ZalsaDex.Ref.Classes.Entry(Of String)
-Imports Drawing = MigraDocCore.DocumentObjectModel.Shapes.Drawing
+Imports Drawing = MigraDoc.DocumentObjectModel.Shapes.Drawing
 
 Namespace Reports.Add
     ''' <summary> Report line with Parameter, Value 1 & Value 2 AND a Value 3 columns. </summary>

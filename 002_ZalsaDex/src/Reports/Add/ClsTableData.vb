@@ -675,16 +675,16 @@ Namespace Reports.Add
             Notes.AddToHTML(htmlSB)
         End Sub
 
-        Public Overrides Sub PDFLineAdd(document As MigraDocCore.DocumentObjectModel.Document)
+        Public Overrides Sub PDFLineAdd(document As MigraDoc.DocumentObjectModel.Document)
             If PrintTitle Then
                 AddPDFHeader(document, Title1, Title2)
             Else 'add blank line
                 document.LastSection.AddParagraph("")
             End If
 
-            Dim LTable As New MigraDocCore.DocumentObjectModel.Tables.Table
-            LTable.Borders.Style = MigraDocCore.DocumentObjectModel.BorderStyle.Single
-            LTable.Rows.Alignment = MigraDocCore.DocumentObjectModel.Tables.RowAlignment.Center
+            Dim LTable As New MigraDoc.DocumentObjectModel.Tables.Table
+            LTable.Borders.Style = MigraDoc.DocumentObjectModel.BorderStyle.Single
+            LTable.Rows.Alignment = MigraDoc.DocumentObjectModel.Tables.RowAlignment.Center
 
             Dim table_FontSize = GetFontSize()
             ' Widths are estimated in points: 0.6 times the font size per character, plus about
@@ -721,14 +721,14 @@ Namespace Reports.Add
             Dim LMaxHeaderCount = Cols.Select(Function(x) x.PDFHeader.Count).Max
 
             Dim headerRow = LTable.AddRow()
-            headerRow.Format.Alignment = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+            headerRow.Format.Alignment = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
             ' The header row and the total row share this light shading; the darker shade is kept
             ' for separator cells.
-            headerRow.Shading.Color = New MigraDocCore.DocumentObjectModel.Color(0.0, 0.0, 0.0, 2.0)
+            headerRow.Shading.Color = New MigraDoc.DocumentObjectModel.Color(0.0, 0.0, 0.0, 2.0)
 
             For LCol = 0 To Cols.Count - 1
                 If Cols(LCol).Hdr(0) = "|" Then
-                    headerRow.Cells(LCol).Shading.Color = New MigraDocCore.DocumentObjectModel.Color(0.0, 0.0, 0.0, 27.0)
+                    headerRow.Cells(LCol).Shading.Color = New MigraDoc.DocumentObjectModel.Color(0.0, 0.0, 0.0, 27.0)
                 Else
                     For Each txt In Cols(LCol).PDFHeader
                         If txt <> "|" Then
@@ -798,19 +798,19 @@ Namespace Reports.Add
                     End If
 
 
-                    Dim LJ As MigraDocCore.DocumentObjectModel.ParagraphAlignment = Nothing
+                    Dim LJ As MigraDoc.DocumentObjectModel.ParagraphAlignment = Nothing
                     Select Case Col.Justify_Num
                         Case ClsTableCol.jNUM.Left
-                            LJ = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Left
+                            LJ = MigraDoc.DocumentObjectModel.ParagraphAlignment.Left
                         Case ClsTableCol.jNUM.Center
-                            LJ = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Center
+                            LJ = MigraDoc.DocumentObjectModel.ParagraphAlignment.Center
                         Case ClsTableCol.jNUM.Right
-                            LJ = MigraDocCore.DocumentObjectModel.ParagraphAlignment.Right
+                            LJ = MigraDoc.DocumentObjectModel.ParagraphAlignment.Right
                     End Select
 
                     If Regex.IsMatch(txt, "^\—+$") Or  'Col Is a Dashline
                         Regex.IsMatch(txt, "^\|$") Then
-                        DataRow.Cells(LCol).Shading.Color = New MigraDocCore.DocumentObjectModel.Color(0.0, 0.0, 0.0, 27.0)
+                        DataRow.Cells(LCol).Shading.Color = New MigraDoc.DocumentObjectModel.Color(0.0, 0.0, 0.0, 27.0)
                     Else
                         ' rowIsBlank stays true only when every cell was dashes or "|". A " " cell
                         ' still counts as content.
@@ -822,7 +822,7 @@ Namespace Reports.Add
                         para.Format.Font.Name = "Courier New"
                         para.Format.Font.Color = txtcolor
                         If Bottom_Line AndAlso LRow = LMaxRowCount - 1 Then
-                            DataRow.Cells(LCol).Shading.Color = New MigraDocCore.DocumentObjectModel.Color(0.0, 0.0, 0.0, 2.0)
+                            DataRow.Cells(LCol).Shading.Color = New MigraDoc.DocumentObjectModel.Color(0.0, 0.0, 0.0, 2.0)
                         End If
                         DataRow.Cells(LCol).Add(para)
                     End If
@@ -833,7 +833,7 @@ Namespace Reports.Add
                     ' Such a row is dropped and replaced by a 1.5-point bottom border on the row
                     ' above. That is the header row when it was the first data row.
                     LTable.Rows.RemoveObjectAt(LTable.Rows.Count - 1)
-                    CType(LTable.Rows.LastObject, MigraDocCore.DocumentObjectModel.Tables.Row).Borders.Bottom.Width = MigraDocCore.DocumentObjectModel.Unit.FromPoint(1.5)
+                    CType(LTable.Rows.Last, MigraDoc.DocumentObjectModel.Tables.Row).Borders.Bottom.Width = MigraDoc.DocumentObjectModel.Unit.FromPoint(1.5)
                 End If
 
             Next
@@ -1117,7 +1117,7 @@ Namespace Reports.Add
 #End Region
 
 
-        Private Sub PDFNotes(document As MigraDocCore.DocumentObjectModel.Document)
+        Private Sub PDFNotes(document As MigraDoc.DocumentObjectModel.Document)
             document.LastSection.AddParagraph()
             For Each txt In Notes
                 txt.PDFLineAdd(document)

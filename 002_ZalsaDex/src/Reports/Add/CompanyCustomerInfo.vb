@@ -1,5 +1,5 @@
 Imports ClosedXML.Excel
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports System.Windows.Media
 Imports System.Text
 Namespace Reports.Add
@@ -142,7 +142,7 @@ Namespace Reports.Add
             Dim LabelHead = document.LastSection.AddParagraph("Company/Customer Info", "Heading2")
             LabelHead.Format.Font.Size = 0
 
-            Dim Table1 As New MigraDocCore.DocumentObjectModel.Tables.Table
+            Dim Table1 As New MigraDoc.DocumentObjectModel.Tables.Table
             If SingleColumn Then
                 AddColumn(Table1, 700, ParagraphAlignment.Left, 0)
             Else

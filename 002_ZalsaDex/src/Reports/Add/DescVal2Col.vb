@@ -1,6 +1,6 @@
 Imports ClosedXML.Excel
-Imports MigraDocCore.DocumentObjectModel
-Imports MigraDocCore.DocumentObjectModel.Tables
+Imports MigraDoc.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel.Tables
 Imports System.Text
 Imports System.Windows
 Imports System.Windows.Controls

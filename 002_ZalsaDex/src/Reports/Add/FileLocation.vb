@@ -1,4 +1,4 @@
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports System.Text
 Namespace Reports.Add
 

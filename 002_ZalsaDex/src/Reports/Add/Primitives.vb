@@ -1,8 +1,8 @@
 Imports ClosedXML.Excel
 Imports System.Drawing.Imaging
 Imports System.IO
-Imports MigraDocCore.DocumentObjectModel
-Imports MigraDocCore.DocumentObjectModel.Shapes
+Imports MigraDoc.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel.Shapes
 
 Namespace Reports.Add
     ''' <summary>

@@ -1,5 +1,5 @@
 Imports ClosedXML.Excel
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 Imports System.Text
 Imports System.Windows.Controls
 Namespace Reports.Add

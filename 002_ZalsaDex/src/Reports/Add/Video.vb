@@ -1,5 +1,5 @@
 Imports ClosedXML.Excel
-Imports MigraDocCore.DocumentObjectModel
+Imports MigraDoc.DocumentObjectModel
 
 Namespace Reports.Add
 <Serializable> Public Class Video
