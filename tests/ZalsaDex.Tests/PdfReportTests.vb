@@ -5,7 +5,9 @@ Imports System.Drawing.Imaging
 Imports PdfSharp.Fonts
 
 ''' <summary>
-''' The report's PDF path (PDFMaker.Build) with a figure handed over as a "base64:" PNG.
+''' The report's PDF path: PDFMaker.CreateDocument, a figure added as ReportImage.PDFLineAdd adds
+''' it (a "base64:" PNG; ReportImage holds a WPF colour and does not load under Mono), then
+''' PDFMaker.Build.
 ''' </summary>
 Public Class PdfReportTests
 
@@ -23,7 +25,7 @@ Public Class PdfReportTests
     End Class
 
     <Fact>
-    Public Sub Build_WritesPdfWithBase64PngFigure()
+    Public Sub CreateAndBuild_WritePdfWithBase64PngFigure()
         If Environment.OSVersion.Platform = PlatformID.Unix AndAlso GlobalFontSettings.FontResolver Is Nothing Then
             GlobalFontSettings.FontResolver = New DejaVuFontResolver
         End If
@@ -36,9 +38,8 @@ Public Class PdfReportTests
             png = Convert.ToBase64String(stream.ToArray())
         End Using
 
-        Dim document As New MigraDoc.DocumentObjectModel.Document
-        PDFMaker.Styles.DefineStyles(document)
-        document.AddSection().AddParagraph("Figure 1")
+        Dim document = PDFMaker.CreateDocument()
+        document.LastSection.AddParagraph("Figure 1")
         document.LastSection.AddImage("base64:" & png)
         Dim file = Path.Combine(Path.GetTempPath(), "ZalsaDexPdfReportTests.pdf")
         If IO.File.Exists(file) Then IO.File.Delete(file)
