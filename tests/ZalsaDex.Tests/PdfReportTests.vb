@@ -1,9 +1,5 @@
 Option Strict Off
 
-Imports System.Drawing
-Imports System.Drawing.Imaging
-Imports PdfSharp.Fonts
-
 ''' <summary>
 ''' The report's PDF path: PDFMaker.CreateDocument, a figure added as ReportImage.PDFLineAdd adds
 ''' it (a "base64:" PNG; ReportImage holds a WPF colour and does not load under Mono), then

@@ -1,6 +1,5 @@
 Option Strict Off
 
-Imports System.Data
 Imports Res = ZalsaDex.My.Resources.Resources
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports ZalsaDex
-
 ' Opens and saves .wnd project files the way ClsASCE7.FileIOTop does: the keys of the file are in
 ' ValretroFileIO's dictionary, the WPF-free settings classes read and write their own keys, and the
 ' writer list is saved back to disk. (ValretroFileIO.ReadFile itself ends in FileIOUpdater, which

@@ -1,7 +1,3 @@
-Imports System.Data
-Imports System.Resources
-Imports ZalsaDex
-
 ' Reads the shipped ASCE 7 tables from ZalsaFen's own resources the way the jobs do
 ' (XMLResources.GetDataSet is DataSet.ReadXml behind a WPF error box, so it is read directly here),
 ' and checks interpolated values against the published figures.
