@@ -21,7 +21,7 @@ Public Class WPFReportBug
         AttachmentBox.ItemsSource = FileList
     End Sub
     Public Sub New(ErrorException As Exception)
-        InitializeComponent()
+        Me.New()
         ExceptionMsg = ErrorException.ToString()
         TbError.Text = ExceptionMsg
     End Sub
