@@ -77,6 +77,7 @@ End Class
 ''' <summary>
 ''' One stored setting with its default.
 ''' </summary>
+<Serializable>
 Public Class Setting
 
     Public ReadOnly Property Category As String
