@@ -458,7 +458,7 @@ Class WPFLift
     Private Sub WindMainWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
 
         'Save Window Size
-        WindowSizeSave(Me, "WPFLift")
+        WindowSizeSave(Me, "frmLifting")
 
         'Determine if user wants to Exit, or switch menus.
         If Not FileMgmt.ApplicationExiting Then

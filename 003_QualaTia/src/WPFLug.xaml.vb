@@ -356,7 +356,7 @@ Partial Public Class WPFLug
     ''' </summary>
     Private Sub WindMainWindow_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 
-        ZalsaDex.FileMgmt.WindowSizeSave(Me, "MainWindow")
+        ZalsaDex.FileMgmt.WindowSizeSave(Me, "FrmLug")
         If FileMgmt.ApplicationExiting = False Then
             If IsLiftSys Then
                 ' The result is discarded. The call runs only for what it changes on the lug
