@@ -741,11 +741,12 @@ Partial Public Class WPFOutput
            "ValretroStackWebView2Data"
        )
 
-        ' Initialize a new CoreWebView2Environment that uses the local user data folder
-        Dim env = Await CoreWebView2Environment.CreateAsync(Nothing, localAppDataPath, Nothing)
+        ' The local user data folder is handed over through CreationProperties, and initialisation
+        ' starts before the first Await, so the Source that GetHtml sets joins it.
+        WebView.CreationProperties = New Microsoft.Web.WebView2.Wpf.CoreWebView2CreationProperties With {.UserDataFolder = localAppDataPath}
 
         ' Now, ensure CoreWebView2 is initialized
-        Await WebView.EnsureCoreWebView2Async(env)
+        Await WebView.EnsureCoreWebView2Async(Nothing, Nothing)
         ' Browser context menus are turned off; the injected script posts a message on right click
         ' instead, and WebMessageReceived shows the single Copy menu.
         WebView.CoreWebView2.Settings.AreDefaultContextMenusEnabled = False
