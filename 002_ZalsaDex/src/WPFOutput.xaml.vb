@@ -769,9 +769,11 @@ Partial Public Class WPFOutput
     End Sub
 
     ''' <summary>
-    ''' Callers never wait for a script to finish and never see its result.
+    ''' Callers never wait for a script to finish and never see its result. A script sent while the
+    ''' control is still initialising (ViewHelp checks every box before then) waits for it.
     ''' </summary>
     Private Async Sub ExecuteScriptAsync(Script As String)
+        Await WebView.EnsureCoreWebView2Async(Nothing, Nothing)
         Await WebView.ExecuteScriptAsync(Script)
     End Sub
 
