@@ -267,9 +267,27 @@ Partial Public Class FileIOUpdater
         FileIOUpdaterList.Add(New FileIOUpdaterItem(1071, AddressOf LiftFileIO1071, Nothing))
     End Sub
     ''' <summary>
-    ''' UpdateLugID and LiftFileIO1068 both iterate this list, so it must be filled before they run.
+    ''' UpdateLugID and LiftFileIO1068 both iterate this list. The old IDs are the Config_ key
+    ''' prefixes the earlier steps rename; stub, trunnion and ring lugs get the interim IDs the
+    ''' later steps turn into the cylinder IDs. A stiffened lug gets the type its old keys describe:
+    ''' flat bars on the vertical lug, both rings on the ring lug, partial stiffeners (Ws, Ts)
+    ''' elsewhere. No caller reads Prefix.
     ''' </summary>
-    Private Shared Property LugTypes As List(Of (Prefix As String, OldLugID As String, NewLugID As String, StiffType As String))
+    Private Shared Property LugTypes As New List(Of (Prefix As String, OldLugID As String, NewLugID As String, StiffType As String)) From {
+        ("", "Config_PltPer", "Lug_Plate_Perpendicular", "Partial Stiffeners"),
+        ("", "Config_PltPar", "Lug_Plate_Parallel", "Partial Stiffeners"),
+        ("", "Config_CylLong", "Lug_Cylinder_Longitudinal", "Partial Stiffeners"),
+        ("", "Config_CylLongRing", "Lug_Cylinder_Longitudinal_Rings", "Stiffening Rings"),
+        ("", "Config_CylVer", "Lug_Cylinder_Vertical", "Flat Bar(s)"),
+        ("", "Config_CylTran", "Lug_Cylinder_Transverse", "Partial Stiffeners"),
+        ("", "Config_Stub", "Lug_Stack_Stub", "Partial Stiffeners"),
+        ("", "Config_Trun", "Lug_Stack_Trunnion", "Partial Stiffeners"),
+        ("", "Config_Chan", "Lug_Channel_Web", "Partial Stiffeners"),
+        ("", "Config_ChanEnd", "Lug_Channel_End", "Partial Stiffeners"),
+        ("", "Config_IBeamPar", "Lug_IBeam_Parallel", "Partial Stiffeners"),
+        ("", "Config_IBeamParLap", "Lug_IBeam_Lapped", "Partial Stiffeners"),
+        ("", "Config_IBeamTran", "Lug_IBeam_Transverse", "Partial Stiffeners"),
+        ("", "Config_IBeamEnd", "Lug_IBeam_End", "Partial Stiffeners")}
     Private Shared Sub UpdateLugID(oldID As String, newID As String)
         ' Nothing is written when the old key is absent.
         If ValretroFileIO.FileIODictionary.ContainsKey(oldID) Then

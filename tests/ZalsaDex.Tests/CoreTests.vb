@@ -86,6 +86,25 @@ Public Class CoreTests
         Assert.False(keys.ContainsKey("R0_TMD_Num") OrElse keys.ContainsKey("R0_TMD_Mass_0") OrElse keys.ContainsKey("R0_Steel_Weight"))
     End Sub
 
+    <Fact>
+    Public Sub OldLug_1067StepMovesConfigKeysToTheNewLugID()
+        ' Before 1067 a lug file named its type in Config_selected and prefixed its keys with it.
+        FileIOUpdater.LugListUpdate()
+        Dim step1067 = FileIOUpdater.FileIOUpdaterList.Single(Function(u) u.NewVersionID = "1067")
+        ValretroFileIO.FileIODictionary.Clear()
+        ValretroFileIO.FileIODictionary("Config_selected") = "Config_Stub"
+        ValretroFileIO.FileIODictionary("Config_Stub.Hl") = "3"
+        ValretroFileIO.FileIODictionary("Config_Stub.LugStiffeners.IsStiff") = "True"
+
+        step1067.Updater.Invoke()
+
+        Dim keys = ValretroFileIO.FileIODictionary
+        Assert.Equal("Lug_Cylinder_Stub", keys("ID"))
+        Assert.Equal("3", keys("Lug_Cylinder_Stub.Hl"))
+        Assert.Equal("Partial Stiffeners", keys("Lug_Cylinder_Stub.LugStiffeners.StiffenerType"))
+        Assert.False(keys.Keys.Any(Function(k) k.StartsWith("Config_Stub") OrElse k.StartsWith("Lug_Stack_Stub")))
+    End Sub
+
 #End Region
 
 #Region "Units"
