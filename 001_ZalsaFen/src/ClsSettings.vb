@@ -565,6 +565,7 @@ Imports ZalsaDex
     ''' Validate() runs after the form returns, whether or not the elevations changed.
     ''' </summary>
     Sub ElevTypeClick()
+        Dim GenElevs As New WPFGenerateElevs
         GenElevs.LaunchForm(Elevs, "Enter Elevations for MWFRS Windward Wall", False)
         Validate()
     End Sub
