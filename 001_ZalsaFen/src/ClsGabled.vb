@@ -17,10 +17,10 @@ Public Class ClsGabled
     Public Property ShowOverhang As Boolean = True
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
-            Return {HelpButtonUI, IsCustomRoofUnits,
+            Return (New Object() {HelpButtonUI, IsCustomRoofUnits,
                     RidgeOffset, UIEntriesDims, UIEntriesSlope,
                     UIEntriesOH, UIEntriesParapet, UIEntriesPartialEncl, UIEntriesHtRA,
-                    UIEntriesTransFrames, UIEntriesElevated}.IEntries
+                    UIEntriesTransFrames, UIEntriesElevated}).IEntries
         End Get
     End Property
     Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection

@@ -53,7 +53,7 @@ Public Class ClsHipped
 
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
-            Return {HelpButtonUI, UIEntriesSlope, UIEntriesDims, CustomHip, HipLen, End_Pitch, End_Slope, UIEntriesOH, UIEntriesParapet, UIEntriesPartialEncl, UIEntriesHtRA, UIEntriesTransFrames, UIEntriesElevated}.IEntries
+            Return (New Object() {HelpButtonUI, UIEntriesSlope, UIEntriesDims, CustomHip, HipLen, End_Pitch, End_Slope, UIEntriesOH, UIEntriesParapet, UIEntriesPartialEncl, UIEntriesHtRA, UIEntriesTransFrames, UIEntriesElevated}).IEntries
         End Get
     End Property
 

@@ -18,7 +18,7 @@ Public Class ClsMansard
 		Get
 			' This order sets the entry order in the input form and in the help built from
 			' UIEntries.
-			Return {
+			Return (New Object() {
 				HelpButtonUI,
 				UIEntriesSlope,
 				UIEntriesDims,
@@ -28,7 +28,7 @@ Public Class ClsMansard
 				UIEntriesPartialEncl,
 				UIEntriesHtRA,
 				UIEntriesElevated
-				}.IEntries
+				}).IEntries
 		End Get
 	End Property
 

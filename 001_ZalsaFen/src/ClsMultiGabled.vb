@@ -64,10 +64,10 @@ Public Class ClsMultiGabled
     ''' </summary>
     Public Overrides ReadOnly Property UIEntries As IEnumerable(Of IEntry)
         Get
-            Return {HelpButtonUI, PitchUI, Slope, RHtUI, EhtUI,
+            Return (New Object() {HelpButtonUI, PitchUI, Slope, RHtUI, EhtUI,
             Nmodule, Wmodule, W, L,
             ParapetBtnUI, Aog, Vi, RiUI, Zi, Htover, HtmanUI, RAover, RAmanUI,
-           UIEntriesTransFrames}.IEntries
+           UIEntriesTransFrames}).IEntries
         End Get
     End Property
 

@@ -389,9 +389,9 @@ Partial Public MustInherit Class OpenRoofTypeBase
     ''' </summary>
     Public ReadOnly Property UserInput() As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
-            Return {HelpButtonUI, RoofTypeNameUI, PitchUI, Slope, HtEntryUI, EHtUI, HUI, RHtUI, L, D, WindFlowUI, UIEntriesTransFrames _
+            Return (New Object() {HelpButtonUI, RoofTypeNameUI, PitchUI, Slope, HtEntryUI, EHtUI, HUI, RHtUI, L, D, WindFlowUI, UIEntriesTransFrames _
                    , IsColumn, IsInterior, ColumnNx, ColumnNy, ColumnOx, ColumnOy, ColumnWidth, ColumnShapeUI _
-                   , IsFascia, FasciaHeight}.IEntries
+                   , IsFascia, FasciaHeight}).IEntries
         End Get
     End Property
     Protected Property HelpText As String = "Roof Type"
