@@ -1891,7 +1891,7 @@ Public MustInherit Class ASCE7StandardsBase
         Dim QhParam = Qh(False)
         Dim qi = If(NegativeGCPi, Qi_neg(), Qi_pos())
         Dim GcpiParam = ASCE.Standard.GCpi(NegativeGCPi, True)
-        If OverrideGCpi IsNot Nothing Then GcpiParam.Value = OverrideGCpi.ConvertToDouble
+        If OverrideGCpi IsNot Nothing Then GcpiParam.Value = ZalsaDex.Extensions.ConvertToDouble(OverrideGCpi)
         Dim GParam = If(OverrideG Is Nothing, G(), OverrideG)
 
         Dim Param = QhParam * GParam * Cp - qi * GcpiParam
