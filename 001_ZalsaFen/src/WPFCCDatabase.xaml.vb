@@ -58,7 +58,7 @@ Public Class WPFCCDatabase
         CCDatabaseCol.Add(CCDatabaseColOriginal.OrderBy(Function(x) x.Description))
         'Set a copy
         CCDatabaseColOriginal.Clear()
-        CCDatabaseColOriginal.AddRange(CCDatabaseCol)
+        CCDatabaseColOriginal.Add(CCDatabaseCol)
 
     End Sub
 
