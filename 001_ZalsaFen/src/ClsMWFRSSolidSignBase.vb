@@ -586,7 +586,7 @@ Imports System.Windows.Media
         ' h <= 60 ft uses Part 1. Taller signs use Part 2 under ASCE 7-22 or FBC 2023 and Part 3
         ' otherwise. This is set before CC.Reference and CC.GCpuValue are read, and it is reset to
         ' "None" right after GCpuValue.
-        ASCE.Standard.CCAnalysis.CCType = If(sld.H.Feet <= 60, "Ch 30 Pt 1", If(ASCE?.Standard.CodeNameLong.[In]({"ASCE 7-22", "FBC 2023"}), "Ch 30 Pt 2", "Ch 30 Pt 3"))
+        ASCE.Standard.CCAnalysis.CCType = If(sld.H.Feet <= 60, "Ch 30 Pt 1", If(ASCE?.Standard.CodeNameShort.[In]({"ASCE 7-22", "FBC 2023"}), "Ch 30 Pt 2", "Ch 30 Pt 3"))
         'Chapter 30 Pt 1 or Pt 2
         output.AddLineMulti($"Per {Ref.Ch29.SolidSign.RefAttachedWall} then Figure {CC.Reference} will be used to calculate pressures.", , HorizontalAlignment.Left, , , 105)
         output.Add("Zone", "Zone specified by User for location of the sign", sld.Zone, "ENGLISH", Unit.String)
