@@ -584,17 +584,17 @@ Imports System.Windows.Media
         CC.Area_Override.SquareFeet.Value = As_calc
 
         ' h <= 60 ft uses Part 1. Taller signs use Part 2 under ASCE 7-22 or FBC 2023 and Part 3
-        ' otherwise. This is set before CC.Reference and CC.GCpuValue are read, and it is reset to
-        ' "None" right after GCpuValue.
+        ' otherwise. This is set before CC.Reference, CC.GCpuValue and CC.GCpdValue are read, and
+        ' it is reset to "None" right after GCpdValue.
         ASCE.Standard.CCAnalysis.CCType = If(sld.H.Feet <= 60, "Ch 30 Pt 1", If(ASCE?.Standard.CodeNameShort.[In]({"ASCE 7-22", "FBC 2023"}), "Ch 30 Pt 2", "Ch 30 Pt 3"))
         'Chapter 30 Pt 1 or Pt 2
         output.AddLineMulti($"Per {Ref.Ch29.SolidSign.RefAttachedWall} then Figure {CC.Reference} will be used to calculate pressures.", , HorizontalAlignment.Left, , , 105)
         output.Add("Zone", "Zone specified by User for location of the sign", sld.Zone, "ENGLISH", Unit.String)
         Dim GCp_posneg As New Parameter(CC.GCpuValue, Subscript("GC", "p_neg"), $"Negative External Pressure Coefficient per Figure {CC.Reference}", Unit.None.Places3)
-        ASCE.Standard.CCAnalysis.CCType = "None"
         Dim ParameterQz As Parameter = ASCE.Standard.Qz(False, sld.H.Feet)
         Dim Pneg As Parameter = ASCE.Standard.ForceOther(sld.H.Feet, GCp_posneg, As_calc, True, Subscript("F", "neg"), GCp_posneg, As_calc)
         Dim GCp_pp As New Parameter(CC.GCpdValue, Subscript("GC", "p_pos"), $"Positive External Pressure Coefficient per Figure {CC.Reference}", Unit.None.Places3)
+        ASCE.Standard.CCAnalysis.CCType = "None"
         Dim Ppos As Parameter = ASCE.Standard.ForceOther(sld.H.Feet, GCp_pp, As_calc, True, Subscript("F", "pos"), GCp_pp, As_calc)
         output.Add(As_calc, ParameterQz, GCp_posneg, Pneg)
         output.AddBlank()
