@@ -115,7 +115,7 @@ Public Class ClsCCSettings
                         Case Else
                             Return CCBases.LowRise
                     End Select
-                Case "ASCE 7-10", "ASCE 7-16", "FBC 2017"
+                Case "ASCE 7-10", "ASCE 7-16", "FBC 2017", "FBC 2020"
                     Select Case CCType
                         Case "Ch 30 Pt 1"
                             Return CCBases.LowRise
@@ -181,7 +181,7 @@ Public Class ClsCCSettings
                             ValretroBox.Show("C&C was changed to None due to invalid CCBasis for ASCE705.")
                             CCType = "None"
                     End Select
-                Case "ASCE 7-10", "ASCE 7-16", "FBC 2017"
+                Case "ASCE 7-10", "ASCE 7-16", "FBC 2017", "FBC 2020"
                     Select Case value
                         Case CCBases.LowRise
                             CCType = "Ch 30 Pt 1"
