@@ -32,10 +32,10 @@ Public MustInherit Class CC_Ch30Pt6Base : Inherits CC_PartFigureBase : Implement
         Dim qhP As Parameter = ASCE?.Standard?.Qz(False, HParapet, ASCE?.Standard?.UseSpecialExposureBCriteria, "")
         qhP.Parameter = Html.Subscript("q", "p")
         Dim GCpi = ASCE?.Building?.Parapet.GCpip(Not NegativeGCpi)
-        ' Only the three listed editions use the formula without Kd; any other standard name takes
+        ' Only the listed editions use the formula without Kd; any other standard name takes
         ' the Kd branch. Example: qp = 30 psf, GCp = -1.8, GCpi = 0.18 gives 30 × (-1.98) = -59.4
         ' psf.
-        If ASCE.StandardName.In("ASCE 7-05", "ASCE 7-10", "ASCE 7-16") Then
+        If ASCE.StandardName.In("ASCE 7-05", "ASCE 7-10", "ASCE 7-16", "FBC 2017", "FBC 2020") Then
             Return New WindPress(Me, PVariable, $"{qhP}•({GCp}-{GCpi}) {Ref.Ch30.Parapet.Equation.Subscript}") With {
                 .SetDefaultValue = WindPress.From.Psf(qhP.Value * (GCp.Value - GCpi.Value)),
                 .SetDefaultPsfKPa = True,
@@ -85,7 +85,7 @@ Public MustInherit Class CC_Ch30Pt6Base : Inherits CC_PartFigureBase : Implement
         ' downward load.
         Dim Pmin As String = Html.Subscript("P", $"{If(ASCE.Standard.UseTornadoLoads, "T", "")}{If(IsUplift, "min", "max")}")
         Dim GCp As Dimensionless = If(IsUplift, CC.GCpu, CC.GCpd)
-        If ASCE.StandardName.In("ASCE 7-05", "ASCE 7-10", "ASCE 7-16") Then
+        If ASCE.StandardName.In("ASCE 7-05", "ASCE 7-10", "ASCE 7-16", "FBC 2017", "FBC 2020") Then
             Return New WindPress(Me, Pmin, $"{qh}•{GCp} {Ref.Ch30.Canopy.Equation.Subscript}") With {
                     .SetDefaultValue = WindPress.From.Psf(qh.Value * GCp.Value),
                     .SetDefaultPsfKPa = True,
