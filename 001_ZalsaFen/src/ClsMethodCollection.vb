@@ -68,7 +68,7 @@ Imports MathNet.Numerics
     ''' Exact, case-sensitive match on Name only, ignoring aliases. Unlike SelectMethod, it returns
     ''' Nothing when there is no match.
     ''' </summary>
-    Default Public ReadOnly Property GetMethod(methodName As String) As ClsMethod
+    Default Public Overloads ReadOnly Property Item(methodName As String) As ClsMethod
         Get
             Return Me.FirstOrDefault(Function(methodItem) methodItem.Name = methodName, Nothing)
         End Get
