@@ -83,7 +83,7 @@ Public Class ClsBin
         End Set
     End Property
     Public Property Roof_TypeUI As New UIDropDown(Me, "Roof_Type", "Roof", "Select the roof type.", NameOf(Roof_TypeUI)) With {.Description = "Roof Type", .BindItemSource = NameOf(RoofTypeList)}
-    Public Property Roof_Ht As New Length(Me, Html.Subscript("H", "roof"), "Roof Height", "Enter the height of the roof from the top of cylinder to the top of the head.  If the roof is flat then this dimension is zero.", Sign.Positive, NameOf(Roof_Ht)) With {.BindItemSource = NameOf(RoofTypeList), .SetVisibility = Function(x) x.Roof_Type.NotIn({"Flat"}), .SetDefaultFeetMeters = True}
+    Public Property Roof_Ht As New Length(Me, Html.Subscript("H", "roof"), "Roof Height", "Enter the height of the roof from the top of cylinder to the top of the head.  If the roof is flat then this dimension is zero.", Sign.Positive, NameOf(Roof_Ht)) With {.BindItemSource = NameOf(RoofTypeList), .SetVisibility = Function(x As ClsBin) x.Roof_Type.NotIn({"Flat"}), .SetDefaultFeetMeters = True}
     Function SlopeRoofValue() As Double
         Select Case Roof_Type
             Case "Flat"
