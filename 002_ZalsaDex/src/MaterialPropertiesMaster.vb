@@ -323,7 +323,7 @@ Public Class MaterialPropertiesMaster
                                       "Override") With {
                                           .SetEnable = Function(x) x.OverrideEnable,
             .BaseOverride = NameOf(OverrideValue),
-                                      .SetVisibility = Function(x) x.Specification.In(DictionarySpecificationList("Custom"))
+                                      .SetVisibility = Function(x As MaterialPropertiesMaster) x.Specification.In(DictionarySpecificationList("Custom"))
         }
 
 
