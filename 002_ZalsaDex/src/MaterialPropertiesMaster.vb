@@ -310,7 +310,7 @@ Public Class MaterialPropertiesMaster
         DeleteMatlUI = New UIButton(Me, NameOf(DeleteMatlText), "Delete", "Click to add to delete the material to the database.", "DeleteMatlUI") With {
             .Description = "Delete Material",
             .ClickMethod = AddressOf DeleteMatlClick,
-            .SetVisibility = Function(x) If(x.Spec?.Database = "Custom", True, If(Valretro_ApplicationInfo.IsValretroMasterUser, True, False)),
+            .SetVisibility = Function(x As MaterialPropertiesMaster) If(x.Spec?.Database = "Custom", True, If(Valretro_ApplicationInfo.IsValretroMasterUser, True, False)),
             .SetEnable = Function(x) Not x.OverrideValue AndAlso x.OverrideEnable
             }
 
