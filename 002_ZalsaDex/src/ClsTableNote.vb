@@ -8,6 +8,7 @@ Imports ssvLibrary
 <Serializable>
 Partial Public Class ClsTableNote
     Inherits ReportItem
+    Implements IParent
     Public Overrides Property CheckOuts As Dictionary(Of String, Object)
         Get
             If _CheckOuts.HasItems Then Return _CheckOuts
@@ -23,6 +24,10 @@ Partial Public Class ClsTableNote
     Public Property Entry1 As IEntry
     Public Property Entry2 As IEntry
     Public Property OutputType As String
+    Public Property Parent As Object Implements IParent.Parent
+    Public Function GetParentRoot() As IParentRoot Implements IParent.GetParentRoot
+        Return FindParent(Of IParentRoot)(Me)
+    End Function
     Const DefaultFontSize As Double = 10
     Const equalWidth As Double = 10.0
     Const maxTableSize As Integer = 525
