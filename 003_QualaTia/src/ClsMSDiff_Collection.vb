@@ -12,12 +12,12 @@ Imports ZalsaDex
     Implements IUserInputs
 
 #Region "Methods"
-    Public Sub Add(Description As String, Val_ML As Object, Val_MS As Object, Unit As ClsUnit, Use_MS_Vals As Boolean, Use_ML_Vals As Boolean, MS_Var As String, ValretroStackChangeAllowed As Boolean)
+    Public Overloads Sub Add(Description As String, Val_ML As Object, Val_MS As Object, Unit As ClsUnit, Use_MS_Vals As Boolean, Use_ML_Vals As Boolean, MS_Var As String, ValretroStackChangeAllowed As Boolean)
 
         MyBase.Add(New ClsMSDiff(Description, Val_ML, Val_MS, Unit, Use_MS_Vals, Use_ML_Vals, MS_Var, ValretroStackChangeAllowed))
     End Sub
 
-    Public Sub Add(Description As String,
+    Public Overloads Sub Add(Description As String,
                    unit As ClsUnit,
                    ValretroStackVar As String,
                    Optional ValretroStackChangeAllowed As Boolean = True)
