@@ -9,7 +9,7 @@ Public Class BatchPostFileEntryCol
     ''' <summary>
     ''' Each Add replaces Parent, so the last caller's parent is kept.
     ''' </summary>
-    Public Sub Add(_Parent As Object, OldFile As FileInfo, NewFile As FileInfo)
+    Public Overloads Sub Add(_Parent As Object, OldFile As FileInfo, NewFile As FileInfo)
         Parent = _Parent
 
         Dim iBatchPostFileEntry As New BatchPostFileEntry(Me, OldFile, NewFile)
