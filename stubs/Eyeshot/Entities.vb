@@ -973,7 +973,7 @@ Namespace devDept.Eyeshot.Entities
             End If
             If Not IsConvex(clip) Then Throw New NotSupportedException("Region.Intersection: neither region is one convex contour.")
             Dim parts = subject.Select(Function(c) ClipConvex(c, clip(0))).ToList()
-            If Math.Abs(SignedArea(parts(0))) - parts.Skip(1).Sum(Function(c) Math.Abs(SignedArea(c))) <= 0.000000001 Then Return New Region() {}
+            If NetArea(parts) <= 0.000000001 Then Return New Region() {}
             Return {New Region(parts.Where(Function(c) c.Count > 2).Select(Function(c) CType(New LinearPath(c.Concat({c(0)}).Select(Function(p) pl.PointAt(p))), ICurve)), pl)}
         End Function
 
@@ -997,6 +997,11 @@ Namespace devDept.Eyeshot.Entities
 
         Private Shared Function SignedArea(c As List(Of Point2D)) As Double
             Return Enumerable.Range(0, c.Count).Sum(Function(i) Turn(Point2D.Origin, c(i), c((i + 1) Mod c.Count))) / 2
+        End Function
+
+        ''' <summary>The outer contour's area less the holes'.</summary>
+        Private Shared Function NetArea(contours As IEnumerable(Of List(Of Point2D))) As Double
+            Return contours.Select(Function(c, i) If(i = 0, 1, -1) * Math.Abs(SignedArea(c))).Sum()
         End Function
 
         ''' <summary>The part of a polygon inside a convex polygon (Sutherland-Hodgman).</summary>
@@ -1024,18 +1029,7 @@ Namespace devDept.Eyeshot.Entities
 
         Public ReadOnly Property Area As Double
             Get
-                If ContourList.Count = 0 Then Return 0
-                Dim a As Double = 0
-                For i = 0 To ContourList.Count - 1
-                    Dim pts = ContourList(i).GetPointsByLength(256).Select(Function(p) Plane.Project(p)).ToList()
-                    Dim s As Double = 0
-                    For k = 0 To pts.Count - 1
-                        Dim p1 = pts(k), p2 = pts((k + 1) Mod pts.Count)
-                        s += p1.X * p2.Y - p2.X * p1.Y
-                    Next
-                    a += If(i = 0, 1, -1) * Math.Abs(s / 2)
-                Next
-                Return a
+                Return NetArea(ContourList.Select(Function(c) Outline(c, Plane)))
             End Get
         End Property
 
