@@ -67,10 +67,10 @@ Imports ZalsaDex
                 HelpButtonUI,
                 UIEntriesSlope,
                 RHtUI, EhtUI,
-                Nmodule.All.Value,
+                Nmodule,
                 Wmodule,
                 W,
-                L.Feet.Value,
+                L,
                 UIEntriesParapet, UIEntriesPartialEncl, UIEntriesHtRA,
                 UIEntriesElevated
             )
