@@ -494,7 +494,7 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
         Dim o As New ClsCp_Roof_Collection(Wind_Direction)
         ' Slopes within 0.01 below 10 already count as 10 here. Arched, domed and L-shaped
         ' roofs always take the normal-ridge route.
-        If Building.RoofType.In("Arched", "Domed", "L-Shaped") OrElse Roof_Slope.IsGreaterThanOrEqual(10, 0.01) Then
+        If Building.RoofType.In("Arched", "Domed", "L Shaped") OrElse Roof_Slope.IsGreaterThanOrEqual(10, 0.01) Then
             o.UseParRidgeCriteria = False
             o.AddRange(Building.CurrentRoofType.Cp_Roof_NormRidge(
                 Wind_Direction, AddressOf Determine_Roof_Cp_NormRidge, AddressOf Determine_Roof_Cp_ParRidge, AddressOf Cp_Wall_Windward))
