@@ -2556,7 +2556,7 @@ X As Double, Y As Double, Z As Double) As List(Of Point3D)
     End Function
 
 #Region "Grid Show"
-    Public Property ColumnDivider As New Units.String With {.Value = "|"}
+    Public Property ColumnDivider As New Units.String With {.Value = "|", .Parameter = "ColumnDivider"}
 
     ''' <summary>
     ''' A WPF element can have only one logical parent, and Children.Add throws if it already has
