@@ -405,7 +405,7 @@ Namespace devDept.Geometry
             Return New Vector3D(a.Y * b.Z - a.Z * b.Y, a.Z * b.X - a.X * b.Z, a.X * b.Y - a.Y * b.X)
         End Function
 
-        Public Shared Function Dot(a As Vector3D, b As Vector3D) As Double
+        Public Shared Function Dot(a As Point3D, b As Point3D) As Double
             Return a.X * b.X + a.Y * b.Y + a.Z * b.Z
         End Function
 
