@@ -59,7 +59,7 @@ Public Class ClsChimney
             ' the parent collection. With no parent, or no next element, the Nothing converts to
             ' 0, so that element reaches grade.
             Dim _chimney_collection = Parents.GetParent(Of ClsChimney_Collection)(Me)
-            Return If(_chimney_collection Is Nothing, Nothing, _chimney_collection.Next(Me)?.ElevTop)
+            Return If(_chimney_collection?.Next(Me)?.ElevTop, 0)
         End Get
     End Property
     Private _ElevBot As Double
