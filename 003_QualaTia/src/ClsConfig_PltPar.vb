@@ -133,11 +133,11 @@ Public Class ClsConfig_PltPar : Inherits LugBase
 #End Region
 
     Public Overrides Sub Validate()
-        ' Here the parent is validated before the guard is checked, so it runs on every call,
-        ' including re-entrant ones.
-        Parent?.Validate()
+        ' The guard is set before Parent?.Validate, so a parent that validates this configuration
+        ' again returns at once.
         If DisableValidation Then Exit Sub
         DisableValidation = True
+        Parent?.Validate()
         MyBase.Validate()
         Validate_Lug_PltPar()
 
