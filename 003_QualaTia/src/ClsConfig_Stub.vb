@@ -511,19 +511,17 @@ Public Class ClsConfig_Stub
 #Region "Validation"
 
     Public Overrides Sub Validate()
+        If DisableValidation Then Exit Sub
+        ' This is set before MyBase.Validate and cleared at the end, so any Validate reached again
+        ' during this run returns at once.
+        DisableValidation = True
         'If the lug is part of a vessel, make sure the vessel is validated too
         Dim ParentVessel = Parent
-        ' The parent is validated before the DisableValidation guard, so that call happens even
-        ' when this lug's own checks are skipped.
         If ParentVessel Is Nothing Then
         Else
             ParentVessel.Validate
         End If
 
-        If DisableValidation Then Exit Sub
-        ' This is set before MyBase.Validate and cleared at the end, so any Validate reached again
-        ' during this run returns at once.
-        DisableValidation = True
         MyBase.Validate()
         Dim MaxTh As Double, Value As Double
 
