@@ -88,18 +88,20 @@ Public Module SecurityLibrary
     ''' <summary>
     ''' Apart from MainStartup so that the licence steps before it name no window. At start the dialog
     ''' is the program's only window: the program is kept alive while it is open, and the window the
-    ''' program opens after start still ends it when that closes. The level is then set again, and the
-    ''' program ends at None, as closing the dialog at None does. Reached again from WPFLicense.New
-    ''' through MainStartup, while a License Manager is open, it does nothing.
+    ''' program opens after start still ends it when that closes. The level is then set again, and at
+    ''' None the program ends here, with no main window: a Shutdown inside the start (as closing the
+    ''' dialog at None calls) still lets WPF build the StartupUri window, and the mode cannot be set
+    ''' once it is shutting down. Reached again from WPFLicense.New through MainStartup, while a
+    ''' License Manager is open, it does nothing.
     ''' </summary>
     Private Sub OpenLicenseManager()
         If Application.Current.Windows.OfType(Of WPFLicense).Any() Then Exit Sub
         Dim Mode As ShutdownMode = Application.Current.ShutdownMode
         Application.Current.ShutdownMode = ShutdownMode.OnExplicitShutdown
         WPFLicense.Edit()
-        Application.Current.ShutdownMode = Mode
         SetupModules()
-        If LicenseLevel = LicenseLevels.None Then ExitApplication()
+        If LicenseLevel = LicenseLevels.None Then Environment.Exit(0)
+        Application.Current.ShutdownMode = Mode
     End Sub
 
     ''' <summary>
