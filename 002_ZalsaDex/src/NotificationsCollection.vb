@@ -133,7 +133,7 @@ Public Class ClsRisMatl_Collection : Inherits WPFNotificationsCollectionBaseRise
             ' For the last material Next yields Nothing, so LastElev becomes 0 and the bottom
             ' material reaches down to grade. Despite its name, LastElev is the elevation of the
             ' following, lower entry.
-            Dim LastElev As Double = Me.Next(CurrMatl)?.Elevation
+            Dim LastElev As Double = If(Me.Next(CurrMatl)?.Elevation, 0)
             If ElevMatch(Elev, ThisElev) Then
                 'Matching elevations
                 FindMatl = CurrMatl
