@@ -1227,7 +1227,7 @@ Public Class ClsRiser
         Dim ClsTableData As New Reports.Add.ClsTableData(Me, TOCLevel, $"{RiserType}Wind Area Summary", Nothing, "", True, True, True)
         With ClsTableData
             .Cols.AddCol("Top", "Elevation", Unit.Elevation.Places3, Top)
-            .Cols.AddCol("Bottom", "Elevation", Unit.Elevation.Places3, Bot)
+            .Cols.AddDouble("Bottom", "Elevation", Unit.Elevation.Places3, Bot)
 
             .Cols.AddDouble("Shape Fac", "Riser", Unit.[None].Places3, Cf)
 
