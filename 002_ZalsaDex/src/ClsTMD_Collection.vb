@@ -22,7 +22,7 @@ Public Class ClsTMD_Collection
     End Sub
     Public Overrides Function OutputWindArea(ByVal TOCLevel As Integer) As ClsOutput_Collection
 
-        Dim filt = Filtered(Function(x) x.Included)
+        Dim filt = Filtered(Function(x As ClsTMD) x.Included)
 
         Dim table As New Reports.Add.ClsTableData(filt, TOCLevel, Riser.RiserType + "Wind Area: Tuned Mass Damper (TMD)", , , , True, IsTMD)
 
