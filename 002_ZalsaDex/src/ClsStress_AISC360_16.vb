@@ -186,9 +186,9 @@ Public Class ClsStress_AISC360_16
                 Dim TitleFea1 As String
                 Dim TitleFea2 As String
 
-                ' This runs RisElems.Count + 1 passes. The extra pass reports the bottom of the
-                ' last element.
-                For I = 0 To RisElems.Count 'Each Single stress will center about each RisElem (# - 1 since we go up/down 1 elem)
+                ' A lift runs RisElems.Count + 1 passes. The extra pass reports the bottom of the
+                ' last element, for which only a lift holds an entry.
+                For I = 0 To If(IsLiftAnal, RisElems.Count, RisElems.Count - 1) 'Each Single stress will center about each RisElem (# - 1 since we go up/down 1 elem)
                     Dim RisElemEl As ClsRisElem
                     Dim El_Top As Double
                     Dim El_Bot As Double
