@@ -77,7 +77,7 @@
 			Dim c As Integer
 			LineIO(s & "StiffRing_Count", c)
 			For I As Integer = 0 To c - 1
-				Dim Stiff As New Stiffener
+				Dim Stiff As New Stiffener With {.StiffenerApplication = "Stiffening Ring"}
 				Stiff.FileIO(prefix & $"_StiffRing_{I}_")
 				Me.Add(Stiff)
 			Next
