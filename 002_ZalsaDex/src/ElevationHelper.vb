@@ -82,7 +82,7 @@ Public Module ElevationHelper
             If LicenseLevel = "Demo" Then
                 Return 260
             End If
-            Return GlobalValretroStack.StackSys?.Riser?.Ht ' If a stacked test is run
+            Return If(GlobalValretroStack.StackSys?.Riser?.Ht, 0) ' If a stacked test is run
         End Get
         Set(value As Double)
             GlobalValretroStack.StackSys.Riser.Ht = value
