@@ -104,9 +104,12 @@ Imports ZalsaDex.General
         Return If(Included.Value AndAlso IsTMD(), New Double() {Elevation}, New Double() {})
     End Function
 
-    ''' <summary>The mass wider than the riser element, times its shape factor, as OutputWindArea reports it.</summary>
+    ''' <summary>The mass wider than the riser element it hangs in (below Elevation), times its shape factor, as OutputWindArea reports it.</summary>
     Public Overrides Sub UpdateWindArea()
-        If Included.Value AndAlso IsTMD() Then RiserElems.ForEach(Sub(x) x.WindAreas.Attach += (Mass_OD.Feet - x.OD) * x.WindAreas.Cf_Riser)
+        If Included.Value AndAlso IsTMD() Then
+            Dim x = Riser.RisElems.FindElem(Elevation)
+            x.WindAreas.Attach += (Mass_OD.Feet - x.OD) * x.WindAreas.Cf_Riser
+        End If
     End Sub
 
     Public Overrides Property WeightValue As Double
@@ -503,7 +506,7 @@ Imports ZalsaDex.General
         Mass_Ht.Inches.LineIO($"{prefix}Mass_Ht", 0.0)
         Mass_OD.Inches.LineIO($"{prefix}Mass_OD", 0.0)
         Wt_Mass.Lb.LineIO($"{prefix}Wt_Mass", 0.0)
-        Wt_Tot.Lb.LineIO($"{prefix}Wt", 0.0)
+        Wt_Tot.Lb.LineIO($"{prefix}Wt_Tot", 0.0)
         LineIO($"{prefix}Bm", Btmd, 0.0)
     End Sub
 
