@@ -88,7 +88,7 @@ Imports ZalsaDex
     Public Function GetUseValretroStackValue(ValretroStackVar As String) As Object
         For Each MS_Diff As ClsMSDiff In Me
             If MS_Diff.ValretroStack_Variable = ValretroStackVar Then
-                Return MS_Diff.UseValretroStack
+                Return MS_Diff.UseValretroStack.Value
             End If
         Next
         Return 0
@@ -98,7 +98,7 @@ Imports ZalsaDex
         For Each MS_Diff As ClsMSDiff In Me
             If MS_Diff.ValretroStack_Variable = ValretroStackVar Then
                 ' When ValretroStack may not be changed, this reports False whatever UseQualaTia holds.
-                If MS_Diff.ValretroStackChangeAllowed Then Return MS_Diff.UseQualaTia Else Return False
+                If MS_Diff.ValretroStackChangeAllowed Then Return MS_Diff.UseQualaTia.Value Else Return False
             End If
         Next
         Return 0
