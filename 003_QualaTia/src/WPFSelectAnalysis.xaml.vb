@@ -126,7 +126,7 @@ Public Class WPFSelectAnalysis
                 Dim Tcyl2 As Double = If(LiftSys.Lift_Stack.ValretroStackLift.Tail_Tcyl > 0, LiftSys.Lift_Stack.ValretroStackLift.Tail_Tcyl, 1 / 4)
                 ' Without a radial offset, the tail lug sits half a diameter plus half an inch
                 ' out. For example, with the default 36 in diameter, Hl2 = 36 / 2 + 0.5 = 18.5 in.
-                Dim Hl2 As Double = If(LiftSys.Lift_Stack.ValretroStackLift.LwrRadOffset > 0, LiftSys.Lift_Stack.ValretroStackLift.LwrRadOffset, Dcyl2 / 2.0R + 0.5R)
+                Dim Hl2 As Double = If(LiftSys.Lift_Stack.ValretroStackLift.LwrRadOffset > 0, LiftSys.Lift_Stack.ValretroStackLift.LwrRadOffset * 12, Dcyl2 / 2.0R + 0.5R)
                 With LwrLugItem.SelectedLug
                     .AttachCylinder.Dcyl.Inches.Value = Dcyl2
                     .AttachCylinder.Tcyl.Inches.Value = Tcyl2
