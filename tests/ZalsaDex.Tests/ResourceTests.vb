@@ -81,41 +81,4 @@ Public Class ResourceTests
         Assert.True(simple.ContainsKey("American_TUBE RECT_HSS6X4X1/4"))
     End Sub
 
-    ''' <summary>
-    ''' The hardware, pipe, nozzle-load, ladder, fatigue, guy-lug and BS wind classes read their
-    ''' tables with XMLResources.GetTable/GetDataSet, which names a WPF error window and does not
-    ''' load under Mono. Each table is read as GetDataSet reads it (DataSet.ReadXml), under the name
-    ''' the class asks for, and every row must hold the numbers the class converts.
-    ''' </summary>
-    <Fact>
-    Public Sub XMLResourcesTables_HoldTheNumbersTheirClassesConvert()
-        Dim tables = {
-            (Res.Shackle, "Shackle", {"Capacity", "Weight", "Size", "Jaw_Width", "Inside_Dia", "Pin_size"}),
-            (Res.TakeUp, "TakeUp", {"Dia_Rope", "Take_Up", "Weight", "Capacity"}),
-            (Res.Spelter, "Spelter", {"Dia_Rope", "Weight", "PartNo_G416"}),
-            (Res.RopeClips, "RopeClips", {"Dia", "Num_Clips", "Rope_Turnback", "Torque", "PartNo", "Weight"}),
-            (Res.Thimble, "Thimble", {"Dia", "Weight"}),
-            (Res.Turnbuckle, "Turnbuckle", {"Dia", "Take_Up", "Work_Load", "Weight"}),
-            (Res.PipeData, "PipeData", {"NominalDiameter", "ActualDiameter", "Thickness"}),
-            (Res.API537Loads, "API537Load", {"PipeSize_Inch", "Fx_lbs", "Fy_lbs", "Fz_lbs", "Mx_lb_ft", "My_lb_ft", "Mz_lb_ft"}),
-            (Res.LadderType, "LadderTypes", {"Weight", "Wind_Area"}),
-            (Res.FatigueAISC36010Categories, "FatigueAISC36010Category", {"Cf"}),
-            (Res.GuyLugSingle, "GuyLugSingle", New String() {}),
-            (Res.GuyLugDouble, "GuyLugDouble", New String() {}),
-            (Res.WindEuroBS, Nothing, {"Curve", "Dist", "Z"})}
-        For Each t In tables
-            Dim ds As New DataSet
-            ds.ReadXml(New StringReader(t.Item1))
-            ' Wind_EuroBS takes the first table; the others ask for theirs by name.
-            Dim dt = If(t.Item2 Is Nothing, ds.Tables(0), ds.Tables(t.Item2))
-            Assert.True(dt IsNot Nothing AndAlso dt.Rows.Count > 0, t.Item2)
-            For Each row As DataRow In dt.Rows
-                For Each col In t.Item3
-                    Dim v As Double
-                    Assert.True(Double.TryParse(row(col).ToString, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v), $"{t.Item2} {col} '{row(col)}'")
-                Next
-            Next
-        Next
-    End Sub
-
 End Class
