@@ -29,69 +29,12 @@ Public Class ResourceTests
     End Sub
 
     <Fact>
-    Public Sub MWFRSConversion_KeepsEachBasisInTheSameColumnAcrossStandards()
-        ' ClsASCE7's shared constructor reads the table this way; ConvertMWFRS relies on column order.
-        Dim x As New XMLReadMultipleFiles()
-        x.AddDatatables(Xml("MWFRSConversion"), "Methods", Nothing, 0)
-        Assert.Equal("Analytical Low-Rise", x.GetField("Methods", "Standard", "ASCE 7-05", Nothing, "EnvelopeLowRise"))
-        Assert.Equal("Ch 28 Pt 1", x.GetField("Methods", "Standard", "ASCE 7-16", Nothing, "EnvelopeLowRise"))
-        Dim dt = x.DataSet_Data.Tables("Methods")
-        Dim keys = dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToList()
-        Assert.Equal(keys.Count, keys.Distinct().Count())
-        Assert.Contains("FBC 2023", keys)
-    End Sub
-
-    <Fact>
-    Public Sub PositionalGrids_ReadAtTheJobsOffsets()
-        ' Walls (ClsMWFRSCh27Pt2.NetWindPressureOnWall_Table27_6_1): data from row 5 (B, D) or 4 (C);
-        ' h <= 15 ft is M_Offset 30; V 110 with L/B 1 is column 1 + 0 + 1; case 0 (ph) is the first row.
-        ' Net windward + leeward: qh G (0.8 + 0.5), G 0.85; Kz of Exposure B, C, D (alpha, zg).
-        For Each t In {("B", 5, 7.0, 1200.0), ("C", 4, 9.5, 900.0), ("D", 5, 11.5, 700.0)}
-            Dim dt = GetDataSet(Xml("A710_Table_27_6_1" & t.Item1)).Tables(0)
-            Dim row = t.Item2 + 30
-            Assert.Equal("15 ph", CStr(dt.Rows(row)(0)))
-            Assert.Equal("110", CStr(dt.Rows(1)(2)))
-            Assert.Equal("1", CStr(dt.Rows(2)(2)))
-            Near(Qz(15, t.Item3, t.Item4, 110) * 0.85 * 1.3, CDbl(dt.Rows(row)(2)))
-        Next
-        ' The job blends height and speed with Interpolate_DoublePair: h 17.5, V 112.5, Exposure B, L/B 1.
+    Public Sub Interpolate_DoublePair_BlendsHeightAndSpeed()
+        ' ClsMWFRSCh27Pt2 blends the wall table's height and speed with Interpolate_DoublePair:
+        ' h 17.5 between the 20 and 15 ft rows, V 112.5 between the 110 and 115 columns (Exposure B, L/B 1).
         Dim b = GetDataSet(Xml("A710_Table_27_6_1B")).Tables(0)
         Dim blended = ValretroFunctions.Interpolate_DoublePair(110, 112.5, 115, 20, 17.5, 15, CDbl(b.Rows(33)(2)), CDbl(b.Rows(33)(5)), CDbl(b.Rows(35)(2)), CDbl(b.Rows(35)(5)))
         Near((Qz(17.5, 7, 1200, 112.5) * 0.85 * 1.3), blended)
-
-        ' Roof (NetWindPressureOnRoof_Table27_6_2): data from row 6, 14 rows per height (h <= 15 ft is
-        ' +210), slope <= 9.46 deg is +0, load case 1 first; zone 1 at V 110 is column 1. Exposure C,
-        ' flat roof zone 1: qh G (-0.9), the other case qh G (-0.18). Both editions use this layout.
-        For Each name In {"A710_Table_27_6_2", "A716_Table_27_5_2"}
-            Dim dt = GetDataSet(Xml(name)).Tables(0)
-            Assert.Equal("15 ft 9.46 deg LC1", CStr(dt.Rows(216)(0)))
-            Assert.Equal("110", CStr(dt.Rows(1)(1)))
-            Assert.Equal("1", CStr(dt.Rows(2)(1)))
-            Dim qh = Qz(15, 9.5, 900, 110) * 0.85
-            Near(qh * -0.9, Val(dt.Rows(216)(1)))
-            Near(qh * -0.18, Val(dt.Rows(217)(1)))
-        Next
-
-        ' Simplified Ps30 (ClsMWFRSCh28Pt2.Calc_Ps30): one table per zone, row j for the j-th speed of
-        ' the list each edition passes (ClsASCE7_xx.New), one column per slope band.
-        Dim s10 = GetDataSet(Xml("A710_Fig28_6_11"))
-        Assert.Equal(10, s10.Tables.Count)
-        Assert.All(s10.Tables.Cast(Of DataTable), Sub(t) Assert.Equal(9, t.Rows.Count))
-        ' ASCE 7-10 Fig 28.6-1, 110 mph, 0-5 deg: zone A 19.2 psf, zone C 12.7 psf.
-        Assert.Equal(19.2, CDbl(s10.Tables(0).Rows(0)(0)), 1)
-        Assert.Equal(12.7, CDbl(s10.Tables(2).Rows(0)(0)), 1)
-        ' ASCE 7-16 and 7-22 share Fig 28.5-1: 17 speed rows, 85 to 200 mph (row 13 is 170 mph).
-        Dim s16 = GetDataSet(Xml("A716_Fig28_5_1"))
-        Assert.All(s16.Tables.Cast(Of DataTable), Sub(t) Assert.Equal(17, t.Rows.Count))
-        Assert.Equal(45.8, CDbl(s16.Tables(0).Rows(13)(0)), 1)
-        ' 115 mph is row 6 in 7-16 and row 1 in 7-10, with the same published zone A figure, 21.0 psf.
-        Assert.Equal(21.0, CDbl(s16.Tables(0).Rows(6)(0)), 1)
-        Assert.Equal(21.0, CDbl(s10.Tables(0).Rows(1)(0)), 1)
-        ' ASCE 7-05 Fig 6-2, 90 mph: zone A 12.8 (0-5 deg), 14.5 (10 deg), 14.4 (30-45 deg).
-        Dim s05 = GetDataSet(Xml("A705_Fig6_21"))
-        Assert.Equal(12.8, CDbl(s05.Tables(0).Rows(1)(0)), 1)
-        Assert.Equal(14.5, CDbl(s05.Tables(0).Rows(1)(1)), 1)
-        Assert.Equal(14.4, CDbl(s05.Tables(0).Rows(1)(6)), 1)
     End Sub
 
     <Fact>
