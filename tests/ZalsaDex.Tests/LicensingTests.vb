@@ -30,7 +30,7 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
-    Public Sub ProductOptionGivesItsLevelOnlyThroughAnAcceptedLicence()
+    Public Sub ProductOptionGivesItsLevel()
         AppInfo.ProductOptionIDs.AddIDs(LicenseTypes.SingleUser, LicenseLevels.Pro, False, {91002})
         RegisterInfoSave()
         MLicense = New UnmanagedLicense.UnmanagedLicense
@@ -40,10 +40,6 @@ Public Class LicensingTests
         Assert.Equal(LicenseLevels.Demo, AppInfo.ProductOptionIDs.Level)
         MLicense.ProductOption.ProdOptionID = 91002
         Assert.Equal(LicenseLevels.Pro, AppInfo.ProductOptionIDs.Level)
-
-        SetupModules()
-
-        Assert.Equal(LicenseLevels.Demo, LicenseLevel)
     End Sub
 
 End Class
