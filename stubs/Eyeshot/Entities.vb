@@ -1027,12 +1027,6 @@ Namespace devDept.Eyeshot.Entities
             Return ContourList.SelectMany(Function(c) c.GetPointsByLength(32)).ToList()
         End Function
 
-        Public ReadOnly Property Area As Double
-            Get
-                Return NetArea(ContourList.Select(Function(c) Outline(c, Plane)))
-            End Get
-        End Property
-
         Public Function ExtrudeAsSolid(amount As Double, Optional tol As Double = 0.01) As Solid
             Return ExtrudeAsSolid(Plane.AxisZ * amount, tol)
         End Function
