@@ -104,12 +104,15 @@ Imports ZalsaDex.General
         Return If(Included.Value AndAlso IsTMD(), New Double() {Elevation}, New Double() {})
     End Function
 
-    ''' <summary>The mass wider than the riser element it hangs in (below Elevation), times its shape factor, as OutputWindArea reports it.</summary>
+    ''' <summary>The mass wider than the riser element it hangs in (below Elevation), times that element's shape factor.</summary>
+    Public Function FactoredWindArea() As Double
+        Dim x = Riser.RisElems.FindElem(Elevation)
+        Return (Mass_OD.Feet - x.OD) * x.WindAreas.Cf_Riser
+    End Function
+
+    ''' <summary>Adds FactoredWindArea to the element the mass hangs in, as OutputWindArea reports it.</summary>
     Public Overrides Sub UpdateWindArea()
-        If Included.Value AndAlso IsTMD() Then
-            Dim x = Riser.RisElems.FindElem(Elevation)
-            x.WindAreas.Attach += (Mass_OD.Feet - x.OD) * x.WindAreas.Cf_Riser
-        End If
+        If Included.Value AndAlso IsTMD() Then Riser.RisElems.FindElem(Elevation).WindAreas.Attach += FactoredWindArea()
     End Sub
 
     Public Overrides Property WeightValue As Double

@@ -38,7 +38,7 @@ Public Class ClsTMD_Collection
         table.Cols.AddDouble("Wind", "Area", PublicUnits.Unit.WindArea, filt.Select(Function(x) x.Mass_OD.Feet - Riser.RisElems.FindElem(x.Elevation).OD))
         table.Cols.AddDouble("Shape", "Factor", PublicUnits.Unit.None.Places3, filt.Select(Function(x) Riser.RisElems.FindElem(x.Elevation).WindAreas.Cf_Riser))
 
-        Dim _WA As List(Of Double) = filt.Select(Function(x) (x.Mass_OD.Feet - Riser.RisElems.FindElem(x.Elevation).OD) * Riser.RisElems.FindElem(x.Elevation).WindAreas.Cf_Riser).ToList
+        Dim _WA As List(Of Double) = filt.Select(Function(x) x.FactoredWindArea()).ToList
         table.Cols.AddDouble("Wind Area", "Factored", PublicUnits.Unit.WindArea, _WA)
         ' Both sequences come from filt, so Zip pairs each factored width with its own length,
         ' e.g. 0.7 × 2 ft = 1.4.
