@@ -208,7 +208,7 @@ Partial Public Class ClsBaseplate
         Dim GammaBaseLabel As String = If(tPlatY.Inches / tPlatX < 1, Html.Subscript("M", "y"), Html.Subscript("M", "x"))
         Dim GammaBaseCalc As String = If(tPlatY.Inches / tPlatX < 1, Html.Subscript("M", "x"), Html.Subscript("M", "y"))
 
-        Dim a_t As New Units.Length(Me, Html.Subscript("a", "t"), $"({Dbc}-{Dstk})/2", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches((Dbc.Inches - Dstk.Inches) / 2)}
+        Dim a_t As New Units.Length(Me, Html.Subscript("a", "t"), If(tPlatY.Inches / tPlatX.Inches < 1, $"({Wg}/2)", $"({Dbc}-{Dstk})/2"), Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches(If(tPlatY.Inches / tPlatX.Inches < 1, Wg.Inches / 2, (Dbc.Inches - Dstk.Inches) / 2))}
         Dim GamaOneA As New Units.Dimensionless(Me, Html.Subscript("γ", "1"), $"Gamma 1 Value from Table 10.6", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Dimensionless.From.Places3(Gama1(GammaL.Places3))}
         Dim GamaTwoA As New Units.Dimensionless(Me, Html.Subscript("γ", "2"), $"Gamma 2 Value from Table 10.6", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Dimensionless.From.Places3(Gama2(GammaL.Places3))}
 
