@@ -196,19 +196,22 @@ Partial Public Class ClsBaseplate
 
         Dim GammaL As Units.Dimensionless
         Dim L_y As Units.Length
+        Dim a_t As Units.Length
         ' The ratio is kept at 1 or more for the Table 10.6 lookup. When tPlatY is the shorter
-        ' side the axes swap, and the two labels below swap the same way.
+        ' side the axes swap: a_t becomes half the gusset spacing, and the two labels below swap
+        ' the same way.
         If (tPlatY.Inches / tPlatX.Inches) < 1 Then
             GammaL = New Units.Dimensionless(Me, Html.Subscript("b", "l"), $"{tPlatX}/{tPlatY}", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Dimensionless.From.Places3(tPlatX.Inches / tPlatY.Inches)}
             L_y = New Units.Length(Me, Html.Subscript("l", "y"), $"Distance in y direction: {tPlatY}", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches(tPlatY.Inches)}
+            a_t = New Units.Length(Me, Html.Subscript("a", "t"), $"({Wg}/2)", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches(Wg.Inches / 2)}
         Else
             GammaL = New Units.Dimensionless(Me, Html.Subscript("b", "l"), $"{tPlatY}/{tPlatX}", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Dimensionless.From.Places3(tPlatY.Inches / tPlatX.Inches)}
             L_y = New Units.Length(Me, Html.Subscript("l", "y"), $"Distance in x direction: {tPlatX}", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches(tPlatX.Inches)}
+            a_t = New Units.Length(Me, Html.Subscript("a", "t"), $"({Dbc}-{Dstk})/2", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches((Dbc.Inches - Dstk.Inches) / 2)}
         End If
         Dim GammaBaseLabel As String = If(tPlatY.Inches / tPlatX < 1, Html.Subscript("M", "y"), Html.Subscript("M", "x"))
         Dim GammaBaseCalc As String = If(tPlatY.Inches / tPlatX < 1, Html.Subscript("M", "x"), Html.Subscript("M", "y"))
 
-        Dim a_t As New Units.Length(Me, Html.Subscript("a", "t"), If(tPlatY.Inches / tPlatX.Inches < 1, $"({Wg}/2)", $"({Dbc}-{Dstk})/2"), Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches(If(tPlatY.Inches / tPlatX.Inches < 1, Wg.Inches / 2, (Dbc.Inches - Dstk.Inches) / 2))}
         Dim GamaOneA As New Units.Dimensionless(Me, Html.Subscript("γ", "1"), $"Gamma 1 Value from Table 10.6", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Dimensionless.From.Places3(Gama1(GammaL.Places3))}
         Dim GamaTwoA As New Units.Dimensionless(Me, Html.Subscript("γ", "2"), $"Gamma 2 Value from Table 10.6", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Dimensionless.From.Places3(Gama2(GammaL.Places3))}
 
