@@ -226,7 +226,7 @@ Partial Public Class ClsBaseplate
         Dim Mbase_short As New Units.Moment(Me, GammaBaseCalc, $"{Term_0.Description}•((1+{U.Parameter})•Log({Term_1})+1)-({GamaOneA}•{Term_0.Description}) [Eqn 10.38]", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Units.Moment.From.PoundFoot(Math.Abs(Term_0 * ((1 + U.Places1) * Math.Log(Term_1) + 1) - GamaOneA * Term_0) / 12), .SetDefaultMetric = "KiloNewtonMeter"}
 
         ' The larger of the long and short direction moments sets the tension thickness.
-        Dim Moment_tens = Math.Max(Mbase_short, Mbase_long)
+        Dim Moment_tens = Math.Max(Mbase_short.PoundInch, Mbase_long.PoundInch)
 
 
         Dim tbStens As New Units.Length(Me, tbtS, $"{Html.Superscript($"Req'd Thickness for Tension: (6•{Moment_compr}/{Fbs()})", 0.5)}+{Caplt}", Nothing, PublicConst.Sign.Signed, "BottomPlate_SingleGus") With {.SetDefaultValue = Length.From.Inches((6 * Moment_tens / Fbw.PSI) ^ 0.5 + Caplt.Inches)}
