@@ -470,7 +470,7 @@ Imports System.Windows.Media.Imaging
         End Get
     End Property
     Public Property Tstk As New Units.Length(Me, Html.Subscript("T", "stk"), "Corroded Stack Thickness", "Corroded thickness of Stack", PublicConst.Sign.UnSigned, NameOf(Tstk)) With {.BaseOverride = NameOf(StackThkValue)}
-    Public Property Tstkoutput As New Units.Length(Me, Html.Subscript("T", "stk"), "Corroded Stack Thickness", "Corroded thickness of Stack", PublicConst.Sign.UnSigned, NameOf(Tstkoutput))
+    Public Property Tstkoutput As New Units.Length(Me, Html.Subscript("T", "stk"), "Corroded Stack Thickness", "Corroded thickness of Stack", PublicConst.Sign.UnSigned, NameOf(Tstkoutput)) With {.BaseOverride = NameOf(StackThkValue)}
 
     Public Property AnchorBoltPretension As ClsAnchorBoltPretension
         Get
