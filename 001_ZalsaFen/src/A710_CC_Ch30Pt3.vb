@@ -58,25 +58,14 @@ Public Class A710_CC_Ch30Pt3
         'Add Parapet Figures
         Figures.Add(Fig30_4_7)
 
-        'Add Arched Figures
-        Figures.Add(Fig27_3_3_LessThan7Deg)
-        Figures.Add(Fig27_3_3_7to27Deg)
-        Figures.Add(Fig27_3_3_27to45Deg)
-        Figures.Add(Fig27_3_3_45to90Deg)
-
-        Figures.Add(Fig27_3_3_LessThan7Deg_OH)
-        Figures.Add(Fig27_3_3_7to27Deg_OH)
-        Figures.Add(Fig27_3_3_27to45Deg_OH)
-        Figures.Add(Fig27_3_3_45to90Deg_OH)
-
         '//// Enclosed and Partially Enclosed Buildings ////
 
-        'Start by setting all Hts to 160 ft
+        'Start by setting all Hts to 90 ft
         Dim HtCrit__160ft As New ClsValueCriteriaCollection
         ' This one collection object is shared by every figure below, so changing its contents
         ' changes the height limit for all of them at once; give a figure its own collection if it
         ' needs a different limit.
-        HtCrit__160ft.Add(New ClsValueCriteria("<=", 160))
+        HtCrit__160ft.Add(New ClsValueCriteria("<=", 90))
         Fig30_4_2a.Criteria.HtCriteria = HtCrit__160ft
         Fig30_4_2b.Criteria.HtCriteria = HtCrit__160ft
         Fig30_4_2b_Hipped27to45.Criteria.HtCriteria = HtCrit__160ft
@@ -114,11 +103,10 @@ Public Class A710_CC_Ch30Pt3
 
 
         Figures.Add(Fig30_4_5B)
-        Figures.Add(Fig30_4_7)
 
         'Enclosed
         Figures.Add(Fig27_3_3_LessThan7Deg)
-        Figures.Add(Fig27_3_3_7to27Deg_OH)
+        Figures.Add(Fig27_3_3_7to27Deg)
         Figures.Add(Fig27_3_3_27to45Deg)
         Figures.Add(Fig27_3_3_45to90Deg)
 
