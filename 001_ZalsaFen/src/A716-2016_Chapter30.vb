@@ -57,13 +57,13 @@ Imports ZalsaDex
         Figures.Add(Fig30_5_1_Walls)
 
         ' One collection instance is shared by every figure below, so changing its contents
-        ' changes the height limit for all of them. The value is 160 whatever the variable name
+        ' changes the height limit for all of them. The value is 90 whatever the variable name
         ' says.
-        Dim ht60 As New ClsValueCriteria("<=", 160)
+        Dim ht60 As New ClsValueCriteria("<=", 90)
         Dim htCriteria As ClsValueCriteriaCollection = New ClsValueCriteriaCollection From {ht60}
 
-        ' With the method requiring h > 60, these figures are only offered when 60 < h ≤ 160.
-        ' Above 160 only the Figure 30.5-1 roof and wall figures remain.
+        ' With the method requiring h > 60, these figures are only offered when 60 < h ≤ 90.
+        ' Above 90 only the Figure 30.5-1 roof and wall figures remain.
         Fig30_3_2a.Criteria.HtCriteria = htCriteria
         Fig30_3_2a_OH.Criteria.HtCriteria = htCriteria
         Fig30_3_2b.Criteria.HtCriteria = htCriteria
