@@ -170,6 +170,7 @@ Public Class A716CC
     ''' 52 wide reaching 6.
     ''' </summary>
     Public Shared Function Gabled2AZone1(CCFigure As CCFigureBase) As ClsZoneGeometryCollection
+        CCFig = CCFigure
 
         If IsZone1Valid() = False Then
             Gabled2AZone1 = New ClsZoneGeometryCollection
@@ -1168,7 +1169,7 @@ Public Class A716CC
     Private Shared Function SteppedHiZone1(RoofCenter As Point2D, W As Double) As ClsZoneGeometryCollection
         With New ClsZoneGeometryCollection
             With .Self
-                If IsSteppedHiZone1() Then
+                If 2 * a < Xroof() AndAlso 2 * a < W Then
                     .Add("1", Xroof() - 2 * a, W - 2 * a, RoofCenter, ReferencePointTypes.Center)
                 End If
             End With
@@ -2022,7 +2023,7 @@ Public Class A716CC
                 .Add("3", Xroof(), Yroof() / 2, RC,
                      OpenPitchedZone2X(), OpenPitchedZone2Y(), RC, ReferencePointTypes.Center, False)
             Else
-                .Add("3", Xroof(), Yroof(), RC, ReferencePointTypes.Center, False, True)
+                .Add("3", Xroof(), Yroof() / 2, RC, ReferencePointTypes.Center, False, True)
             End If
             .MirrorAboutX(0, RoofCenter.Y)
             OpenPitchedZone3 = .Self
