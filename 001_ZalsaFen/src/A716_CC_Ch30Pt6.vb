@@ -129,7 +129,7 @@ Public Module A716_Ch30P7_Criteria
  ''' matches none of the four.
  ''' </summary>
  Public Criteria_BinIsolatedB As New ClsMethodCriteria With {.Description = "Bin Option 2 - Isolated, Slope ≥ 10°, Conical Roof",
-                                                                          .ValidStructureTypes = {"Bin"},
+                                                                          .ValidStructureTypes = {"Bin", "Silo", "Tank"},
                                                                           .ValidBinRoofTypes = {"Conical"},
                                                                           .BinMustBeIsolated = True,
                                                                           .SlopeCriteria = New ClsValueCriteriaCollection From {New ClsValueCriteria(">=", 10, "<=", 30)},
@@ -198,7 +198,7 @@ End Module
 
 #Region " Properties "
  Private Shared Function RefCCEqn() As String
- Return If(MainMenuGlobal.ASCE.Standard.UseTornadoLoads, Ref.Ch30.Bin.Equation, Ref.Ch32.CCBin.Equation).Brackets
+ Return If(MainMenuGlobal.ASCE.Standard.UseTornadoLoads, Ref.Ch32.CCBin.Equation, Ref.Ch30.Bin.Equation).Brackets
  End Function
 
  ''' <summary>
