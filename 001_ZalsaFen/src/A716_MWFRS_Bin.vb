@@ -199,7 +199,7 @@ Imports System.Windows.Media
         Dim Round As Boolean = Bin.Legs_Round
         Dim D As Double = Bin.W_Legs.Feet
         Dim C As Double = Bin.C_Clearance.Feet
-        Dim Dqz As Double = D * qz
+        Dim Dqz As Double = D * Math.Sqrt(qz)
         If Round Then
             Dim chim = New ClsChimney(C, 0, D, "Round Moderately Smooth")
             Dim Cf_Round = chim.Cf
@@ -247,15 +247,15 @@ Imports System.Windows.Media
     End Function
 
     ''' <summary>
-    ''' Width of roof Zone 1. Zero is returned for slopes of 10° or more unless the roof is conical.
+    ''' Width of roof Zone 1. Zero is returned for slopes above 10° unless the roof is conical.
     ''' </summary>
     Protected Function Calc_b(Optional Output As ClsOutput_Collection = Nothing) As Double
         Dim bob As Double
         Dim Hd As Double = Hd_Ratio
         Dim D As Double = Bin.D_Dia.Feet
-        ' A slope of exactly 10° takes the sloped branch here, while Calc_Cp_Roof counts it as
+        ' A slope of exactly 10° takes the flat branch here, as Calc_Cp_Roof also counts it as
         ' flat.
-        If Bin.SlopeRoof < 10 Then
+        If Not (Bin.SlopeRoof > 10) Then
             If Hd <= 0.25 Then
                 bob = 0.2 * D : Output?.Add("b", $"Width of Zone 1 per Fig 29.4-5 for H/d ≤ 0.25:  0.2•D", bob, "ENGLISH", Unit.Length.Ft_m_3places)
             ElseIf Hd >= 1 Then
@@ -523,12 +523,12 @@ Imports System.Windows.Media
 
             '---------------------------------------CALCULATE-------------------------------------------------------
             If Zone1_Ht < 0 Then
-                A1 = [AS] - AHd
-                A2 = Cross_Sect_Area - A1
+                A2 = [AS] - AHd
+                A1 = Cross_Sect_Area - A2
                 ' Distance from the center to the centroid of a circular segment of angle Q,
-                ' 4r•sin³(Q/2)/(3(Q - sin Q)). It is signed negative in this branch.
-                XcB = (-4 * Xc_C / 3) * (Math.Sin(Q / 2) ^ 3) / (Q - Math.Sin(Q))
-                XcP = (-XcB * A1) / A2
+                ' 4r•sin³(Q/2)/(3(Q - sin Q)).
+                XcP = (4 * Xc_C / 3) * (Math.Sin(Q / 2) ^ 3) / (Q - Math.Sin(Q))
+                XcB = (-XcP * A2) / A1
             Else
                 A2 = [AS] - AHd
                 A1 = Cross_Sect_Area - A2
