@@ -92,7 +92,7 @@ Imports ZalsaDex.Reports
 
                 If Anom <= 1 Then
                     e = 2.0
-                ElseIf Anom > 1000 Then
+                ElseIf Anom > 500 Then
                     e = ChartVal(500, Anom, 5000, 0.56, 0.3)
                 Else
                     e = ChartVal(1, Anom, 500, 2, 0.56)
@@ -109,7 +109,7 @@ Imports ZalsaDex.Reports
 
                 If Anom <= 1 Then
                     e = 2.9
-                ElseIf Anom > 1000 Then
+                ElseIf Anom > 500 Then
                     e = ChartVal(500, Anom, 5000, 0.65, 0.4)
                 Else
                     e = ChartVal(1, Anom, 500, 2.9, 0.65)
@@ -126,7 +126,7 @@ Imports ZalsaDex.Reports
 
                 If Anom <= 1 Then
                     e = 3.5
-                ElseIf Anom > 1000 Then
+                ElseIf Anom > 500 Then
                     e = ChartVal(500, Anom, 5000, 0.8, 0.5)
                 Else
                     e = ChartVal(1, Anom, 500, 3.5, 0.8)
@@ -380,7 +380,7 @@ Imports ZalsaDex.Reports
     Private Function An() As Area
         ' The floor of 15 keeps the divisor away from zero. It caps An at 1000/225 (about 4.44)
         ' times A, in the units used here.
-        Dim _Lb As Double = Math.Max(Lb.Inches.Value, 15)
+        Dim _Lb As Double = Math.Max(Lb.Feet.Value, 15)
         An = New Area(Me, Html.Subscript("A", "n"),
                       Html.Superscript($"Nominal Area (1000 / [Max({Lb()}, 15)", "2") & $"]) • A {Ref.Ch29.Solar.Slope0to7Fig.Brackets}")
         An.SetDefaultValue = Area.From.SquareInches(1000 / _Lb ^ 2 * A().SquareInches)
