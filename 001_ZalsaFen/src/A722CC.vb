@@ -336,7 +336,7 @@ Public Class A722CC
                 ' end.
                 .Add(RoofCenter2.AddRelative(-Xroof / 2 + 0.2 * Hs2(), -W2() / 2 + SteppedLow_Nhi1_Zone2A_Y() + DY))
                 .AddRelative(0, 0.4 * Hs2())
-                If (0.6 * Hs2() < Yroof / 2) Then
+                If (0.6 * Hs2() < Xroof / 2) Then
                     .AddRelative(0.4 * Hs2(), 0)
                     .AddRelative(0, 0.2 * Hs2())
                 End If
@@ -414,7 +414,7 @@ Public Class A722CC
 
         Dim DX = Math.Min(0.6 * H(), Xroof / 2)
         Dim DY = Math.Min(0.6 * H(), W / 2)
-        Dim SX = Math.Min(DY, 0.2 * H())
+        Dim SX = Math.Min(DX, 0.2 * H())
         Dim SY = Math.Min(DY, 0.2 * H())
 
         ' Built at the (-Xroof/2, -W/2) corner and mirrored about both centre lines, one outline
@@ -489,7 +489,6 @@ Public Class A722CC
         ' when a ≤ Xroof/2 (8 + 2 + 2 + 8 = 20 for Yroof = 20, a = 2). This call stores the same
         ' figure in CCFig again.
         ZoneGeoList.AddRange(Gabled2BZone3(CCFigure))
-        ZoneGeoList.MirrorAboutY(2, RoofCenter.X)
         Return ZoneGeoList
     End Function
 
