@@ -283,7 +283,7 @@ Public Class A722_MWFRSCh27Pt1
                 Dim Peff = New Parameter(Qhe * Cf * (PAB() / 100), "p",
                                          $"Effective Pressure: {Qhe}•{Cf}*{PAB()}", PublicUnits.Unit.WindPress.Psf_KPa)
 
-                Dim Fsubstruc = New Parameter(Qhe * Cf * Asxz.SquareFeet, Html.Subscript("F", "struc"),
+                Dim Fsubstruc = New Parameter(Peff * Agross(), Html.Subscript("F", "struc"),
                                               $"Force on All Structure: {Peff}•{Agross()}", PublicUnits.Unit.Force.Lb_N)
 
                 Outp.Add({Asxz, Cf, Ze, Qhe, Peff, Fsubstruc})
