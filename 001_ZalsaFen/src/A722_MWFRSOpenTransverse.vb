@@ -24,11 +24,19 @@ Public Class A722_MWFRSOpenTransverse
                     $"External pressure Coefficient {Ref.Ch28.Pt1.Figure.Brackets}",
                     PublicUnits.Unit.None.Places3)
 
+        Dim KbP = New Parameter(Kb, Html.Subscript("K", "B"),
+                    "Frame width reduction factor",
+                    PublicUnits.Unit.None.Places3)
+
+        Dim KsP = New Parameter(Ks, Html.Subscript("K", "S"),
+                    "Shielding reduction factor",
+                    PublicUnits.Unit.None.Places3)
+
         ' The net pressure has no internal pressure term. For example, qh = 20 psf, Kd = 0.85,
-        ' windward 0.6 and leeward -0.4 give 20•0.85•1.0 = 17 psf.
+        ' windward 0.6 and leeward -0.4 with KB = KS = 1 give 20•0.85•1.0 = 17 psf.
         Return New Parameter(
-            Qh * Kd * (GCpfw - GCpfl), "p",
-            $"{Qh}•{Kd}•({GCpfw}-{GCpfl})  {Ref.Ch28.Pt1.TransverseFramesEqn.Brackets}",
+            Qh * Kd * (GCpfw - GCpfl) * KbP * KsP, "p",
+            $"{Qh}•{Kd}•({GCpfw}-{GCpfl})•{KbP}•{KsP}  {Ref.Ch28.Pt1.TransverseFramesEqn.Brackets}",
             PublicUnits.Unit.WindPress.Psf_KPa)
 
     End Function
