@@ -149,9 +149,9 @@ Public Class A705_CC_Fig6_13_10to30Deg : Inherits A716_CC_Fig30_3_4_10to30Deg
         'Use: Figure 6-11B
         SpecialCriteria.Clear()
         Dim SpecialNote5 As String() = {"FIGURE 6-13: Notes 5: For θ ≤ 10°, values of (GCp) from Fig. 6-11 shall be used."}
-        ' No AlternateZone or ValidZoneTypes is set. At 10° or less, A710_CC_Fig30_4_2a is used
+        ' No AlternateZone or ValidZoneTypes is set. At 10° or less, A705_CC_Fig6_11B is used
         ' with no zone filter.
-        SpecialCriteria.Add(New CCSpecialCriteria With {.AlternateClass = New A710_CC_Fig30_4_2a, .AlternateNotes = SpecialNote5,
+        SpecialCriteria.Add(New CCSpecialCriteria With {.AlternateClass = New A705_CC_Fig6_11B, .AlternateNotes = SpecialNote5,
                                                         .SlopeCriteria = New ClsValueCriteriaCollection From {New ClsValueCriteria("<=", 10)}})
     End Sub
 End Class
