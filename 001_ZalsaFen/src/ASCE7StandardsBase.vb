@@ -442,7 +442,7 @@ Public MustInherit Class ASCE7StandardsBase
     End Function
 
     Private Function K2() As Double Implements IWindStandard.K2
-        Dim denom = If(H_Lh() > 0.5, 2 * Topographic.H, Topographic.Lh) 'Lh or 2*H
+        Dim denom = If(Topographic.H / Topographic.Lh > 0.5, 2 * Topographic.H, Topographic.Lh) 'Lh or 2*H
         If Topographic.HillType <> Nothing AndAlso Not Topographic.HillType.In("No Obstruction", "NONE") Then
             ' K2 falls off linearly with distance from the crest and is floored at 0. Example:
             ' x=50, u=1.5, Lh=100 gives 1−50/150=0.667; from x=150 outward it is 0.
@@ -543,10 +543,10 @@ Public MustInherit Class ASCE7StandardsBase
                 ZeffCol.Add(Zeff(elev))
                 HTdivLhCol.Add(H_Lh)
                 xDivLhCol.Add(XLh)
-                zDivLhCol.Add(ZLh(elev))
+                zDivLhCol.Add(ZLh(Zeff(elev)))
                 K1Col.Add(K1)
                 K2Col.Add(K2)
-                K3Col.Add(K3(elev))
+                K3Col.Add(K3(Zeff(elev)))
                 KztCol.Add(Kzt(elev).Value)
             Next
 
@@ -1724,7 +1724,7 @@ Public MustInherit Class ASCE7StandardsBase
         Dim KzPar = Kz(False, specialExposureBCriteria, Heightv, If(useQh, Html.Subscript("K", "h"), Html.Subscript("K", "z")))
         Dim qzval = Calc_Const() * KzPar * Kzt(Heightv) * Kd(True) * Calc_I() * (V ^ 2) * LF()
         Dim Equation = $"{Unit.None.Places5.SendStrToForm(Calc_Const.Value, False, False)}•{KzPar}•{Kzt(0)}•{Kd()}•V{Html.Superscript("2")}•I•LF {Ref.Ch26.Qz.Subscript}"
-        Return New WindPress(Me, qzuse, Equation) With {.SetDefaultValue = WindPress.From.KPa(qzval)}
+        Return New WindPress(Me, qzuse, Equation) With {.SetDefaultValue = WindPress.From.Psf(qzval)}
     End Function
 
     'Tornado Subs have no dependence upon exposure or County.  Not called directly, always takes a 1D (not 3D) velocity profile
