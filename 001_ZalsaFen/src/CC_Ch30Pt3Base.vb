@@ -16,7 +16,7 @@ Imports ZalsaDex
         Dim qh As Parameter = ASCE?.Standard?.Qz(IsValid, CC.Elevation.Feet, ASCE?.Standard?.UseSpecialExposureBCriteria, "")
         qh.Parameter = Html.Subscript("q", $"{If(IsValid, "h", "z")}")
 
-        Dim qi As Units.WindPress = Me.qi(IsUplift)
+        Dim qi As Units.WindPress = Me.qi(Not IsUplift)
         Dim GCpi As Parameter = ASCE?.Standard?.GCpi(Not IsUplift, False)
         Dim GCp As Units.Dimensionless = If(IsUplift, CC.GCpu, CC.GCpd)
         Dim MinOrMax As String = If(IsUplift, "min", "max")
