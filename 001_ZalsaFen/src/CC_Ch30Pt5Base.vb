@@ -37,7 +37,7 @@ Public MustInherit Class CC_Ch30Pt5Base : Inherits CC_PartFigureBase : Implement
         Else
 
             Dim Kd = ASCE?.Standard?.Kd(True, "")
-            Dim p As New WindPress(Me, "P", $"Pressure: {Qh}•{G}•{Kd}•{Cn}  {Ref.Ch30.Open.CCEqn.Subscript}")
+            Dim p As New WindPress(Me, Name, $"Pressure: {Qh}•{G}•{Kd}•{Cn}  {Ref.Ch30.Open.CCEqn.Subscript}")
 
             p.SetDefaultValue = WindPress.From.Psf(Qh.Value * G.Value * Kd.Value * Cn.Value)
             p.SetDefaultPsfKPa = True
