@@ -138,6 +138,8 @@ Partial Public Class ClsASCE7
             'Makes sure file name is valid, otherwise exit
             If Len(FileMgmt.CurrentFileName) = 0 Or FileMgmt.CurrentFileName = "*.wnd" Then
                 ValretroLog.ValretroLogAppend("You must select 'File-Save As' on the main menu to save the file.  Caution file is not saved.")
+                ValidationClass.DisableGlobalValidation = False
+                MainMenuGlobal.DisableMainWindowUpdate = False
                 Exit Sub
             End If
         Catch ex As Exception
