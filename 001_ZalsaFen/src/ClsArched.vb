@@ -287,7 +287,7 @@ Public Class ClsArched
         Dim Cp_1_4 As Double = determineRoofCpNormRidge.Invoke("Windward Quarter", SlopeValue, 0, 0)
         Dim Cp_Flat As Double = determineRoofCpNormRidge.Invoke("Leeward Quarter", SlopeValue, 0, 0)
 
-        Output.AddRange(Get_CpCol_Cp_NormRidge(Var:="Roof", Description:="Roof", Panels:=Roof_Col, Leading_Edge_Overhang:=Nothing, Location_WQ:="1", Location_CH:="2", Location_LQ:="3", determineRoofCpNormRidge:=determineRoofCpNormRidge, determineWallCpWindward:=determineWallCpWindward))
+        Output.AddRange(Get_CpCol_Cp_NormRidge(Var:="Roof", Description:="Roof", Panels:=Roof_Col, Leading_Edge_Overhang:=Overhangs.Y, Location_WQ:="1", Location_CH:="2", Location_LQ:="3", determineRoofCpNormRidge:=determineRoofCpNormRidge, determineWallCpWindward:=determineWallCpWindward))
 
         Dim L_Width As Parameter = L_WidthParToWind(WindDirection)
 
