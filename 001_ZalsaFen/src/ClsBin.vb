@@ -201,6 +201,7 @@ Public Class ClsBin
         Group.Value = False
         Spacing.Feet.Value = 50
         EnclosureType = "Enclosed"
+        Roughness = "Round Moderately Smooth"
         Name = "Bin"
         TTip = ValretroFunctions.MultiLine({Name & " Structure, which ASCE 7 considers as an 'Other' Structure.  ASCE 7 follows the same calculation procedure for a Bin, Silo or Tank."})
         GridSelectItem = New GridSelectImageSettings With {.Text = Name, .ToolTip = TTip, .ImageSource = "/Resources/General/Wizard/Structures/Bins.png"}
@@ -288,17 +289,18 @@ Public Class ClsBin
         'Segment the Cylinder into panels that can subsequently rotated - The vector between the WLB and WRB is +ve X axis
         Dim x As Double = (D_Dia.Feet / 2) * Math.Cos(ValretroFunctions.DegToRad(_PanelArcAng / 2))
         Dim y As Double = (D_Dia.Feet / 2) * Math.Sin(ValretroFunctions.DegToRad(_PanelArcAng / 2))
+        Dim _Zbase As Double = Ht_Cyl_Top() - H_Solid_Cyl_Ht.Feet.Value
         For i As Integer = 1 To _numpanels
-            Dim panel As New ClsPanel With {.PtLwrLeft = New Point3D(x, -y, C_Clearance.Feet), .PtLwrRight = New Point3D(x, y, C_Clearance.Feet), .PtUprLeft = New Point3D(x, -y, C_Clearance.Feet + H_Solid_Cyl_Ht.Feet), .PtUprRight = New Point3D(x, y, C_Clearance.Feet + H_Solid_Cyl_Ht.Feet), .Shape = "Trapezoid", .Location = "Chimney", .Desc = "Chimney"}
+            Dim panel As New ClsPanel With {.PtLwrLeft = New Point3D(x, -y, _Zbase), .PtLwrRight = New Point3D(x, y, _Zbase), .PtUprLeft = New Point3D(x, -y, Ht_Cyl_Top()), .PtUprRight = New Point3D(x, y, Ht_Cyl_Top()), .Shape = "Trapezoid", .Location = "Chimney", .Desc = "Chimney"}
             ' Panel i is turned by 10°·(i − 1) about Z, which closes the ring at 350°.
             panel.Rotate(Vector3D.AxisZ, ValretroFunctions.DegToRad(_PanelArcAng * (i - 1)))
             _Return.Add(panel)
         Next
 
-        If Roof_Type = "Domed" Then _Return.Add_Domed(D_Dia.Feet, Roof_Ht.Feet, H_Solid_Cyl_Ht.Feet + C_Clearance.Feet, , "Chimney")
-        If Roof_Type = "Conical" Then _Return.Add_Cone(0.01, D_Dia.Feet, Roof_Ht.Feet, H_Solid_Cyl_Ht.Feet + C_Clearance.Feet, "Chimney")
+        If Roof_Type = "Domed" Then _Return.Add_Domed(D_Dia.Feet, Roof_Ht.Feet, Ht_Cyl_Top(), , "Chimney")
+        If Roof_Type = "Conical" Then _Return.Add_Cone(0.01, D_Dia.Feet, Roof_Ht.Feet, Ht_Cyl_Top(), "Chimney")
         ' A flat roof is drawn as a cone of zero height, which makes a disc at the cylinder top.
-        If Roof_Type = "Flat" Then _Return.Add_Cone(0.01, D_Dia.Feet, 0, H_Solid_Cyl_Ht.Feet + C_Clearance.Feet, "Chimney")
+        If Roof_Type = "Flat" Then _Return.Add_Cone(0.01, D_Dia.Feet, 0, Ht_Cyl_Top(), "Chimney")
 
         If OnLegs Then 'INPUT 1.02 TRUE = Supported on Legs/ Columns; FALSE = Suported Continuously at ground 
             ' Legs are spaced evenly at 2π / N on the cylinder radius. For N = 4 they sit at 0°,
