@@ -64,7 +64,7 @@ Public Class ClsBuilding
                 RaisePropertyChanged(NameOf(RoofTypeVisibility))
                 Validate()
             Else
-                Stop
+                If Valretro_ApplicationInfo.IsValretroMasterUser Then Stop
             End If
         End Set
     End Property
