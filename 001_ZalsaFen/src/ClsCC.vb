@@ -270,7 +270,7 @@ Public Class ClsCC
     ''' <summary>
     ''' The value is read on every access from the current elevation in feet.
     ''' </summary>
-    Public ReadOnly Property qz As WindPress = New WindPress(Me, Html.Subscript("q", "z"), $"Wind Pressure @ {Elevation}", "", PublicConst.Sign.None, NameOf(qz)) With {
+    Public ReadOnly Property qz As WindPress = New WindPress(Me, Html.Subscript("q", "z"), "Wind Pressure @ Elevation", "", PublicConst.Sign.None, NameOf(qz)) With {
         .BaseOverrideGet = Function(x As ClsCC) MainMenuGlobal.ASCE?.Standard?.Qz(False, x.Elevation.Feet.Value, False, "").Value
     }
 
@@ -508,7 +508,7 @@ Public Class ClsCC
             Dim obj = CCFigureParapet(RoofZone)?.GetGCp(RoofZone, Area.SquareFeet, False)
             If obj IsNot Nothing AndAlso obj <> 99 Then
                 values.Add(obj)
-                GCp2Dictionary.Add(obj, RoofZone)
+                If Not GCp2Dictionary.ContainsKey(obj) Then GCp2Dictionary.Add(obj, RoofZone)
             End If
         Next
         Return values
