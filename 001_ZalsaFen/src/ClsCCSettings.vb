@@ -321,7 +321,7 @@ Public Class ClsCCSettings
     ''' Arched roofs get no graphic under ASCE 7-22. Every other roof type is always allowed.
     ''' </summary>
     Private Function IsValidCCGraphic() As Boolean
-        Select Case MainMenuGlobal.ASCE.Building.CurrentRoofType.RoofTypeName
+        Select Case MainMenuGlobal.ASCE?.Building?.CurrentRoofType?.RoofTypeName
             Case "Arched"
                 Return MainMenuGlobal.ASCE.StandardName.NotIn("ASCE 7-22")
             Case Else
@@ -355,9 +355,9 @@ Public Class ClsCCSettings
     Private Function ConvertToOutput(Result As String) As ClsOutput_Collection
         Dim WriteData As New ClsOutput_Collection
         If Result.ToLower.Contains("|green") Then
-            WriteData.AddLine(Result.Replace("|Green", ""), Colors.Green, HorizontalAlignment.Left)
+            WriteData.AddLine(Microsoft.VisualBasic.Strings.Replace(Result, "|Green", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Text), Colors.Green, HorizontalAlignment.Left)
         ElseIf Result.ToLower.Contains("|red") Then
-            WriteData.AddLine(Result.Replace("|Red", ""), Colors.Red, HorizontalAlignment.Left)
+            WriteData.AddLine(Microsoft.VisualBasic.Strings.Replace(Result, "|Red", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Text), Colors.Red, HorizontalAlignment.Left)
         ElseIf Result.IsBlank Then
             WriteData.AddBlank()
         Else
@@ -691,12 +691,12 @@ Public Class ClsCCSettings
     Public Function Entities(Optional Adjust As ClsEntitiesAdjust = Nothing) As EntityList
         Dim newList As New EntityList
 
-        If IsCustomRoofWithDifferentFigures() Then
-            newList.AddRange(ZoneGeometries.Entities(MainMenuGlobal.ASCE.CCSettings.CCLocation))
-        Else
-            newList.AddRange(ZoneGeometries.Entities())
-        End If
         Try
+            If IsCustomRoofWithDifferentFigures() Then
+                newList.AddRange(ZoneGeometries.Entities(MainMenuGlobal.ASCE.CCSettings.CCLocation))
+            Else
+                newList.AddRange(ZoneGeometries.Entities())
+            End If
             Return newList
         Catch ex As Exception
             ValretroLog.ValretroLogAppend($"C&C Graphics (Exception): {ex.Message}")
@@ -765,10 +765,9 @@ Public Class ClsCCSettings
                     Layers.Add("Roof Dimensions")
                     Layers.Add("Wall Dimensions")
                     Eyeshot3D.BuildLayers(Layers.ToArray)
-                    ' Entities runs on a worker thread, so the location switching in
-                    ' IsCustomRoofWithDifferentFigures happens off the UI thread. The code after
-                    ' the Await continues on the captured context.
-                    Dim AllEntities As EntityList = Await Task.Run(Function() Me.Entities())
+                    ' Entities runs on the calling thread, because the location switching in
+                    ' IsCustomRoofWithDifferentFigures changes shared state that the UI reads.
+                    Dim AllEntities As EntityList = Me.Entities()
                     If AllEntities Is Nothing Then Exit Sub
 
                     Eyeshot3D.SetViewToUpAxisZ()
