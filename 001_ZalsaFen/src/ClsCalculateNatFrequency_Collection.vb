@@ -86,6 +86,10 @@ Imports ZalsaDex
             For i As Integer = 0 To NumItems - 1
                 OldNew.Add(True)
             Next
+        Else
+            For i As Integer = 0 To Me.Count - 1
+                OldNew.Add(True)
+            Next
         End If
 
         ' This is a subobject and it is persistant, so it gets it's own special name
