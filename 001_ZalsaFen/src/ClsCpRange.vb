@@ -85,10 +85,10 @@ Public Class ClsCpRange_Collection
                                 Case Else
                                     Return Nothing  'This should not happen with how Combine_Range works
                             End Select
-                        ' A "=" range that is not last matches any distance that reaches it,
-                        ' because every earlier range has already failed.
+                        ' A "=" range that is not last matches any distance that reaches it and
+                        ' does not belong to the next range, because every earlier range has already failed.
                         Case "="
-                            Return Cat
+                            If Distance < NextCat.LowerLimit OrElse (Distance = NextCat.LowerLimit AndAlso NextCat.LowerComparision = ">") Then Return Cat
                         Case Else
                             Return Nothing  'This should not happen with how Combine_Range works
                     End Select
