@@ -254,7 +254,7 @@ Public Class ClsFBC17_CC1609
 		Select Case Zone
 			Case "1_OH"
 				Select Case StandardSlope
-					Case < 27
+					Case <= 27
 						' Fixed at -1.45 up to 10 and -0.94 from 500. Between those it
 						' interpolates over two segments: 10 to 100, then 100 to 500.
 						If Area <= 10 Then
@@ -270,7 +270,7 @@ Public Class ClsFBC17_CC1609
 						ExternalCnet = 0
 				End Select
 			Case "2_OH"
-				If StandardSlope < 27 Then
+				If StandardSlope <= 27 Then
 					ExternalCnet = -1.87
 				ElseIf StandardSlope > 27 And StandardSlope <= 45 Then
 					ExternalCnet = Get_Cnet(10, 500, -1.7, -1.53, -1.7, -1.53, Area)
