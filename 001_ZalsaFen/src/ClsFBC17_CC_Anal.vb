@@ -13,8 +13,7 @@ Public Class ClsFBC17_CC_Anal
 		With CriteriaBuilding
 			.Description = "FBC 17 Section 1609 Building Criteria"
 			.ValidStructureTypes = {"Building"}
-			.ValidBuildingTypes = {"Enclosed", "L Shaped", "Partially Enclosed",
-								 "Partially Open"}
+			.ValidBuildingTypes = {"Enclosed", "L Shaped", "Partially Enclosed"}
 			.ValidRoofTypes = {"Flat", "Monoslope", "Gabled", "Hipped", "Mansard", "Arched", "L-Shaped"}
 			.RigidStructureOnly = True
 			.MustBeSimpleDiaphragm = True
@@ -23,7 +22,7 @@ Public Class ClsFBC17_CC_Anal
 			.SlopeCriteria = New ClsValueCriteriaCollection From {New ClsValueCriteria("<", 45)}
 		End With
 
-		' Path for signs, walls and rooftop equipment. It has the same height limits but no slope
+		' Criteria for signs, walls and rooftop equipment, which this method does not cover. It has the same height limits but no slope
 		' or roof-type limit.
 		Dim CriteriaOther = New ClsMethodCriteria
 		With CriteriaOther
@@ -37,8 +36,8 @@ Public Class ClsFBC17_CC_Anal
 			.HtCriteria = New ClsValueCriteriaCollection From {New ClsValueCriteria("<=", 75), New ClsValueCriteria("<= Least Horizontal Dimension", 0)}
 		End With
 
-		Dim CriteriaCol = New ClsMethodCriteriaCollection From {CriteriaBuilding, CriteriaOther}
-		' Meeting either criteria set is enough to offer the method.
+		Dim CriteriaCol = New ClsMethodCriteriaCollection From {CriteriaBuilding}
+		' Meeting the building criteria set is enough to offer the method.
 		CriteriaCol.AllCriteriaMustBeMet = False
 
 		MethodsCC.Add(New ClsMethod With {
