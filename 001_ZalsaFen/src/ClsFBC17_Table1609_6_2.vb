@@ -800,6 +800,12 @@ Public Class ClsFBC17_Table1609_6_2
                             ' width. For example, W = 40, F_W = 24 and a 2 ft overhang give 0.5 ×
                             ' 16 + 2 = 10. It marks where the sloped face meets the flat top.
                             By_Added = 0.5 * (TopW - TopF) + OH_Yn.Width
+                            Cnet_Pos = Cnet_Roof_NormRidge_Windward(Condition:=1, PosIntPress:=True, Output:=Output)
+                            Cnet_Neg = Cnet_Roof_NormRidge_Windward(Condition:=1, PosIntPress:=False, Output:=Output)
+                            Cnet_Pos2 = Cnet_Roof_NormRidge_Windward(Condition:=2, PosIntPress:=True, Output:=Output)
+                            Cnet_Neg2 = Cnet_Roof_NormRidge_Windward(Condition:=2, PosIntPress:=False, Output:=Output)
+                            Cnet_Pos = Math.Min(Cnet_Pos, Cnet_Pos2)
+                            Cnet_Neg = Math.Max(Cnet_Neg, Cnet_Neg2)
                             'overhang windward
                             If OH_Yn.OverhangType <> "None" Then
                                 Cp_Roof.Add_Norm("OH_WW", "Overhang Top Windward Edge", 0, OH_Yn.Width, Cnet_Pos, Cnet_Neg, P_OHyn, OH_Yn.GCPI, "", False)
@@ -810,10 +816,10 @@ Public Class ClsFBC17_Table1609_6_2
                             Cp_Roof.Add_Norm("Roof_WW", "Roof (Windward)", OH_Yn.Width, By_Added, Cnet_Pos, Cnet_Neg, P_roofyn, Nothing, "", False)
 
                             'two leeward roof max
-                            Cnet_Pos = Cnet_Roof_NormRidge_Windward(Condition:=1, PosIntPress:=True, Output:=Output)
-                            Cnet_Neg = Cnet_Roof_NormRidge_Windward(Condition:=1, PosIntPress:=False, Output:=Output)
-                            Cnet_Pos2 = Cnet_Roof_NormRidge_Windward(Condition:=2, PosIntPress:=True, Output:=Output)
-                            Cnet_Neg2 = Cnet_Roof_NormRidge_Windward(Condition:=2, PosIntPress:=False, Output:=Output)
+                            Cnet_Pos = Cnet_Roof_NormRidge_Leeward_Pos(Output)
+                            Cnet_Neg = Cnet_Roof_NormRidge_Leeward_Neg(Output)
+                            Cnet_Pos2 = Cnet_Roof_NormRidge_Leeward_Pos(Output)
+                            Cnet_Neg2 = Cnet_Roof_NormRidge_Leeward_Neg(Output)
                             Cnet_Pos = Math.Min(Cnet_Pos, Cnet_Pos2)
                             Cnet_Neg = Math.Max(Cnet_Neg, Cnet_Neg2)
                             ' XCF_LW is the far end of the roof body, past which only the leeward
@@ -1244,7 +1250,7 @@ Public Class ClsFBC17_Table1609_6_2
                         PP_S_current.Add(Panels.Find_Panels("Parapet_+Y", Elev, Upper_Elev))
                     End If
 
-                Case "Wind Dir -X"
+                Case "Wind Dir -X", "Parallel to Ridge -X"
                     'x- is windward
                     PW_current = Panels.Find_Panels("Wall_+X", Elev, Upper_Elev)
                     PL_current = Panels.Find_Panels("Wall_-X", 0, 0)
