@@ -63,7 +63,7 @@ Public Class ClsFBC_17
         Dim mc As New ClsMethodCriteria
         mc.Description = "FBC 17 Section 1609 Building Criteria"
         mc.ValidStructureTypes = {"Building"}
-        mc.ValidBuildingTypes = {"Enclosed", "L Shaped", "Partially Enclosed", "Partially Open"}
+        mc.ValidBuildingTypes = {"Enclosed", "L Shaped", "Partially Enclosed"}
         mc.ValidRoofTypes = {"Flat", "Monoslope", "Gabled", "Hipped", "Mansard", "Arched", "L-Shaped"}
         mc.RigidStructureOnly = True
         mc.MustBeSimpleDiaphragm = True
@@ -148,7 +148,7 @@ Public Class ClsFBC_17
 
         Dim t As New ClsFBC17_Table1609_6_2_Collection
 
-        ' Building types not named here, including "Partially Open", add no rows to t.
+        ' Building types not named here add no rows to t.
         Select Case Building.BuildingType
             Case "Enclosed", "Partially Enclosed"
                 Dim Elev As Double
