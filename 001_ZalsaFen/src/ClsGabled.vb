@@ -116,8 +116,9 @@ Public Class ClsGabled
     ''' </summary>
     Public Overrides Function Panels() As ClsPanel_Collection
         Dim RetVal As New ClsPanel_Collection
+        Dim Walls As ClsPanel_Collection = PanelsWall()
         RetVal.AddRange(PanelsOverhang)
-        RetVal.AddRange(PanelsWall)
+        RetVal.AddRange(Walls)
         RetVal.AddRange(PanelsRoof())
         RetVal.Add(Parapet.Generate_Panels("Gabled", Eht, RHt, W.Feet, L.Feet))
         'ELEVATED STRUCTURE
