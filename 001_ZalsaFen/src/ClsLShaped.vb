@@ -686,7 +686,7 @@ Public Class ClsLShaped
         Dim SoffitThick As Double = EHt_Adj() - eEnd1
         Dim SoffVector As New Point3D(0, 0, -SoffitThick)
 
-        If Overhang_Walls.OverhangType <> "None" Then
+        If Not Overhang_Walls.OverhangType.In({"", "None"}) Then
             Col.AddTrap("OH_-Y", 29, 20, 6, 11)
             Col.AddTrap("OH_-X", 20, 27, 11, 10)
             Col.AddTrap("OH_+Y", 17, 30, 8, 7)
@@ -694,12 +694,12 @@ Public Class ClsLShaped
             If Overhang_Walls.OverhangType = "Soffit" Then
                 Col.AddTrap("Soffit_-Y", 29, 20, 6, 11, SoffVector)
                 Col.AddTrap("Soffit_-X", 20, 27, 11, 10, SoffVector)
-                Col.AddTrap("Soffit_-X", 17, 30, 8, 7, SoffVector)
+                Col.AddTrap("Soffit_+Y", 17, 30, 8, 7, SoffVector)
                 Col.AddTrap("Soffit_+X", 17, 28, 8, 9, SoffVector)
             End If
         End If
 
-        If Overhang_Walls.OverhangType <> "None" Then
+        If Not Overhang_Walls.OverhangType.In({"", "None"}) Then
             If RoofType1 = "Gabled" And Overhang_End1.OverhangType <> "None" Then
                 Col.AddTrap("OH_END1_-Y", 29, 12, 21, 22)
                 Col.AddTrap("OH_END1_+Y", 12, 30, 22, 23)
@@ -708,7 +708,7 @@ Public Class ClsLShaped
                 Col.AddTri("OH_+Y", 7, 30, 23)
                 Col.AddTri("OH_-Y", 29, 6, 21)
                 If Overhang_Walls.OverhangType = "Soffit" Then
-                    Col.AddTrap("OH_END1_-X", 23, 21, 7, 6, SoffVector)
+                    Col.AddTrap("Soffit_-X", 23, 21, 7, 6, SoffVector)
                     Col.AddTri("Soffit_-X", 7, 30, 23, SoffVector)
                     Col.AddTri("Soffit_-X", 6, 29, 21, SoffVector)
                 End If
@@ -728,13 +728,6 @@ Public Class ClsLShaped
                     Col.AddTri("Soffit_-X", 10, 27, 24, SoffVector)
                     Col.AddTri("Soffit_-X", 9, 28, 26, SoffVector)
                 End If
-            End If
-
-            If Overhang_Walls.OverhangType = "Soffit" Then
-                Col.AddTrap("Soffit_-Y", 29, 20, 6, 11, SoffVector)
-                Col.AddTrap("Soffit_-X", 20, 27, 11, 10, SoffVector)
-                Col.AddTrap("Soffit_-X", 17, 30, 8, 7, SoffVector)
-                Col.AddTrap("Soffit_+X", 17, 28, 8, 9, SoffVector)
             End If
         End If
 
