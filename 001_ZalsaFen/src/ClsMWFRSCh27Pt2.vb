@@ -615,7 +615,9 @@ Public Class ClsMWFRSCh27Pt2
             If Slope() <= 9.46 Then
                 LowUpper = LowLower
             Else
-                LowUpper = ValretroFunctions.Interpolate_LinLin(LowSlope, Slope(), HightSlope, LowUpper, HighLower, True)
+                WindPRow = Table.Rows(MeanRowOffest + 16)(wsOffsetCC)
+                LowUpper = Table.Rows(MeanRowOffest + 16)(wsOffsetCC + 5)
+                LowUpper = ValretroFunctions.Interpolate_LinLin(LowWindMap, V, HightWindMap, WindPRow, LowUpper, True)
             End If
         End If
         HighLower = ValretroFunctions.Interpolate_LinLin(LowSlope, Slope(), HightSlope, LowLower, LowUpper, True)
@@ -868,7 +870,7 @@ Public Class ClsMWFRSCh27Pt2
                                     .Add_Norm("OH_Bot", "Overhang Bottom (Windward Face Only)", 0, ohnx.Width, Tpos, Tnegs, PanelsOHNegXPosY, 0, "", False)
                                     .Add_Norm("OH_Bot", "Overhang Bottom (Windward Face Only)", 0, ohnx.Width, Tpos, Tnegs, PanelsOHNegXNegY, 0, "", False)
                                 Case "Soffit"
-                                    .Add_Norm("Soffit", "Soffit (Windward Face Only)", 0, ohnx.Width, Tpos, Tnegs, PanelsSoffitNegX, ohny.GCPI, "", False)
+                                    .Add_Norm("Soffit", "Soffit (Windward Face Only)", 0, ohnx.Width, Tpos, Tnegs, PanelsSoffitNegX, ohnx.GCPI, "", False)
                             End Select
                         Case Ridge
                             Select Case ohny.OverhangType
@@ -1328,8 +1330,8 @@ Public Class ClsMWFRSCh27Pt2
                                     Cps.Add_Norm("OH_WW", "Overhang Top Windward Edge", 0, ohny.Width, Tpos, Tneg, PanelsOHNegY, ohny.GCPI, "", False)
                                     Cps.Add_Norm("OH_WW", "Overhang Top Windward Edge", 0, dDistMansFrontWWRegion, Tpos, Tneg, PanelsOHNnNy, ohnx.GCPI, "", False)
                                     Cps.Add_Norm("OH_WW", "Overhang Top Windward Edge", 0, dDistMansFrontWWRegion, Tpos, Tneg, PanelsOHPnNy, OH_X.GCPI, "", False)
-                                    Cps.Add_Norm("Roof_WW", "Roof (Windward)", ohny.Width, dDistMansFrontWWRegion, Tpos, Tneg, PanelsRoofNy, Nothing, "", False)
                                 End If
+                                Cps.Add_Norm("Roof_WW", "Roof (Windward)", ohny.Width, dDistMansFrontWWRegion, Tpos, Tneg, PanelsRoofNy, Nothing, "", False)
 
                                 Tpos = Pz2(0)
                                 Tneg = Pz2(1)
@@ -1617,7 +1619,6 @@ Public Class ClsMWFRSCh27Pt2
                     If Not (Building.RoofType = "Domed" And LvLst(i) < Building.EHt) Then
                         Panels.InsertPanel("Wall_-Y", "Z", LvLst(i))
                     End If
-                    Panels.InsertPanel("Wall_-Y", "Z", LvLst(i))
                     If Parapet.IsParapet Then Panels.InsertPanel("Parapet_-Y", "Z", LvLst(i))
                 Case Eave, "Wind Dir -Y"
                     Panels.InsertPanel("Wall_+Y", "Z", LvLst(i))
