@@ -139,7 +139,7 @@ Public Class ClsMWFRSCh28Pt1
         ' This finds the first adjacent pair of rows whose RoofAngle values enclose the slope, so
         ' rows must be in ascending angle order. If no pair encloses it, both indexes keep their
         ' initial value of 0.
-        For i As Integer = 0 To dtLCAData.Columns.Count - 2
+        For i As Integer = 0 To dtLCAData.Rows.Count - 2
             Angle_Lo = dtLCAData.Rows(i).Item("RoofAngle")
             Angle_Hi = dtLCAData.Rows(i + 1).Item("RoofAngle")
             If Slope >= Angle_Lo And Slope <= Angle_Hi Then
@@ -161,6 +161,7 @@ Public Class ClsMWFRSCh28Pt1
                 ' 0.465.
                 Dim GCpf As Double = Interpolate_LinLin(Angle_Lo, Slope, Angle_Hi, GCpf_Angle_Lo, GCpf_Angle_Hi)
                 LCA_GCpf.Add(GCpf)
+                LCA_GCPi.Add(GCPi_OC.Value)
             Else
                 Dim GCpf_Parapet As Parameter = Nothing
                 If UCase(LCA_Surface).Contains("WINDWARD") Then
@@ -169,9 +170,8 @@ Public Class ClsMWFRSCh28Pt1
                     GCpf_Parapet = Building().Parapet.A710_Ch27Pt1_GCpn_LW
                 End If
                 LCA_GCpf.Add(GCpf_Parapet.Value)
-                GCPi_OC.Value = 0.0
+                LCA_GCPi.Add(0.0)
             End If
-            LCA_GCPi.Add(GCPi_OC.Value)
         Next
 
         ' Surf_New must be a list separate from LCA_Surf. This loop appends to LCA_Surf, and a
@@ -241,8 +241,8 @@ Public Class ClsMWFRSCh28Pt1
                         LCA_Pneg.Add(POH_Neg)
                     End If
                     GCPiOV = If(IsMatch(Overhangs.Y.GCPI, -1.0), GCPi_OC.Value, 0.0)
-                    POH = P(GCpf, False, False)
-                    POH_Neg = P(GCpf, False, True)
+                    POH = P(GCpf, False, False, GCPiOV)
+                    POH_Neg = P(GCpf, False, True, GCPiOV)
                     LCA_Surf.Add(Type & "_OH_Side")
                     LCA_GCpf.Add(GCpf)
                     LCA_GCPi.Add(GCPiOV.PlusOrMinus)
@@ -273,7 +273,7 @@ Public Class ClsMWFRSCh28Pt1
             End If
         End With
 
-        For i As Integer = 0 To dtLCBData.Columns.Count - 2
+        For i As Integer = 0 To dtLCBData.Rows.Count - 2
             Angle_Lo = dtLCBData.Rows(i).Item("RoofAngle")
             Angle_Hi = dtLCBData.Rows(i + 1).Item("RoofAngle")
             If Slope >= Angle_Lo And Slope <= Angle_Hi Then
@@ -415,8 +415,8 @@ Public Class ClsMWFRSCh28Pt1
         Dim GCpi_OC As Parameter = MainMenuGlobal.ASCE.Standard.GCpi(False, False)
         Dim qh_OC As Parameter = MainMenuGlobal.ASCE.Standard.Qh(True)
 
-        Dim Zone2 As Double = 0.7 * qh_OC - +GCpi_OC
-        Dim Zone2_Neg As Double = 0.7 * qh_OC - -GCpi_OC
+        Dim Zone2 As Double = (0.7 - GCpi_OC.Value) * qh_OC
+        Dim Zone2_Neg As Double = (0.7 + GCpi_OC.Value) * qh_OC
         ' Zone2_2E is 0.7·qh with no internal pressure, used for both signs on open overhang
         ' bottoms; e.g. qh = 25 psf gives 17.5 psf. Soffits use Zone2 and Zone2_Neg together with
         ' the overhang's GCPI.
@@ -533,7 +533,7 @@ Public Class ClsMWFRSCh28Pt1
                                                            "OH_Top", "Overhang Top ", "+Y", Panels_OH_Pos_Y), OH_Pos_Y.GCPI)
 
                 Select Case _WindDirection
-                    Case "Parallel to Ridge"
+                    Case "Longitudinal", "Longitudinal Torsional"
 
                         Select Case OH_Neg_X.OverhangType
                             Case "Overhang"
@@ -546,7 +546,7 @@ Public Class ClsMWFRSCh28Pt1
                             Case "Soffit"
                         End Select
 
-                    Case "Normal to Ridge"
+                    Case "Transverse", "Transverse Torsional"
                         Select Case OH_Neg_Y.OverhangType
                             Case "Overhang"
                                 Cp_RoofLong.Add_Norm("OH_Bot",
@@ -562,7 +562,7 @@ Public Class ClsMWFRSCh28Pt1
                 Cp_RoofLong.Add(Determine_Roof_Cp_ParRidge(_WindDirection,
                                                            "Roof", "Roof ", "+Y", Panels_Roof_Pos_Y))
                 Cp_RoofLong.Add(Determine_Roof_Cp_ParRidge(_WindDirection,
-                                                           "Roof", "Roof ", "+Y", Panels_Roof_Neg_Y))
+                                                           "Roof", "Roof ", "-Y", Panels_Roof_Neg_Y))
             Case "Hipped"
 
                 Dim Panels_OH_Top_Pos_X_Pos_Y As ClsPanel_Collection = Panels.Find_Panels("OH_+X+Y")
@@ -623,7 +623,7 @@ Public Class ClsMWFRSCh28Pt1
                             Case "Soffit"
                                 Cp_RoofLong.Add_Norm("OH_Bot",
                                                      "Soffit (Windward Face Only)", 0, OH_Neg_X.Width, Zone2, Zone2_Neg,
-                                                     Panels_Soffit_Neg_X, OH_Neg_Y.GCPI, "", False)
+                                                     Panels_Soffit_Neg_X, OH_Neg_X.GCPI, "", False)
                         End Select
                     Case "Transverse"
                         Select Case OH_Neg_Y.OverhangType
@@ -656,14 +656,14 @@ Public Class ClsMWFRSCh28Pt1
                 Dim Panels_Roof_Pos_X_Pos_Y As ClsPanel_Collection = RoofPanels.Find_Panels("Roof_+X+Y")
 
                 Cp_RoofLong.Add(Determine_Roof_Cp_ParRidge(_WindDirection,
-                                                           "Hip_End", "Hipped End ", "+X", Panels_Roof_Neg_X_Neg_Y))
+                                                           "Hip_End", "Hipped End ", "-X", Panels_Roof_Neg_X_Neg_Y))
                 Cp_RoofLong.Add(Determine_Roof_Cp_ParRidge(_WindDirection,
                                                            "Hip_End", "Hipped End ", "-X", Panels_Roof_Neg_X_Pos_Y))
 
                 Cp_RoofLong.Add(Determine_Roof_Cp_ParRidge(_WindDirection,
                                                            "Hip_End", "Hipped End ", "+X", Panels_Roof_Pos_X_Neg_Y))
                 Cp_RoofLong.Add(Determine_Roof_Cp_ParRidge(_WindDirection,
-                                                           "Hip_End", "Hipped End ", "-X", Panels_Roof_Pos_X_Pos_Y))
+                                                           "Hip_End", "Hipped End ", "+X", Panels_Roof_Pos_X_Pos_Y))
 
 
             Case "Mansard"
@@ -706,7 +706,7 @@ Public Class ClsMWFRSCh28Pt1
                                                            "OH_Top", "Overhang Top ", "-X-Y", Panels_OH_Neg_X_Neg_Y), OH_Neg_X.GCPI)
 
                 Select Case _WindDirection
-                    Case "Parallel to Ridge"
+                    Case "Longitudinal", "Longitudinal Torsional"
                         Select Case OH_Neg_X.OverhangType
                             Case "Overhang"
                                 Cp_RoofLong.Add_Norm("OH_Bot",
@@ -721,7 +721,7 @@ Public Class ClsMWFRSCh28Pt1
                             Case "Soffit"
                         End Select
 
-                    Case "Normal to Ridge"
+                    Case "Transverse", "Transverse Torsional"
                         Select Case OH_Neg_Y.OverhangType
                             Case "Overhang"
                                 Cp_RoofLong.Add_Norm("OH_Bot",
@@ -1141,13 +1141,13 @@ Public Class ClsMWFRSCh28Pt1
                         p1.Check_Orientation()
                         Dim Panels1_m2 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, 0.0, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p2 As ClsPanel In Panels1_m2
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_2E, GCpf_2E_Neg, Panels1_m2)
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_2E, GCpf_2E_Neg, New ClsPanel_Collection(Panels1_m2.Where(Function(x) x Is p2)))
                         Next
                     Next
                     For Each p1 As ClsPanel In Panels1_m1
                         Dim Panels1_m3 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p3 As ClsPanel In Panels1_m3
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_3E, GCpf_3E_Neg, Panels1_m3)
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_3E, GCpf_3E_Neg, New ClsPanel_Collection(Panels1_m3.Where(Function(x) x Is p3)))
                         Next
                     Next
                 Else
@@ -1166,13 +1166,13 @@ Public Class ClsMWFRSCh28Pt1
                     For Each p1 As ClsPanel In Panels2_m1
                         Dim Panels2_m2 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, 0.0, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p2 As ClsPanel In Panels2_m2
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_2, GCpf_2_Neg, Panels2_m2)
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, BOH, At_Scale_IfReq, OH, OH_AtScale_IfReq, ScaleFrom, ScaleTo, GCpf_2, GCpf_2_Neg, New ClsPanel_Collection(Panels2_m2.Where(Function(x) x Is p2)))
                         Next
                     Next
                     For Each p1 As ClsPanel In Panels2_m1
                         Dim Panels2_m3 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p3 As ClsPanel In Panels2_m3
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_3, GCpf_3_Neg, Panels2_m3)
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, BOH, At_Scale_IfReq, OH, OH_AtScale_IfReq, ScaleFrom, ScaleTo, GCpf_3, GCpf_3_Neg, New ClsPanel_Collection(Panels2_m3.Where(Function(x) x Is p3)))
                         Next
                     Next
                 Else
@@ -1341,8 +1341,8 @@ Public Class ClsMWFRSCh28Pt1
                     If MainMenuGlobal.ASCE.Standard.CheckOut IsNot Nothing Then
                         MainMenuGlobal.ASCE.Standard.CheckOut.Add("MWFRS|" + Wind_Direction + "|Wall|" + LCSurf(i) + "|GCPf", LCGCpf(i))
                         MainMenuGlobal.ASCE.Standard.CheckOut.Add("MWFRS|" + Wind_Direction + "|Wall|" + LCSurf(i) + "|GCPi", LCGCPi(i))
-                        MainMenuGlobal.ASCE.Standard.CheckOut.Add("MWFRS|" + Wind_Direction + "|Wall|" + LCSurf(i) + "|P|-GCPi", LCPPos(i))
-                        MainMenuGlobal.ASCE.Standard.CheckOut.Add("MWFRS|" + Wind_Direction + "|Wall|" + LCSurf(i) + "|P|+GCPi", LCPNeg(i))
+                        MainMenuGlobal.ASCE.Standard.CheckOut.Add("MWFRS|" + Wind_Direction + "|Wall|" + LCSurf(i) + "|P|-GCPi", LCPNeg(i))
+                        MainMenuGlobal.ASCE.Standard.CheckOut.Add("MWFRS|" + Wind_Direction + "|Wall|" + LCSurf(i) + "|P|+GCPi", LCPPos(i))
                     End If
                 Next
             End If
