@@ -129,10 +129,11 @@ Imports ZalsaDex
                 Slopeul = 45
                 jSlope_u = 6
             Case Else
-                ' The message is shown but the method carries on with whatever bracket values the
-                ' locals hold. SimpError is the only record of the failure.
+                ' The message is shown and the method stops here. SimpError is the only record of
+                ' the failure.
                 SimpError = True
                 ValretroBox.Show($"Theta(roof slope = {PublicUnits.Unit.Angular.Degrees.Places2.SendStrToForm(Slope_Deg)} degrees) Is outside Of the range(0= <Theta<=45) for a Simplified Analysis per {Ref.Ch28.Pt2.Ref} in {Ref.Standard}.  The Analysis will not be able to complete the calculations until Theta is decreased(<= 45 degrees).", "Slope is Outside of Range")
+                Exit Sub
         End Select
 
         'Interpolate ps30 for interpolation values of Wind. This initial ps30 will be used when computing reactions.
@@ -359,6 +360,7 @@ Imports ZalsaDex
             Select Case Wind_Direction
                 Case "Transverse"
                     Calc_Ps30(Wind_Direction, Building.Slope_Deg)
+                    If SimpError Then Return Output
 
                     Dim t = New Reports.Add.ClsTableData(Me, , $"Wind Pressures {Brackets(Wind_Direction)}", $"Wind Pressures {Brackets(Wind_Direction)} (Case A)", ASCE.Standard.LoadFac_String)
                     t.Cols.AddStrings(Zone, "Zone")
@@ -599,10 +601,10 @@ Imports ZalsaDex
                 Dim Roof_Panels_XMaxYMin = Panels_for_Cp_Roof.Find_Panels("Roof_+X-Y")
                 Dim Roof_Panels_XMaxYMax = Panels_for_Cp_Roof.Find_Panels("Roof_+X+Y")
 
-                Cp_Roof_ParRidge_Collection.Add(Determine_Roof_Cp_ParRidge(Wind_Direction, "Hip_End", "Hipped End ", "+X", Roof_Panels_XMinYMin))
+                Cp_Roof_ParRidge_Collection.Add(Determine_Roof_Cp_ParRidge(Wind_Direction, "Hip_End", "Hipped End ", "-X", Roof_Panels_XMinYMin))
                 Cp_Roof_ParRidge_Collection.Add(Determine_Roof_Cp_ParRidge(Wind_Direction, "Hip_End", "Hipped End ", "-X", Roof_Panels_XMinYMax))
                 Cp_Roof_ParRidge_Collection.Add(Determine_Roof_Cp_ParRidge(Wind_Direction, "Hip_End", "Hipped End ", "+X", Roof_Panels_XMaxYMin))
-                Cp_Roof_ParRidge_Collection.Add(Determine_Roof_Cp_ParRidge(Wind_Direction, "Hip_End", "Hipped End ", "-X", Roof_Panels_XMaxYMax))
+                Cp_Roof_ParRidge_Collection.Add(Determine_Roof_Cp_ParRidge(Wind_Direction, "Hip_End", "Hipped End ", "+X", Roof_Panels_XMaxYMax))
         End Select
 
 
@@ -825,13 +827,13 @@ Imports ZalsaDex
             End If
 
             'If the panel is at least partially between X = 0 and X = OH_X.Width + .5*B
-            If boundary_aMin < Lb And boundary_aMax >= La Then
+            If boundary_aMin < Lb And boundary_aMax > La Then
                 Dim yMin = Math.Max(La, boundary_aMin)
                 Dim yMax = Math.Min(Lb, boundary_aMax)
                 Dim LocDesc = ""
                 Dim En_Panels As ClsPanel_Collection = jRoof.Split_Panels_For_Range(Wind_Dir, yMin, yMax, Delta_x)
                 Cp_Roof_Collection_Par.Add_Par(Var, Desc, Loc, La, La_Letter, Lb, Lb_Letter, yMin, yMax, y_a, y_b, En_Panels)
-                If OH_y_a.IsNotZero Then Cp_Roof_Collection_Par.Add_Par(Var, $"{LocDesc}{Desc}", Loc, 0, "0", La, La_Letter, yMin, yMax, OH_y_a, OH_y_b, En_Panels, Nothing, True)
+                If OH_y_a.IsNotZero Then Cp_Roof_Collection_Par.Add_Par(Var, $"{LocDesc}{Desc}", Loc, La, La_Letter, Lb, Lb_Letter, yMin, yMax, OH_y_a, OH_y_b, En_Panels, Nothing, True)
             End If
 
         Next
