@@ -98,7 +98,7 @@ Public Class ClsMWFRSDomed
                 Return CSng(12.222 * (F / D) - 5.311)
             ElseIf F / D >= 0.1 And F / D < 0.32 Then
                 Return CSng(1.364 * (F / D) - 1.836)
-            ElseIf F / D >= 0.05 And F / D < 1 Then
+            ElseIf F / D >= 0.05 And F / D < 0.1 Then
                 Return CSng(-0.6 * (F / D) - 1.04)
             ElseIf F / D > 0.5 Then
                 Return 0.8
