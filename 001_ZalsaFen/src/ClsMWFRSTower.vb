@@ -162,12 +162,12 @@ Public Class ClsMWFRSTower
             End With
         Next
 
-        ' The debris row uses the highest section top, capped at 50, for both top and bottom
+        ' The debris row uses half the highest section top (mid-height), capped at 50, for both top and bottom
         ' elevation. Its area is 40 with e = 1, so all of it counts as solid. Cf is 1 and Cd is 1,
         ' which makes Fd equal to Fn.
         If ASCE.Standard.UseTornadoLoads Then
 
-            Dim Debris_Elev As Double = Math.Min(List_MaxAbsolute(List_TopElev.ToListOfDouble), 50)
+            Dim Debris_Elev As Double = Math.Min(0.5 * List_MaxAbsolute(List_TopElev.ToListOfDouble), 50)
 
             Dim Area As Double = 40
             Dim Ag As Double = Area
@@ -191,7 +191,7 @@ Public Class ClsMWFRSTower
             List_Geometry.Add("Debris")
             List_Shape.Add("FLAT")
             List_Cf.Add(Round_Reduction_Factor)
-            List_Round_Fac.Add(0)
+            List_Round_Fac.Add(Round_Reduction_Factor)
             List_Square_Diag_Fac.Add(Square_Diag_Factor)
             List_Qz.Add(qz_)
             List_Gz.Add(Gz)
