@@ -26,7 +26,7 @@ Public Class ClsMethodCriteria
     Public Property ValidStructureTypes As IEnumerable(Of String)
     Private ReadOnly Property StructureType As String
         Get
-            Return MainMenuGlobal.ASCE?.Standard.Structures.CurrentItem.Name
+            Return MainMenuGlobal.ASCE?.Standard?.Structures.CurrentItem.Name
         End Get
     End Property
 
@@ -109,14 +109,18 @@ Public Class ClsMethodCriteria
         Get
             Dim ResultRoofTypes As New List(Of String)
             Dim ResultRoofSlope As String = ""
+            Dim SlopeFound As Boolean = False
             Dim result As New List(Of String)
             If RoofCriteria.Count > 0 Then
                 For Each item In RoofCriteria
                     ResultRoofTypes.AddRange(item.RoofTypes)
-                    ' The loop does not stop at a match, so the slope line comes from the last
-                    ' collection that lists the roof type. It stays "" when no collection lists
+                    ' The slope line comes from the first collection that lists the roof type, as
+                    ' in ValidRoofCriteria. It stays "" when no collection lists
                     ' it.
-                    If item.RoofTypes.Contains(ActiveBuilding?.RoofType) Then ResultRoofSlope = item.Result
+                    If Not SlopeFound AndAlso item.RoofTypes.Contains(ActiveBuilding?.RoofType) Then
+                        ResultRoofSlope = item.Result
+                        SlopeFound = True
+                    End If
                 Next
                 Dim validresult As Boolean
                 ' This line is green or red only on whether the roof type is listed. The slope
@@ -134,7 +138,7 @@ Public Class ClsMethodCriteria
         Get
             ' When the standard's building is L Shaped, that type is checked instead of the active
             ' building's own type.
-            If Not MainMenuGlobal.ASCE.Standard.Building.BuildingType.In({"L Shaped"}) Then
+            If Not If(MainMenuGlobal.ASCE?.Standard?.Building?.BuildingType, "").In({"L Shaped"}) Then
                 Return ActiveBuilding?.BuildingType
             Else
                 Return MainMenuGlobal.ASCE.Standard.Building.BuildingType
@@ -159,7 +163,7 @@ Public Class ClsMethodCriteria
     Public Property MustBeSimpleDiaphragm As Boolean = False
     Private ReadOnly Property Simple_Diaphragm_Bldg() As Boolean
         Get
-            Return MainMenuGlobal.ASCE IsNot Nothing And ActiveBuilding IsNot Nothing And MainMenuGlobal.ASCE.Settings.SimpleDiaphragm
+            Return MainMenuGlobal.ASCE IsNot Nothing AndAlso ActiveBuilding IsNot Nothing AndAlso MainMenuGlobal.ASCE.Settings.SimpleDiaphragm.Value
         End Get
     End Property
     Public ReadOnly Property ValidSimpleDiaphragm As Boolean
@@ -338,6 +342,7 @@ Public Class ClsMethodCriteria
 
     Private ReadOnly Property NF As Double
         Get
+            If MainMenuGlobal.ASCE Is Nothing Then Return 0
             Return MainMenuGlobal.ASCE.Settings.NF
         End Get
     End Property
@@ -591,6 +596,7 @@ Public Class ClsMethodCriteria
             result.AddRange(ResultFrequency)
             result.AddRange(ResultSlope)
             result.Add(ResultZoneType)
+            If ParapetCriteria IsNot Nothing Then result.AddRange(ResultParapet)
             result.Add(ResultElevated)
             result.Add(ResultIsCustomRoof)
             result.AddRange(ResultDiameter)
