@@ -169,11 +169,11 @@ Public Class ClsModel3D
                     ' X.
                     Select Case Building.RoofType
                         Case "Domed"
-                            Arr_Origin = New Point3D(0, -B_L / 2 - Arr_Dist - 20, Building.LShaped.Eht / 2 + Diameter * 1.5)
+                            Arr_Origin = New Point3D(0, -B_L / 2 - Arr_Dist - 20, Building.EHt() / 2 + Diameter * 1.5)
                         Case "MultiGabled", "Sawtooth"
-                            Arr_Origin = New Point3D(-Ridge_L / 2 - Arr_Dist - 20, B_L / 2, Building.LShaped.Eht / 2 + Diameter * 1.5)
+                            Arr_Origin = New Point3D(-Ridge_L / 2 - Arr_Dist - 20, B_L / 2, Building.EHt() / 2 + Diameter * 1.5)
                         Case Else
-                            Arr_Origin = New Point3D(-Ridge_L / 2 - Arr_Dist - 20, 0, Building.LShaped.Eht / 2 + Diameter * 1.5)
+                            Arr_Origin = New Point3D(-Ridge_L / 2 - Arr_Dist - 20, 0, Building.EHt() / 2 + Diameter * 1.5)
                     End Select
                     If Building.RoofType = "Domed" Then
                         Arr_Direction = New Vector3D(0, 1, 0)
