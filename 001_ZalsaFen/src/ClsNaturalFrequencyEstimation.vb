@@ -331,7 +331,7 @@ Public Class ClsNaturalFrequencyEstimation
         ' The method is handled first. Its setter runs Validate, and the values below are read
         ' according to which method is active.
         ValretroFileIO.LineIO($"{Variable}.NFMethod", NFMethod, "Manually Enter Natural Frequency")
-        ValretroFileIO.LineIO($"{Variable}.NaturalFrequency", NaturalFrequency, 0)
+        ValretroFileIO.LineIO($"{Variable}.NaturalFrequency", _NaturalFrequency, 0)
         PoleHt.Feet.LineIO($"{Variable}.PoleHt", 10)
         PoleOD.Inches.LineIO($"{Variable}.PoleOD", 1)
         PoleModulus.KSI.LineIO($"{Variable}.PoleModulus", 29300)
