@@ -93,6 +93,7 @@ H, B, S, Solidity, RoundMembers, Dia}
 	End Sub
 
 	Sub New()
+		If Me.GetType() Is GetType(ClsOpenSign) Then Name = "Open Sign"
 		H = New Length(Me, "h", "Height to top", $"Height from Grade to top of {Desc_Long()}", , "H") With {.SetDefaultFeetMeters = True}
 		B = New Length(Me, "B", "Horizontal Width", $"Horizontal Dimension of {Desc_Long()}", , "B") With {.SetDefaultFeetMeters = True}
 		S = New Length(Me, "s", "Vertical Height", $"Vertical dimensions of Sign/Wall from bottom of sign/wall to top of {Desc_Long()}", , "S") With {.SetDefaultFeetMeters = True}
