@@ -104,8 +104,8 @@ Public Class ClsPanel
     End Sub
 
     ''' <summary>
-    ''' This constructor leaves PtUprLeft and PtUprRight at a default Point3D. MidPoint and
-    ''' RegionPanel still read them.
+    ''' This constructor leaves PtUprLeft and PtUprRight at a default Point3D. RegionPanel still
+    ''' reads them.
     ''' </summary>
     Public Sub New(_Location As String, _Shape As String, _PtLwrLeft As Point3D, _PtLwrRight As Point3D,
                    _PtUpr As Point3D, Optional _Desc As String = "", Optional _ReferenceID As String = "")
@@ -384,13 +384,21 @@ Public Class ClsPanel
     End Function
 
     ''' <summary>
-    ''' Averages the four trapezoid corners whatever the Shape is.
+    ''' Averages the three corners of a "Triangle" and the four trapezoid corners otherwise.
     ''' </summary>
     Public Function MidPoint() As Point3D
         Dim pMidPoint As New Point3D
         Dim XList As New List(Of Double)
         Dim YList As New List(Of Double)
         Dim ZList As New List(Of Double)
+
+        If Shape = "Triangle" Then
+            Return New Point3D With {
+                .X = Enumerable.Average(X_List),
+                .Y = Enumerable.Average(Y_List),
+                .Z = Enumerable.Average(Z_List)
+            }
+        End If
 
         XList.Add(PtLwrLeft.X)
         XList.Add(PtLwrRight.X)
@@ -1299,7 +1307,7 @@ Public Class ClsPanel
                 List_Points3d = PointsToUse
             Else
                 List_Points3d = New List(Of Point3D) From {
-                    List_Points3d(1), List_Points3d(0), List_Points3d(3), List_Points3d(2)
+                    PointsToUse(1), PointsToUse(0), PointsToUse(3), PointsToUse(2)
                 }
             End If
 
@@ -1381,9 +1389,8 @@ Public Class ClsPanel
                 ' last.
                 With cLP_Triangle
 
-                    ' Only the listed direction strings are handled. Any other value, "Normal to
-                    ' Eave" among them, matches no Case, and a non-rectangular trapezoid then
-                    ' comes back as an empty collection.
+                    ' Only the listed direction strings are handled. Any other value matches no
+                    ' Case, and a non-rectangular trapezoid then comes back as an empty collection.
                     Select Case Wind_Direction
                         Case "Longitudinal", "Longitudinal Torsional", "Parallel to Ridge", "Parallel to Ridge -X", "Wind Dir +X",
                              "Wind Dir -X", "Transverse", "Transverse Torsional"
@@ -1827,7 +1834,7 @@ Public Class ClsPanel
 
                             End If
 
-                        Case "Normal to Ridge", "Wind Dir +Y", "Wind Dir -Y"
+                        Case "Normal to Ridge", "Wind Dir +Y", "Normal to Eave", "Wind Dir -Y"
                             Dim ptL As List(Of Point3D) = ZalsaDex.Sort.Sort_by_YXZ_DescAscAsc(Points)
                             Dim ptList As List(Of Point3D) = New ClsPanelGeometry(ptL, Location, Me).ClockWisePoints()
 
@@ -2057,9 +2064,9 @@ Public Class ClsPanel
 
                                     .Shape = "Triangle"
                                     .Location = Location
-                                    .PtLwrLeft = ptL2(1)
-                                    .PtLwrRight = Interpolate_Points3D(ptL2(0), ptL2(3), "Y", ptL2(1).Y)
-                                    .PtUpr = ptL2(0)
+                                    .PtLwrLeft = Interpolate_Points3D(ptL2(1), ptL2(2), "Y", ptL2(3).Y)
+                                    .PtLwrRight = ptL2(2)
+                                    .PtUpr = ptL2(3)
 
                                     cLP_Collection.Add(.Clone)
 
@@ -2261,7 +2268,7 @@ Public Class ClsPanel
                                  "Transverse", "Transverse Torsional", "Normal to Ridge", "Wind Dir +Y"
                                 Level_End = Level_Start - Dist_Windward_Edge_To_Centroid
                             Case "Parallel to Ridge -X", "Wind Dir -X", "Normal to Eave", "Wind Dir -Y"
-                                Level_End = Dist_Windward_Edge_To_Centroid - Level_Start
+                                Level_End = Level_Start
                         End Select
 
                     Case 2
@@ -2677,12 +2684,12 @@ Public Class ClsPanel
 
         Dim ListOrderedPoints As IOrderedEnumerable(Of Point3D) = PanelPoints.OrderBy(Function(pt) If(IsNormalToXAxis, pt.X, pt.Y)).ThenBy(Function(pt) If(IsNormalToXAxis, pt.Y, pt.X))
 
-        Dim DiffZ As Double = PanelPoints.Last.Z - PanelPoints.First.Z
+        Dim DiffZ As Double = ListOrderedPoints.Last.Z - ListOrderedPoints.First.Z
         'Set to 1 is normal to X Vector, -1 if this is 
         Dim MultiplyByThis As Integer = If(WindVector.X + WindVector.Y < 0, -1, 1)
 
-        Dim diffDistanceBetweenPointsNormalToWind As Double = If(IsNormalToXAxis, PanelPoints.Last.X - PanelPoints.First.X, PanelPoints.Last.Y - PanelPoints.First.Y) * MultiplyByThis
-        Return Units.Angular.From.Radians(If(IsZero(diffDistanceBetweenPointsNormalToWind, 0.0001), 90, If(IsVectorInPlane(WindVector), 0, Math.Atan(DiffZ / diffDistanceBetweenPointsNormalToWind))))
+        Dim diffDistanceBetweenPointsNormalToWind As Double = If(IsNormalToXAxis, ListOrderedPoints.Last.X - ListOrderedPoints.First.X, ListOrderedPoints.Last.Y - ListOrderedPoints.First.Y) * MultiplyByThis
+        Return Units.Angular.From.Radians(If(IsZero(diffDistanceBetweenPointsNormalToWind, 0.0001), Math.PI / 2, If(IsVectorInPlane(WindVector), 0, Math.Atan(DiffZ / diffDistanceBetweenPointsNormalToWind))))
 
     End Function
 
