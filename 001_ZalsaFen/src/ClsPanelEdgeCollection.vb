@@ -161,6 +161,7 @@ Imports ZalsaDex
 						' CleanedList is the list being enumerated, so the pass must stop right
 						' after the removal. The outer loop restarts until a full pass removes
 						' nothing.
+						ListWithLinkedEdgesMerged(ListWithLinkedEdgesMerged.IndexOf(EdgeB)) = Merged
 						CleanedList.RemoveAt(IndexA)                'Yes, then remove the corresponding edge (edge A has now been replaced by the merge of A and B)
 						MergedWasCalled = True
 						Exit For
@@ -190,14 +191,10 @@ Imports ZalsaDex
 
 		Dim convexHullEdges As New ClsPanelEdgeCollection(WindVector)
 
-		' Consecutive points are joined into edges, and the last point is then joined back to the
-		' first to close the loop.
-		For i As Integer = 0 To convexHullPoints.Count - 2
+		' Points are joined in pairs, one edge per mesh edge. The mesh edges already close the hull.
+		For i As Integer = 0 To convexHullPoints.Count - 2 Step 2
 			convexHullEdges.Add(New ClsPanelEdge(convexHullPoints(i), convexHullPoints(i + 1), "Envelope"))
 		Next
-
-		' Fermeture de l'enveloppe
-		convexHullEdges.Add(New ClsPanelEdge(convexHullPoints.Last(), convexHullPoints.First(), "Envelope"))
 
 		Return convexHullEdges
 	End Function
