@@ -58,9 +58,8 @@ Public Class ClsPanelGeometry
       ElseIf ListDirection("Z").Min.IsEqual(ListDirection("Z").Max, 0.01) Then
         Return "XY Plane"
       End If
-      ' A panel flat in no axis, such as a sloped roof, is reported as "XY Plane", so Plane never
-      ' returns any other value.
-      Return "XY Plane"
+      ' A panel flat in no axis, such as a sloped roof, is reported as "Sloped Plane".
+      Return "Sloped Plane"
     End Get
   End Property
 #End Region
