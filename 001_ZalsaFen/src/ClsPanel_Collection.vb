@@ -32,7 +32,7 @@ Imports ZalsaDex
 
         Dim Pt1 As Point3D = StartPt
         Dim Pt2 As Point3D = StartPt + New Point3D((Dx - 0.001), 0, 0)
-        Dim Pt3 As Point3D = StartPt + New Point3D((Dx - 0.001), Dy, 0)
+        Dim Pt3 As Point3D = StartPt + New Point3D((Dx - 0.001), (Dy - 0.001), 0)
         Dim Pt4 As Point3D = StartPt + New Point3D(0, (Dy - 0.001), 0)
         Dim Pt5 As Point3D = StartPt + New Point3D(0, 0, Dz)
         Dim Pt6 As Point3D = StartPt + New Point3D((Dx - 0.001), 0, Dz)
@@ -203,14 +203,14 @@ Imports ZalsaDex
         If OH.Width > 0 And OH.OverhangType <> "None" Then
             Dim m = DegToRad(Slope_Deg)
             ' Height change across the overhang is Width·tan(slope); 2 wide at 30° gives 1.155.
-            Dim z As Double = Overhangs.NegX.Width * Tan(DegToRad(Slope_Deg))  'Change in EHt due to OH
+            Dim z As Double = Overhangs.NegY.Width * Tan(DegToRad(Slope_Deg))  'Change in EHt due to OH
             Dim x1, x2, y1, y2, x3, x4, y3, y4, h1, h2, h3, h4 As Double
             Dim StartPt, StartPt2, EndPt, EndPt2 As Point3D
             x1 = -L / 2 - OH.Width : x2 = -L / 2 : x3 = x1 : x4 = x2
             y1 = -W / 2 - Overhangs.NegY.Width : y2 = y1 : y3 = 0 : y4 = 0
             h1 = EHt_at_Wall - z : h2 = h1 : h3 = RHt : h4 = h3
 
-            StartPt = New Point3D(-L / 2, y1, h1) : EndPt = New Point3D(x3, y3, h3) : StartPt2 = New Point3D(x2, y2, h2) : EndPt2 = New Point3D(x4, y4, h4)
+            StartPt = New Point3D(x1, y1, h1) : EndPt = New Point3D(x3, y3, h3) : StartPt2 = New Point3D(x2, y2, h2) : EndPt2 = New Point3D(x4, y4, h4)
             AddTrap("OH_-X-Y", StartPt, StartPt2, EndPt, EndPt2, "Roof Top Overhang")
         End If
         OH = Nothing
@@ -813,7 +813,7 @@ Imports ZalsaDex
             Dim x1, x2, x3, x4, y1, y2, y3, y4, h1, h2, h3, h4 As Double
             Select Case OH_Loc
                 Case "OH_-X"
-                    x1 = -Abs(DistToStart) : x2 = x1 : x3 = x1 + .Width : x4 = x3 : y1 = -Abs(Width) : y2 = Abs(Width) : y3 = y1 : y4 = y2
+                    x1 = -Abs(DistToStart) : x2 = x1 : x3 = x1 - .Width : x4 = x3 : y1 = -Abs(Width) : y2 = Abs(Width) : y3 = y1 : y4 = y2
                     h1 = EHt : h2 = h1 : h3 = h1 - z : h4 = h3
                 Case "OH_+X"
                     x1 = Abs(DistToStart) : x2 = x1 : x3 = x1 + .Width : x4 = x3 : y1 = -Abs(Width) : y2 = Abs(Width) : y3 = y1 : y4 = y2
