@@ -47,7 +47,9 @@ Imports devDept.Geometry
 
     Function GCpip(UsePositive As Boolean) As Units.Dimensionless
         Dim Coeff As Double
-        If not IsParapet then Coeff= Nothing
+        If not IsParapet then
+            Coeff= Nothing
+        Else
         Select case Porosity
             Case "Manual"
                 Coeff =Manual_GCPi
@@ -58,6 +60,7 @@ Imports devDept.Geometry
             Case else
                 Coeff =0.55
         End Select
+        End If
         ' The sign is applied here because SetDefaultPlusOrMinus is False on the returned value,
         ' so callers ask for each sign separately.
         if UsePositive=false Then Coeff=-Coeff
@@ -73,11 +76,11 @@ Imports devDept.Geometry
     Sub FileIO(prefix As String)
         ' Keys take the form prefix & "Parapet." & name, so "Bldg." gives "Bldg.Parapet.POROSITY".
         Prefix &= "Parapet."
-        ' Parapet_Ht and Porosity are passed through their getters, which read 0 and "None" while
-        ' IsParapet is False.
+        ' Parapet height and porosity are passed through their backing fields, so the stored values
+        ' are kept while IsParapet is False.
         LineIO(prefix & "IsParapet", IsParapet, false)
-        LineIO(prefix & "PARAPET_HT", Parapet_Ht, 3)
-        LineIO(prefix & "POROSITY", Porosity, "None")
+        LineIO(prefix & "PARAPET_HT", _Parapet_Ht, 3)
+        LineIO(prefix & "POROSITY", _Porosity, "None")
         LineIO(prefix & "MANUAL_GCPI", Manual_GCPi, 0)
     End Sub
 
@@ -130,35 +133,36 @@ Imports devDept.Geometry
                 Panels.Move(0, 0, Eht)
 
                 ' The ridge sits at the parapet top within 0.01, so each end wall is two triangles
-                ' from the eaves up to the ridge point at Y = 0, with no strip above.
+                ' between the roof slope and the parapet top, meeting at the ridge point at Y = 0,
+                ' with no strip above.
                 If (RHt - Eht).IsEqual(Parapet_Ht, 0.01) Then
                     P.PtLwrLeft = New Point3D(-L / 2, W / 2, Eht)
-                    P.PtLwrRight = New Point3D(-L / 2, 0, Eht)
-                    P.PtUpr = New Point3D(-L / 2, 0, RHt)
+                    P.PtLwrRight = New Point3D(-L / 2, 0, RHt)
+                    P.PtUpr = New Point3D(-L / 2, W / 2, RHt)
                     P.Shape = "Triangle"
                     P.Location = "Parapet_-X"
                     P.Desc = "Parapet"
                     Panels.Add(P.Clone)
 
-                    P.PtLwrLeft = New Point3D(-L / 2, 0, Eht)
+                    P.PtLwrLeft = New Point3D(-L / 2, 0, RHt)
                     P.PtLwrRight = New Point3D(-L / 2, -W / 2, Eht)
-                    P.PtUpr = New Point3D(-L / 2, 0, RHt)
+                    P.PtUpr = New Point3D(-L / 2, -W / 2, RHt)
                     P.Shape = "Triangle"
                     P.Location = "Parapet_-X"
                     P.Desc = "Parapet"
                     Panels.Add(P.Clone)
 
-                    P.PtLwrLeft = New Point3D(L / 2, 0, Eht)
+                    P.PtLwrLeft = New Point3D(L / 2, 0, RHt)
                     P.PtLwrRight = New Point3D(L / 2, W / 2, Eht)
-                    P.PtUpr = New Point3D(L / 2, 0, RHt)
+                    P.PtUpr = New Point3D(L / 2, W / 2, RHt)
                     P.Shape = "Triangle"
                     P.Location = "Parapet_+X"
                     P.Desc = "Parapet"
                     Panels.Add(P.Clone)
 
                     P.PtLwrLeft = New Point3D(L / 2, -W / 2, Eht)
-                    P.PtLwrRight = New Point3D(L / 2, 0, Eht)
-                    P.PtUpr = New Point3D(L / 2, 0, RHt)
+                    P.PtLwrRight = New Point3D(L / 2, 0, RHt)
+                    P.PtUpr = New Point3D(L / 2, -W / 2, RHt)
                     P.Shape = "Triangle"
                     P.Location = "Parapet_+X"
                     P.Desc = "Parapet"
