@@ -58,7 +58,7 @@ Public Class ClsRoofCriteriaCollection
             Dim crit As ClsRoofCriteria = x(x.Count - 1)
             If crit.SlopeValue >= 90 Then
                 With crit
-                    .SlopeValue = 0
+                    .SlopeValue = 90
                     .SlopeCriteria = ">"
                     .CriteriaSeverity = 0
                 End With
@@ -89,7 +89,7 @@ Public Class ClsRoofCriteriaCollection
 
                 If EvaluateLower(MainMenuGlobal.ASCE.Standard.Building.Slope_Deg, FullRange(I)) And
                    EvaluateUPper(MainMenuGlobal.ASCE.Standard.Building.Slope_Deg, FullRange(I + 1)) Then
-                    Select Case Item(I).CriteriaSeverity
+                    Select Case FullRange(I).CriteriaSeverity
                         Case Is = ZalsaDex.Severity.Error
                             Return False
                         Case Else
@@ -217,7 +217,7 @@ Public Class ClsRoofCriteriaCollection
         Next
 
         '1/12 <= theta <= 20 WG Twall
-        Return ZalsaDex.PublicUnits.Unit.Angular.Degrees.Places2.SendStrToForm(Lowest, True, False) + " " + CriteriaFlip(LowestCriteria) + " " + _
+        Return ZalsaDex.PublicUnits.Unit.Angular.Degrees.Places2.SendStrToForm(Lowest, True, False) + " " + If(LowestCriteria = ">", "<", If(LowestCriteria = ">=", "<=", CriteriaFlip(LowestCriteria))) + " " + _
                "Slope" + " " + _
                "(" + ZalsaDex.PublicUnits.Unit.Angular.Degrees.Places2.SendStrToForm(MainMenuGlobal.ASCE.Standard.Building.Slope_Deg, True, False) + ")" + " " + _
                CriteriaFlip(HighestCriteria) + " " + ZalsaDex.PublicUnits.Unit.Angular.Degrees.Places2.SendStrToForm(Highest, True, False) +
