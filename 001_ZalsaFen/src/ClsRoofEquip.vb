@@ -129,8 +129,8 @@ Public Class ClsRoofEquip
         H.Feet.LineIO(prefix & "h", 20)
         W.Feet.LineIO(prefix & "W", 50)
         L.Feet.LineIO(prefix & "L", 100)
-        He.Feet.LineIO(prefix & "he", 10)
-        We.Feet.LineIO(prefix & "We", 10)
+        He.Feet.LineIO(prefix & "he", 5)
+        We.Feet.LineIO(prefix & "We", 15)
         Le.Feet.LineIO(prefix & "Le", 10)
 
     End Sub
