@@ -28,14 +28,14 @@ Public Class ClsSolarGround
     ''' <returns></returns>
     Public Property S As Double
         Get
-            ' Returns inches: the open gap St plus the panel's plan depth Lc·cos(ω). For example,
-            ' St = 7 ft, Lc = 8 ft and ω = 0° give 84 + 96 = 180 in (15 ft).
-            Return St.Inches + Lc.Inches * Math.Cos(W.Radians)
+            ' Returns feet: the open gap St plus the panel's plan depth Lc·cos(ω). For example,
+            ' St = 7 ft, Lc = 8 ft and ω = 0° give 7 + 8 = 15 ft.
+            Return St.Feet + Lc.Feet * Math.Cos(W.Radians)
         End Get
         Set(value As Double)
             ' Works the getter backwards: S is not stored, so setting it changes St and keeps Lc
-            ' and ω. A 180 in entry with Lc = 8 ft and ω = 0° stores St = 84 in.
-            St.Inches.Value = value - (Lc.Inches * Math.Cos(W.Radians))
+            ' and ω. A 15 ft entry with Lc = 8 ft and ω = 0° stores St = 7 ft.
+            St.Feet.Value = value - (Lc.Feet * Math.Cos(W.Radians))
             Validate()
         End Set
     End Property
@@ -146,7 +146,7 @@ Public Class ClsSolarGround
         If Wg.Feet / Lc.Feet < 7 Then
             ' With the defaults (Wg = 59 ft, Lc = 8 ft), 59/8 = 7.375, so no flag is raised.
             Wg.Feet.ValueMeets(">=", 7 * Lc.Feet, Lcoef, False, True, 0.01)
-            Lc.Feet.ValueMeets(">", Wg.Feet / 7, Lcoef, False, True, 0.01)
+            Lc.Feet.ValueMeets("<=", Wg.Feet / 7, Lcoef, False, True, 0.01)
         End If
 
         '   ASCE 7-16   29.4.2   
