@@ -40,7 +40,7 @@ Imports ZalsaFen.MainMenuGlobal
 		Get
 			' Abs lets either end be the higher one. For example, Hny = 10 in, Hpy = 24 in and Lp
 			' = 65 in give asin(14/65) = 12.44°. A ratio beyond ±1, or Lp = 0, gives NaN. Validate
-			' only flags Lp <= 0.
+			' flags Lp <= 0 and a gap difference larger than Lp.
 			Return Math.Abs(Math.Asin((Hpy.Feet - Hny.Feet) / Lp.Feet)) * 180 / Math.PI
 		End Get
 	End Property
@@ -95,6 +95,7 @@ Imports ZalsaFen.MainMenuGlobal
 		If Hny.Inches <= 0 Then Hny.AddError($"{Hny}({Hny.Inches}) must be > 0 in.")
 		If Hpy.Inches <= 0 Then Hpy.AddError($"{Hpy}({Hpy.Inches}) must be > 0 in.")
 		If Lp.Inches <= 0 Then Lp.AddError($"{Lp}({Lp.Inches}) must be > 0 in.")
+		If Math.Abs(Hpy.Feet - Hny.Feet) > Lp.Feet Then Lp.AddError($"{Lp}({Lp.Inches}) must be >= the difference between {Hny} and {Hpy}.")
 		If Wp.Inches <= 0 Then Wp.AddError($"{Wp}({Wp.Inches}) must be > 0 in.")
 
 		ValueMeets("Nrows", Nrows, ">=", 1, PublicUnits.Unit.Integer, "Solar")
