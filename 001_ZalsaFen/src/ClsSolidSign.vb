@@ -138,7 +138,7 @@ Public Class ClsSolidSign
         IsColumn.All.LineIO(prefix & "IsColumns", False)
         ColumnQty.All.LineIO(prefix & "Columns_Qty", 1)
         ColumnWidth.Inches.LineIO(prefix & "Columns_Width", 1)
-        ValretroFileIO.LineIO(prefix & "Columns_Shape", ColumnShape, "Square")
+        ValretroFileIO.LineIO(prefix & "Columns_Shape", ColumnShape, "Square Wind Normal to Face")
         DoubleFaced.All.LineIO(prefix & "DoubleFaced", False)
         T.Feet.LineIO(prefix & "t", 0)
         ColumnSpacing.Feet.LineIO(prefix & "Column_Spacing", 0)
@@ -249,7 +249,7 @@ Public Class ClsSolidSign
         If Lr.Feet > 0 Then
             ' A return corner is added at each end (x = ±B/2). It runs Lr in +Y and spans from the
             ' base of the sign up to H.
-            Dim Panel1 As New ClsPanel With {.PtLwrLeft = New devDept.Geometry.Point3D(-B.Feet / 2, Lr.Feet, H.Feet - S.Feet), .PtLwrRight = New devDept.Geometry.Point3D(-B.Feet / 2, 0, H.Feet - S.Feet), .PtUprLeft = New devDept.Geometry.Point3D(-B.Feet / 2, Lr.Feet, H.Feet), .PtUprRight = New devDept.Geometry.Point3D(-B.Feet / 2, 0, H.Feet), .Shape = "Trapezoid", .Location = "Solid Sign", .Desc = Name}
+            Dim Panel1 As New ClsPanel With {.PtLwrLeft = New devDept.Geometry.Point3D(-B.Feet / 2, Lr.Feet, H.Feet - S.Feet), .PtLwrRight = New devDept.Geometry.Point3D(-B.Feet / 2, 0, H.Feet - S.Feet), .PtUprLeft = New devDept.Geometry.Point3D(-B.Feet / 2, Lr.Feet, H.Feet), .PtUprRight = New devDept.Geometry.Point3D(-B.Feet / 2, 0, H.Feet), .Shape = "Trapezoid", .Location = "Solid Sign", .Desc = "Return Corner"}
             PanelList.Add(Panel1)
             Dim Panel2 As New ClsPanel With {.PtLwrLeft = New devDept.Geometry.Point3D(B.Feet / 2, 0, H.Feet - S.Feet), .PtLwrRight = New devDept.Geometry.Point3D(B.Feet / 2, Lr.Feet, H.Feet - S.Feet), .PtUprLeft = New devDept.Geometry.Point3D(B.Feet / 2, 0, H.Feet), .PtUprRight = New devDept.Geometry.Point3D(B.Feet / 2, Lr.Feet, H.Feet), .Shape = "Trapezoid", .Location = "Solid Sign", .Desc = "Return Corner"}
             PanelList.Add(Panel2)
