@@ -246,13 +246,13 @@ Public Class ClsStepped
 		' With no step height there is no stepped shape, so an empty collection is returned.
 		If Hs1 Is Nothing OrElse Hs1.Feet.IsZero Then Return result
 
-		result.Add(PanelModule(W1.Feet, L.Feet, Hs1.Feet + Hs2.Feet, 0, Hs1.Feet, New devDept.Geometry.Point2D(0, 0)))
+		result.Add(PanelModule(W1.Feet, L.Feet, Hs1.Feet + Hs2.Feet, 0, Hs2.Feet, New devDept.Geometry.Point2D(0, 0)))
 		' The low block's -Y base equals its own height, so it gets no -Y wall. Its centre with
 		' defaults is at y = 10 + 10 = 20 ft.
-		result.Add(PanelModule(W2.Feet, L.Feet, Hs2.Feet, Hs2.Feet, If(Nhi = "2", Hs1.Feet.Value, 0), New devDept.Geometry.Point2D(0, W1.Feet / 2 + W2.Feet / 2)))
+		result.Add(PanelModule(W2.Feet, L.Feet, Hs2.Feet, Hs2.Feet, If(Nhi = "2", Hs2.Feet.Value, 0), New devDept.Geometry.Point2D(0, W1.Feet / 2 + W2.Feet / 2)))
 		If Nhi = "2" Then
 			' The centre with defaults is at y = 10 + 20 + 10 = 40 ft.
-			result.Add(PanelModule(W3.Feet, L.Feet, Hs1.Feet + Hs2.Feet, Hs1.Feet, 0, New devDept.Geometry.Point2D(0, W1.Feet / 2 + W2.Feet + W3.Feet / 2)))
+			result.Add(PanelModule(W3.Feet, L.Feet, Hs1.Feet + Hs2.Feet, Hs2.Feet, 0, New devDept.Geometry.Point2D(0, W1.Feet / 2 + W2.Feet + W3.Feet / 2)))
 		End If
 
 		Return result
@@ -318,7 +318,7 @@ Public Class ClsStepped
 
 	Public Overrides Function Struc_Elev_List() As IEnumerable(Of Double)
 		' With defaults and Helev = 0 this gives 10, 20 and 0 ft.
-		Return New Double() {Hs1.Feet + Helev.Feet, Hs1.Feet + Hs2.Feet + Helev.Feet, Helev.Feet}
+		Return New Double() {Hs2.Feet + Helev.Feet, Hs1.Feet + Hs2.Feet + Helev.Feet, Helev.Feet}
 	End Function
 
 #End Region
