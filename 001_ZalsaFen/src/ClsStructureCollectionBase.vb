@@ -291,10 +291,10 @@ End Class
             '   ------------------------------------
             Dim otherEdge = Edge.Clone
             Dim Collinear As Boolean = False
-            ' A single shared endpoint is enough to set Collinear. Direction is not compared here.
+            ' A shared endpoint together with parallel directions sets Collinear.
             For Each Point1 In Points()
                 For Each Point2 In otherEdge.Points()
-                    If Point1.IsEqual(Point2) Then Collinear = True
+                    If Point1.IsEqual(Point2) AndAlso IsCollinear(otherEdge) Then Collinear = True
                 Next
             Next
             If Collinear Then
