@@ -32,6 +32,7 @@ Public Class ClsTower_Collection : Inherits ClsStructureCollectionBase(Of ClsTow
         ClearSubCollectionErrorsAll()
 
         If Not Me.HasItems() Then AddError("SaveEnabled", "At least one Trussed Tower is required.", "")
+        If Me.HasItems() Then Item(0).TopElevEnable = True
         ' With zero or one segment there is nothing to link, so only the save state is refreshed.
         ' An empty collection has already recorded an error.
         If Count <= 1 Then
@@ -54,7 +55,7 @@ Public Class ClsTower_Collection : Inherits ClsStructureCollectionBase(Of ClsTow
 
     Public Overrides ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional ByVal HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
         Get
-            Return New ClsTower().Help(TOCLevel, HorizontalAlignment.Center)
+            Return New ClsTower().Help(TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 
