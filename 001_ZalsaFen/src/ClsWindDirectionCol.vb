@@ -17,8 +17,8 @@ Imports devDept.Geometry
     ''' </summary>
     Public Shared NormToRidge As New ClsWindDirection("Normal to Ridge", New Vector3D(0, 1, 0))
     Public Shared ParToRidge As New ClsWindDirection("Parallel to Ridge", New Vector3D(1, 0, 0))
-    Public Shared NormToEave As New ClsWindDirection("Parallel to Eave", New Vector3D(0, -1, 0))
-    Public Shared ParToEave As New ClsWindDirection("Normal to Eave", New Vector3D(-1, 0, 0))
+    Public Shared NormToEave As New ClsWindDirection("Normal to Eave", New Vector3D(0, -1, 0))
+    Public Shared ParToEave As New ClsWindDirection("Parallel to Eave", New Vector3D(-1, 0, 0))
     Public Shared PosX As New ClsWindDirection("Wind Dir +X", New Vector3D(1, 0, 0))
     Public Shared NegX As New ClsWindDirection("Wind Dir -X", New Vector3D(-1, 0, 0))
     Public Shared PosY As New ClsWindDirection("Wind Dir +Y", New Vector3D(0, 1, 0))
