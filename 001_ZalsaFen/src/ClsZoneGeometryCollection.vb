@@ -48,8 +48,8 @@ Imports ZalsaDex
 		_ClsZoneGeometry.SplitAlongXAxis = SplitAlongXAxis
 		' Pt1 to Pt4 are the bottom-left, top-right, bottom-right and top-left corners. The signs
 		' of Pt1.X and the bottom edge Y choose the diagonal. When the rectangle lies in one
-		' quadrant, the diagonal starts at the corner nearest the origin. If either value is
-		' exactly zero, no branch matches and nothing is added. Example: 10 x 4 centered at (20,
+		' quadrant, the diagonal starts at the corner nearest the origin. A value of exactly
+		' zero counts as positive. Example: 10 x 4 centered at (20,
 		' 10) gives triangles (15,8),(15,12),(25,12) and (15,8),(25,8),(25,12). The object built
 		' above is not added on this path.
 		If SplitAlongDiagonal Then
@@ -61,13 +61,13 @@ Imports ZalsaDex
 			Dim Pt3 As Point2D = RectCenter + New Point2D(RectangleX / 2, -RectangleY / 2)
 			Dim Pt4 As Point2D = RectCenter + New Point2D(-RectangleX / 2, RectangleY / 2)
 
-			If Pt1.X > 0 AndAlso Pt1.Y > 0 Then
+			If Pt1.X >= 0 AndAlso Pt1.Y >= 0 Then
 				Add(Zone, New List(Of Point2D) From {Pt1, Pt4, Pt2}, True)
 				Add(Zone, New List(Of Point2D) From {Pt1, Pt3, Pt2}, True)
-			ElseIf Pt1.X > 0 AndAlso Pt3.Y < 0 Then
+			ElseIf Pt1.X >= 0 AndAlso Pt3.Y < 0 Then
 				Add(Zone, New List(Of Point2D) From {Pt4, Pt2, Pt3}, True)
 				Add(Zone, New List(Of Point2D) From {Pt4, Pt1, Pt3}, True)
-			ElseIf Pt1.X < 0 AndAlso Pt3.Y > 0 Then
+			ElseIf Pt1.X < 0 AndAlso Pt3.Y >= 0 Then
 				Add(Zone, New List(Of Point2D) From {Pt3, Pt1, Pt4}, True)
 				Add(Zone, New List(Of Point2D) From {Pt3, Pt2, Pt4}, True)
 			ElseIf Pt1.X < 0 AndAlso Pt3.Y < 0 Then
@@ -218,7 +218,7 @@ Imports ZalsaDex
 			If Not ListX.Contains(0.0#) Then ListX.Add(0.0#)
 			' "Roof -Y" keeps Y values at or below the ridge offset. A custom roof with the same
 			' figures keeps every Y and gets no ridge point. Any other case keeps Y values at or
-			' above the ridge offset. The ridge offset is appended so the chain ends at the ridge.
+			' above the ridge offset. The ridge offset is added so the chain ends or starts at the ridge.
 			If RoofLocation = "Roof -Y" Then
 				ListY = LineToCalculate.Where(Function(p) p.Y <= RidgeOffset()).Select(Function(p) p.Y).Distinct().OrderBy(Function(x) x).ToList
 				If Not ListY.Contains(RidgeOffset()) Then ListY.Add(RidgeOffset())
@@ -227,7 +227,7 @@ Imports ZalsaDex
 					ListY = LineToCalculate.Select(Function(p) p.Y).Distinct().OrderBy(Function(x) x).ToList
 				Else
 					ListY = LineToCalculate.Where(Function(p) p.Y >= RidgeOffset()).Select(Function(p) p.Y).Distinct().OrderBy(Function(x) x).ToList
-					If Not ListY.Contains(RidgeOffset()) Then ListY.Add(RidgeOffset())
+					If Not ListY.Contains(RidgeOffset()) Then ListY.Insert(0, RidgeOffset())
 				End If
 			End If
 
@@ -279,6 +279,7 @@ Imports ZalsaDex
 			If ASCE?.Building?.IsParapet Then EntityList.AddRange(AddNote($"Building shown without parapet, Refer to Calculations for Parapet Pressures"))
 			If ASCE.CCSettings.IsCustomRoofWithDifferentFigures Then EntityList.AddRange(AddNote($"Custom Roof with different Figures governing each half, only {RoofLocation} is currently shown."))
 		Catch ex As Exception
+			ValretroLog.ValretroLogAppend($"C&C Roof Dimensions (Exception): {ex.Message}", False)
 			If Valretro_ApplicationInfo.IsValretroMasterUser Then Stop
 		End Try
 
@@ -309,7 +310,7 @@ Imports ZalsaDex
 
 			Dim ListX As List(Of Double) = LineToCalculate.Where(Function(p) p.X >= 0).Select(Function(p) p.X).Distinct().OrderByDescending(Function(x) x).ToList
 
-			If Not ListX.Contains(0.0#) Then ListX.Add(RidgeOffset())
+			If Not ListX.Contains(0.0#) Then ListX.Add(0.0#)
 			Dim ListY As Object
 			If RoofLocation = "Roof -Y" Then
 				ListY = LineToCalculate.Where(Function(p) p.Y <= RidgeOffset()).Select(Function(p) p.Y).Distinct().OrderBy(Function(x) x).ToList
@@ -319,6 +320,7 @@ Imports ZalsaDex
 				ListY = LineToCalculate.Where(Function(p) p.Y >= RidgeOffset()).Select(Function(p) p.Y).Distinct().OrderBy(Function(x) x).ToList
 			End If
 			If Not ListY.Contains(RidgeOffset()) Then ListY.Add(RidgeOffset())
+			ListY.Sort()
 
 
 			MyTrans = New ClsEntityTransformation
@@ -355,6 +357,7 @@ Imports ZalsaDex
 			Next
 
 		Catch ex As Exception
+			ValretroLog.ValretroLogAppend($"C&C Wall Dimensions (Exception): {ex.Message}", False)
 			If Valretro_ApplicationInfo.IsValretroMasterUser Then Stop
 		End Try
 
