@@ -96,8 +96,10 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 					' Stilts are spaced so the first starts at the -X edge and the last ends flush
 					' with the +X edge. Example: ridge length 40, Wx 1, Nx 4 gives dx = 13, so X1
 					' is -20, -7, 6 and 19, and the last stilt spans 19 to 20.
-					Dim dx As Double = (Length_Of_Ridge - WxTemp) / (Nx.All - 1)
-					Dim dy As Double = (WidthNorm_To_Ridge - WyTemp) / (Ny.All - 1)
+					Dim dx As Double = 0
+					If Nx.All > 1 Then dx = (Length_Of_Ridge - WxTemp) / (Nx.All - 1)
+					Dim dy As Double = 0
+					If Ny.All > 1 Then dy = (WidthNorm_To_Ridge - WyTemp) / (Ny.All - 1)
 					For i As Double = 1 To Nx.All
 						For j As Double = 1 To Ny.All
 							Dim X1 As Double = -Length_Of_Ridge() / 2 + (i - 1) * dx
