@@ -247,7 +247,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
                     SlopeNegY.Degrees.ValueMeets(">", 0)
                     SlopeNegY.Degrees.ValueMeets("<", 90, , False)
                     PitchNegY.Pitch.ValueMeets(">", 0)
-                    PitchNegY.Pitch.ValueMeets("<", 6875, , False, , 0.0015)
+                    PitchNegY.Pitch.ValueMeets("<", 68755, , False, , 0.0015)
 
                     SlopePosY.Degrees.ValueMeets(">", 0)
                     SlopePosY.Degrees.ValueMeets("<", 90, , False)
@@ -502,9 +502,9 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
     ''' <param name="Wind_Direction"></param>
     ''' <returns></returns>
     Public Overridable Function L_WidthParToWind(Wind_Direction As String) As Parameter Implements IRoofTypeBase.L_WidthParToWind
-        ' Only these three direction names give W. Every other string, including unknown ones,
+        ' Only these direction names give W. Every other string, including unknown ones,
         ' gives L.
-        Dim Value = If(Wind_Direction.In({"Normal to Ridge", "Normal to Eave", "Transverse"}), W.Feet.Value, L.Feet.Value)
+        Dim Value = If(Wind_Direction.In({"Normal to Ridge", "Normal to Eave", "Transverse", "Wind Dir +Y", "Wind Dir -Y"}), W.Feet.Value, L.Feet.Value)
         Return New Parameter(Value, "L", "Building Dimension Parallel to Wind", Ft_m_3places)
 
     End Function

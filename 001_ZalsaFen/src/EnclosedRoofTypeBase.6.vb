@@ -5,9 +5,9 @@ Imports ZalsaDex.Units
 Partial Public MustInherit Class EnclosedRoofTypeBase : Inherits RoofTypeBase : Implements IRoofTypeBase, IUserInput
 #Region "Variables"
     Public Overridable Function B_WidthNormToWind(Wind_Direction As String) As Parameter Implements IRoofTypeBase.B_WidthNormToWind
-        ' The three ridge-normal names take the ridge length L as B; every other direction name,
+        ' The ridge-normal names take the ridge length L as B; every other direction name,
         ' including unknown ones, takes W.
-        Dim bWndToWind = If(Wind_Direction.In("Normal to Ridge", "Normal to Eave", "Transverse"), L.Feet.Value, W.Feet.Value)
+        Dim bWndToWind = If(Wind_Direction.In("Normal to Ridge", "Normal to Eave", "Transverse", "Wind Dir +Y", "Wind Dir -Y"), L.Feet.Value, W.Feet.Value)
         Dim par = New Parameter(bWndToWind, "B", "Building Dimension Normal to Wind", PublicUnits.Unit.Length.Ft_m_3places)
         Return par
     End Function
