@@ -25,8 +25,10 @@ Module Functions_ZalsaFen
         ' Area outside the range is held at the nearer end, so the chart is never extrapolated.
         If Area < LwrArea Then Area = LwrArea
         If Area > UprArea Then Area = UprArea
-        ' This runs after Area is clamped. It keeps Log10(LwrArea) at zero or above.
+        ' This runs after Area is clamped, so Area is held at the raised bound too. It keeps
+        ' Log10(LwrArea) at zero or above.
         If LwrArea < 1.0 Then LwrArea = 1.0
+        If Area < LwrArea Then Area = LwrArea
 
         If bError Then
             If Valretro_ApplicationInfo.IsValretroMasterUser _
