@@ -75,8 +75,12 @@ Public Module MainMenuGlobal
             ' back afterwards.
             Dim ValidationState = Validation.ValidationGlobal
             Validation.ValidationGlobal = False
-            Dim OutputCollection As New ClsOutput_Collection From {Generate_Output(), ASCE.Standard.Generate_Output()}
-            Validation.ValidationGlobal = ValidationState
+            Dim OutputCollection As ClsOutput_Collection = Nothing
+            Try
+                OutputCollection = New ClsOutput_Collection From {Generate_Output(), ASCE.Standard.Generate_Output()}
+            Finally
+                Validation.ValidationGlobal = ValidationState
+            End Try
 
             ValretroLog.ValretroLogAppend("BtnPerformAnalysis.Click Validate Parapet", False)
             ' Checked after output generation. It is cleared before leaving so the next run does
