@@ -143,6 +143,8 @@ End Class
     '|--- Creates Lists of All the Unique Area Boundaries
     Dim Areas As List(Of Double) = (From line In ZoneLines Select line.AreaLower).ToList
     Areas.AddRange(From line In ZoneLines Select line.AreaUpper)
+    Areas.AddRange(From line In ZoneLines1 Select line.AreaLower)
+    Areas.AddRange(From line In ZoneLines1 Select line.AreaUpper)
     'Remove Zero and Infinities
     Areas.Sort()
     ' Zero and Double.MaxValue are the open ends of the curve, not real boundaries, so only inner
