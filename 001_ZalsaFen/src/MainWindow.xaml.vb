@@ -91,7 +91,7 @@ Public Class MainWindow
         RemoveHandler MainMenuGlobal.CCDiagramUpdateNeeded, AddressOf UpdateCCDiagram
         RemoveHandler MainMenuGlobal.WindowUpdateNeeded, AddressOf UpdateTabs
         RemoveHandler SecurityLibrary.SecurityStatusChanged, AddressOf UpdateMainMenu
-        RemoveHandler ASCE.Standard.Building.ModelUpdated, AddressOf Eyeshot3D.GraphicsRefreshInstant
+        RemoveHandler ASCE.Standard.Building.ModelUpdated, AddressOf Eyeshot3D.Graphics_Refresh
     End Sub
 
     Private Sub ValretroToolsShortcutPress(sender As Object, e As ExecutedRoutedEventArgs)
@@ -190,6 +190,7 @@ Public Class MainWindow
         If newImage Is Nothing OrElse ASCE.Standard.CCAnalysis.CCType = "None" Then
             Eyeshot3D.ImgCCDiagramSource = Nothing
             Eyeshot3D.ImgCCDiagramName = ""
+            CurrentImage = Nothing
             Exit Sub
         End If
         ' This is a reference comparison. A new Image object is converted to a bitmap again even
@@ -266,12 +267,13 @@ Public Class MainWindow
                 .CreateNoWindow = True,
                 .WorkingDirectory = repoPath
             }
-            Dim gitProcess As Process = Process.Start(psi)
-            ' Standard output is read to the end before WaitForExit, so git cannot block on a full
-            ' output pipe while this thread waits for it to exit.
-            Dim branchName As String = gitProcess.StandardOutput.ReadToEnd().Trim()
-            gitProcess.WaitForExit()
-            Return If(String.IsNullOrEmpty(branchName), "Unknown Branch", branchName)
+            Using gitProcess As Process = Process.Start(psi)
+                ' Standard output is read to the end before WaitForExit, so git cannot block on a full
+                ' output pipe while this thread waits for it to exit.
+                Dim branchName As String = gitProcess.StandardOutput.ReadToEnd().Trim()
+                gitProcess.WaitForExit()
+                Return If(String.IsNullOrEmpty(branchName), "Unknown Branch", branchName)
+            End Using
         Catch ex As Exception
             Return "Branch Not Found"
         End Try
@@ -553,7 +555,9 @@ Public Class MainWindow
             NewFileSave(AddressOf ASCE.FileIOTop, AddressOf SaveAsFile)
             Structures.NewStructures()
             CC.CCLocations = New ClsCCLocations
+            RemoveHandler ASCE.Standard.Building.ModelUpdated, AddressOf Eyeshot3D.Graphics_Refresh
             ASCE = New ClsASCE7
+            AddHandler ASCE.Standard.Building.ModelUpdated, AddressOf Eyeshot3D.Graphics_Refresh
             ' Bindings still point at the old instance until DataContext is set again. LoadFile
             ' repeats this for the same reason.
             DataContext = ASCE
@@ -577,9 +581,11 @@ Public Class MainWindow
         DisableGlobalValidation = True
         Cursor = Cursors.Wait
         ValretroLogAppend("Load File Start")
+        RemoveHandler ASCE.Standard.Building.ModelUpdated, AddressOf Eyeshot3D.Graphics_Refresh
         ASCE = New ClsASCE7
         DataContext = ASCE
         ASCE.FileIOTop("READ")
+        AddHandler ASCE.Standard.Building.ModelUpdated, AddressOf Eyeshot3D.Graphics_Refresh
         MenuFileRecentFiles.UpdateRecentFiles()
         UpdateMainMenu()
         Eyeshot3D.UpdateSlidersAll()
