@@ -251,14 +251,15 @@ Partial Public MustInherit Class OpenRoofTypeBase
     Public Property CurrentMWFRSRef As RefEntry Implements IRoofTypeBase.CurrentMWFRSRef
     Public Property CurrentCCRef As RefEntry
     ''' <summary>
-    ''' Returns half the along-wind dimension from L_WidthParToWind for the listed direction names,
-    ''' and 0 for any other name.
+    ''' Returns half the along-wind dimension, D for the listed parallel names and L for the listed
+    ''' normal names, and 0 for any other name.
     ''' </summary>
     Public Overridable Function Dist_Windward_Edge_To_Centroid(ByVal WindDirection As String, ByVal Panel As ClsPanel) As Double Implements IRoofTypeBase.Dist_Windward_Edge_To_Centroid
         Select Case WindDirection
-            Case "Parallel to Ridge", "Wind Dir +X", "Parallel to Ridge -X", "Wind Dir -X", "Normal to Ridge", "Wind Dir +Y", "Normal to Eave", "Wind Dir -Y"
-
-                Return L_WidthParToWind(WindDirection) / 2
+            Case "Parallel to Ridge", "Wind Dir +X", "Parallel to Ridge -X", "Wind Dir -X"
+                Return D.Feet / 2
+            Case "Normal to Ridge", "Wind Dir +Y", "Normal to Eave", "Wind Dir -Y"
+                Return L.Feet / 2
         End Select
         Return 0
     End Function
@@ -279,10 +280,10 @@ Partial Public MustInherit Class OpenRoofTypeBase
         End Get
     End Property
     Public Property IsColumn As New Units.Boolean(Me, "IsCol", "Include Supporting Columns", "Check this box if the roof is supported on columns and you would like to include the wind load calculations for those columns. Unchecking will exclude any consideration of columns.", NameOf(IsColumn)) Implements IRoofTypeOpen.IsColumn
-    Public Property IsInterior As New Units.Boolean(Me, "IsInt", "Include Interior Columns", $"Check this box will continue the column array into the interior of the building. Unchecking will only place columns along the perimeter of the building. This option is only applicable if {ColumnNx} or {ColumnNy} is greater than 2.", NameOf(IsInterior)) _
-    With {.SetVisibility = Function(x As OpenRoofTypeBase) IsColumn.Value AndAlso (ColumnNx.All > 2 Or ColumnNy.All > 2)}
     Public Property ColumnNx As New Units.Integer(Me, Html.Subscript("N", "x"), "# of Columns Along Ridge", "Enter the number of columns that are to be included along the direction of the ridge. There should be a minimum of 2 entered", PublicConst.Sign.Positive, NameOf(ColumnNx)) With {.SetVisibility = Function(x As OpenRoofTypeBase) CBool(x.IsColumn)}
     Public Property ColumnNy As New Units.Integer(Me, Html.Subscript("N", "y"), "# of Columns Normal to Ridge", "Enter the number of columns that are to be included normal (Perpendicular) to the direction of the ridge. There should be a minimum of 2 entered",, NameOf(ColumnNy)) With {.SetVisibility = Function(x As OpenRoofTypeBase) CBool(x.IsColumn)}
+    Public Property IsInterior As New Units.Boolean(Me, "IsInt", "Include Interior Columns", $"Check this box will continue the column array into the interior of the building. Unchecking will only place columns along the perimeter of the building. This option is only applicable if {ColumnNx} or {ColumnNy} is greater than 2.", NameOf(IsInterior)) _
+    With {.SetVisibility = Function(x As OpenRoofTypeBase) IsColumn.Value AndAlso (ColumnNx.All > 2 Or ColumnNy.All > 2)}
     Public Property ColumnOx As New Units.Length(Me, Html.Subscript("O", "x"), "End Column Offset", "Enter the offset in the direction along the ridge at each end of the first/last column.  If zero is entered then the column is assumed to be flush with the ends", PublicConst.Sign.Positive, NameOf(ColumnOx)) With {.SetVisibility = Function(x As OpenRoofTypeBase) CBool(x.IsColumn)}
     Public Property ColumnOy As New Units.Length(Me, Html.Subscript("O", "y"), "Side Column Offset", "Enter the offset in the direction perpendicular to the ridge at each end of the first/last column.  If zero is entered then the column is assumed to be flush with the sides", PublicConst.Sign.Positive, NameOf(ColumnOy)) With {.SetVisibility = Function(x As OpenRoofTypeBase) CBool(x.IsColumn)}
     Public Property ColumnWidth As New Units.Length(Me, Html.Subscript("W", "c"), "Column Width", "Enter the width of the column. If column is a cylinder, enter the outer diameter. If column is a square then enter the width of one face.  If cylinder is an octagon or hexagon then enter the distance from apex to apex across the full width of the section.", PublicConst.Sign.Positive, NameOf(ColumnWidth)) With {.SetVisibility = Function(x As OpenRoofTypeBase) CBool(x.IsColumn)} Implements IRoofTypeOpen.ColumnWidth
@@ -532,11 +533,11 @@ Partial Public MustInherit Class OpenRoofTypeBase
 
         LineIO(prefix & NameOf(WindFlow), _WindFlow, "Clear")
         ' These fields are read and written directly, without the setters. On load, neither slope
-        ' nor pitch is recomputed from the other, and Validate does not run. _RE keeps which of
-        ' the two was entered last.
+        ' nor pitch is recomputed from the other (a missing pitch is taken from the slope), and
+        ' Validate does not run. _RE keeps which of the two was entered last.
         LineIO(prefix & "RE", _RE, "Slope")
         LineIO(prefix & "Theta", _SlopeValue, 30)
-        LineIO(prefix & NameOf(Pitch), _Pitch, 3)
+        LineIO(prefix & NameOf(Pitch), _Pitch, DegToPitch(_SlopeValue))
 
         ' Loading writes _HtEntry directly, so the list check in the HtEntry setter does not apply
         ' to a saved value.
