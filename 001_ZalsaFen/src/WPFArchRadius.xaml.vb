@@ -94,7 +94,7 @@ Partial Public Class WPFArchRadius : Inherits Window
         ' A failed parse leaves 0; a radius under half the width is not saved, and the dialog
         ' still closes.
         If RaduisArc >= width Then
-            BuildWidth.Arched.R = RaduisArc
+            BuildWidth.Arched.R = Unit.Length.Ft_m_3places.Conversion(RaduisArc, UnitsGlobal, "ENGLISH")
         End If
         Me.Close()
     End Sub
@@ -145,7 +145,7 @@ Partial Public Class WPFArchRadius : Inherits Window
                 TBHeight.Background = Brushes.Red
                 lblDError.Visibility = Visibility.Visible
             ElseIf archHeight > 0 Then
-                TBRadius.Text = FormatNumber(CalculateRadius(archHeight, BuildWidth.Arched.W.Feet), 3, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
+                TBRadius.Text = FormatNumber(CalculateRadius(archHeight, width * 2), 3, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
                 BtnSave.IsEnabled = True
             End If
         Catch ex As Exception
