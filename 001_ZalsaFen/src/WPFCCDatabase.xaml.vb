@@ -88,11 +88,12 @@ Public Class WPFCCDatabase
            AndAlso ValretroBox.Show("Do you want to save the changes to CC database?",
                                 "Save CC", MessageBoxButton.YesNo, MessageBoxImage.None,
                                 MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
-            Saved = True
-
             Try
                 CCDatabaseCol.FileIO("", "WRITE", "Custom")
-            Catch : End Try
+                Saved = True
+            Catch ex As Exception
+                WPFError.ShowMessage(ex)
+            End Try
         End If
     End Sub
     Private Sub TxtSearch_TextChanged(sender As Object, e As EventArgs) Handles TxtSearch.TextChanged
