@@ -99,15 +99,18 @@ Public Class WPFOverhangs
         Optional minWidth As Double = 950, Optional minHeight As Double = 650, Optional ByVal ShowControls As Boolean = False,
         Optional ByVal DescCol0 As String = "Parameters", Optional ByVal DescCol1 As String = "Description", Optional ByVal DescCol2 As String = "Value", Optional ByVal DescCol3 As String = "Units",
         Optional ByVal VisibleCol0 As Boolean = True, Optional ByVal VisibleCol1 As Boolean = True, Optional ByVal VisibleCol2 As Boolean = True, Optional ByVal VisibleCol3 As Boolean = True) As Boolean
+        Dim original As ClsOverhang_Collection = Nothing
         Try
+            original = OH.Clone()
             ' Display the Window
             Dim window As New WPFOverhangs(OH, windowTitle, minWidth, minHeight, ShowControls, DescCol0, DescCol1, DescCol2, DescCol3, VisibleCol0, VisibleCol1, VisibleCol2, VisibleCol3)
             Return Saved
         Catch ex As Exception
             WPFError.ShowMessage(ex)
-            ' On an exception the error is shown and True is returned, and OH is not swapped for
-            ' the clone on this path.
-            Return True
+            ' On an exception the error is shown, OH is put back to its pre-edit copy and False
+            ' is returned.
+            If original IsNot Nothing Then OH = original
+            Return False
         End Try
     End Function
 
