@@ -99,6 +99,7 @@ Public Class WPFWindAnalysisIssues
         For Each kvp In ClickHandlers
             RemoveHandler kvp.Key.Click, kvp.Value
         Next
+        ClickHandlers.Clear()
 
         Warnings.Children.Clear()
         errorsAdded.Clear()
@@ -120,7 +121,7 @@ Public Class WPFWindAnalysisIssues
 
         Next
 
-        If ZalsaDex.ValidationClass.AllErrors.Count = 0 Then
+        If errorsAdded.Count = 0 Then
             Dim ItemText As New TextBlock With {.Text = "No Current Issues", .HorizontalAlignment = HorizontalAlignment.Center}
 
             Warnings.Children.Add(ItemText)
