@@ -522,6 +522,7 @@ Public Module WindVersionHistory
     Private Function Get2445() As ClsOutput_Collection
         Dim List As New ClsOutput_Collection
         Call List.AddHdr(0, "2445", "Version 2445", "Aug 29, 2023", "NEUTRAL", HorizontalAlignment.Center, Nothing, 12, General.HTMLFontStyle.Bold)
+        Call List.AddBlank()
         Call List.AddLineMulti("• Fix Solar Panels on Roof to allow C&C method to be selected", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
         Call List.AddLineMulti("• Improvements made to Chimney calculations", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
         Call List.AddLineMulti("• Fix Help TOS Issues", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
@@ -542,7 +543,7 @@ Public Module WindVersionHistory
     End Function
     Private Function Get2443() As ClsOutput_Collection
         Dim List As New ClsOutput_Collection
-        Call List.AddHdr(0, "2443", "Version 2443", "Aug 21, 20233", "NEUTRAL", HorizontalAlignment.Center, Nothing, 12, General.HTMLFontStyle.Bold)
+        Call List.AddHdr(0, "2443", "Version 2443", "Aug 21, 2023", "NEUTRAL", HorizontalAlignment.Center, Nothing, 12, General.HTMLFontStyle.Bold)
         Call List.AddBlank()
         Call List.AddLineMulti("• Solar on Roof correct reference 39.4.4 to be 29.4.4 and expand on help", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
         Call List.AddLineMulti("• Solid sign fix help and tooltips as well as validation", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
@@ -645,8 +646,8 @@ Public Module WindVersionHistory
         Call List.AddHdr(0, "2435", "Version 2435", "June 12, 2023", "NEUTRAL", HorizontalAlignment.Center, Nothing, 12, General.HTMLFontStyle.Bold)
         Call List.AddBlank()
         Call List.AddLineMulti("• Fix missing Zone on ASCE 2016 and 2022 Partially Open buildings", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
-        Call List.AddBlank()
         Call List.AddLineMulti("• Fix Sequence contains no elements on Analysis Error", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Normal, 105)
+        Call List.AddBlank()
         Return List.With()
     End Function
     Private Function Get2434() As ClsOutput_Collection
