@@ -72,6 +72,9 @@ Public Class WindWizard
 
         ' Re-evaluated on every tab change, so changing the structure type shows or hides this
         ' tab. It is visible only for "Building".
+        If MainMenuGlobal.ASCE?.Standard?.Structures?.SelectGrid?.SelectedItem IsNot Nothing Then
+            MainMenuGlobal.ASCE?.Standard?.Structures?.SaveSelectGrid()
+        End If
         TabWindPressures.Visibility = MainMenuGlobal.ASCE.Settings.StrucType.In({"Building"}).ToVisibility
 
     End Sub
