@@ -69,7 +69,7 @@ Public Class ClsChimney_Collection : Inherits ClsStructureCollectionBase(Of ClsC
                           Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection
         Get
             ' Help is built from a fresh ClsChimney, so it works even when the list is empty.
-            Return New ClsChimney().Help(TOCLevel, HorizontalAlignment.Center)
+            Return New ClsChimney().Help(TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 #End Region
@@ -98,7 +98,7 @@ Public Class ClsChimney_Collection : Inherits ClsStructureCollectionBase(Of ClsC
             .Cols.AddDouble("Bot Elev", , PublicUnits.Unit.Length.Ft_m_3places, ElevLow)
             .Cols.AddDouble("Diameter", , PublicUnits.Unit.Length.Ft_m_3places, Diameter)
             .Cols.AddCol("Shape", , PublicUnits.Unit.String, 2, , Shape)
-            .Cols.AddDouble("Width_Addl", , PublicUnits.Unit.WindArea, Width)
+            .Cols.AddDouble("Width_Addl", , PublicUnits.Unit.Length.Ft_m_3places, Width)
             Output.Add(.Output)
         End With
         Output.Add("h", "Overall height of structure above grade", Ht(), "ENGLISH", PublicUnits.Unit.Length.Ft_m_3places)
