@@ -137,8 +137,8 @@ Public Class ClsValueCriteria
         Dim limit As String = unitType.SendStrToForm(LimitingValue)
         Dim limit1 As String = unitType.SendStrToForm(LimitingValue1)
 
-        ' A LimitingValue1 of 0 selects the single-limit format.
-        If Not ZalsaDex.IsMatch(LimitingValue1, 0) Then
+        ' A Criteria1 of Nothing selects the single-limit format.
+        If Criteria1 IsNot Nothing Then
             Select Case Criteria
                 Case ">"
                     ' Written so the smaller limit reads first, e.g. "2 < Ratio (5) <= 10".
