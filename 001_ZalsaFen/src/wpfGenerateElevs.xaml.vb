@@ -176,7 +176,6 @@ Public Class WPFGenerateElevs
     Private Sub BtnSave_Click(sender As Object, e As RoutedEventArgs) Handles BtnSave.Click
         Try
             If RdBtnAutoIncElev.IsChecked Then
-                GenerateElevs.ElevType = "Automatic"
                 ' A zero increment is rejected and the dialog stays open, so the user can correct
                 ' the value.
                 If PublicUnits.Unit.Elevation.Flex3.GetValFromForm(TxtBxElev.Text, UnitsGlobal).IsZero Then
@@ -184,6 +183,7 @@ Public Class WPFGenerateElevs
                                        MessageBoxButton.OK, MessageBoxImage.Warning)
                     Exit Sub
                 Else
+                    GenerateElevs.ElevType = "Automatic"
                     GenerateElevs.Elev_Inc = PublicUnits.Unit.Elevation.Flex3.GetValFromForm(TxtBxElev.Text, UnitsGlobal)
                 End If
             ElseIf RdBtnConservativeHt.IsChecked Then
