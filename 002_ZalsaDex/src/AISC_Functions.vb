@@ -10,11 +10,11 @@ Public Module AISC_Functions
         ' branch's factor.
         Cc = (2 * Math.PI ^ 2 * E / Fy) ^ 0.5
         If Slend <= Cc Then
-            Fa = ((1 - Slend ^ 2 / (2 * Cc ^ 2)) * 36000)
+            Fa = ((1 - Slend ^ 2 / (2 * Cc ^ 2)) * Fy)
             Fac = (5 / 3 + 3 * Slend / (8 * Cc) - Slend ^ 3 / (8 * Cc ^ 3))
             AISCAllowAxial = Fa / Fac
         Else
-            AISCAllowAxial = (12 * Math.PI ^ 2 * 29300000) / (23 * Slend ^ 2)
+            AISCAllowAxial = (12 * Math.PI ^ 2 * E) / (23 * Slend ^ 2)
         End If
     End Function
 
