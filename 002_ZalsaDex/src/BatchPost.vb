@@ -238,6 +238,11 @@ Public Class BatchPost
 
     Public Property Files As BatchPostFile
         Get
+            ' A first scan of the New folder reloads the stored data, which builds the comparisons
+            ' itself, so that scan runs before the cache is checked.
+            If _NewFiles Is Nothing AndAlso NewExists Then
+                Dim newFileList As IO.FileInfo() = NewFiles
+            End If
             ' An empty result is treated like no cache. When no names match, every access runs the
             ' full pairing again.
             If _FileComparisons Is Nothing OrElse _FileComparisons.FileEntryCol.Count = 0 Then
@@ -408,6 +413,7 @@ Public Class BatchPost
         For Each batchPostFile As BatchPostFileEntry In Files.FileEntryCol
             batchPostFile.Refresh()
         Next
+        Files.Validate()
     End Sub
 
     Public Sub RefreshDuplicates()
