@@ -109,7 +109,8 @@ Public Class BatchPostFile
         ' Parent is assigned before FileEntryCol because the FileEntryCol setter calls Validate,
         ' which should run with the parent in place.
         Parent = _Parent
-        ' This replaces the empty collection made above. Its Parent is not reset here.
+        ' This replaces the empty collection made above. Its Parent is set to this panel here.
+        newFileEntryCol.Parent = Me
         Me.FileEntryCol = newFileEntryCol
 
         Defaults()
@@ -168,6 +169,7 @@ Public Class BatchPostFile
     Private Sub ExcludedDuplicatesClick()
 
         ' Only the duplicate check is recomputed. Inputs and outputs stay as they are.
+        If ExcludedDuplicates Is Nothing Then Exit Sub
         If ShowExcluded(ExcludedDuplicates, ExcludedDuplicates.ExcludedCol, "Excluded Keywords for Input Duplicates") Then BatchPost?.RefreshDuplicates()
 
     End Sub
@@ -199,6 +201,7 @@ Public Class BatchPostFile
     Private Sub ExcludedUniquesClick()
 
         ' The result is ignored, so editing unique-key exclusions triggers no recomputation here.
+        If ExcludedUniques Is Nothing Then Exit Sub
         ShowExcluded(ExcludedUniques, ExcludedUniques.ExcludedCol, "Excluded Keywords for Input Uniques")
 
     End Sub
@@ -230,6 +233,7 @@ Public Class BatchPostFile
     End Property
     Private Sub ExcludedInputsClick()
 
+        If ExcludedInputs Is Nothing Then Exit Sub
         If ShowExcluded(ExcludedInputs, ExcludedInputs.ExcludedCol, "Excluded Keywords for Input Value Comparisons") Then BatchPost?.RefreshInputs()
 
     End Sub
@@ -260,6 +264,7 @@ Public Class BatchPostFile
     Private Sub ExcludedOutputsClick()
 
         ' Confirming this dialog recomputes only the output comparisons.
+        If ExcludedOutputs Is Nothing Then Exit Sub
         If ShowExcluded(ExcludedOutputs, ExcludedOutputs.ExcludedCol, "Excluded Keywords for Input Value Comparisons") Then BatchPost?.RefreshOutputs()
 
     End Sub
