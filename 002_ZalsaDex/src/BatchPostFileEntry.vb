@@ -320,6 +320,9 @@ Partial Public Class BatchPostFileEntry
                         NewInputUniques = .NewInputUniques
                         OldInputUniques = .OldInputUniques
                         NewCheckOutUniques = .NewCheckOutUniques
+                        OldCheckOutUniques = .OldCheckOutUniques
+                        OldVersionNumber = .OldVersionNumber
+                        NewVersionNumber = .NewVersionNumber
                     End With
                     Exit For
                 End If
@@ -404,7 +407,7 @@ Partial Public Class BatchPostFileEntry
     Public ReadOnly Property IsFailure() As Boolean
         Get
             With Me
-                Return {.NewDuplicates.FailQty, .NewInputUniques.FailQty, .NewCheckOutUniques.FailQty, .InputComparisons.KeyCol.FailQty, .OutputComparisons.KeyCol.FailQty, If(Me.BatchPost.ShowOldInputChecks, .OldCheckOutUniques.KeyCol.FailQty, 0)}.Sum() > 0 OrElse NewOutputDictionary.ContainsKey("Finished")
+                Return {.NewDuplicates.FailQty, .NewInputUniques.FailQty, .NewCheckOutUniques.FailQty, .InputComparisons.KeyCol.FailQty, .OutputComparisons.KeyCol.FailQty, If(Me.BatchPost.ShowOldInputChecks, .OldCheckOutUniques.KeyCol.FailQty, 0)}.Sum() > 0 OrElse Not NewOutputDictionary.ContainsKey("finished")
             End With
         End Get
     End Property
