@@ -32,8 +32,8 @@ Public Class BatchPostFileEntryCol
         End If
 
         For Each iBatchPostFileEntry As BatchPostFileEntry In Me
-            ' With no settings file, each entry is reset to unacceptable with an empty comment.
-            If File.Exists(iFilePath) Then
+            ' When reading with no settings file, each entry is reset to unacceptable with an empty comment.
+            If ReadOrWrite = "WRITE" OrElse File.Exists(iFilePath) Then
                 ' Keys are the entry file name plus a suffix, e.g. "a.txt.Acceptable" and
                 ' "a.txt.Comment".
                 Dim iName As String = iBatchPostFileEntry.FileName + "."
