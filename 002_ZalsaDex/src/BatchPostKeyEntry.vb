@@ -31,6 +31,7 @@
     End Function
     Private Function IsExcluded() As Boolean
         ' These three types pass True to ContainsKeyword. Every other type passes False.
+        If Excluded Is Nothing Then Return False
         Select Case ExcludedType
             Case "Outputs", "Inputs", "Uniques"
                 Return Excluded.ContainsKeyword(Keyword, True)
