@@ -49,6 +49,7 @@ Public Module BatchTools
         Dim filesFailed As Integer = 0
 
         OriginalBatchSource = BatchSourcePath
+        TotalBatchTime = TimeSpan.Zero
 
         BatchToolProcessInternal(fileExtension, BatchSourcePath, BatchDestinationPath, filesPassed, filesFailed)
 
@@ -177,7 +178,7 @@ Public Module BatchTools
 
                 Next
 
-                TotalBatchTime = Now() - startTime
+                TotalBatchTime += Now() - startTime
             End If
         Catch ex As Exception
             ValretroLogAppend("Error while moving file(s) to processed folder.", False)
