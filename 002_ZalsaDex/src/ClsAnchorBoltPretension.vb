@@ -110,7 +110,7 @@ Public Class ClsAnchorBoltPretension
 		Header = "Baseplate Anchor Bolt Pretension"
 		ValueMeets(NameOf(Percentage), Percentage, "<=", 100, Unit.Percentage, Header)    'Check Pretension percentage doesn't exceed 100%
 
-		ValueMeets(NameOf(Stress), Stress, "<=", FboltUlt / 1000, Unit.Force.Kip_KN, Header)
+		ValueMeets(NameOf(Stress), Stress, "<=", FboltUlt / 1000, Unit.Stress.Ksi_Mpa.Places2, Header)
 
 
 		RaisePropertyChanged(NameOf(Percentage))
