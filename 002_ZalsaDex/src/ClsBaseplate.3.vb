@@ -68,7 +68,7 @@ Partial Public Class ClsBaseplate
 
         ' Magnitudes are taken so a negative table coefficient still gives a positive moment
         ' for the square root below.
-        Dim Mx = New Units.Force(Me, Html.Subscript("M", "x"), Html.Superscript($"Moment in x dir: {C1}•{FcMax}•{Bxval}", "2") & " [Units Force•Length/Length]") With {.SetDefaultValue = Units.Force.From.Pounds(Extensions.Abs(C1.Places4 * FcMax.PSI * Bxval.Inches ^ 2)), .SetDefaultKipInPerInKNMMPerMM = True}
+        Dim Mx = New Units.Force(Me, Html.Subscript("M", "x"), Html.Superscript($"Moment in x dir: {C1}•{FcMax}•{bmax}", "2") & " [Units Force•Length/Length]") With {.SetDefaultValue = Units.Force.From.Pounds(Extensions.Abs(C1.Places4 * FcMax.PSI * bmax.Inches ^ 2)), .SetDefaultKipInPerInKNMMPerMM = True}
         Dim My = New Units.Force(Me, Html.Subscript("M", "y"), Html.Superscript($"Moment in y dir: {C2}•{FcMax}•{BendingWidth}", "2") & " [Units Force•Length/Length]") With {.SetDefaultValue = Units.Force.From.Pounds(Extensions.Abs(C2.Places4 * FcMax.PSI * BendingWidth.Inches ^ 2)), .SetDefaultKipInPerInKNMMPerMM = True}
         Dim Mmax = New Units.Force(Me, Html.Subscript("M", "max"), $"Maximum Moment: Max({Mx}, {My}) [Units Force•Length/Length]") With {.SetDefaultValue = Units.Force.From.Pounds(Math.Max(Math.Abs(CDbl(Mx.Pounds)), Math.Abs(CDbl(My.Pounds)))), .SetDefaultKipInPerInKNMMPerMM = True}
 
