@@ -541,8 +541,8 @@ Partial Public Class ClsBaseplate
             Output.Add(Html.Subscript("UR", "conc"), $"Unity Ratio Concrete Compressive Stress: {Me.FcMax}/{Me.Fcallow}",
                        Me.FcMax.PSI / Me.Fcallow.PSI, PublicUnits.Unit.Unity.Places3)
             Output.AddBlank()
-            ' Concrete stress is recorded against the concrete strength Fc.
-            WorstCases.AddMaxStress("Concrete Compressive Stress", Me.FcMax.PSI, Concrete.Fc, PublicUnits.Unit.Stress.Psi_KPa, Me.LoadNum, Me.Config.IsHot, Me.Config.Corroded, Convert.ToInt32(Me.Config.Direction), True, Me.LoadDesc, Nothing, Nothing)
+            ' Concrete stress is recorded against the allowable stress Fcallow.
+            WorstCases.AddMaxStress("Concrete Compressive Stress", Me.FcMax.PSI, Me.Fcallow.PSI, PublicUnits.Unit.Stress.Psi_KPa, Me.LoadNum, Me.Config.IsHot, Me.Config.Corroded, Convert.ToInt32(Me.Config.Direction), True, Me.LoadDesc, Nothing, Nothing)
         End If
 
         Output.AddLine("Bolt Loading:", Nothing, System.Windows.HorizontalAlignment.Left, 12, General.HTMLFontStyle.Bold)
