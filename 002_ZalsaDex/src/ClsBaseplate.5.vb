@@ -68,7 +68,7 @@ Partial Public Class ClsBaseplate
                 Dim gdRegion As New Region(cc)
                 Dim oSV As Solid = If(Tg.Feet.IsNotZero, gdRegion.ExtrudeAsSolid(New Vector3D(0, 0, -Tg.Feet), 0.01), Nothing)
 
-                If NumGusset = 1 Then
+                If NumGusset = 1 AndAlso oSV IsNot Nothing Then
                     ' A single gusset is offset half a bolt spacing when StraddleCenterlines is
                     ' off. The paired case below does the opposite.
                     Dim RotAng = If(StraddleCenterlines, 0, 2 * Math.PI / (2 * Nbolt.All))
