@@ -222,8 +222,7 @@ Partial Public Class ClsBaseplate : Inherits ClsSupportBase : Implements IUserIn
             DimPlane.Rotate(PI, Vector3D.AxisX)
             Dim myPlane As Plane = Plane.ZX
             If IsDampPad() Then
-                myPlane.Translate(0, 0 + (Hg.Inches.Value + Pt + Riser.DampPad.Wash_Thk) / 12.0, 0)
-                myPlane.Translate(0, 0 + (Hg.Inches.Value + Pt + Riser.DampPad.Wash_Thk) / 12.0, 0)
+                myPlane.Translate(0, 0 + (Hg.Inches.Value + Pt + washThk) / 12.0, 0)
             End If
 
             Select Case BaseplateType
