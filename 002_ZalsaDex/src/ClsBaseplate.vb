@@ -307,7 +307,7 @@ Imports ZalsaDex.Units
         _StandardChairL1 = New List(Of Double) From {0.625, 0.625, 0.625, 0.75, 0.75, 0.75, 0.75, 0.75, 0.75, 0.75, 1, 1, 1, 1}
 
         ' Single baseplate table rows are keyed by nominal bolt diameters from 0.5 to 3 in.
-        _StandardSingleDbolt = New List(Of Double) From {0.5, 0.625, 0.75, 0.875, 1, 1.125, 1.375, 1.5, 1.625, 1.75, 1.875, 2, 2.25, 2.5, 2.75, 3}
+        _StandardSingleDbolt = New List(Of Double) From {0.5, 0.625, 0.75, 0.875, 1, 1.125, 1.25, 1.375, 1.5, 1.625, 1.75, 1.875, 2, 2.25, 2.5, 2.75, 3}
         _StandardSingleI2 = New List(Of Double) From {2, 2, 2.125, 2.125, 2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.375, 2.5, 2.75, 3, 3.25, 3.5}
         _StandardSingleI3 = New List(Of Double) From {1.5, 1.5, 1.625, 1.625, 1.75, 1.75, 1.75, 1.875, 2, 2.125, 2.25, 2.375, 2.5, 3, 3.25, 3.5, 3.75}
 
