@@ -89,7 +89,7 @@ Partial Public Class ClsBaseplate
 
         ' Standard single baseplate dimensions in inches, keyed by StandardSingleDbolt in the same
         ' index-aligned way.
-        StandardSingleDbolt = New List(Of Double) From {0.5, 0.625, 0.75, 0.875, 1, 1.125, 1.375, 1.5, 1.625, 1.75, 1.875, 2, 2.25, 2.5, 2.75, 3}
+        StandardSingleDbolt = New List(Of Double) From {0.5, 0.625, 0.75, 0.875, 1, 1.125, 1.25, 1.375, 1.5, 1.625, 1.75, 1.875, 2, 2.25, 2.5, 2.75, 3}
         StandardSingleI2 = New List(Of Double) From {2, 2, 2.125, 2.125, 2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.375, 2.5, 2.75, 3, 3.25, 3.5}
         StandardSingleI3 = New List(Of Double) From {1.5, 1.5, 1.625, 1.625, 1.75, 1.75, 1.75, 1.875, 2, 2.125, 2.25, 2.375, 2.5, 3, 3.25, 3.5, 3.75}
 
