@@ -340,8 +340,7 @@ Imports System.Math
             Tensile_Strength *= 0.75
             Dim Tensile_Strength1 As New Units.Force(Me, VarName, "Per D.4.3.5 Since Load Combo is Seismic: " & VarName & "•0.75") With {
                                                    .SetDefaultValue = Units.Force.From.Pounds(Tensile_Strength)}
-            Tensile_Strength1.OutputPre = Out
-            Return Tensile_Strength1
+            Out.Add(Tensile_Strength1)
         End If
 
 
@@ -940,12 +939,12 @@ Imports System.Math
                 ED.Inches.Value = 1.25 * Dbolt.Inches
             End If
 
-            ' The increment step is chosen from the hole diameter Dbh, not the bolt diameter. For
-            ' example, a 1.0625 in oversized hole for a 7/8 in bolt gives C2 = 1/8, so ED = 1.125
-            ' + 0.125 = 1.25 in.
+            ' The increment step is chosen from the bolt diameter, not the hole diameter Dbh. For
+            ' example, a 1.0625 in oversized hole for a 7/8 in bolt gives C2 = 1/16, so ED = 1.125
+            ' + 0.0625 = 1.1875 in.
             If Not IsStdHole Then
                 'Add Edge Distance Increment
-                Select Case Dbh.Inches.Value
+                Select Case Dbolt.Inches.Value
                     Case < 1
                         C2.Inches.Value = 0.0625
                     Case Else
@@ -969,7 +968,7 @@ Imports System.Math
 
             If Not IsStdHole Then
                 'Add Edge Distance Increment
-                Select Case Dbh.Millimeters.Value
+                Select Case Dbolt.Millimeters.Value
                     Case < 24
                         C2.Millimeters.Value = 2
                     Case Else
