@@ -794,15 +794,15 @@ Public Class ClsBreach
         End If
 
         Dim InputsEntry As New Entries
-        Eltop.Feet.Value = Eltop.Feet + GlobalVars.RefElevs.Elev_Adj
-        Elbot.Feet.Value = Elbot.Feet + GlobalVars.RefElevs.Elev_Adj
-        Elmid.Feet.Value = Elmid.Feet + GlobalVars.RefElevs.Elev_Adj
+        Dim EltopAdj As New Units.Length(Me, Html.Subscript("EL", "t"), "Elev at Breach Top", Nothing, PublicConst.Sign.Signed, "AnalysisInputs") With {.SetDefaultValue = Units.Length.From.Inches(CDbl(Eltop.Inches) + GlobalVars.RefElevs.Elev_Adj * 12), .SetDefaultFeetMeters = True}
+        Dim ElbotAdj As New Units.Length(Me, Html.Subscript("EL", "b"), "Elev at Breach Bottom", Nothing, PublicConst.Sign.Signed, "AnalysisInputs") With {.SetDefaultValue = Units.Length.From.Inches(CDbl(Elbot.Inches) + GlobalVars.RefElevs.Elev_Adj * 12), .SetDefaultFeetMeters = True}
+        Dim ElmidAdj As New Units.Length(Me, Html.Subscript("EL", "m"), "Elev at Breach Mid Point", Nothing, PublicConst.Sign.Signed, "AnalysisInputs") With {.SetDefaultValue = Units.Length.From.Inches(CDbl(Elmid.Inches) + GlobalVars.RefElevs.Elev_Adj * 12), .SetDefaultFeetMeters = True}
 
-        InputsEntry.AddRange(New IEntry() {Eltop, Ds, ElevUI, Tilt, Elbot, Tc})
+        InputsEntry.AddRange(New IEntry() {EltopAdj, Ds, ElevUI, Tilt, ElbotAdj, Tc})
         ' Entries are laid out in two columns. A tilted breach adds the mid elevation and reorders
         ' HeightShell and Tu so the pairs stay aligned.
         If Tilt.IsNotZero(0.0001) Then
-            InputsEntry.Add(Elmid)
+            InputsEntry.Add(ElmidAdj)
             InputsEntry.AddRange(New IEntry() {Tu, HeightShell})
         Else
             InputsEntry.AddRange(New IEntry() {HeightShell, Tu})
@@ -974,11 +974,11 @@ Public Class ClsBreach
             Case "IBEAM"
                 Select Case VStiff.Config
                     Case "IBeam Strong Direction"
-                        Mrw.PoundInch.Value = Mr.PoundInch
-                        Mrw.Description &= $": {Mr.Description}"
-                    Case Else 'IBeam weak direction
                         Mrs.PoundInch.Value = Mr.PoundInch
                         Mrs.Description &= $": {Mr.Description}"
+                    Case Else 'IBeam weak direction
+                        Mrw.PoundInch.Value = Mr.PoundInch
+                        Mrw.Description &= $": {Mr.Description}"
                 End Select
             Case "CHANNEL"
                 Select Case VStiff.Config
@@ -1826,7 +1826,7 @@ Public Class ClsBreach
                 End If
             ElseIf CStiff.Shape = "FLAT" And CStiff.FlatQty.All = 2 And VStiff_Ext_Above_Opening.Inches < CStiff_Above_Opening.Inches + CStiff.FlatSpacing.Inches + CStiff.FlatThk.Inches Then
                 If ValretroBox.Show($"Error, the Vertical Stiffener must extend at least up to top of the Circumferential Stiffening ring. {Environment.NewLine} Do you want the value automatically corrected?", "", MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
-                    VStiff_Ext_Above_Opening.Inches.Value = CStiff_Above_Opening.Inches
+                    VStiff_Ext_Above_Opening.Inches.Value = CStiff_Above_Opening.Inches + CStiff.FlatSpacing.Inches + CStiff.FlatThk.Inches
                 Else
                     Cancel = True
                 End If
@@ -1838,17 +1838,17 @@ Public Class ClsBreach
                 End If
             ElseIf CStiff.Shape = "FLAT" And CStiff.FlatQty.All = 2 And VStiff_Ext_Below_Opening < CStiff_Below_Opening + CStiff.FlatSpacing.Inches + CStiff.FlatThk.Inches Then
                 If ValretroBox.Show($"Error, the Vertical Stiffener must extend at least up to bottom of the Circumferential Stiffening ring. {Environment.NewLine} Do you want the value automatically corrected?", "", MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
-                    VStiff_Ext_Below_Opening.Inches.Value = CStiff_Below_Opening.Inches
+                    VStiff_Ext_Below_Opening.Inches.Value = CStiff_Below_Opening.Inches + CStiff.FlatSpacing.Inches + CStiff.FlatThk.Inches
                 Else
                     Cancel = True
                 End If
-            ElseIf CStiff_Above_Opening.Inches <= 0.5 Then
+            ElseIf CStiff_Above_Opening.Inches < 0.5 Then
                 If ValretroBox.Show($"Error, the Circumferential Stiffener is too close to the top of the opening, please increase to at least 0.5 in [12 mm].{Environment.NewLine} Do you want the value automatically corrected?", "", MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
                     CStiff_Above_Opening.Inches.Value = 0.5
                 Else
                     Cancel = True
                 End If
-            ElseIf CStiff_Below_Opening.Inches <= 0.5 Then
+            ElseIf CStiff_Below_Opening.Inches < 0.5 Then
                 If ValretroBox.Show($"Error, the Circumferential Stiffener is too close to the bottom of the opening, please increase to at least 0.5 in [12 mm].{Environment.NewLine}Do you want the value automatically corrected?", "", MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
                     CStiff_Below_Opening.Inches.Value = 0.5
                 Else
@@ -1984,6 +1984,7 @@ Public Class ClsBreach
         Wt.Clear()
         COG.Clear()
         Wt_Desc1.Clear()
+        Wt_Desc2.Clear()
         Dim Dens As Double = 490
 
         'Remove Hole in Shell Arc
