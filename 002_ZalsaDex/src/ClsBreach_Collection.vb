@@ -43,6 +43,7 @@ Public Class ClsBreach_Collection
         LiftAnal = _LiftAnal
         Noz_Col = _Noz_Col
         CheckOut = _CheckOut
+        _Breach_Col = Nothing
 
         ' This is cleared once per run. It collects the ratios of every breach, and
         ' GetOutputResult uses its Max.
@@ -141,7 +142,8 @@ Public Class ClsBreach_Collection
 
         For Each Loadnum In VisibleLoadNums
             ' IndexOf gives -1 for a load number that GetBWorst did not record.
-            Dim LoadCombIndex As Integer = List_B_Loadnum.IndexOf(Loadnum).AtLeast(0)
+            Dim LoadCombIndex As Integer = List_B_Loadnum.IndexOf(Loadnum)
+            If LoadCombIndex < 0 Then Continue For
 
             Dim LoadCase = BWorst.Controlling(Loadnum)
             Dim MajorLoadtxt As String = ""
@@ -324,8 +326,7 @@ Public Class ClsBreach_Collection
     ''' <summary>
     ''' Int rounds toward negative infinity, so 1234.7 becomes 1234 and -2.5 becomes -3. A load case
     ''' counts as a repeat, and is not analysed again, when its truncated moment and its truncated
-    ''' shear are both found. The moment and the shear are each looked up in their own list for this
-    ''' breach.
+    ''' shear are both found at the same index of their lists for this breach.
     ''' </summary>
     Private Function CheckUniqueLoadCases(Mom As Double, Ver As Double) As Boolean
 
@@ -339,7 +340,7 @@ Public Class ClsBreach_Collection
             Return True
         End If
 
-        If List_Found_Elem(List_Unique_M, Mom_Int) AndAlso List_Found_Elem(List_Unique_V, Ver_INt) Then Return False
+        If Enumerable.Range(0, List_Unique_M.Count).Any(Function(k) List_Unique_M(k) = Mom_Int AndAlso List_Unique_V(k) = Ver_INt) Then Return False
 
         List_Unique_M.Add(Mom_Int)
         List_Unique_V.Add(Ver_INt)
@@ -388,8 +389,9 @@ Public Class ClsBreach_Collection
     End Function
 
     ''' <summary>
-    ''' Built on first use from Noz_Col and then kept. Noz_Col is only set by Analysis, so this
-    ''' reflects the nozzles given to the first Analysis call and must not be read before it.
+    ''' Built on first use from Noz_Col and kept until the next Analysis call clears it. Noz_Col is
+    ''' only set by Analysis, so this reflects the nozzles given to the latest Analysis call and must
+    ''' not be read before it.
     ''' </summary>
     Private ReadOnly Property Breach_Col As ClsBreach_Collection
         Get
