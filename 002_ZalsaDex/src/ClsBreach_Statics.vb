@@ -437,7 +437,7 @@ Public Class ClsBreach_Statics
         End Try
     End Function
     Function TotalStress(X As Double) As Units.Stress
-        Dim YNA As Length = YbarCenterLine
+        Dim YNA As Length = YbarCenterLine.CopyTo(Me, "TotalStress")
         YNA.Value *= -1
         Dim POI As Length = New Length(Me, Subscript("X", "POI"), "Dist from Centroid to POI", Nothing, Sign.Signed, "TotalStress") With {.SetDefaultValue = Length.From.Inches(X)}
         ' This shifts the point from centre-line coordinates to the reduced-section centroid: X −
@@ -492,8 +492,8 @@ Public Class ClsBreach_Statics
             OC.AddBlank()
             OC.AddLine("The entire section is in compression, and so the normal laws of statics apply.", Nothing, System.Windows.HorizontalAlignment.Left, 12, General.HTMLFontStyle.Italic)
             OC.AddBlank()
-            Yc.Inches.Value = YbarCenterLine.Inches
             ResetBackingFields()
+            Yc.Inches.Value = YbarCenterLine.Inches
             OC.Add(Fmax(Yc))
         Else
             OC.AddEntries2Col(Beta, Gamma1, Gamma2, Sc, St, Ic, It, Phi, N)
