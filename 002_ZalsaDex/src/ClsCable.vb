@@ -428,7 +428,7 @@ Imports MathNet.Numerics
 
     Public ReadOnly Property GalvanizeSpecVisible As System.Windows.Visibility
         Get
-            Return Not (GalvanizeSpecList.Count = 0).ToVisibility
+            Return (Not (GalvanizeSpecList.Count = 0)).ToVisibility
         End Get
     End Property
 
@@ -445,7 +445,7 @@ Imports MathNet.Numerics
             Return Unit.Length.In_mm.GetValFromForm(_Diameter, CableUnits, False)
         End Get
         Set(ByVal value As Double)
-            _Diameter = Unit.Length.In_mm.GetValFromForm(value, CableUnits, False)
+            _Diameter = If(CableUnits = "ENGLISH", value, value * Unit.Length.In_mm.Metric_Per_English)
         End Set
     End Property
 
@@ -1230,7 +1230,8 @@ Imports MathNet.Numerics
                                     Next
                                 End If
 
-                                With LHSRowLower
+                                Dim MetricRow As DataRow = RowClone(LHSRowLower)
+                                With MetricRow
                                     Dim FLD As String = "Diameter"
 
                                     'Interp to new diameter for area, BS, Wt
@@ -1263,11 +1264,11 @@ Imports MathNet.Numerics
                                     ' offers.
                                     .Item("Identifier") = GetIdentifier(Type, Classification, Core, Grade, Galvanize_Spec, MetricDia, "METRIC")
 
-                                    RowRoundValues(LHSRowLower)
-                                    RowUpperCase(LHSRowLower)
+                                    RowRoundValues(MetricRow)
+                                    RowUpperCase(MetricRow)
 
                                     'Add new row into datatable
-                                    CableDataTable.ImportRow(LHSRowLower)
+                                    CableDataTable.ImportRow(MetricRow)
 
                                 End With
 
