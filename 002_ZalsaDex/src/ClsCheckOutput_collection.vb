@@ -41,8 +41,8 @@ Public Class ClsCheckOutput_Collection
             Dim Value As Object = CheckOut.Value
             ' Doubles and Singles above 0.01 in magnitude are cut to four decimals, e.g. 12.345678
             ' becomes 12.3457. Smaller values pass unrounded so they are not written as zero.
-            If (TypeOf CheckOut.Value Is Double Or TypeOf CheckOut.Value Is Single) AndAlso Math.Abs(Val(CheckOut.Value)) > 0.01 Then
-                Value = Val(Format(CheckOut.Value, "#.####"))
+            If (TypeOf CheckOut.Value Is Double Or TypeOf CheckOut.Value Is Single) AndAlso Math.Abs(CDbl(CheckOut.Value)) > 0.01 Then
+                Value = Val(DirectCast(CheckOut.Value, IFormattable).ToString("#.####", Globalization.CultureInfo.InvariantCulture))
             End If
             ' The "|" separator appears only when a prefix is given.
             ValretroFileIO.LineIO($"{prefix}{If(IsBlank(prefix), "", "|")}{CheckOut.Variable}", Value, "")
@@ -82,7 +82,7 @@ Public Class ClsCheckOutput_Collection
         For Each CheckOutput In Me
             ' The first entry for a key wins, and later duplicates are ignored.
             If Dict.ContainsKey($"CheckOut|{CheckOutput.Variable}") = False Then
-                If CheckOutput.Value.GetType Is GetType(String) Then
+                If TypeOf CheckOutput.Value Is String Then
                     ' CRLF is replaced before CR and LF, so one line break becomes one space, not
                     ' two.
                     Dict.Add($"CheckOut|{CheckOutput.Variable}", CheckOutput.Value?.ToString.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " "))
