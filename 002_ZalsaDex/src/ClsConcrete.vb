@@ -141,8 +141,8 @@ Imports ZalsaDex.PublicUnits
 
         ' Spacing is a multiple of the bolt diameter, not a length. For example, 8 with a 50 mm
         ' bolt gives 400 mm.
-        ValueMeets("Spacing", Spacing, "=>", 6, Unit.None.Places3, ErrCategory, "", True, True, 0.01)
-        ValueMeets("Spacing", Spacing, "<=", 8, Unit.None.Places3, ErrCategory, "", False, True, 0.01)
+        ValueMeets("Spacing", Spacing, "=>", 3, Unit.None.Places3, ErrCategory, "", True, True, 0.01)
+        ValueMeets("Spacing", Spacing, "<=", 10, Unit.None.Places3, ErrCategory, "", False, True, 0.01)
 
         ' Fc has no backing field and is never raised by its own setter, so bound views learn of a
         ' new Fcu-derived value only here.
