@@ -557,7 +557,7 @@ Public Class ClsCone
         If SR3 <> "Not Req'd" Then
             RingRatio_Large = New Single() {Ar_Large / A_Large, Ir_Large / I_Large}.Max()
             If Double.IsInfinity(RingRatio_Large) Then RingRatio_Large = 9.0E+99
-            If RingRatio_Large <> 0 Then
+            If RingRatio_Large <= 1 Then
                 RingChk_Large = "PASS"
                 RingFlag = 0
             Else
