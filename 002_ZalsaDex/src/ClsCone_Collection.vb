@@ -93,7 +93,7 @@
       Next LoadNum 'Get next LoadCase
 
       'get the maximum UR from all the load cases
-      Dim URMax = URs.Max
+      Dim URMax = If(URs.Count > 0, URs.Max, 0.0#)
       ' URList gets one entry per cone, in cone order.
       URList.Add(URMax) 'add to the list of Check results for this PipePart
 
