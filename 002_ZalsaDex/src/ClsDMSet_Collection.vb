@@ -63,7 +63,11 @@ Public Class ClsDMSet_Collection
             For Each Guyset As ClsGuySet In Parent?.GuySets
                 ' The new item is not yet in the list here, so Count + 1 is the count after
                 ' insertion.
-                If Guyset.DM_Num >= index Then Guyset.DMCount = Count + 1
+                ' Guys on sets at or after the insertion point move up one to keep their set.
+                If Guyset.DM_Num >= index Then
+                    Guyset.DMCount = Count + 1
+                    Guyset.DM_Num += 1
+                End If
             Next
         End If
 
