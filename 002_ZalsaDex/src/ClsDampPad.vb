@@ -199,6 +199,8 @@ Partial Public Class ClsDampPad
             ' Each mode is handled on its own. A failure in one mode is caught below, and that
             ' mode is left out of the summary table.
             For N As Integer = 0 To .NumOfModes - 1
+                Dim Orig_Override = .DampFreqCol(N).OverrideDamping.Value
+                Dim Orig_Damping = .DampFreqCol(N).Damping
                 Try
                     Dim Te_list As New List(Of Double)
                     For Each FEA In FEA_Collection
@@ -286,7 +288,7 @@ Partial Public Class ClsDampPad
                             ' A NaN deflection is replaced by 1 in so the load below stays finite.
                             If Double.IsNaN(dls) Then dls = 1
                             ' This is (2π f)² times the deflection, divided by g in in/s².
-                            U1th = 19.739208802178716 * freq ^ 2 * dls * 12 / 386.0885827
+                            U1th = 19.739208802178716 * freq ^ 2 * dls / 386.0885827
                             mtn = mode.ReducedMass
                             Dim effective_force = mtn * U1th * StackHt() * 12 '[#lbf]
                             Dim Wt = FEA.Wt
@@ -435,10 +437,13 @@ Partial Public Class ClsDampPad
                     M_Damp.Add(Damp)
                 Catch ex As Exception
                     'This mode had a problem
+                    .DampFreqCol(N).OverrideDamping.Value = Orig_Override
+                    .DampFreqCol(N).Damping = Orig_Damping
+                    output.AddLine("Damping pad estimate could not be completed for mode " & (N + 1).ToString() & ": " & ex.Message)
                 End Try
             Next
-            ' This is set after the loop even if every mode failed.
-            .Criteria_Struc = "MANUAL"
+            ' This is set after the loop when at least one mode succeeded.
+            If M_modes.Count > 0 Then .Criteria_Struc = "MANUAL"
         End With
         With New Reports.Add.ClsTableData(Me, 0, "Estimated Damp Pad Summary", "Damping Pad Estimated Damping Summary", "Min value used for each mode")
             .Cols.AddInteger(M_modes, "Mode")
