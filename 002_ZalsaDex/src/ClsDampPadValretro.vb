@@ -154,7 +154,7 @@ Imports System.Windows.Media.Media3D
                     For x = 0 To x_Num_in_Rect - 1
                         Xctr = lm_Length + dp.Gap * 0.5 + x * (Dim_Width + dp.Gap)
                         Yupr = 0.5 * dp.Gap + y * (Dim_Length + dp.Gap)
-                        Draw_Wash(Xctr, Yupr, Dim_Width, Dim_Length, vpd)
+                        Draw_Wash(Xoff + Xctr, Yupr, Dim_Width, Dim_Length, vpd)
                     Next
                 Next
                 Sheet_Num += 1
@@ -167,7 +167,7 @@ Imports System.Windows.Media.Media3D
                 If Chk < 0 Then Chk = 0
                 For y = 0 To y_Num_in_Rect - 1
                     For x = 0 To x_Num_in_Rect - 1
-                        Xctr = 0 * dp.Gap / 2 + x * (Dim_Width + dp.Gap)
+                        Xctr = n * (dp.Width + Sheet_Gap) + 0 * dp.Gap / 2 + x * (Dim_Width + dp.Gap)
                         Yupr = Length_Start_Col + dp.Gap + y * (Dim_Length + dp.Gap)
 
                         Draw_Wash(Xctr, Yupr, Dim_Width, Dim_Length, vpd)
@@ -454,9 +454,9 @@ Imports System.Windows.Media.Media3D
             .AddBlank()
         End With
         With Nest_Hor
-            ' In the example, Int(47.75 / 7.60) = 6 columns. Margin_Width below uses Wod + Gap per
+            ' In the example, Int(47.75 / 7.85) = 6 columns. Margin_Width below uses Wod + Gap per
             ' column.
-            .Num_Seg_Width = Int((Width - (Gap)) / Wod)
+            .Num_Seg_Width = Int((Width - (Gap)) / (Wod + Gap))
             ' The first row takes Ht and each further row takes Wpad + Nest_Hor.Gap: Int((96 -
             ' 0.25 - 5.37) / 5.44) + 1 = 17 rows.
             .Num_Seg_Length = Int((Len - Gap - Ht) / (Wpad + Nest_Hor.Gap)) + 1
@@ -465,7 +465,7 @@ Imports System.Windows.Media.Media3D
         With Nest_Hor_Margin
             ' A margin column exists only when the leftover width can hold one rotated segment's
             ' height.
-            If Ht <= Gap + Nest_Hor.Margin_Width Then
+            If Ht + Gap <= Nest_Hor.Margin_Width Then
                 .Num_Seg_Length = Int(Len / (Wod + Gap))
                 .Num_Seg_Width = Int((Nest_Hor.Margin_Width - (Ht)) / (Nest_Hor.Gap + Wpad)) + 1
             Else
@@ -477,10 +477,10 @@ Imports System.Windows.Media.Media3D
         Dim Num_Per_Sheet = Nest_Hor.Num_Seg_Length * Nest_Hor.Num_Seg_Width
         Dim Num_Margin_Col_Seg As Integer = Nest_Hor_Margin.Num_Seg_Length
         ' When one sheet holds more than needed, the row count shrinks to the total divided by the
-        ' column count, and no margin segments are used.
+        ' column count, rounded up, and no margin segments are used.
         If Num_Per_Sheet > Num_Segs_Tot Then
             Num_Per_Sheet = Num_Segs_Tot
-            Nest_Hor.Num_Seg_Length = (Num_Segs_Tot / Nest_Hor.Num_Seg_Width)
+            Nest_Hor.Num_Seg_Length = Ceiling(Num_Segs_Tot / Nest_Hor.Num_Seg_Width)
             Num_Margin_Col_Seg = 0
         ElseIf Num_Segs_Tot <= Num_Per_Sheet + Num_Margin_Col_Seg Then
             Num_Margin_Col_Seg = Num_Segs_Tot - Num_Per_Sheet
@@ -505,8 +505,8 @@ Imports System.Windows.Media.Media3D
             If NestXtions > Int(NestXtions) Then
                 Dim Seg_Left As Integer = Num_Segs_Tot - (Num_Per_Sheet + Num_Margin_Col_Seg) * Int(NestXtions)
                 Dim Nest_hr = Nest_Hor.Clone
-                If Nest_hr.Num_Seg_Length >= Seg_Left Then
-                    Nest_hr.Num_Seg_Length = Seg_Left / Nest_hr.Num_Seg_Width
+                If Nest_hr.Num_Seg_Length * Nest_hr.Num_Seg_Width >= Seg_Left Then
+                    Nest_hr.Num_Seg_Length = Ceiling(Seg_Left / Nest_hr.Num_Seg_Width)
                     Nest_Hor_Col.Add(Nest_hr)
                 Else
                     Nest_hr.Num_Seg_Length = Ceiling(Seg_Left / Nest_hr.Num_Seg_Width)
@@ -541,7 +541,7 @@ Imports System.Windows.Media.Media3D
             ' Vertical layout turns every segment: columns run along the length at Wod + Gap, and
             ' rows across the width take Ht first, then Wpad + Gap each.
             .Num_Seg_Length = Int(Len / (Wod + Gap))
-            .Num_Seg_Width = Int((Width - Ht) / (.Gap + Wpad)) + 1
+            .Num_Seg_Width = Int((Width - Ht) / (Nest_Hor.Gap + Wpad)) + 1
 
         End With
 
@@ -575,7 +575,7 @@ Imports System.Windows.Media.Media3D
 
             ElseIf Num_Sheets_Ver.IsEqual(1, 0.01) Then
                 With Nest_Ver
-                    Nest_Ver.Num_Seg_Length = .Num_Seg_Length / Nest_Ver.Num_Seg_Width
+                    Nest_Ver.Num_Seg_Length = Ceiling(Num_Segs_Tot / Nest_Ver.Num_Seg_Width)
                 End With
                 Dim Ht1 = Ht + (Wpad + Nest_Ver.Gap) * Nest_Ver.Num_Seg_Length
                 Nest_Ver_Col.Add(Nest_Ver.Clone)
