@@ -164,7 +164,7 @@ Imports System.Windows.Media
                 Case Else
                     ' A per-mode override is honoured only when the collection has an entry for
                     ' this mode. Otherwise the criteria default or the TMD value is used.
-                    If Me.DampFreqCol.Count >= ModeNum And Me.DampFreqCol(ModeNum - 1).OverrideDamping Then
+                    If Me.DampFreqCol.Count >= ModeNum AndAlso Me.DampFreqCol(ModeNum - 1).OverrideDamping.Value Then
                         Return Me.DampFreqCol(ModeNum - 1).Damping
                     End If
 
@@ -493,7 +493,7 @@ Imports System.Windows.Media
     End Function
     Public Function DampLogDec(ModeNum As Integer) As Parameter
         Dim D = (2 * Math.PI * Me(ModeNum))
-        Return New Parameter("δ", $"Log Decrement Damping: 2•π•{BsParam(1)}", D, PublicUnits.Unit.None.Places4)
+        Return New Parameter("δ", $"Log Decrement Damping: 2•π•{BsParam(ModeNum)}", D, PublicUnits.Unit.None.Places4)
     End Function
 
     ''' <summary>
@@ -632,7 +632,7 @@ Imports System.Windows.Media
         Select Case Criteria_Aero
             Case "STS" : Out.AddLine("     Criteria:   ASME STS-1-2021")
             Case "CICIND" : Out.AddLine("     Criteria:   CICIND 1999 'Model Code for Steel Chimneys'")
-            Case "EURO" : Out.AddLine("     Criteria:   EN 1994-1-4")
+            Case "EURO" : Out.AddLine("     Criteria:   EN 1991-1-4")
             Case "MANUAL"
                 Out.AddLine("     Criteria:   Manually Entered by User")
                 Out.AddLine("                 Ba : " & PublicUnits.Unit.None.Places4.SendStrToForm(Ba_Manual, False, False))
