@@ -154,10 +154,10 @@ Public Class ClsDynMode
         Deflection_Limit = _Deflection_Limit
         Result = _Result
         Vcrit = _Vcrit
-        ' A missing load zeroes the existing force object instead of replacing it. The two
+        ' A missing load is replaced by a new force object set to zero. The two
         ' lines below keep only the magnitude.
-        If _EquivalentStaticLoad IsNot Nothing Then EquivalentStaticLoad = _EquivalentStaticLoad Else EquivalentStaticLoad.Pounds.Value = 0
-        If _EquivalentFatigueLoad IsNot Nothing Then EquivalentFatigueLoad = _EquivalentFatigueLoad Else EquivalentFatigueLoad.Pounds.Value = 0
+        If _EquivalentStaticLoad IsNot Nothing Then EquivalentStaticLoad = _EquivalentStaticLoad Else EquivalentStaticLoad = New Units.Force(Me, Subscript("F", "static"), "Equivalent Total Static Force",, PublicConst.Sign.Signed) : EquivalentStaticLoad.Pounds.Value = 0
+        If _EquivalentFatigueLoad IsNot Nothing Then EquivalentFatigueLoad = _EquivalentFatigueLoad Else EquivalentFatigueLoad = New Units.Force(Me, Subscript("F", "fatigue"), "Equivalent Total Fatigue Force",, PublicConst.Sign.Signed) : EquivalentFatigueLoad.Pounds.Value = 0
         EquivalentStaticLoad.Pounds.Value = Math.Abs(EquivalentStaticLoad.Pounds.Value)
         EquivalentFatigueLoad.Pounds.Value = Math.Abs(EquivalentFatigueLoad.Pounds.Value)
         ' ReducedMass and Scruton are computed after Bs is assigned, so the Scruton number
@@ -303,7 +303,7 @@ Public Class ClsDynMode
         ' If the top index is past the bottom index, the loop does not run and the result is
         ' 0. Lengths here are in feet, not the inches used in Calc_Me.
         For MemNum As Integer = JStart To JEnd
-            Dim Mem = Members(MemNum)
+            Dim Mem = Mems(MemNum)
             If Not (Mem.MembType = "CYLINDER" OrElse Mem.MembType = "MODIFIED CYLINDER") Then Continue For
             Dim JointStart = Mem.JointStart.Num
             Dim JointEnd = Mem.JointEnd.Num
