@@ -125,15 +125,15 @@ Imports ZalsaDex.PublicUnits
                 ' A limit within 0.01 in of zero gives a ratio of 0 instead of dividing by zero.
                 ' For example, 1.2 in against a limit of 4.0 in gives 0.3.
                 Ratio.Add(If(.Deflection_Limit.Inches.IsZero(0.01), 0.0, .Deflection.Inches / .Deflection_Limit.Inches))
-                ' Worst case is ranked by equivalent static load, then by fatigue load, and
-                ' otherwise by deflection alone.
-                If .EquivalentStaticLoad.IsNotZero(0.0001) Then
+                ' Worst case is ranked by the load column shown (static load, else fatigue load),
+                ' and by deflection alone only when no mode has either load.
+                If HasSL Then
                     If .EquivalentStaticLoad > WorstLoad Then
                         WorstLoad = .EquivalentStaticLoad.Pounds
                         WorstDefl = .Deflection.Inches
                         MaxIndex = index
                     End If
-                ElseIf .EquivalentFatigueLoad.IsNotZero(0.0001) Then
+                ElseIf HasFL Then
                     If .EquivalentFatigueLoad > WorstLoad Then
                         WorstLoad = .EquivalentFatigueLoad.Pounds
                         WorstDefl = .Deflection.Inches
