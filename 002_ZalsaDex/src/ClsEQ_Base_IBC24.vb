@@ -184,7 +184,7 @@ Public Class ClsEQ_IBC24
         _SmsInput = New Units.Dimensionless(Me, Subscript("S", "MS"), "Spectral Response acceleration short periods", $"{Subscript("MCE", "R")}, 5% damped, spectral response acceleration parameter at short periods adjusted for site class effects.  This value is obtained from the ASCE 7 Online Hazards tool.", PublicConst.Sign.UnSigned, NameOf(SmsInput)) With {.SetDefaultValue = Units.Dimensionless.From.Places3(1.75)}
 
         Title = "Standard: IBC 2024 (ASCE 7-22)"
-        TitleUI = New UIEntry(Me, NameOf(Title), PublicConst.UITypes.Title, PublicUnits.Unit.String, Title, "IBC 2021/2018 International Building Code", NameOf(TitleUI)) With {.Description = Title}
+        TitleUI = New UIEntry(Me, NameOf(Title), PublicConst.UITypes.Title, PublicUnits.Unit.String, Title, "IBC 2024 International Building Code", NameOf(TitleUI)) With {.Description = Title}
 
         DisableValidation = False
         Category = "III"
