@@ -768,8 +768,9 @@ Public Class ClsEQ_IBC12
         Dim Elvs As List(Of Double) = Elevations()
         For i = 0 To Elvs.Count - 1
             ' Each height is the midpoint between the start elevations of consecutive members.
-            ' Starts at 0, 10 and 20 ft give 5 and 15 ft for the first two members.
-            Heights.Add((Elvs(i) + If(i < Elvs.Count - 1, Elvs(i + 1), 0)) / 2)
+            ' Starts at 0, 10 and 20 ft give 5 and 15 ft for the first two members. The top
+            ' member, with no member above it, uses its own midpoint: start + L/2.
+            Heights.Add(If(i < Elvs.Count - 1, (Elvs(i) + Elvs(i + 1)) / 2, Elvs(i) + CDbl(FEA.Members(i).L.Feet) / 2))
         Next
 
     End Function
