@@ -234,7 +234,7 @@ Implements ISeismicStandard
                 ' The metric branch multiplies every term by 4.45 * 0.3048^k. Because k is the
                 ' same for all members, this factor cancels in Cvx. Only the printed wx*hx column
                 ' and the Denom value change.
-                If UnitsGlobal = "METRIC" Then wx_hx_element_lb_ft = Wx_List(m) * 4.45 * (hx_in * 0.3048) ^ k Else wx_hx_element_lb_ft = Wx_List(m) * (hx_in) ^ k 'Metric is in lb-m
+                If UnitsGlobal = "METRIC" Then wx_hx_element_lb_ft = Wx_List(hx_List.Count) * 4.45 * (hx_in * 0.3048) ^ k Else wx_hx_element_lb_ft = Wx_List(hx_List.Count) * (hx_in) ^ k 'Metric is in lb-m
                 wx_hx.Add(wx_hx_element_lb_ft)
                 hx_List.Add(hx_in)
             End If
@@ -280,7 +280,7 @@ Implements ISeismicStandard
         For m As Integer = 0 To FEA.Members.Count - 1
             Dim Memb As ClsMemb = FEA.Members(m)
             If Memb.MembType = "CYLINDER" Or Memb.MembType = "MODIFIED CYLINDER" Then
-                Dim Wx_hx_element_lb_ft As Double = wx_hx(m)
+                Dim Wx_hx_element_lb_ft As Double = wx_hx(Cvx_List.Count)
                 ' Over the cylinder members the Cvx values add up to 1. If every height term is
                 ' zero, this becomes 0/0 and Cvx is NaN.
                 Dim Cvx As Double = Wx_hx_element_lb_ft / Sum_wx_hx    'Ratio of Total Seismic Force assigned to this element
@@ -301,7 +301,7 @@ Implements ISeismicStandard
                 SeismicLoads.AddMembUni_lb_per_ft("Seismic Load Memb # " & Memb.Num.ToString, Memb.Num, Fi_lbs, "Seismic")  'Save this as the seismic code forces
                 ' The vertical load depends only on the member's weight, not on its height or the
                 ' method. No vertical top force is applied.
-                Dim F_Ver = RatioVer * Wx_List(m)    'The vertical load is applied as a ratio of the weight of this member assembly
+                Dim F_Ver = RatioVer * Wx_List(Ver_List.Count)    'The vertical load is applied as a ratio of the weight of this member assembly
                 Dim F_Ver_lb_ft = F_Ver / Memb.L.Feet               '{converted from force to uniform load}
                 Ver_List.Add(F_Ver)
                 SeismicLoadsVertical.AddMembUni_lb_per_ft("Seismic Vertical Load Memb # " & Memb.Num.ToString, Memb.Num, F_Ver_lb_ft, "Seismic Vertical")  'Save this as the seismic code forces
