@@ -48,7 +48,7 @@
     Set(value As ClsMembJointLoad_Collection)
       ' If no list exists, the assignment is silently ignored and the getter would throw.
       If EQResponseList Is Nothing Then Exit Property
-      If EQResponseList.SeismicLoads Is Nothing Then EQResponseList.SeismicLoads = New ClsMembJointLoad_Collection Else EQResponseList.SeismicLoads = value
+      If value Is Nothing Then EQResponseList.SeismicLoads = New ClsMembJointLoad_Collection Else EQResponseList.SeismicLoads = value
     End Set
   End Property
   Public Overrides Property SeismicLoadsVertical As ClsMembJointLoad_Collection
@@ -57,7 +57,7 @@
     End Get
     Set(value As ClsMembJointLoad_Collection)
       If EQResponseList Is Nothing Then Exit Property
-      If EQResponseList.SeismicLoadsVertical Is Nothing Then EQResponseList.SeismicLoadsVertical = New ClsMembJointLoad_Collection Else EQResponseList.SeismicLoadsVertical = value
+      If value Is Nothing Then EQResponseList.SeismicLoadsVertical = New ClsMembJointLoad_Collection Else EQResponseList.SeismicLoadsVertical = value
     End Set
   End Property
 
