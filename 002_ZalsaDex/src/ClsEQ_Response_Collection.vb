@@ -328,7 +328,7 @@ Public Class ClsEQ_Response_Collection
                 Dim SeismicVerticalLoad = VerticalAccel * NormMasses_Lb(i) '(units)
                 EQ_VerticalLoad.Add(SeismicVerticalLoad)
                 Dim SeismicVertNodeNum As Integer = mem.JointStart.Num
-                SeismicLoadsVertical.AddJointLd("Seismic Vertical Load Memb # " & SeismicVertNodeNum.ToString, i, SeismicVerticalLoad, "Seismic Vertical")
+                SeismicLoadsVertical.AddJointLd("Seismic Vertical Load Memb # " & SeismicVertNodeNum.ToString, SeismicVertNodeNum, SeismicVerticalLoad, "Seismic Vertical")
 
             Else
                 EQ_ShearForce.Add(0.0)
@@ -338,7 +338,7 @@ Public Class ClsEQ_Response_Collection
                 Dim SeismicVerticalLoad2 = VerticalAccel * NormMasses_Lb(i) 'vertical seismic acceleration magnitude * the last mode mass
                 EQ_VerticalLoad.Add(SeismicVerticalLoad2)
                 Dim SeismicVertNodeNum2 As Integer = mem2.JointEnd.Num
-                SeismicLoadsVertical.AddJointLd("Seismic Vertical Load Memb # " & SeismicVertNodeNum2.ToString, i, SeismicVerticalLoad2, "Seismic Vertical")
+                SeismicLoadsVertical.AddJointLd("Seismic Vertical Load Memb # " & SeismicVertNodeNum2.ToString, SeismicVertNodeNum2, SeismicVerticalLoad2, "Seismic Vertical")
             End If
 
         Next 'i
@@ -420,7 +420,7 @@ Public Class ClsEQ_Response_Collection
 
             Dim TempCol As New List(Of Object)
 
-            For m = 0 To ElevCount - 1
+            For m = 0 To ElevCount
                 TempCol.Add(T_Sum(m, i))
             Next
 
