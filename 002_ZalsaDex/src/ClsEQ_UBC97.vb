@@ -165,7 +165,7 @@ Imports ZalsaDex.BaseClasses
         LineIO(prefix & "I", I, 1.25)
         LineIO(prefix & "SoilType", Soil, "SD")
         LineIO(prefix & "r", R, 3)
-        LineIO(prefix & "SST", Source, "SA")
+        LineIO(prefix & "SST", Source, "A")
         Distance.Kilometers.LineIO(prefix & "Distance", 1)
         Fac_Live.Places3.LineIO(prefix & "FAC_LIVE", 0.6)
         Fac_Oper.Places3.LineIO(prefix & "FAC_OPER", 0.6)
@@ -213,9 +213,10 @@ Imports ZalsaDex.BaseClasses
         If ValretroFunctions.IsMatch(Z, 0.4) Then
             Dim ss As Double
             Dim sd As Double
-            ' ss is 1, 2 or 3 for Source A, B or C. A Source not found in "ABC" gives 0, which
+            ' ss is 1, 2 or 3 for Source A, B or C; the prefixed "SA" style, as saved by files
+            ' read with the old default, counts too. A Source not found in "ABC" gives 0, which
             ' matches no branch below, so Na and Nv stay 0.
-            ss = InStr("ABC", Source)
+            ss = InStr("ABC", Strings.Right(Source, 1))
 
             ' The bands are 2 km or less, over 2 to 5, over 5 to under 10, and 10 or more. The end
             ' values agree at 2, 5, 10 and 15 km, so a distance on a band edge gets the same
@@ -336,8 +337,8 @@ Imports ZalsaDex.BaseClasses
             ' hx = 20 and H = 20.
             Dim elA As Double = (el2 + el1) / 2
             Dim H As Double = el2 - el1
-            ' Only cylinder members add rows. The distribution loop below reads these lists by
-            ' element index m, so it relies on every element passing this test.
+            ' Only cylinder members add rows. The distribution loop below skips the same members
+            ' and reads these lists with its own row counter.
             If mbr.MembType = "CYLINDER" Or mbr.MembType = "MODIFIED CYLINDER" Then
                 ' Mass per inch times length in inches gives the member weight in pounds, which is
                 ' used as Wx.
@@ -451,9 +452,11 @@ Imports ZalsaDex.BaseClasses
 
         Dim Fx As Double
         Dim FxTable As New List(Of Double)
+        Dim k As Integer = 0
         For m = 0 To FEA.RisElems.Count - 1
             Dim re As ClsRisElem = FEA.RisElems(m)
-            Dim wxhx As Double = wxhxTable(m)
+            If Not (FEA.Members(m).MembType = "CYLINDER" Or FEA.Members(m).MembType = "MODIFIED CYLINDER") Then Continue For
+            Dim wxhx As Double = wxhxTable(k)
 
             ' The Fx values sum to V − Ft over all elements, because Ft is applied separately at
             ' the top joint. Example: V = 1000, Ft = 70 and a quarter of the total Wx·hx give Fx =
@@ -464,9 +467,10 @@ Imports ZalsaDex.BaseClasses
 
             ' Dividing by the element height spreads the lumped Fx as a uniform load along the
             ' member.
-            Dim UniValue As Object = Fx / ArrH_Wx(m)
+            Dim UniValue As Object = Fx / ArrH_Wx(k)
 
             SeismicLoads.AddMembUni_lb_per_ft("Seismic Load", FEA.Members(m).Num, UniValue, "Seismic")
+            k += 1
         Next
         ' Totals are appended only after the distribution loop, which reads wxhxTable by index.
         ' hxTable gets no total row, so it is one row shorter than the other columns.
