@@ -18,7 +18,8 @@ Public Class ClsEntityChange_Collection
     Public VPDesign As devDept.Eyeshot.Control.Design
 
     ''' <summary>
-    ''' Deltas for the same entity add up, but Text_Override and Delete are replaced on every call.
+    ''' Deltas for the same entity add up, Delete is replaced on every call, and Text_Override is
+    ''' replaced whenever a non-empty one is given.
     ''' Angle is used only when a new entry is created.
     ''' </summary>
     Private Sub Add_to_Existing(ByVal Number As Integer, ByVal EType As String, ByVal Delta As Vector3D, ByVal Angle As Double, _
@@ -28,7 +29,7 @@ Public Class ClsEntityChange_Collection
 
             If onechange.Entity_Number = Number And onechange.Entity_Type = EType Then
                 onechange.Entity_Delta += Delta
-                onechange.Text_Override = Text_Override
+                If Text_Override <> "" Then onechange.Text_Override = Text_Override
                 onechange.Delete = Delete
                 Exit Sub
             End If
@@ -260,9 +261,9 @@ Public Class ClsEntityChange_Collection
                     End Select
                 End If
 
-                ' Delete finds this same entry and updates it in place rather than adding one, so
-                ' the For Each can keep going.
-                If onechange.Delete = True Then Me.Delete(onechange.Entity_Number)
+                ' The entity is hidden here directly, so the list is not changed while the For Each
+                ' keeps going.
+                If onechange.Delete = True Then VPDesign.Entities(onechange.Entity_Number).Visible = False
             Next
 
             VPDesign.Entities.Regen()
