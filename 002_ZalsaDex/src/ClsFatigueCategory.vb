@@ -162,8 +162,8 @@ End Class
     Public Overrides Sub Validate()
         ClearErrorsAll()
         Header = "Fatigue Category"
-        ' Rejects zero and negative categories. The default of 50 passes.
-        If Category <= 0 Then AddError(NameOf(Category), "The category must be >= 1", Header)
+        ' Rejects categories below 1. The default of 50 passes.
+        If Category < 1 Then AddError(NameOf(Category), "The category must be >= 1", Header)
         ValidateElevation(NameOf(Elevation), Elevation, Header)
         ValidateParent()
     End Sub
