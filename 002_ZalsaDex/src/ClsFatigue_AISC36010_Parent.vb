@@ -140,7 +140,7 @@ Public Class ClsFatigue_AISC36010_Parent
         Dim TotalMoment As New List(Of Double)
         Dim RisMems As ClsMemb_Collection = FEA.Members.FilteredByRiserName(RiserName)
         For n = 0 To RisMems.Count - 1
-            Dim Memb As ClsMemb = FEA.Members(n)
+            Dim Memb As ClsMemb = RisMems(n)
             Dim ForcesjLoad As ClsMembEndForce = FEA.MemberEndForces.GetForces(Memb.Num, ClsMembEndForce.TypeForces.End_,
                                                                                VortexLoadNum + 1)
             ' Resultant of the two bending components. For example, My = 3 and Mz = 4 give 5.
@@ -182,7 +182,7 @@ Public Class ClsFatigue_AISC36010_Parent
 
         For n = 0 To RisElems.Count - 1
             Dim RisElem As ClsRisElem = RisElems(n)
-            Dim Memb As ClsMemb = FEA.Members(n)
+            Dim Memb As ClsMemb = RisMems(n)
             RisElevation = RisElem.Elevation
             RisElBottom = RisElems.ElBot(RisElem)
             ForcesjLoading = FEA.MemberEndForces.GetForces(Memb.Num, ClsMembEndForce.TypeForces.End_, VortexLoadNum + 1)
