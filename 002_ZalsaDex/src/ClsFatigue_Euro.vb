@@ -229,7 +229,7 @@ Partial Public Class ClsFatigue_Euro : Inherits FatigueBase : Implements IFatigu
 
             ' CInt rounds the cycle count to a whole number before the slope and the factor are
             ' chosen.
-            Dim LambdaParam As Parameter = Lambda(CInt(Ncycles.Value))
+            Dim LambdaParam As Parameter = Lambda(CInt(Math.Min(Ncycles.Value, Integer.MaxValue)))
 
             MyOut.Add(New IOutput() {Ncycles, m(Ncycles.Value), LambdaParam})
 
@@ -326,6 +326,7 @@ Partial Public Class ClsFatigue_Euro : Inherits FatigueBase : Implements IFatigu
             ' The lowest-frequency mode is assigned before Ce is evaluated from the wind code.
             .DynMode = GlobalValretroStack.StackSys.DynModeCol.MinFreqMode
             Dim LoadNum As Integer = PrimaryLoads.Find_LoadType_Index("Wind")
+            If LoadNum = -1 Then Return New OutputResult
             Dim MyOut = New ClsOutput_Collection
             Dim Corroded As Boolean = FEA.Config.Corroded
             Dim LoadCase As String = PrimaryLoads(LoadNum).Desc_Long
