@@ -391,7 +391,7 @@ Public Class ClsFlare
                         ' Shifted by half the first ring's spacing so the rings interleave.
                         ' Example: 4 arms put the first ring at 0 and 180 degrees and this one at
                         ' 90 and 270.
-                        sol.Rotate((i - 1) * (2 * Math.PI / NumC2) + 2 * Math.PI / NumC / 2, Vector3D.AxisZ, New Point3D(0, 0, 0))
+                        sol.Rotate((i - 1) * (2 * Math.PI / NumC2) + If(NumC > 0, 2 * Math.PI / NumC / 2, 0), Vector3D.AxisZ, New Point3D(0, 0, 0))
                         sol.Rotate(-Math.PI / 2, Vector3D.AxisX)
 
 
