@@ -172,11 +172,6 @@ Public Class ClsFloor
         WtOver = New Units.Boolean(Me, Html.Subscript("W", "over"), "Override Floor Dead Weight", "Check to override automatically calculated floor weight and manually enter it instead.", "WtOver") With {.SetVisibility = Function(x As ClsFloor) x.IsFloor, .Col0Color = Brushes.LightGreen}
         Weight = New Units.Weight(Me, Html.Subscript("W", "dead"), "Floor Dead Weight", $"Dead weight of floor. This weight is automatically estimated, unless the {WtOver} is checked and then the user manually enters the weight. This weight is considered a 'Dead' load. The weight of a flat plate option is calculated, the weights of other heads are determined using the weight data from the 'Pressure Vessel Handbook' 11th edition by Megysey. The handbook assumes straight flanges of 2 inch [51 mm] for 2:1 Elliptical and 1.5 inch [38.1 mm] for Flanged & Dished. Since the straight flange would be part of the stack shell and already considered in the shell weight calculations, the straight flange weights are removed from those taken from the Pressure Vessel Handbook.", PublicConst.Sign.UnSigned, "Weight") With {.BaseOverride = NameOf(WeightValue), .SetEnable = Function(x As ClsFloor) x.WtOver.Value, .SetVisibility = Function(x As ClsFloor) x.IsFloor, .Col0Color = Brushes.LightGreen}
 
-        ' Ellipse area π·a·b of the inclined plate. With ID 120 in and slope 0 this is π·60·60 =
-        ' 11,310 in². At 30° the long dimension is 138.6 in and the area is π·60·69.3 ≈ 13,060
-        ' in².
-        _Area = New Units.Area(Me, "A", $"Floor Surface Area: π•({ID}/2)•({StackIDLong}/2)", Nothing, PublicConst.Sign.Signed, "Area") With {.BaseOverrideGet = Function(x As ClsFloor) PI * (x.ID.Inches / 2) * (x.StackIDLong.Inches / 2), .SetDefaultFeetMeters = True}
-
         ' All four terms are in pounds, so the sum is the total vertical load that PressureEff
         ' divides by the area.
         WeightTot = New Units.Force(Me, Html.Subscript("W", "tot"), $"Total Vertical Load: {Weight}+{PressureTot}+{LiveLoadTot}+{RefractoryWt}", "Total vertical load acting on the floor.", PublicConst.Sign.UnSigned, "WeightTot") With {.SetEnable = Function(x As ClsFloor) False, .SetVisibility = Function(x As ClsFloor) x.IsFloor, .Col0Color = Brushes.LightGreen, .BaseOverrideGet = Function(x As ClsFloor) x.Weight.Lb + x.LiveLoadTot.Pounds + x.PressureTot.Pounds + x.RefractoryWt.Lb}
@@ -190,6 +185,11 @@ Public Class ClsFloor
 
         ' For ID 120 in at 30°, 120 / cos 30° = 138.6 in.
         _StackIDLong = New Units.Length(Me, Html.Subscript("ID", "long"), $"Long Dimension of Plate: {ID}/Cos({Slope})", Nothing, PublicConst.Sign.Signed, "StackIDLong") With {.BaseOverrideGet = Function(x As ClsFloor) If(x.O_StackIDLong.IsNotZero, x.O_StackIDLong, x.ID.Inches / Cos(x.Slope.Radians)), .SetDefaultFeetMeters = True}
+
+        ' Ellipse area π·a·b of the inclined plate. With ID 120 in and slope 0 this is π·60·60 =
+        ' 11,310 in². At 30° the long dimension is 138.6 in and the area is π·60·69.3 ≈ 13,060
+        ' in².
+        _Area = New Units.Area(Me, "A", $"Floor Surface Area: π•({ID}/2)•({StackIDLong}/2)", Nothing, PublicConst.Sign.Signed, "Area") With {.BaseOverrideGet = Function(x As ClsFloor) PI * (x.ID.Inches / 2) * (x.StackIDLong.Inches / 2), .SetDefaultFeetMeters = True}
 
         WeldTypeUI = New UIDropDown(Me, "WeldType", "Weld", "Select the type of weld for the floor. Refer to the help for the floor to see graphics illustrating these different types of welds for the floor.", "WeldTypeUI") With {.Description = "Weld Type", .SetVisibility = Function(x As ClsFloor) x.IsFlat, .BindItemSource = "WeldTypeList", .Col0Color = Brushes.LightPink}
         Tw = New Units.Length(Me, Html.Subscript("T", "w"), "Weld Size", "Weld size required, refer to welding diagram provided in help for more detail.", PublicConst.Sign.UnSigned, "Tw") With {.SetVisibility = Function(x As ClsFloor) x.IsFlat And Not WeldType.In("User Specified"), .Col0Color = Brushes.LightPink}
