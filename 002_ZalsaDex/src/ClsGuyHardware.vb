@@ -209,9 +209,9 @@ Public Class ClsGuyHardware
             Dim strTemp() = AdjSize.Split("X")
             ' Val reads the leading number and gives 0 for text that doesn't start with one.
             Dim Dia As Double = Convert.ToDouble(Val(strTemp(0)))
-            ' "0" or a non-positive diameter returns Nothing. A positive diameter needs an X
-            ' followed by an integer length.
-            If AdjSize <> "0" And Dia > 0 Then
+            ' "0", a non-positive diameter or a size with no X returns Nothing. After the X an
+            ' integer length is needed.
+            If AdjSize <> "0" And Dia > 0 AndAlso strTemp.Length > 1 Then
                 Dim Len = Convert.ToInt32(strTemp(1))
                 _Turnbuckle.GetTurnbuckleData(Dia, Len)
                 Return _Turnbuckle
@@ -291,7 +291,7 @@ Public Class ClsGuyHardware
             ' Turnbuckle data is used for rope-clip deadman ends or a turnbuckle adjuster.
             ' Otherwise take-up data is used.
             If DMTermination = "Rope Clips" OrElse Adj = "Turnbuckle" Then
-                Return Turnbuckle.OO_Pin_Dia
+                Return If(Turnbuckle IsNot Nothing, Turnbuckle.OO_Pin_Dia, 0)
             Else
                 Return TakeUp.D_Pin_Dia
             End If
