@@ -247,10 +247,10 @@ Partial Public Class ClsGuyLug : Inherits StackAttachDiscrete : Implements IUser
                         Dim Line1 As New devDept.Eyeshot.Entities.Line(LugLin(1), LugElev(1), LugLin(11), LugElev(11))
                         Dim Line2 As New devDept.Eyeshot.Entities.Line(LugLin(11), LugElev(11), LugLin(12), LugElev(12))
                         Dim Line3 As New devDept.Eyeshot.Entities.Line(LugLin(12), LugElev(12), LugLin(13), LugElev(13))
-                        ' Both arcs are centered on the hole and end at the point R straight out
-                        ' from it.
+                        ' Both arcs are centered on the hole. Arc1 ends and Arc2 starts at the
+                        ' point R straight out from it, so the outline runs on to point 3.
                         Dim Arc1 = New devDept.Eyeshot.Entities.Arc(New devDept.Geometry.Point3D(LugLin(4), LugElev(4), 0), New devDept.Geometry.Point3D(LugLin(13), LugElev(13), 0), New devDept.Geometry.Point3D(LugLin(4) + Me.Radius_R.Feet, LugElev(4), 0))
-                        Dim Arc2 = New devDept.Eyeshot.Entities.Arc(New devDept.Geometry.Point3D(LugLin(4), LugElev(4), 0), New devDept.Geometry.Point3D(LugLin(3), LugElev(3), 0), New devDept.Geometry.Point3D(LugLin(4) + Me.Radius_R.Feet, LugElev(4), 0))
+                        Dim Arc2 = New devDept.Eyeshot.Entities.Arc(New devDept.Geometry.Point3D(LugLin(4), LugElev(4), 0), New devDept.Geometry.Point3D(LugLin(4) + Me.Radius_R.Feet, LugElev(4), 0), New devDept.Geometry.Point3D(LugLin(3), LugElev(3), 0))
                         Dim Line4 As New devDept.Eyeshot.Entities.Line(LugLin(3), LugElev(3), LugLin(2), LugElev(2))
                         Dim Line5 As New devDept.Eyeshot.Entities.Line(LugLin(2), LugElev(2), LugLin(1), LugElev(1))
                         Dim LugCrv As New devDept.Eyeshot.Entities.CompositeCurve(Line1, Line2, Line3, Arc1, Arc2, Line4, Line5)
