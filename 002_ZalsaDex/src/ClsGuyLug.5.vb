@@ -41,6 +41,7 @@ Partial Public Class ClsGuyLug
         ' A symmetrical guy system is reported once. Otherwise each guy gets its own pass, and
         ' count indexes AngIdeal, ElevAct and the DM set entries.
         For count As Integer = 0 To nums - 1
+            worstcase.Clear()
             'Add text
             If GuyLugType = "Single" Then
                 GuyLugText.AddImage("GuyLug_Single", 350, HorizontalAlignment.Center)
@@ -263,8 +264,8 @@ Partial Public Class ClsGuyLug
             Dim LugStr As String
             LugStr = Unit.Elevation.Places3.SendStrToForm(GuySet.ElevAct(count), True, True)
 
-            ' worstcase is cleared once before the loop and not between guys, so r and the
-            ' table are taken from everything added so far.
+            ' worstcase is cleared at the start of each guy's pass, so r and the table are
+            ' taken from this guy's entries only.
             Dim r As Double = worstcase.FindMaxRatio
             ' A fail flag set through getWorstResult forces FAIL whatever r is. A ratio of
             ' exactly 1 passes.
