@@ -93,7 +93,7 @@ Partial Public Class ClsGuyLug
                 ' Without stiffeners the weld is two fillet lines along the full lug height.
                 ' Example: H = 12 in and Tw = 0.375 in give 12•0.707•0.375•2 = 6.36 in².
                 Dim Aw As New Units.Area(Me, Html.Subscript("A", "w"), $"{H}•0.707•{Tw}•2") : Aw.SetDefaultValue = Units.Area.From.SquareInches(LugHt_H.Inches * 0.707 * Tw.Inches * 2)
-                Dim Sw As New Units.Volume(Me, Html.Subscript("S", "w"), $"{Html.Superscript($"{H}", "2")}/6") : Sw.SetDefaultValue = Units.Volume.From.CubicInches(LugHt_H.Inches ^ 2 / 6)
+                Dim Sw As New Units.Volume(Me, Html.Subscript("S", "w"), $"{Html.Superscript($"{H}", "2")}/6•0.707•{Tw}•2") : Sw.SetDefaultValue = Units.Volume.From.CubicInches(LugHt_H.Inches ^ 2 / 6 * 0.707 * Tw.Inches * 2)
                 ' Normal stress from bending plus the horizontal load is combined with the
                 ' vertical shear as a vector sum.
                 Dim fwmax As New Units.Stress(Me, Html.Subscript("f", "w"), Html.Superscript($"(({Mz}/{Sw}+{Hh}/{Aw}){Html.Superscript("", "2")}+{Hv}/{Aw}{Html.Superscript("", "2")})", "0.5")) : fwmax.SetDefaultValue = Units.Stress.From.KSI(((Mz.KipInch / Sw.CubicInches + Hh.Kips / Aw.SquareInches) ^ 2 + (Hv.Kips / Aw.SquareInches) ^ 2) ^ 0.5)
