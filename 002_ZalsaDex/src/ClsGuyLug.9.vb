@@ -290,6 +290,11 @@ Partial Public Class ClsGuyLug
                                                                })
                     vpd.Entities.Add(region, "Guy Lugs")
 
+                Else
+
+                    Dim region = New Eyeshot.Entities.Region(New Eyeshot.Entities.ICurve() {compoShape})
+                    vpd.Entities.Add(region, "Guy Lugs")
+
                 End If
 
                 '_____________________________________________________________________________________
@@ -372,7 +377,7 @@ Partial Public Class ClsGuyLug
                     tRadDs.Add(radR)
                 End If
 
-                If CheekOD_Pd > 0 Then
+                If CheekOD_Pd > 0 And CheekThk_Tp > 0 Then
                     Dim eccCheek = New ClsDiametricDim(Plane.XY, New Point3D(StiffDepth_Hs + DistStiffToHole_Hl.Inches, 0, 0.1),
                                                        CheekOD_Pd, 1.75 * Radius_R.Inches, -30, PublicUnits.Unit.Length.In_mm.SendStrToForm(CheekOD_Pd, True, False),
                                                        "Dimensions", tl, False)
