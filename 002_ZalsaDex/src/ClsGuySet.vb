@@ -90,6 +90,7 @@ Public Class ClsGuySet
             ' A new cable re-sizes the turnbuckle and shackle before revalidation.
             GuyHardware.AutoSizeTurnbuckle()
             GuyHardware.AutoSizeStackShackle()
+            RaisePropertyChanged(NameOf(CableBtn))
             Validate()
         End If
     End Sub
