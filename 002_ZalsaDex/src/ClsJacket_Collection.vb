@@ -59,7 +59,7 @@ Public Class ClsJacket_Collection
             Next
             ' The summed weight-times-elevation moments divided by total weight give the combined
             ' COG.
-            Wt_Out.COG /= Wt_Out.Weight
+            If Wt_Out.Weight <> 0 Then Wt_Out.COG /= Wt_Out.Weight
 
             Dim Jacket_Wt = Elem_OD.Select(Function(e) e.WtJacket).Sum
 
