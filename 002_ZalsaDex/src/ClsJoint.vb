@@ -331,7 +331,7 @@ End Class
     ''' <summary>Return Jt at specified point.  If search criteria not matched, Nothing is returned.  If tolerance is set, then it allows for point to be within a tolerance away from the original point.</summary>
     Public Function FindJoint(ByVal PtInch As Point3D, Optional ByVal Tolerance As Double = 0.01) As ClsJoint
 
-        Return (From joint In Me Where PtInch.X.IsEqual(joint.X.Inches, Tolerance) AndAlso PtInch.Y.IsEqual(joint.Y.Inches, 0.01) AndAlso PtInch.Z.IsEqual(joint.Z.Inches, 0.01)).Select(Function(joint) joint).FirstOrDefault
+        Return (From joint In Me Where PtInch.X.IsEqual(joint.X.Inches, Tolerance) AndAlso PtInch.Y.IsEqual(joint.Y.Inches, Tolerance) AndAlso PtInch.Z.IsEqual(joint.Z.Inches, Tolerance)).Select(Function(joint) joint).FirstOrDefault
     End Function
 
     ''' <summary>Return JointNums with specific description.  If search criteria not matched, blank list will be returned.  Casing is not accounted for in search criteria.</summary>
@@ -437,7 +437,7 @@ End Class
         Dim TiltAngle As Double = Math.Acos(Y_in / LiftToCOG_in)
 
         'Create Plane to rotate COG and joints about
-        Dim PlaneCraneToCOG As Vector3D = If(XorZ = "X", New Vector3D(X_in, Y_in, 0), New Vector3D(0, Y_in, -Z_in))
+        Dim PlaneCraneToCOG As Vector3D = If(XorZ = "X", New Vector3D(-X_in, Y_in, 0), New Vector3D(0, Y_in, -Z_in))
         Dim PlaneVertical As Vector3D = -1 * Vector3D.AxisY
         Dim ZXPlane As Vector3D = Vector3D.Cross(PlaneCraneToCOG, PlaneVertical)
 
