@@ -336,9 +336,9 @@ End Class
     Public Overloads Sub Add(Defls As ClsJointDefl_Collection, Optional LoadNum As Integer = 0, Optional LoadDescription As String = "")
         Dim Dups As New ClsJointDefl_Collection
         For Each JtDefl In Defls
-            ' The lookup uses the incoming item's own load number, before any renumbering
-            ' below. Items are therefore matched on their original load case.
-            Dim dup As ClsJointDefl = GetItem(JtDefl.Joint.Num, JtDefl.LoadNum)
+            ' The lookup uses the load number the item will carry after any renumbering
+            ' below. Items are therefore matched on their resulting load case.
+            Dim dup As ClsJointDefl = GetItem(JtDefl.Joint.Num, If(LoadNum.IsNotZero, LoadNum, JtDefl.LoadNum))
             ' A zero LoadNum or a blank description keeps the incoming values. Otherwise the
             ' incoming object itself is changed, so the source collection sees the new values
             ' as well.
