@@ -297,12 +297,12 @@ Public Class ClsJointRestraint_Collection
                 If IsVortexLoad = True Then
                     ' The guide is fixed in Z with an imposed displacement equal to the gap, so
                     ' the joint sits at the point where the gap closed.
-                    .Dz = .Gap
+                    .Dz = Math.Sign(JointDeflections.GetItem(.JointNum, LoadNum).Dz.Inches) * .Gap
                     .Fz = True
                     .GapEngaged = True
                     TempFlag = True
                 Else
-                    .Dx = .Gap
+                    .Dx = Math.Sign(JointDeflections.GetItem(.JointNum, LoadNum).Dx.Inches) * .Gap
                     .Fx = True
                     .GapEngaged = True
                     TempFlag = True
