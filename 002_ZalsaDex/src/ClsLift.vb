@@ -250,7 +250,7 @@ Partial Public Class ClsLift : Inherits WPFNotificationsBaseRiser : Implements I
         Dim DTail As Units.Length = If(GlobalValretroStack.StackSys IsNot Nothing, Me.Riser?.Dims.FindOD(LiftLwr, 0), Units.Length.From.Feet(0))
 
         If DTail IsNot Nothing Then
-            Me.ValueMeets("LwrRadOffset", LwrRadOffset, ">", DTail.Feet / 2, PublicUnits.Unit.Length.Ft_m_Flex, "Typically larger than the cylinder radius", Me.Header, True, True, 0.01)
+            Me.ValueMeets("LwrRadOffset", LwrRadOffset, ">", DTail.Feet / 2, PublicUnits.Unit.Length.Ft_m_Flex, Me.Header, "Typically larger than the cylinder radius", True, True, 0.01)
         End If
 
         ValueMeets("ImpactFac", ImpactFac, ">", 0, PublicUnits.Unit.None.Places3, Header, "", True, False, 0.01)
