@@ -426,6 +426,7 @@ Public Class ClsLineModulus
         Me.LineModPolar = GetLineModPolar((Math.PI * D.Inches ^ 3) / 4, $"π•{D.Superscript("3")}/4")
     End Sub
     Private Sub SingleVertical()
+        LineModulusType = "Single Vertical"
         Me.InputParameters.Add(D)
         HorizontalCentroid.Inches.Value = 0
         VerticalCentroid.Inches.Value = D.Inches / 2
@@ -475,8 +476,8 @@ Public Class ClsLineModulus
         TorsionRadiusAngle.Description = $"{TorsionRadius} Angle: Atan({B}/{D})"
         TorsionRadiusAngle.Parameter = Html.Subscript("α", "rt")
         Me.LengthMod = GetLengthMod(B.Inches * 2, $"2•{B}")
-        Me.LineModWeak = GetLineModStrong(D.Inches ^ 2 / 3, $"{D.Superscript("2")}/3")
-        Me.LineModStrong = GetLineModWeak(D.Inches * B.Inches, $"{D}•{B}")
+        Me.LineModWeak = GetLineModWeak(B.Inches ^ 2 / 3, $"{B.Superscript("2")}/3")
+        Me.LineModStrong = GetLineModStrong(D.Inches * B.Inches, $"{D}•{B}")
         ' This is the double-vertical J with B and D swapped, because here the lines of length B
         ' run horizontally.
         Me.LineModPolarWTorsionRad = GetLineModPolarWTorsionRad((B.Inches ^ 3 + 3 * D.Inches ^ 2 * B.Inches) / (6 * TorsionRadius.Inches),
@@ -522,6 +523,7 @@ Public Class ClsLineModulus
             TorsionLines.Add({HorizontalCentroid, r1, a1, r2, a2})
             TorsionRadius.Inches.Value = Math.Max(CDbl(r1), CDbl(r2))
             TorsionRadius.Description = $"Torsion Rad: Max({r1},{r2})"
+            TorsionRadius.OutputPre = TorsionLines
             ' Math.Max returns one of its two arguments unchanged, so this exact Double comparison
             ' finds the point that set the radius. On a tie r1 wins. The a1 or a2 object itself
             ' replaces the angle object made in the constructor, so the next line renames that
@@ -685,7 +687,7 @@ Public Class ClsLineModulus
                                $"{Html.Superscript($"4•{B}•{D}+{D}", "2")}/3",
                                $"{Html.Superscript($"(4•{B}•({D}", "2")}{Html.Superscript($")+{D}", "3")})/(6•{B}+3•{D})")
         HorizontalCentroid.Inches.Value = B.Inches / 2
-        VerticalCentroid.Inches.Value = D.Inches - D.Inches ^ 3 / (2 * (B.Inches + D.Inches))
+        VerticalCentroid.Inches.Value = D.Inches - D.Inches ^ 2 / (2 * (B.Inches + D.Inches))
         TorsionRadius.Inches.Value = ((B.Inches / 2) ^ 2 + (D.Inches / 2) ^ 2) ^ 0.5
         TorsionRadiusAngle.Radians.Value = Math.Atan((D.Inches / 2) / (B.Inches / 2))
         TorsionRadiusAngle.Description = $"{TorsionRadius} Angle: Atan({D}/{B})"
