@@ -67,10 +67,10 @@ Public Class ClsLinearDim
             If Not Double.IsNaN(TempAngle) Then Dim_Plane.Rotate(TempAngle, Vector3D.AxisZ)
         ElseIf Dim_Plane = Plane.YZ Then
             Dim TempAngle As Double = Math.Atan(((_Ext_Pt2.Z - _Ext_Pt1.Z) / (_Ext_Pt2.Y - _Ext_Pt1.Y)))
-            Dim_Plane.Rotate(TempAngle, Vector3D.AxisX)
+            If Not Double.IsNaN(TempAngle) Then Dim_Plane.Rotate(TempAngle, Vector3D.AxisX)
         ElseIf Dim_Plane = Plane.ZX Then
             Dim TempAngle As Double = Math.Atan(((_Ext_Pt2.Z - _Ext_Pt1.Z) / (_Ext_Pt2.X - _Ext_Pt1.X)))
-            If Not IsError(TempAngle) Then Dim_Plane.Rotate(TempAngle, Vector3D.AxisY)
+            If Not Double.IsNaN(TempAngle) Then Dim_Plane.Rotate(TempAngle, Vector3D.AxisY)
         End If
     End Sub
 
