@@ -194,6 +194,8 @@ Imports System.Windows.Media
             Eyeshot3D.Update(UpdateTextArrowSliders)
             ValretroLog.ValretroLogAppend("End Panels.Model3d Method.", False)
         Catch ex As Exception
+            LocalModel = False
+            ValretroLog.ValretroLogAppend($"Error in Panels.Model3d Method: {ex.Message}", False)
         End Try
     End Sub
     Public Overrides Function Entities_Riser(Optional Adjust As ClsEntitiesAdjust = Nothing) As EntityList
