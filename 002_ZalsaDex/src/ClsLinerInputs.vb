@@ -210,7 +210,7 @@ Public Class ClsLinerInputs
         Else
             If IsCenter.Value Then
                 'Liner touches main stack and next liner
-                Return Units.Length.From.Feet(Math.Max(OD * 2, (OD / Math.Sin((2 * Math.PI) / (QuantityArray)))))
+                Return Units.Length.From.Feet(Math.Max(OD * 2, (OD / Math.Sin((2 * Math.PI) / (2 * QuantityArray)))))
             Else
                 'Liners touch
                 Return Units.Length.From.Feet((OD / Math.Sin((2 * Math.PI) / (2 * QuantityArray))))
