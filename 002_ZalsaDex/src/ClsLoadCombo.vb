@@ -124,7 +124,7 @@ Imports MathNet.Numerics.LinearAlgebra.Double
     ''' <summary>
     ''' Lining is shown only when the stress code is "INDIAN", matching LiningVisibility below.
     ''' </summary>
-    Public Property LiningUI As UIEntry = New UIEntry(Me, NameOf(Lining), PublicConst.UITypes.StringD, PublicUnits.Unit.String, NameOf(Lining), "The lining (Refractory and/or Insulation) load on the structure.  The Indian Standard (IS 6533) requires that the the lining weight not be considered as part of the dead load and is its own load case. THe lining weight is considered in the natural frequency calculation.", NameOf(LiningUI)) With {.SetEnable = Function(x As ClsLoadCombo) x.UniquePrimaryLoads.Contains("Dead") AndAlso x.LoadComboEnabled, .SetVisibility = Function(x As ClsLoadCombo) GlobalValretroStack.StackSys?.Codes.Code_Stress = "INDIAN"}
+    Public Property LiningUI As UIEntry = New UIEntry(Me, NameOf(Lining), PublicConst.UITypes.StringD, PublicUnits.Unit.String, NameOf(Lining), "The lining (Refractory and/or Insulation) load on the structure.  The Indian Standard (IS 6533) requires that the the lining weight not be considered as part of the dead load and is its own load case. THe lining weight is considered in the natural frequency calculation.", NameOf(LiningUI)) With {.SetEnable = Function(x As ClsLoadCombo) x.UniquePrimaryLoads.Contains("Lining") AndAlso x.LoadComboEnabled, .SetVisibility = Function(x As ClsLoadCombo) GlobalValretroStack.StackSys?.Codes.Code_Stress = "INDIAN"}
     Public Property Pretension As String
         Get
             If UniquePrimaryLoads.Contains("Pretension") Then
