@@ -137,6 +137,7 @@ End Class
                     If Not Remove(LoadFac) Then If Valretro_ApplicationInfo.ShowValretroMasterUser() Then ValretroBox.Show("Error in ClsLoadFac_Collection", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
                 Else
                     LoadFac.Factor = Val(FactorObj)
+                    Return
                 End If
 
                 ' Leaving the loop is required after Remove, because changing the list inside For
