@@ -590,8 +590,19 @@ Public Class ClsMaterial
         Match = True
         ' Lookup stresses are stored in thousands of psi. For example, a row value of 36 is
         ' compared as 36000 psi.
-        CheckValue(FyValue, LookupMatlProps.YieldStress * 1000, 100)
-        CheckValue(EValue, LookupMatlProps.ModulusOfElasticity * 1000, 1000)
+        ' With the European reduction on, Fy and E were saved already reduced, so the lookup is
+        ' reduced the same way before comparing.
+        Dim FyLookup As Double = LookupMatlProps.YieldStress * 1000
+        Dim ELookup As Double = LookupMatlProps.ModulusOfElasticity * 1000
+        If UseEuroReduction Then
+            Dim param As Parameter = If(GlobalValretroStack.StackSys.Codes.Stress_Euro.UseYieldReduction,
+                     Euro.FyReduction(Temperature.Fahrenheit, MaterialSpecificationLookup),
+                     Euro.FypReduction(Temperature.Fahrenheit, MaterialSpecificationLookup))
+            FyLookup = LookupMatlProps.YieldStress * 1000 * param
+            ELookup = LookupMatlProps.ModulusOfElasticity * 1000 * Euro.EReduction(Temperature.Fahrenheit, MaterialSpecificationLookup)
+        End If
+        CheckValue(FyValue, FyLookup, 100)
+        CheckValue(EValue, ELookup, 1000)
         CheckValue(SaValue, LookupMatlProps.AllowTensileStress * 1000, 100)
         CheckValue(AlphaValue, LookupMatlProps.CoeffOfExpansion, 0.0000001)
         CheckValue(FuValue, LookupMatlProps.UltTensileStress * 1000, 100)
