@@ -265,7 +265,7 @@ Partial Public Class ClsMemb : Inherits FEA_Base
         '      Eighth Row
         Matrix(0, 6) = Matrix(6, 0)
 
-        Matrix(7, 1) = (9 / 35 - 6 * Iz.InchesToFourth / (5 * Ax.SquareInches * L.Inches ^ 2)) * MConst
+        Matrix(7, 1) = (9 / 70 - 6 * Iz.InchesToFourth / (5 * Ax.SquareInches * L.Inches ^ 2)) * MConst
         Matrix(7, 5) = (13 * L.Inches / 420 - Iz.InchesToFourth / (10 * Ax.SquareInches * L.Inches)) * MConst
         Matrix(7, 7) = (13 / 35 + 6 * Iz.InchesToFourth / (5 * Ax.SquareInches * L.Inches ^ 2)) * MConst
         '   Ninth Row
@@ -273,7 +273,7 @@ Partial Public Class ClsMemb : Inherits FEA_Base
         Matrix(1, 7) = Matrix(7, 1)
 
 
-        Matrix(8, 2) = (9 / 35 - 6 * Iy.InchesToFourth / (5 * Ax.SquareInches * L.Inches ^ 2)) * MConst
+        Matrix(8, 2) = (9 / 70 - 6 * Iy.InchesToFourth / (5 * Ax.SquareInches * L.Inches ^ 2)) * MConst
         Matrix(8, 4) = (-13 * L.Inches / 420 + Iy.InchesToFourth / (10 * Ax.SquareInches * L.Inches)) * MConst
         Matrix(8, 8) = (13 / 35 + 6 * Iy.InchesToFourth / (5 * Ax.SquareInches * L.Inches ^ 2)) * MConst
         '  Tenth Row
@@ -574,9 +574,9 @@ Partial Public Class ClsMemb : Inherits FEA_Base
         Iy.InchesToFourth.Value = System.Math.PI * (Dinch ^ 4) / 64.0
         Iz.InchesToFourth.Value = System.Math.PI * (Dinch ^ 4) / 64.0
         J.InchesToFourth.Value = System.Math.PI * (Dinch ^ 4) / 32.0
-        S.CubicInches.Value = System.Math.PI * Dinch ^ 3 / 6.0
-        Z.CubicInches.Value = Dinch / 2.0
-        R.Inches.Value = Dinch / 2.0
+        S.CubicInches.Value = System.Math.PI * Dinch ^ 3 / 32.0
+        Z.CubicInches.Value = Dinch ^ 3 / 6.0
+        R.Inches.Value = Dinch / 4.0
         'NOTE: 2.93e7,  36000, 1.2e7 are sames as the Solid Rod properties. They are used only if the code uses RisElem list, which is based on the Riser.xml file
         E.PSI.Value = 29300000
         Fy.PSI.Value = 36000
