@@ -806,8 +806,10 @@ Public Class ClsMembAISC
         Return be
     End Function
     Private Function E7_Ae(bef As Length, bew As Length) As Area
-        Dim AReductionFlange As New Area(Me, Html.Subscript("A", "flg"), $"Flg Reduction: ({D}-{bef})•{Tf}", Nothing, Sign.Signed, "E7_Ae")
-        Dim AReductionWeb As New Area(Me, Html.Subscript("A", "web"), $"Web Reduction: ({Bf}-{bew})•{Tw}", Nothing, Sign.Signed, "E7_Ae") With {.SetDefaultValue = Area.From.SquareInches((Bf.Inches - bew.Inches) * Tw.Inches)}
+        Dim bFlg As Length = E7_b(True)
+        Dim bWeb As Length = E7_b(False)
+        Dim AReductionFlange As New Area(Me, Html.Subscript("A", "flg"), $"Flg Reduction: ({bFlg}-{bef})•{Tf}", Nothing, Sign.Signed, "E7_Ae") With {.SetDefaultValue = Area.From.SquareInches((bFlg.Inches - bef.Inches) * Tf.Inches)}
+        Dim AReductionWeb As New Area(Me, Html.Subscript("A", "web"), $"Web Reduction: ({bWeb}-{bew})•{Tw}", Nothing, Sign.Signed, "E7_Ae") With {.SetDefaultValue = Area.From.SquareInches((bWeb.Inches - bew.Inches) * Tw.Inches)}
         Dim Res As New Area(Me, Html.Subscript("A", "e"), $"Eff Tot Area: {A}-{AReductionFlange}-{AReductionWeb}", Nothing, Sign.Signed, "E7_Ae") With {.SetDefaultValue = Area.From.SquareInches(A.SquareInches - AReductionFlange.SquareInches - AReductionWeb.SquareInches)}
         Return Res
     End Function
@@ -1070,7 +1072,7 @@ Public Class ClsMembAISC
                 Dim Kc0 As New Dimensionless(Me, Html.Subscript("K", "c0"), $"Slend Unstiff Element: 4/({H}/{Tw}){"".SquareRoot}", Nothing, Sign.Signed, "F3_FLB") With {.SetDefaultValue = Dimensionless.From.Places3(4 / (hw.Inches / Tw.Inches) ^ 0.5)}
                 ' kc is 4/√(h/Tw) held within 0.35 to 0.76. Example: h/Tw = 50 gives 0.566.
                 Dim Kc As New Dimensionless(Me, Html.Subscript("K", "c"), $"{KcMin} ≤ {Kc0} ≤ {KcMax}", Nothing, Sign.Signed, "F3_FLB") With {.SetDefaultValue = Dimensionless.From.Places3(Math.Max(KcMin.Value, Math.Min(Kc0.Value, KcMax.Value)))}
-                MnFlb.KipInch.Value = 0.9 * E.PSI * Kc.Places3 * Sx.CubicInches / Lambda.Places3 ^ 2
+                MnFlb.PoundInch.Value = 0.9 * E.PSI * Kc.Places3 * Sx.CubicInches / Lambda.Places3 ^ 2
                 MnFlb.Description = $"0.9•{E}•{Kc}•{Sx}/{L.Squared} {Equation("F3-2")}"
                 MnFlb.EntriesPre.Add(hw, KcMin, Kc0, KcMax, Kc)
         End Select
@@ -1085,10 +1087,10 @@ Public Class ClsMembAISC
         Try
             Dim OutputPre = New ClsOutput_Collection
             Dim FySub = Html.Subscript("F", "y")
-            Dim MpX As New Moment(Me, Html.Subscript("M", "p"), $"Plastic Mom:  {FySub}•{Zx.CubicInches}<= 1.6•{FySub}•{Sx.CubicInches}  [F4-10]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Moment.From.KipInch(Fy.PSI * Sx.CubicInches)}
+            Dim MpX As New Moment(Me, Html.Subscript("M", "p"), $"Plastic Mom:  {FySub}•{Zx.CubicInches}<= 1.6•{FySub}•{Sx.CubicInches}  [F4-10]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Moment.From.KipInch(Fy.KSI * Zx.CubicInches)}
             MomentFormat(MpX)
-            Dim Iyc As New MomOfInertia(Me, Html.Subscript("I", "yc"), Html.Superscript($"Mom of Inertia of Comp Flg about Y: {Tf}•{Bf}", "3"), Nothing, Sign.Signed, "F4") With {
-                .SetDefaultValue = MomOfInertia.From.InchesToFourth(Tf.Feet * Bf.Feet ^ 3)
+            Dim Iyc As New MomOfInertia(Me, Html.Subscript("I", "yc"), Html.Superscript($"Mom of Inertia of Comp Flg about Y: {Tf}•{Bf}", "3") & "/12", Nothing, Sign.Signed, "F4") With {
+                .SetDefaultValue = MomOfInertia.From.InchesToFourth(Tf.Inches * Bf.Inches ^ 3 / 12)
             }
             Dim cxc As New Length(Me, Html.Subscript("c", "xc"), $"Dist from Centroid to Outer Comp Fiber: {D}/2", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Length.From.Inches(D.Inches / 2)}
             Dim cxt As New Length(Me, Html.Subscript("c", "xt"), $"Dist from Centroid to Outer Comp Fiber: {D}/2", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Length.From.Inches(D.Inches / 2)}
@@ -1096,7 +1098,7 @@ Public Class ClsMembAISC
             Dim Sxc As New Volume(Me, Html.Subscript("S", "xc"), $"Sec Mod Referred to Comp Flg: {Ix.InchesToFourth} / {cxc}", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Volume.From.CubicInches(Ix.InchesToFourth / cxc)}
             Dim Sxt As New Volume(Me, Html.Subscript("S", "xt"), $"Sec Mod Referred to Comp Flg: {Ix.InchesToFourth} / {cxt}", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Volume.From.CubicInches(Ix.InchesToFourth / cxt)}
 
-            Dim MYC As New Moment(Me, Html.Subscript("M", "yc"), $"Yield Mom of Comp Flg:  {FySub}•{Sxc}", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Moment.From.KipInch(Fy.PSI * Sxc.CubicInches)}
+            Dim MYC As New Moment(Me, Html.Subscript("M", "yc"), $"Yield Mom of Comp Flg:  {FySub}•{Sxc}", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Moment.From.KipInch(Fy.KSI * Sxc.CubicInches)}
             MomentFormat(MYC)
             Dim hc As New Length(Me, Html.Subscript("h", "c"), $"Inside flange to Inside Flange Dim: {D}-2•{Tf}", Nothing, Sign.Signed, "F4") With {
                 .SetDefaultValue = Length.From.Inches(D.Inches - 2 * Tf.Inches)
@@ -1110,10 +1112,10 @@ Public Class ClsMembAISC
             Dim rt As New Length(Me, Html.Subscript("r", "t"), $"{Bf}/(12•(1+{aw}/6)){Html.Superscript("0.5")}   [F4-11]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Length.From.Inches(Bf / (12 * (1 + aw / 6)) ^ 0.5)}
             Dim Cw As New Dimensionless(Me, Html.Subscript("C", "w"), "", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Dimensionless.From.Places3(Iy * ho ^ 2 / 4)}
             Dim FL As New Stress(Me, Html.Subscript("F", "l"), "", Nothing, Sign.Signed, "F4")
-            Dim Lp As New Length(Me, Html.Subscript("L", "p"), $"Limiting laterally unbraced len for Yield:  1.1•{rt}•(E/{FySub}){Html.Superscript("0.5")}  [F4-7]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Length.From.Inches(1.1 * rt.Inches * (E.PSI / Fy.PSI))}
+            Dim Lp As New Length(Me, Html.Subscript("L", "p"), $"Limiting laterally unbraced len for Yield:  1.1•{rt}•(E/{FySub}){Html.Superscript("0.5")}  [F4-7]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Length.From.Inches(1.1 * rt.Inches * (E.PSI / Fy.PSI) ^ 0.5)}
             Dim MnY_LTB As New Moment(Me, Html.SubscriptDouble("M", "n", "ltb"), "", Nothing, Sign.Signed, "F4")
             MomentFormat(MnY_LTB)
-            Dim Cb As New Dimensionless(Me, Html.Subscript("C", "b"), "Lateral-torsional building modification factor [F1-1]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Dimensionless.From.Places3(0.0)}
+            Dim Cb As New Dimensionless(Me, Html.Subscript("C", "b"), "Lateral-torsional building modification factor [F1-1]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Dimensionless.From.Places3(1.0)}
             Dim Fcr As Double = Cb * 9.869604401089358 * E.PSI / (Lb.Inches / rt.Inches) ^ 2 * (1 + 0.078 * (C_Jo.KipInch / (Sx.CubicInches * ho.Inches)) * (Lb.Inches / rt.Inches) ^ 2) ^ 0.5
             Dim Fcr_LTB As New Stress(Me, Html.Subscript("F", "cr"), $"Critical Stress: [Cb•π{Html.Superscript("2")}•E/({Lb}/{rt}){Html.Superscript("2")}]•(1+0.078•({J}/({Sx.CubicInches}•{ho}))•({Lb}/{rt}){Html.Superscript("2")}){Html.Superscript("0.5")} [F2-4]", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Stress.From.PSI(Fcr)}
 
@@ -1124,12 +1126,12 @@ Public Class ClsMembAISC
             Dim Mn_Compression As New Moment(Me, Html.SubscriptDouble("M", "n", "tfy"), "", Nothing, Sign.Signed, "F4")
             MomentFormat(Mn_Compression)
             Dim Rpt As New Dimensionless(Me, Html.Subscript("R", "pt"), "", Nothing, Sign.Signed, "F4")
-            Dim MnResult As New Moment(Me, Html.Subscript("M", "n"), $"Lessor of {MnY} (if applicable) and {MnY_LTB}", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Moment.From.KipInch(Math.Min(CDbl(MnY), CDbl(MnY_LTB)))}
+            Dim MnResult As New Moment(Me, Html.Subscript("M", "n"), $"Lessor of {MnY}, {MnY_LTB}, {Mn_LTB} and {Mn_Compression} (where applicable)", Nothing, Sign.Signed, "F4") With {.SetDefaultValue = Moment.From.KipInch(Math.Min(CDbl(MnY), CDbl(MnY_LTB)))}
             MomentFormat(MnResult)
             OutputPre?.AddLine($"{TitlePrefix}: Nominal Flexural Strength per AISC 360 Sec F4: (Strong Axis)", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
             OutputPre?.Add(Zx.CubicInches, Sx.CubicInches)
-            If MpX.KipInch > (1.6 * Fy.PSI * Sx.CubicInches) Then
-                MpX.KipInch.Value = 1.6 * Fy.PSI * Sx.CubicInches
+            If MpX.KipInch > (1.6 * Fy.KSI * Sx.CubicInches) Then
+                MpX.KipInch.Value = 1.6 * Fy.KSI * Sx.CubicInches
             End If
             OutputPre?.Add(MpX, Ix.InchesToFourth, Iy, Iyc, cxc, cxt, Sxc, Sxt, MYC, hc)
             MomentFormat(MpX)
@@ -1141,7 +1143,7 @@ Public Class ClsMembAISC
                 If (hc.Inches / Tw.Inches) <= WLambdaP.Places3 Then
                     Rpc.Places3.Value = (MpX.KipInch / MYC.KipInch)
                 Else
-                    Rpc.Places3.Value = (MpX.KipInch / MYC.KipInch) - ((MpX.KipInch / MYC.KipInch) - 1) * ((L.Inches - WLambdaP.Places3) / (WLambdaR.Places3 - WLambdaP.Places3))
+                    Rpc.Places3.Value = (MpX.KipInch / MYC.KipInch) - ((MpX.KipInch / MYC.KipInch) - 1) * ((hc.Inches / Tw.Inches - WLambdaP.Places3) / (WLambdaR.Places3 - WLambdaP.Places3))
                     If Rpc.Places3 > MpX.KipInch Then Rpc.Places3.Value = CDbl(MpX.KipInch)
                     Rpc.Description = $"{MpX}/{MYC}-({MpX}/{MYC}-1)*(([λ-{WLambdaP})/({WLambdaR}-{WLambdaP}))<={MpX}/{MYC} [F4-9b]"
                     OutputPre?.Add(Rpc)
@@ -1180,7 +1182,7 @@ Public Class ClsMembAISC
                 MnY_LTB.KipInch.Value = 9.0E+99
 
             ElseIf (Lb.Inches <= Lr.Inches) And (Lp.Inches < Lb.Inches) Then
-                MnY_LTB.KipInch.Value = 0 * (Rpc.Places3 * MYC.KipInch - (Rpc.Places3 * MYC.KipInch - FL.PSI * Sxc.CubicInches) * (Lb.Inches - Lp.Inches) / (Lr.Inches - Lp.Inches))
+                MnY_LTB.KipInch.Value = Cb.Places3 * (Rpc.Places3 * MYC.KipInch - (Rpc.Places3 * MYC.KipInch - FL.KSI * Sxc.CubicInches) * (Lb.Inches - Lp.Inches) / (Lr.Inches - Lp.Inches))
                 If MnY_LTB.KipInch > Rpc.Places3 * MYC.KipInch Then
                     MnY_LTB.KipInch.Value = Rpc.Places3 * MYC.KipInch
                 End If
@@ -1193,7 +1195,7 @@ Public Class ClsMembAISC
                     MnY_LTB.KipInch.Value = Rpc.Places3 * MYC.KipInch
                 End If
                 OutputPre?.Add(Cb)
-                MnY_LTB.KipInch.Value = Cb.Places3 * (MpX.KipInch - (MpX.KipInch - 0.7 * Fy.PSI * Sx.CubicInches) * (Lb.Inches - Lp.Inches) / (Lr.Inches - Lp.Inches))
+                MnY_LTB.KipInch.Value = Cb.Places3 * (MpX.KipInch - (MpX.KipInch - 0.7 * Fy.KSI * Sx.CubicInches) * (Lb.Inches - Lp.Inches) / (Lr.Inches - Lp.Inches))
                 If MnY_LTB.KipInch > MpX.KipInch Then MnY_LTB.KipInch.Value = CDbl(MpX.KipInch)
                 MnY_LTB.Description = $"{Cb}•({MpX}-({MpX}-0.7•{FySub}•{Sx.CubicInches})•({Lb}-{Lp})/({Lr}-{Lp}))<={MpX} [F2-2]"
                 OutputPre?.Add(MnY_LTB)
@@ -1204,8 +1206,8 @@ Public Class ClsMembAISC
                 OutputPre?.AddLine("Sections with Compact Flanges the Limit State of Local Buckling does not Apply", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
                 Mn_LTB.KipInch.Value = 9.0E+99
             ElseIf Lambdaclass = "Noncompact" Then
-                Mn_LTB.KipInch.Value = Rpc * MYC - (Rpc * MYC - FL * Sxc) * (L.Inches - Lp) / (Lr - Lp)
-                Mn_LTB.Description = $"{Rpc}•{MYC}-({Rpc}•{MYC}-{FL}•{Sxc})•(L-{Lp})/({Lr}-{Lp}) [F4-13]"
+                Mn_LTB.KipInch.Value = Rpc.Places3 * MYC.KipInch - (Rpc.Places3 * MYC.KipInch - FL.KSI * Sxc.CubicInches) * (FLambda.Places3 - FLambdaP.Places3) / (FLambdaR.Places3 - FLambdaP.Places3)
+                Mn_LTB.Description = $"{Rpc}•{MYC}-({Rpc}•{MYC}-{FL}•{Sxc})•({FLambda}-{FLambdaP})/({FLambdaR}-{FLambdaP}) [F4-13]"
                 OutputPre?.Add(Mn_LTB)
             Else
                 hw.Inches.Value = D.Inches - 2 * Tf.Inches
@@ -1217,8 +1219,8 @@ Public Class ClsMembAISC
                     Kc.Places3.Value = 0.35
                 End If
                 OutputPre?.Add(Kc)
-                Mn_LTB.KipInch.Value = 0.9 * E.PSI * Kc.Places3 * Sxc.CubicInches / L.Inches ^ 2
-                Mn_LTB.Description = $"0.9•E•{Kc}•{Sxc} / L{Html.Superscript("2")} [F4-14]"
+                Mn_LTB.PoundInch.Value = 0.9 * E.PSI * Kc.Places3 * Sxc.CubicInches / FLambda.Places3 ^ 2
+                Mn_LTB.Description = $"0.9•E•{Kc}•{Sxc} / {FLambda}{Html.Superscript("2")} [F4-14]"
                 OutputPre?.Add(Mn_LTB)
             End If
             MomentFormat(Mn_LTB)
@@ -1230,14 +1232,14 @@ Public Class ClsMembAISC
 
             ElseIf Sxt < Sxc Then
                 'F4-15 Limit state of tension flange yielding
-                Dim Mytension As Double = Fy.PSI * Sxt
+                Dim Mytension As Double = Fy.KSI * Sxt.CubicInches
                 If (Iyc / Iy) > 0.23 Then
                     If (hc / Tw) <= WLambdaP.Places3 Then
-                        Rpt.Places3.Value = MpX / Mytension
+                        Rpt.Places3.Value = MpX.KipInch / Mytension
                     Else
-                        Rpt.Places3.Value = MpX / Mytension - (MpX / Mytension - 1) * ((L.Inches - WLambdaP.Places3) / (WLambdaR.Places3 - WLambdaP.Places3))
-                        If Rpt > MpX / Mytension Then Rpt.Places3.Value = MpX / Mytension
-                        Rpt.Description = $"Web Plast Fac: ({MpX}/{Mytension}-({MpX}/{Mytension}-1)•(({L}-{WLambdaP})/({WLambdaR}-{WLambdaP}))<={MpX}/{Mytension} [F4-16b]"
+                        Rpt.Places3.Value = MpX.KipInch / Mytension - (MpX.KipInch / Mytension - 1) * ((hc.Inches / Tw.Inches - WLambdaP.Places3) / (WLambdaR.Places3 - WLambdaP.Places3))
+                        If Rpt > MpX.KipInch / Mytension Then Rpt.Places3.Value = MpX.KipInch / Mytension
+                        Rpt.Description = $"Web Plast Fac: ({MpX}/{Mytension}-({MpX}/{Mytension}-1)•(({hc}/{Tw}-{WLambdaP})/({WLambdaR}-{WLambdaP}))<={MpX}/{Mytension} [F4-16b]"
                         OutputPre?.Add(Rpt)
                     End If
                 Else
@@ -1252,6 +1254,8 @@ Public Class ClsMembAISC
             MomentFormat(Mn_Compression)
 
 
+            MnY.KipInch.Value = Rpc.Places3 * MYC.KipInch
+            MnResult.KipInch.Value = Math.Min(Math.Min(CDbl(MnY.KipInch), CDbl(MnY_LTB.KipInch)), Math.Min(CDbl(Mn_LTB.KipInch), CDbl(Mn_Compression.KipInch)))
             MomentFormat(MnResult)
             OutputPre?.Add(MnResult)
             Return MnResult
@@ -1487,12 +1491,12 @@ Public Class ClsMembAISC
                 FLB.KipInch.Value = 0
                 FLB.Description = "FLB: Compact Flanges so N/A"
             ElseIf LambdaClass = "Noncompact" Then
-                FLB.KipInch.Value = Mp - (Mp - 0.7 * Fy.PSI * Sxc * (FLambda.Places3 - FLambdaP.Places3) / (FLambdaR.Places3 - FLambdaP.Places3))
+                FLB.KipInch.Value = Mp.KipInch - (Mp.KipInch - 0.7 * Fy.KSI * Sxc.Inches) * (FLambda.Places3 - FLambdaP.Places3) / (FLambdaR.Places3 - FLambdaP.Places3)
                 If FLB.KipInch > 1.6 * My.KipInch Then FLB.KipInch.Value = (1.6 * My.KipInch)
-                FLB.Description = $"FLB: ({Mp}-({Mp}-0.7•{Fy}•{Sxc}•({FLambda}-{FLambdaP})/({FLambdaR}-{FLambdaP})))<=1.6•{My} {Equation("F9-14")}"
+                FLB.Description = $"FLB: {Mp}-({Mp}-0.7•{Fy}•{Sxc})•({FLambda}-{FLambdaP})/({FLambdaR}-{FLambdaP})<=1.6•{My} {Equation("F9-14")}"
             Else
-                FLB.KipInch.Value = 0.7 * E.PSI * Sxc.Inches / (Bf.Inches / (2 * Tf.Inches) ^ 2)
-                FLB.Description = $"FLB: 0.7•{E}•{Sxc}/({Bf}/(2•{Tf})^2) [F9-15]"
+                FLB.PoundInch.Value = 0.7 * E.PSI * Sxc.Inches / (Bf.Inches / (2 * Tf.Inches)) ^ 2
+                FLB.Description = $"FLB: 0.7•{E}•{Sxc}/({Bf}/(2•{Tf}))^2 [F9-15]"
             End If
         Else
             FLB.KipInch.Value = 0
@@ -1839,12 +1843,12 @@ Public Class ClsMembAISC
                             ResultEntries.AddRange(FcA, FcBz, FcBw)
                         Else
                             'LRFD
-                            FcA.KSI.Value = PhiC.Value * Compressionstrength.Kips / A.SquareInches
-                            FcA.Description = $"Axial Stress: {PhiC}•{Compressionstrength}/{A}"
-                            FcBz.Description = $"Flex Stress: {PhiB}•{MinorFlexure}/{STangent}"
-                            FcBz.KSI.Value = PhiB.Value * MajorFlexure.KipInch / STangent.CubicInches
-                            FcBw.Description = $"Flex Stress: {PhiB}•{MinorFlexure}/{SRadial}"
-                            FcBw.KSI.Value = PhiB.Value * MajorFlexure.KipInch / SRadial.CubicInches
+                            FcA.KSI.Value = Compressionstrength.Kips / A.SquareInches
+                            FcA.Description = $"Axial Stress: {Compressionstrength}/{A}"
+                            FcBz.Description = $"Flex Stress: {MinorFlexure}/{STangent}"
+                            FcBz.KSI.Value = MinorFlexure.KipInch / STangent.CubicInches
+                            FcBw.Description = $"Flex Stress: {MajorFlexure}/{SRadial}"
+                            FcBw.KSI.Value = MajorFlexure.KipInch / SRadial.CubicInches
 
                             ResultEntries.AddRange(PhiC, PhiB, FcA, FcBz, FcBw)
                         End If
