@@ -152,7 +152,7 @@
                 Dim membNum = CType(membNums(m), Integer)
                 ' Ends are numbered 1 and 2 only.
                 For Startendi = 1 To 2
-                    Dim endforce = SumIterations(membNum, Startendi, 1)
+                    Dim endforce = SumIterations(membNum, Startendi, loadNum)
                     ' Every summed force is relabelled with the new load number.
                     endforce.LoadNum = NewLoadNum
                     returnEndF.Add(endforce)
@@ -170,11 +170,11 @@
                         AndAlso (MembNum = -1 OrElse MembNum = .MembNum) Then
 
                     Dim message As String = " Fx=" & Unit.Force.Kip_KN.SendStrToForm(.Fx / 1000, True, False)
-                    message = " Fy=" & Unit.Force.Kip_KN.SendStrToForm(.Fy / 1000, True, False)
-                    message = " Fz=" & Unit.Force.Kip_KN.SendStrToForm(.Fz / 1000, True, False)
-                    message = " Mx=" & Unit.Moment.Kft_KNm.SendStrToForm(.Mx / 12000, True, False)
-                    message = " My=" & Unit.Moment.Kft_KNm.SendStrToForm(.My / 12000, True, False)
-                    message = " Mz=" & Unit.Moment.Kft_KNm.SendStrToForm(.Mz / 12000, True, False)
+                    message &= " Fy=" & Unit.Force.Kip_KN.SendStrToForm(.Fy / 1000, True, False)
+                    message &= " Fz=" & Unit.Force.Kip_KN.SendStrToForm(.Fz / 1000, True, False)
+                    message &= " Mx=" & Unit.Moment.Kft_KNm.SendStrToForm(.Mx / 12000, True, False)
+                    message &= " My=" & Unit.Moment.Kft_KNm.SendStrToForm(.My / 12000, True, False)
+                    message &= " Mz=" & Unit.Moment.Kft_KNm.SendStrToForm(.Mz / 12000, True, False)
 
                 End If
             End With
