@@ -226,7 +226,7 @@ Public Class ClsMembJointLoad_Collection
 
                 ElseIf .LoadingType = "Joint Load" Then
                     Dim Jt As ClsJoint = FEA.Joints.FindInst(.Number)
-                    Dim Elev As Double = Jt.Y.Inches.Value
+                    Dim Elev As Double = Jt.Y.Feet.Value
                     JtLelev.Add(Elev)
                     JtLLoad.Add(.Load)
                 End If
@@ -492,6 +492,7 @@ Public Class ClsRisMembJointLoad
         With Clone
             .Desc = Me.Desc
             .LoadingType = Me.LoadingType
+            .LoadType = Me.LoadType
             .ElevTop = Me.ElevTop
             .ElevBot = Me.ElevBot
             .UniformLoad = Me.UniformLoad
