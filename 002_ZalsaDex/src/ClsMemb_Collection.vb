@@ -33,15 +33,15 @@ Public Class ClsMemb_Collection
 
     End Sub
     ''' <summary>
-    ''' Members whose two joints share a number are dropped without notice. A zero Num becomes Count
-    ''' + 1, so numbers 1, 2 and 5 give 4 next, whatever numbers are already in use.
+    ''' Members whose two joints share a number are dropped without notice. A zero Num becomes one
+    ''' more than the highest member number, so numbers 1, 2 and 5 give 6 next.
     ''' </summary>
     Public Overloads Sub Add(_RiserName As String, JointStart As ClsJoint, JointEnd As ClsJoint, MemberType As String, Optional Tag As String = "", Optional Num As Integer = 0)
 
         If JointStart.Num = JointEnd.Num Then Exit Sub
 
         Dim inst As New ClsMemb With {
-            .Num = If(Num.IsNotZero, Num, Count + 1),
+            .Num = If(Num.IsNotZero, Num, MaxMembNum() + 1),
             .JointStart = JointStart,
             .JointEnd = JointEnd,
             .MembType = MemberType,
@@ -67,8 +67,8 @@ Public Class ClsMemb_Collection
 
         End With
 
-        ' The type is tested in capitals and then stored as "Rigid" or "Spring". Checks elsewhere
-        ' in this class compare with "RIGID", so members added here do not match them.
+        ' The type is tested in capitals and then stored as "Rigid" or "Spring". The rigid check in
+        ' NumMembsConnectedToJoint ignores case, so members added here match it.
         Select Case inst.MembType
 
             Case "RIGID"
@@ -96,7 +96,7 @@ Public Class ClsMemb_Collection
 
     ''' <summary>
     ''' A number not in the list returns 0, the same as a match on the first member. FindInst
-    ''' therefore returns the first member in that case, and throws on an empty list.
+    ''' returns Nothing in that case.
     ''' </summary>
     Function FindMemberNumIndex(MemberNum As Integer) As Integer
 
@@ -111,7 +111,7 @@ Public Class ClsMemb_Collection
     End Function
     Function FindInst(MemberNum As Integer) As ClsMemb
 
-        Return Item(FindMemberNumIndex(MemberNum))
+        Return FirstOrDefault(Function(x) x.Num = MemberNum)
 
     End Function
     ''' <summary>
@@ -122,10 +122,10 @@ Public Class ClsMemb_Collection
 
         Dim joints = FEA.Joints
         Dim angle As Double = FEA.Config.RiserAngle * Math.PI / 180
-        ' With RiserAngle 0, X = 2 and Y = 5 give dX = 5 and dY = 2, so the two plan axes swap
-        ' before matching. With 90 they stay as given.
+        ' With RiserAngle 0, X = 2 and Y = 5 give dX = 5 and dY = -2, a quarter turn of the plan
+        ' axes before matching. With 90 they stay as given.
         Dim dX As Double = (Y * Math.Cos(angle) + X * Math.Sin(angle))
-        Dim dY As Double = (Y * Math.Sin(angle) + X * Math.Cos(angle))
+        Dim dY As Double = (Y * Math.Sin(angle) - X * Math.Cos(angle))
         Dim dZ As Double = Z
 
         For i = 0 To Count - 1
@@ -152,7 +152,7 @@ Public Class ClsMemb_Collection
     End Function
     ''' <summary>
     ''' Both ends are tested separately, so a member with both ends at JointNum counts twice.
-    ''' Exclusion needs an exact type of "RIGID" or "GUY".
+    ''' Rigid exclusion ignores case; guy exclusion needs an exact type of "GUY".
     ''' </summary>
     Function NumMembsConnectedToJoint(JointNum As Integer, Optional Incl_Rigid As Boolean = True, Optional Incl_Guy As Boolean = True) As Integer
 
@@ -166,7 +166,7 @@ Public Class ClsMemb_Collection
 
                     Dim Include As Boolean = True
 
-                    If Not Incl_Rigid AndAlso memb.MembType = "RIGID" Then Include = False
+                    If Not Incl_Rigid AndAlso String.Equals(memb.MembType, "RIGID", StringComparison.OrdinalIgnoreCase) Then Include = False
                     If Not Incl_Guy AndAlso memb.MembType = "GUY" Then Include = False
 
                     If Include Then
@@ -185,7 +185,7 @@ Public Class ClsMemb_Collection
 
                     Dim Include As Boolean = True
 
-                    If Not Incl_Rigid AndAlso memb.MembType = "RIGID" Then Include = False
+                    If Not Incl_Rigid AndAlso String.Equals(memb.MembType, "RIGID", StringComparison.OrdinalIgnoreCase) Then Include = False
                     If Not Incl_Guy AndAlso memb.MembType = "GUY" Then Include = False
 
                     If Include Then
@@ -483,7 +483,7 @@ Public Class ClsMemb_Collection
             Out &= Environment.NewLine
         Next
 
-        Dim fullpath As String = "C:\Users\jdoe\Downloads\LocalStiff_Liner.txt"
+        Dim fullpath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Downloads", "LocalStiff_Liner.txt")
 
         ' Overwrites any file already at that path.
         File.WriteAllText(fullpath, Out)
