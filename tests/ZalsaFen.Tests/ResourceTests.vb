@@ -84,4 +84,11 @@ Public Class ResourceTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub SteepDome_WindwardCpStaysAt08()
+        ' Rise f/D = 0.6 is past the 0.5 cutoff of the dome figure, where Cp is 0.8; h/D = 2 reads
+        ' the round-dome curve alone.
+        Assert.Equal(0.8F, New ZalsaFen.ClsMWFRSDomed(6, 10, 20).Cp_Windward())
+    End Sub
+
 End Class
