@@ -150,4 +150,16 @@ Public Class CoreTests
 
 #End Region
 
+#Region "AISC"
+
+    <Fact>
+    Public Sub AISCAllowAxial_UsesTheGivenFyAndE()
+        ' AISC ASD column table: Fy = 50 ksi, KL/r = 40 gives 25.83 ksi; KL/r = 150 gives 6.64 ksi
+        ' (E = 29,000 ksi).
+        Assert.InRange(AISC_Functions.AISCAllowAxial(50000, 29000000, 40), 25820.0, 25840.0)
+        Assert.InRange(AISC_Functions.AISCAllowAxial(50000, 29000000, 150), 6630.0, 6645.0)
+    End Sub
+
+#End Region
+
 End Class
