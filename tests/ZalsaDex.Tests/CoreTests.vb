@@ -107,6 +107,41 @@ Public Class CoreTests
 
 #End Region
 
+#Region "Check output"
+
+    <Fact>
+    Public Sub CheckOutput_FileIOKeepsDecimalsUnderACommaCulture()
+        Dim file = TempFile("checkout.stk")
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            ValretroFileIO.FileIOWriterList.Clear()
+            ValretroFileIO.ReadOrWrite = "WRITE"
+            Dim checks As New ClsCheckOutput_Collection
+            checks.Add("UR", 0.873449)
+            checks.FileIO("")
+            ValretroFileIO.FileIOWriter(file)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+
+        Assert.Equal({"""UR"",0.8734"}, IO.File.ReadAllLines(file))
+    End Sub
+
+    <Fact>
+    Public Sub CheckOutput_AppendDictionaryTakesAnEmptyText()
+        Dim checks As New ClsCheckOutput_Collection
+        checks.Add("Note", CStr(Nothing))
+        checks.Add("UR", 0.5)
+
+        Dim dict = checks.AppendDictionary(New Dictionary(Of String, Object))
+
+        Assert.Null(dict("CheckOut|Note"))
+        Assert.Equal(0.5, dict("CheckOut|UR"))
+    End Sub
+
+#End Region
+
 #Region "Units"
 
     <Fact>
