@@ -815,13 +815,9 @@ Public Class ClsFBC17_Table1609_6_2
                             'two roof windward
                             Cp_Roof.Add_Norm("Roof_WW", "Roof (Windward)", OH_Yn.Width, By_Added, Cnet_Pos, Cnet_Neg, P_roofyn, Nothing, "", False)
 
-                            'two leeward roof max
+                            'leeward roof coefficients
                             Cnet_Pos = Cnet_Roof_NormRidge_Leeward_Pos(Output)
                             Cnet_Neg = Cnet_Roof_NormRidge_Leeward_Neg(Output)
-                            Cnet_Pos2 = Cnet_Roof_NormRidge_Leeward_Pos(Output)
-                            Cnet_Neg2 = Cnet_Roof_NormRidge_Leeward_Neg(Output)
-                            Cnet_Pos = Math.Min(Cnet_Pos, Cnet_Pos2)
-                            Cnet_Neg = Math.Max(Cnet_Neg, Cnet_Neg2)
                             ' XCF_LW is the far end of the roof body, past which only the leeward
                             ' overhang lies. With a 2 ft overhang and L_ParWind = 40 it is 42.
                             Dim XCF_LW As Double = OH_Yn.Width + L_ParWind
