@@ -1141,13 +1141,13 @@ Public Class ClsMWFRSCh28Pt1
                         p1.Check_Orientation()
                         Dim Panels1_m2 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, 0.0, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p2 As ClsPanel In Panels1_m2
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_2E, GCpf_2E_Neg, New ClsPanel_Collection(Panels1_m2.Where(Function(x) x Is p2)))
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_2E, GCpf_2E_Neg, New ClsPanel_Collection From {p2})
                         Next
                     Next
                     For Each p1 As ClsPanel In Panels1_m1
                         Dim Panels1_m3 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p3 As ClsPanel In Panels1_m3
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_3E, GCpf_3E_Neg, New ClsPanel_Collection(Panels1_m3.Where(Function(x) x Is p3)))
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, 0.0, "0", BOH, At_Scale_IfReq, ScaleFrom, ScaleTo, GCpf_3E, GCpf_3E_Neg, New ClsPanel_Collection From {p3})
                         Next
                     Next
                 Else
@@ -1166,13 +1166,13 @@ Public Class ClsMWFRSCh28Pt1
                     For Each p1 As ClsPanel In Panels2_m1
                         Dim Panels2_m2 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, 0.0, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p2 As ClsPanel In Panels2_m2
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, BOH, At_Scale_IfReq, OH, OH_AtScale_IfReq, ScaleFrom, ScaleTo, GCpf_2, GCpf_2_Neg, New ClsPanel_Collection(Panels2_m2.Where(Function(x) x Is p2)))
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, BOH, At_Scale_IfReq, OH, OH_AtScale_IfReq, ScaleFrom, ScaleTo, GCpf_2, GCpf_2_Neg, New ClsPanel_Collection From {p2})
                         Next
                     Next
                     For Each p1 As ClsPanel In Panels2_m1
                         Dim Panels2_m3 As ClsPanel_Collection = p1.Split_Panels_For_Range(Wind_Direction, Zone_2_Neg, Building().WidthNorm_To_Ridge / 2.0, Building().WidthNorm_To_Ridge / 2.0)
                         For Each p3 As ClsPanel In Panels2_m3
-                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, BOH, At_Scale_IfReq, OH, OH_AtScale_IfReq, ScaleFrom, ScaleTo, GCpf_3, GCpf_3_Neg, New ClsPanel_Collection(Panels2_m3.Where(Function(x) x Is p3)))
+                            Cp_Roof.Add_Par(Var, Notes & Desc, Loc, BOH, At_Scale_IfReq, OH, OH_AtScale_IfReq, ScaleFrom, ScaleTo, GCpf_3, GCpf_3_Neg, New ClsPanel_Collection From {p3})
                         Next
                     Next
                 Else
