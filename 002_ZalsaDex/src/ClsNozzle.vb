@@ -807,12 +807,12 @@ Public Class ClsNozzle
                 ' 180° flips below.
                 PlaneZY.Rotate(-Math.Abs(Tilt.Radians), devDept.Geometry.Vector3D.AxisZ, New devDept.Geometry.Point3D(0, 0, 0))
 
-                If Dact.Inches > OD_Noz_Max * 12 Then Dact.Inches.Value = OD_Noz_Max * 12
+                Dim Dact_Draw As Double = Math.Min(CDbl(Dact.Feet), OD_Noz_Max)
 
-                Dim Ellip_c As Single = ((OD_Noz_Max / 2) ^ 2 - (Dact.Feet / 2) ^ 2) ^ 0.5 'Distance to Center of Ellipse
+                Dim Ellip_c As Single = ((OD_Noz_Max / 2) ^ 2 - (Dact_Draw / 2) ^ 2) ^ 0.5 'Distance to Center of Ellipse
 
-                Dim r_nozz As Double = Dact.Feet / 2
-                Dim r_nozz_inside As Double = (Dact.Feet - 2 * Thk.Feet) / 2
+                Dim r_nozz As Double = Dact_Draw / 2
+                Dim r_nozz_inside As Double = (Dact_Draw - 2 * Thk.Feet) / 2
                 ' Floored so the inner circle stays a valid region when the wall is as thick as
                 ' the radius.
                 If r_nozz_inside <= 0 Then r_nozz_inside = 0.001
@@ -880,8 +880,8 @@ Public Class ClsNozzle
 
                     'Create a Region based upon the stack OD to remove the excess nozzle and repad.
 
-                    Dim ElTopStack As Double = Elevation + Dact.Feet + Rw.Feet
-                    Dim ElBotStack As Double = Elevation - OD_Noz_Max * 0.5 * Tan(Tilt.Radians, False) - Dact.Feet - Rw.Feet
+                    Dim ElTopStack As Double = Elevation + Dact_Draw + Rw.Feet
+                    Dim ElBotStack As Double = Elevation - OD_Noz_Max * 0.5 * Tan(Tilt.Radians, False) - Dact_Draw - Rw.Feet
 
                     ' Clamped to the first diameter entry's elevation and to zero, so the cutting
                     ' profile stays within the stack.
@@ -951,9 +951,9 @@ Public Class ClsNozzle
 
                 If IsRepad() Then
                     ' The repad widens the band by Rw on each side.
-                    H_Rep_W_In_Stack = Dact.Feet + 2 * Rw.Feet
+                    H_Rep_W_In_Stack = Dact_Draw + 2 * Rw.Feet
                 Else
-                    H_Rep_W_In_Stack = Dact.Feet
+                    H_Rep_W_In_Stack = Dact_Draw
                 End If
 
                 ELtpR = Elevation + H_Rep_W_In_Stack / 2
@@ -1043,7 +1043,7 @@ Public Class ClsNozzle
             If Double.IsNaN(Hi) Then Hi = 0
 
 
-            Hi2 = ((Dact.Inches / 2 + 2 * Rw.Inches) ^ 2 - (12 * Elevation - 12 * _Elev) ^ 2) ^ 0.5
+            Hi2 = ((Dact.Inches / 2 + Rw.Inches) ^ 2 - (12 * Elevation - 12 * _Elev) ^ 2) ^ 0.5
             If Double.IsNaN(Hi2) Then Hi2 = 0
             ' Returns half the difference between the outer chord and the nozzle chord.
             Eff_Width_Repad = (2 * Hi2 - Hi) / 2
@@ -1368,6 +1368,8 @@ Public Class ClsNozzle
             Dim y_Chg As Double = 0.001
             Dim d_y As Double = 0.001       'Was 0.0012' was not enough.  Ended up with an infinite loop  Increments of change in y from El_Top
             Dim y As Double = d_y
+            Dim d_y_Start As Double = d_y
+            Dim PrevErrSign As Integer = 0
             Dim Stck_Cone As Double
 
             Stck_Cone = Calc_Cone_Slope()
@@ -1399,6 +1401,8 @@ Public Class ClsNozzle
                 If Math.Abs(Err) <= y_Chg Then
                     'Converged with y solved
                 Else
+                    If PrevErrSign <> 0 AndAlso Math.Sign(Err) <> PrevErrSign Then d_y = d_y / 2
+                    PrevErrSign = Math.Sign(Err)
                     If Err > 0 Then
                         y = y + d_y
                     Else
@@ -1415,6 +1419,8 @@ Public Class ClsNozzle
                 OD_Top_Init = RiserDims.FindOD(ELtop, 0).Feet
 
                 CtrIter += 1
+                d_y = d_y_Start
+                PrevErrSign = 0
                 ' The outer update runs twice. The second pass repeats the search with the OD and
                 ' top elevation found in the first.
                 If CtrIter > 1 Then Exit Do
@@ -1437,12 +1443,12 @@ Public Class ClsNozzle
             ' Elevation-ELbot = 1 ft and OD_El_Bot/2 = 4 ft give sqrt(17) = 4.123 ft. With Dact/2
             ' = 1 ft that becomes sqrt(17-1) = 4 ft, plus a 1 ft Projection gives 5 ft.
             Projection_CtrLine = ((Dist_Nozz_Adj) ^ 2 - (Dact_u / 2) ^ 2) ^ 0.5 + Projection.Feet
-            ' Cleared only on the successful path. An exception returns False before this line.
-            Solving_Geometry = False
             Return True
 
         Catch ex As Exception
             Return False
+        Finally
+            Solving_Geometry = False
         End Try
 
     End Function
