@@ -115,6 +115,7 @@ Public Class ClsNozzle_Collection
         End If
         Dim NozLoadVector As New DenseVector(NumDOF)
         Dim i As Integer
+        If FEA Is Nothing Then Return NozLoadVector
 
         For Each Noz In Me
             Dim Worst = Noz.NozLoads.Global_Worst_Load(Noz, i, LoadType)
