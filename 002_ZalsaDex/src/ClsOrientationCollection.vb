@@ -84,7 +84,7 @@ Imports MathNet.Numerics
                     Me.Add(New ClsOrientation(i,
                                  ParentDescription,
                                  ChildDescription,
-                                 LinerInputs?.Orientations()(i - 1),
+                                 If(LinerInputs IsNot Nothing, LinerInputs.Orientations()(i - 1), 0),
                                  0))
 
                 Next
