@@ -49,7 +49,7 @@ Public Class ClsPlateWasher
         Get
             Select Case WasherType
                 Case "None" : Return "None"
-                Case "Round" : Return String.Format("{0} OD x {1} ID", Diameter.DisplayUnit, HoleDia.DisplayUnit)
+                Case "Round" : Return String.Format("{0:0.0000} OD x {1:0.0000} ID {2}", Diameter.DisplayValue, HoleDia.DisplayValue, Diameter.DisplayUnit.Symbol)
                 Case Else : Return String.Format("{0:0.0000} x {1:0.0000} x {2:0.0000} {3}", Length.DisplayValue, Width.DisplayValue, Thickness.DisplayValue, Thickness.DisplayUnit.Symbol)
             End Select
         End Get
@@ -131,7 +131,7 @@ Public Class ClsPlateWasher
                 WasherType = "None"
             End If
         End If
-        If WasherType = "Round" AndAlso ValretroFunctions.IsMatch(Diameter.Inches, 0, 0.01) OrElse ValretroFunctions.IsMatch(Thickness.Inches, 0, 0.01) OrElse ValretroFunctions.IsMatch(HoleDia.Inches, 0, 0.01) Then
+        If WasherType = "Round" AndAlso (ValretroFunctions.IsMatch(Diameter.Inches, 0, 0.01) OrElse ValretroFunctions.IsMatch(Thickness.Inches, 0, 0.01) OrElse ValretroFunctions.IsMatch(HoleDia.Inches, 0, 0.01)) Then
             WasherType = "None"
         End If
     End Sub
