@@ -168,7 +168,7 @@ Imports ZalsaDex.Interfaces
         ClearErrorsAll()
         Header = "Platform"
 
-        ' With global validation off, the flag must still be cleared, or every later Validate call
+        ' With global validation on, the flag must still be cleared, or every later Validate call
         ' would exit at the first check.
         If ZalsaDex.Validation.ValidationGlobal Then
             DisableValidation = False
@@ -183,7 +183,7 @@ Imports ZalsaDex.Interfaces
         ' computed and not checked here.
         If Me.Override Then
             Weight.Lb.ValueMeets(">", 0, "", True, True, 0.01)
-            ValueMeets("Override_WindArea", Override_WindArea, ">", 0.0, PublicUnits.Unit.Weight.Lb_Kg.Places0, Header, "", True, True, 0.01)
+            ValueMeets("Override_WindArea", Override_WindArea, ">", 0.0, PublicUnits.Unit.WindArea, Header, "", True, True, 0.01)
 
 
         End If
