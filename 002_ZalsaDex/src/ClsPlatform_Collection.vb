@@ -79,7 +79,7 @@ Imports devDept.Eyeshot
 		cTable.Cols.AddDouble("Top", "Elevation", PublicUnits.Unit.Elevation.Places3, FR.Select(Function(x) x.TopElev))
 		cTable.Cols.AddDouble("Bottom", "Elevation", PublicUnits.Unit.Elevation.Places3, FR.Select(Function(x) x.ElevBot))
 		cTable.Cols.AddDouble("Wind", "Area", PublicUnits.Unit.WindArea, FR.Select(Function(x) x.WindAreaUnShaped(GlobalValretroStack.StackSys.Codes.Shape_Fac_LandP(x.Elevation), x.StackOD)))
-		cTable.Cols.AddDouble("Shape", "Factor", PublicUnits.Unit.None.Places3, FR.Select(Function(x) GlobalValretroStack.StackSys.Codes.Shape_Fac_LandP(x.Elevation + 3.5)))
+		cTable.Cols.AddDouble("Shape", "Factor", PublicUnits.Unit.None.Places3, FR.Select(Function(x) GlobalValretroStack.StackSys.Codes.Shape_Fac_LandP(x.Elevation)))
 		cTable.Cols.AddDouble("Wind Area", "Factored", PublicUnits.Unit.WindArea, FR.Select(Function(x) x.WindAreaShaped(GlobalValretroStack.StackSys.Codes.Shape_Fac_LandP(x.Elevation), x.StackOD)))
 		' The total is the factored area times 3.5; a factored area of 2.0 gives 7.00.
 		cTable.Cols.AddDouble("Wind Area", "Total", PublicUnits.Unit.Area.Ft_m_2place, FR.Select(Function(x) x.WindAreaShaped(GlobalValretroStack.StackSys.Codes.Shape_Fac_LandP(x.Elevation), x.StackOD) * 3.5))
