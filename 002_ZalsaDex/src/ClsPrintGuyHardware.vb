@@ -335,7 +335,7 @@ Partial Public Class ClsPrintGuyHardware
                     Note2 = "Turnbuckle: Size                         = " & GuyHdwr.AdjSize
                     Note3 = "Turnbuckle: Weight #                     = " & PublicUnits.Unit.Weight.Lb_Kg.Places0.SendStrToForm(Turnbuckle.Weight, True, False)
                     Note4 = "Turnbuckle: Capacity                     = " & PublicUnits.Unit.Force.Kip_KN.SendStrToForm(Turnbuckle.Work_Load, True, False)
-                    Note5 = "Turnbuckle: Half Length                  = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(Turnbuckle.Half_Len_JawEye, True, False)
+                    Note5 = "Turnbuckle: Half Length                  = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(GuySet.GuyHardware.Adj_HalfLen, True, False)
                     Note6 = "Turnbuckle-Jaw Side: Pin Diameter        = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(Turnbuckle.OO_Pin_Dia, True, False)
                     Note7 = "Turnbuckle-Jaw Side: Jaw Width           = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(Turnbuckle.B_Jaw_Width, True, False)
                     Note8 = "Turnbuckle-Jaw Side: Inside Clearance    = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(Turnbuckle.G_Jaw_Depth, True, False)
@@ -354,7 +354,7 @@ Partial Public Class ClsPrintGuyHardware
                         Note16 = "-->FAIL!! Turnbuckle Jaw Width too small for the Spelter."
                     End If
 
-                    If Spelter.Closed_D_Hole_ID + 0.0625 >= Turnbuckle.OO_Pin_Dia Then
+                    If Turnbuckle.OO_Pin_Dia + 0.0625 <= Spelter.Closed_D_Hole_ID Then
                         Note17 = "-->PASS!! Spelter Hole Diameter good for the Jaw Pin."
                     Else
                         Note17 = "-->FAIL!! Spelter Hole Diameter too Small for Jaw Pin."
@@ -569,7 +569,8 @@ Partial Public Class ClsPrintGuyHardware
         Dim FieldSectionFct As Single = 0.7
         xLoc = CSng(e.PageBounds.Left + e.PageBounds.Width * FieldSectionFc)
         yLoc = CSng(e.PageBounds.Top + e.PageBounds.Height * FieldSectionFct)
-        e.Graphics.DrawString("Guy Wire Information:", New Font("Courier New", 6, FontStyle.Bold), Brushes.Black,
+        Using HeaderFont As New Font("Courier New", 6, FontStyle.Bold), NoteFont As New Font("Courier New", 6, FontStyle.Regular)
+        e.Graphics.DrawString("Guy Wire Information:", HeaderFont, Brushes.Black,
                                xLoc, yLoc)
 
         'Print Array Values
@@ -584,15 +585,15 @@ Partial Public Class ClsPrintGuyHardware
         ' the same spacing the note blocks use.
         lines_per_page = 0.007272727272727273 * Math.Abs(e.PageBounds.Height)
         lines_per_page += lines_per_page
-        e.Graphics.DrawString(StrName, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+        e.Graphics.DrawString(StrName, NoteFont, Brushes.Black,
                               xLoc, yLoc)
         xLoc = CSng(xLoc)
         yLoc += lines_per_page
-        e.Graphics.DrawString(StrUnit, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+        e.Graphics.DrawString(StrUnit, NoteFont, Brushes.Black,
                               xLoc, yLoc)
         xLoc = CSng(xLoc)
         yLoc += lines_per_page
-        e.Graphics.DrawString(StrDash, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+        e.Graphics.DrawString(StrDash, NoteFont, Brushes.Black,
                               xLoc, yLoc)
         xLoc = CSng(xLoc)
         yLoc += lines_per_page
@@ -611,7 +612,7 @@ Partial Public Class ClsPrintGuyHardware
                 Dim StrAfter As String = Nothing
                 StrOut = StrOut & Space(IBefore) & StrPad & StrAfter & Space(ExtSpce)
             Next
-            e.Graphics.DrawString(StrOut, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+            e.Graphics.DrawString(StrOut, NoteFont, Brushes.Black,
                                   xLoc, yLoc)
             xLoc = CSng(xLoc)
             yLoc += lines_per_page
@@ -619,16 +620,17 @@ Partial Public Class ClsPrintGuyHardware
 
         xLoc = CSng(e.PageBounds.Left + e.PageBounds.Width * ValueSectionFc)
         yLoc += lines_per_page
-        e.Graphics.DrawString("Notes: Assumes 1/2 open 'TakeUp' or 'Turnbuckle'", New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+        e.Graphics.DrawString("Notes: Assumes 1/2 open 'TakeUp' or 'Turnbuckle'", NoteFont, Brushes.Black,
                               xLoc, yLoc)
         xLoc = CSng(e.PageBounds.Left + e.PageBounds.Width * ValueSectionFc)
         yLoc += lines_per_page
-        e.Graphics.DrawString("       Length Pin to Pin = Length from the pin at guy lug to pin at deadman w/ sag.", New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+        e.Graphics.DrawString("       Length Pin to Pin = Length from the pin at guy lug to pin at deadman w/ sag.", NoteFont, Brushes.Black,
                               xLoc, yLoc)
         xLoc = CSng(e.PageBounds.Left + e.PageBounds.Width * ValueSectionFc)
         yLoc += lines_per_page
-        e.Graphics.DrawString("       Purchased Cable Length = Pin to Pen - Half Len + Turnback @ DM + Turnback @ Stack + Extra", New Font("Courier New", 6, FontStyle.Regular), Brushes.Black,
+        e.Graphics.DrawString("       Purchased Cable Length = Pin to Pen - Half Len + Turnback @ DM + Turnback @ Stack + Extra", NoteFont, Brushes.Black,
                               xLoc, yLoc)
+        End Using
     End Sub
 
     ''' <summary>Fills column Col of the GW table: its name, unit, digit widths and, for rows 1 to
@@ -679,29 +681,31 @@ Partial Public Class ClsPrintGuyHardware
         LineSpacing += LineSpacing
 
         'Assign all Note Text to Printing Document
-        If Len(Note1) Or Len(Note1) = 0 Then e.Graphics.DrawString("Guy Wire to Stack Connection:", New Font("Courier New", 6, FontStyle.Bold), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        Using HeaderFont As New Font("Courier New", 6, FontStyle.Bold), NoteFont As New Font("Courier New", 6, FontStyle.Regular)
+        If Len(Note1) Or Len(Note1) = 0 Then e.Graphics.DrawString("Guy Wire to Stack Connection:", HeaderFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
         ' Empty notes are skipped and take no line, so unused note numbers leave no blank rows.
-        If Len(Note1) Then e.Graphics.DrawString(Note1, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note2) Then e.Graphics.DrawString(Note2, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note3) Then e.Graphics.DrawString(Note3, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note4) Then e.Graphics.DrawString(Note4, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note5) Then e.Graphics.DrawString(Note5, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note6) Then e.Graphics.DrawString(Note6, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note7) Then e.Graphics.DrawString(Note7, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note8) Then e.Graphics.DrawString(Note8, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note9) Then e.Graphics.DrawString(Note9, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note10) Then e.Graphics.DrawString(Note10, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note11) Then e.Graphics.DrawString(Note11, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note12) Then e.Graphics.DrawString(Note12, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note13) Then e.Graphics.DrawString(Note13, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note14) Then e.Graphics.DrawString(Note14, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note15) Then e.Graphics.DrawString(Note15, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note16) Then e.Graphics.DrawString(Note16, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note17) Then e.Graphics.DrawString(Note17, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note18) Then e.Graphics.DrawString(Note18, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note19) Then e.Graphics.DrawString(Note19, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note20) Then e.Graphics.DrawString(Note20, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note21) Then e.Graphics.DrawString(Note21, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY)
+        If Len(Note1) Then e.Graphics.DrawString(Note1, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note2) Then e.Graphics.DrawString(Note2, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note3) Then e.Graphics.DrawString(Note3, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note4) Then e.Graphics.DrawString(Note4, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note5) Then e.Graphics.DrawString(Note5, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note6) Then e.Graphics.DrawString(Note6, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note7) Then e.Graphics.DrawString(Note7, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note8) Then e.Graphics.DrawString(Note8, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note9) Then e.Graphics.DrawString(Note9, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note10) Then e.Graphics.DrawString(Note10, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note11) Then e.Graphics.DrawString(Note11, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note12) Then e.Graphics.DrawString(Note12, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note13) Then e.Graphics.DrawString(Note13, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note14) Then e.Graphics.DrawString(Note14, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note15) Then e.Graphics.DrawString(Note15, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note16) Then e.Graphics.DrawString(Note16, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note17) Then e.Graphics.DrawString(Note17, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note18) Then e.Graphics.DrawString(Note18, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note19) Then e.Graphics.DrawString(Note19, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note20) Then e.Graphics.DrawString(Note20, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note21) Then e.Graphics.DrawString(Note21, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY)
+        End Using
 
     End Sub
 
@@ -728,34 +732,36 @@ Partial Public Class ClsPrintGuyHardware
         LineSpacing += LineSpacing
 
         'Assign all Note Text to Printing Document
-        If Len(Note1) Then e.Graphics.DrawString("Guy Wire to Deadman Connection:", New Font("Courier New", 6, FontStyle.Bold), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note1) Then e.Graphics.DrawString(Note1, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note2) Then e.Graphics.DrawString(Note2, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note3) Then e.Graphics.DrawString(Note3, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note4) Then e.Graphics.DrawString(Note4, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note5) Then e.Graphics.DrawString(Note5, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note6) Then e.Graphics.DrawString(Note6, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note7) Then e.Graphics.DrawString(Note7, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note8) Then e.Graphics.DrawString(Note8, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note9) Then e.Graphics.DrawString(Note9, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note10) Then e.Graphics.DrawString(Note10, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note11) Then e.Graphics.DrawString(Note11, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note12) Then e.Graphics.DrawString(Note12, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note13) Then e.Graphics.DrawString(Note13, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note14) Then e.Graphics.DrawString(Note14, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note15) Then e.Graphics.DrawString(Note15, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note16) Then e.Graphics.DrawString(Note16, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note17) Then e.Graphics.DrawString(Note17, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note18) Then e.Graphics.DrawString(Note18, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note19) Then e.Graphics.DrawString(Note19, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note20) Then e.Graphics.DrawString(Note20, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note21) Then e.Graphics.DrawString(Note21, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note22) Then e.Graphics.DrawString(Note22, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note23) Then e.Graphics.DrawString(Note23, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note24) Then e.Graphics.DrawString(Note24, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note25) Then e.Graphics.DrawString(Note25, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note26) Then e.Graphics.DrawString(Note26, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
-        If Len(Note27) Then e.Graphics.DrawString(Note27, New Font("Courier New", 6, FontStyle.Regular), Brushes.Black, NoteSectionX, NoteSectionY)
+        Using HeaderFont As New Font("Courier New", 6, FontStyle.Bold), NoteFont As New Font("Courier New", 6, FontStyle.Regular)
+        If Len(Note1) Then e.Graphics.DrawString("Guy Wire to Deadman Connection:", HeaderFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note1) Then e.Graphics.DrawString(Note1, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note2) Then e.Graphics.DrawString(Note2, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note3) Then e.Graphics.DrawString(Note3, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note4) Then e.Graphics.DrawString(Note4, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note5) Then e.Graphics.DrawString(Note5, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note6) Then e.Graphics.DrawString(Note6, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note7) Then e.Graphics.DrawString(Note7, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note8) Then e.Graphics.DrawString(Note8, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note9) Then e.Graphics.DrawString(Note9, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note10) Then e.Graphics.DrawString(Note10, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note11) Then e.Graphics.DrawString(Note11, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note12) Then e.Graphics.DrawString(Note12, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note13) Then e.Graphics.DrawString(Note13, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note14) Then e.Graphics.DrawString(Note14, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note15) Then e.Graphics.DrawString(Note15, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note16) Then e.Graphics.DrawString(Note16, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note17) Then e.Graphics.DrawString(Note17, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note18) Then e.Graphics.DrawString(Note18, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note19) Then e.Graphics.DrawString(Note19, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note20) Then e.Graphics.DrawString(Note20, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note21) Then e.Graphics.DrawString(Note21, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note22) Then e.Graphics.DrawString(Note22, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note23) Then e.Graphics.DrawString(Note23, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note24) Then e.Graphics.DrawString(Note24, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note25) Then e.Graphics.DrawString(Note25, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note26) Then e.Graphics.DrawString(Note26, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY) : NoteSectionY += LineSpacing
+        If Len(Note27) Then e.Graphics.DrawString(Note27, NoteFont, Brushes.Black, NoteSectionX, NoteSectionY)
+        End Using
 
     End Sub
 
