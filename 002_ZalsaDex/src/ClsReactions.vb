@@ -106,7 +106,7 @@ Public Class ClsReactions
     End Property
 
     Public Function IsMoment() As Boolean
-        Return Not Mx.PoundInch.IsZero(1) AndAlso Not My.PoundInch.IsZero(1) AndAlso Not Mz.PoundInch.IsZero(1)
+        Return Not Mx.PoundInch.IsZero(1) OrElse Not My.PoundInch.IsZero(1) OrElse Not Mz.PoundInch.IsZero(1)
     End Function
 
 
