@@ -143,8 +143,9 @@ Imports ZalsaDex.Extensions
         Get
             Dim OP As New ClsOutput_Collection From {New IOutput() {d, t}}
             If HoleWid.IsNotZero Then OP.Add(Hw)
-            Area.OutputPre = OP
-            Return Area.CopyTo(Me, NameOf(Sect_Area))
+            Dim Ag = Area
+            Ag.OutputPre = OP
+            Return Ag.CopyTo(Me, NameOf(Sect_Area))
         End Get
     End Property
     Public Function Angle_Rad() As Double
@@ -187,7 +188,7 @@ Imports ZalsaDex.Extensions
         Return New Volume(Me, Html.Subscript("S", "x"), "Section Modulus about local X Axis", , , NameOf(Sect_Sx)) With {.BaseOverrideGet = Function(x As ClsRectangle) x.Sect_Ix.InchesToFourth / (0.5 * (x.Dy * Math.Cos(x.Angle_Rad) + x.Dx * Math.Sin(x.Angle_Rad)))}
     End Function
     Public Function Sect_Sy() As Volume
-        Return New Volume(Me, Html.Subscript("S", "y"), "Section Modulus about local Y axis", , , NameOf(Sect_Sy)) With {.BaseOverrideGet = Function(x As ClsRectangle) x.Sect_Iy.InchesToFourth / (0.5 * (x.Dy * Math.Cos(x.Angle_Rad + Math.PI / 2) + x.Dx * Math.Sin(x.Angle_Rad + Math.PI / 2)))}
+        Return New Volume(Me, Html.Subscript("S", "y"), "Section Modulus about local Y axis", , , NameOf(Sect_Sy)) With {.BaseOverrideGet = Function(x As ClsRectangle) x.Sect_Iy.InchesToFourth / (0.5 * (-x.Dy * Math.Cos(x.Angle_Rad + Math.PI / 2) + x.Dx * Math.Sin(x.Angle_Rad + Math.PI / 2)))}
     End Function
     Public Function Sect_Zx() As Volume
         ' Uses Dx and Dy directly, with no angle or hole. The 2 by 6 bar gives 18, which is 1.5
@@ -369,6 +370,7 @@ Imports ZalsaDex.Extensions
                 NewRect3.Dx += NewRect.Dx
                 NewRect3.Xc = If(Adjacent_Right, Xc + NewRect.Dx / 2, Xc - NewRect.Dx / 2)
                 NewRect3.Dy = NewRect.Dy
+                NewRect3.Yc = (NewRect.Y_Max() + NewRect.Y_Min()) * 0.5
                 ReturnList.Add(NewRect3)
             ElseIf NewRect.Y_Min() < Y_Min() And NewRect.Y_Max() > Y_Max() Then 'SPLIT ADJACENT Into 3 SECTIONS. FUll WIDTH OF THIS Section by Rect.Dx
                 ' NewRect extends past both ends of this one. Its parts above and below stay
@@ -422,8 +424,9 @@ Imports ZalsaDex.Extensions
 #End Region
 #Region "Transformations"
     Public Sub Mirror_About_Yaxis()
-        ' Only the center moves; Dx, Dy and Angle_Deg stay as they are.
+        ' The center and Angle_Deg are negated; Dx and Dy stay as they are.
         Xc = -1 * Xc
+        Angle_Deg = -1 * Angle_Deg
     End Sub
 
 #End Region
