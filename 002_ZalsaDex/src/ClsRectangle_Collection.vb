@@ -61,15 +61,15 @@ Public Class ClsRectangle_Collection
         Dim Angle_Hole = Math.Asin(Hole_Wid * 0.5 / Stack_Rad) * 180 / Math.PI
         Dim Angle_Repad = Math.Asin(Repad_Wid * 0.5 / Stack_Rad) * 180 / Math.PI
         If Not Double.IsNaN(Angle_Repad) Then
-            Dim Angle_BegLeft = Orien - Angle_Hole - Angle_Repad
+            Dim Angle_BegLeft = Orien - Angle_Hole - 2 * Angle_Repad
             Dim Angle_EndLeft = Orien - Angle_Hole
             Dim Angle_BegRight = Orien + Angle_Hole
             Const Angle_Increment = 0.25
             ' The strip count comes from the width in length units, one per 0.25. Example: StackOD
-            ' 48, Repad_Wid 2, Repad_Thk 0.5 gives 8 strips, an Angle_Repad of 2.388°,
-            ' Angle_Change = 2.388/7 = 0.341°, and Length_Rect ≈ 0.144.
+            ' 48, Repad_Wid 2, Repad_Thk 0.5 gives 8 strips, an Angle_Repad of 2.388° (a span of 4.776°),
+            ' Angle_Change = 4.776/8 = 0.597°, and Length_Rect ≈ 0.253.
             Dim Num_Strips As Integer = Math.Round(Repad_Wid / Angle_Increment, 0)
-            Dim Angle_Change = (Angle_EndLeft - Angle_BegLeft) / (Num_Strips - 1)
+            Dim Angle_Change = (Angle_EndLeft - Angle_BegLeft) / Num_Strips
             Dim Length_Rect = 2 * Math.PI * rad_to_repad_ctr * Angle_Change / 360
 
             'Below adds the left portion
@@ -105,7 +105,7 @@ Public Class ClsRectangle_Collection
         Dim Angle_BegRight = Orien + Angle_Hole
         Const Angle_Increment = 0.25
         Dim Num_Strips As Integer = Math.Round(Stiffener_Plate_Thk / Angle_Increment, 0)
-        Dim Angle_Change = (Angle_EndLeft - Angle_BegLeft) / (Num_Strips - 1)
+        Dim Angle_Change = (Angle_EndLeft - Angle_BegLeft) / Num_Strips
         Dim Length_Rect = 2 * Math.PI * rad_to_stiffener_ctr * Angle_Change / 360
 
         'Below adds the left portion
@@ -178,7 +178,7 @@ Public Class ClsRectangle_Collection
     End Sub
     Public Sub Mirror_About_Yaxis()
         ForEach(Sub(rectangle)
-                    rectangle.Xc *= -1
+                    rectangle.Mirror_About_Yaxis()
                 End Sub)
     End Sub
     Public Sub Shift(Shift_x As Double, Shift_y As Double)
@@ -513,8 +513,9 @@ Public Class ClsRectangle_Collection
         Dim IxTotList = Ix_Tot.ToListOfObject
         Dim IyTotList = Iy_Tot.ToListOfObject
         Dim AreaList = Area.ToListOfObject
+        Dim DescList As New List(Of Object)(Desc)
 
-        Desc.Add("Total")
+        DescList.Add("Total")
         DxList.Add("")
         DyList.Add("")
         XcList.Add(Comb_Xc)
@@ -529,7 +530,7 @@ Public Class ClsRectangle_Collection
         Dim tot_Mid_Table As Parameter = If(Show_X_Props, TotSx, TotSy)
         Analyze()
         Dim Table As New Reports.Add.ClsTableData(Me, 0, "", Nothing, "", True, False, True)
-        Table.Cols.AddCol("Description", "", PublicUnits.Unit.String, 0, 1, Desc)
+        Table.Cols.AddCol("Description", "", PublicUnits.Unit.String, 0, 1, DescList)
         Table.Cols.AddCol(TotDX.Parameter, "", PublicUnits.Unit.Length.In_mm, 2, 1, DxList)
         Table.Cols.AddCol(TotDY.Parameter, "", PublicUnits.Unit.Length.In_mm, 2, 1, DyList)
         Table.Cols.AddCol(TotXc.Parameter, "", PublicUnits.Unit.Length.In_mm, 2, 1, XcList)
@@ -646,7 +647,7 @@ Public Class ClsRectangle_Collection
 
         If Show_Princ_Axis Then
             'Below is code to show that principal axis
-            Dim MaxLength As Double = Outer_Fiber(Comb_PrincipalAngleWeak, 0, 0)
+            Dim MaxLength As Double = Outer_Fiber(Comb_PrincipalAngleWeak, Comb_Xc, Comb_Yc)
             Dim PrincipalAngleRad As Double = Comb_PrincipalAngleWeak * Math.PI / 180
             Dim pt1 = New Point2D(Comb_Xc + 1.2 * MaxLength * Math.Cos(PrincipalAngleRad), Comb_Yc + 1.2 * MaxLength * Math.Sin(PrincipalAngleRad))
             Dim pt2 = New Point2D(Comb_Xc - 1.2 * MaxLength * Math.Cos(PrincipalAngleRad), Comb_Yc - 1.2 * MaxLength * Math.Sin(PrincipalAngleRad))
