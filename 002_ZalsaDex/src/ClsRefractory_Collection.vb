@@ -241,7 +241,7 @@ Public Class ClsRefractory_Collection
                             tbl_thkIn.Add(nozRefrac.Thickness)
                             tbl_Dens_pcf.Add(nozRefrac.Density)
                             tbl_W_lb_lf.Add("N/A")
-                            tbl_OD_Ft.Add(ODin / 12)
+                            tbl_OD_Ft.Add(IDin / 12)
                             tbl_ID_Ft.Add("N/A")
                             tbl_IsFloor.Add("Yes")
                             Wt_lb.Add(Wt_Kip)
