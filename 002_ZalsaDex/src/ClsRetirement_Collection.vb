@@ -65,7 +65,7 @@ Public Class ClsRetirement_Collection
                     End If
                 End If
             ElseIf New_SR > 1 Then
-                New_Cor = Old_Cor - 0.002
+                New_Cor = Old_Cor - 0.001
             Else
                 New_Cor = Old_Cor  'no change in corrosion
             End If
