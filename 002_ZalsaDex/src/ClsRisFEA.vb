@@ -214,7 +214,8 @@ Public Class ClsRisFEA
                         .DisplacementX.Inches.Value = 0.0
                         .SupportType = "Guide"
                     End If
-                    RestraintAdd(JointNum, Support)
+                    RestraintAdd(JointNum, NewSupport)
+                    Support.RestraintJointNumbers = NewSupport.RestraintJointNumbers
                 End If
             End With
         Next
@@ -433,12 +434,11 @@ Public Class ClsRisFEA
                     HandleMomentReleases(KGlobMemb, MGlobMemb, Memb)
                 End If
             End With
-            ' The global block is found from the joint number, not its list position: joint Num n
-            ' owns rows and columns 6(n−1) to 6(n−1)+5. Restraints, loads and results index by
-            ' FindJointNumIndex, so the two agree only while joint n sits at list index n−1.
-            ' Example: joint 4 → rows 18 to 23.
-            Dim StartIndex = (JointStart.Num - 1) * 6
-            Dim EndIndex = (JointEnd.Num - 1) * 6
+            ' The global block is found from the joint's list position, as restraints, loads and
+            ' results index by FindJointNumIndex: the joint at index i owns rows and columns 6i to
+            ' 6i+5. Example: index 3 → rows 18 to 23.
+            Dim StartIndex = Joints.FindJointNumIndex(JointStart.Num) * 6
+            Dim EndIndex = Joints.FindJointNumIndex(JointEnd.Num) * 6
 
             'Determine the Kglob matrix for this member and add it to the
             'system stiffness matrix for the structure (KGlob)
@@ -619,9 +619,8 @@ Public Class ClsRisFEA
     ''' </summary>
     Public Sub Setup_Matrices(ByRef Loads_bc As DenseMatrix, IsVortexLoad As Boolean)
         GlobStiffMatrix(KGlobBC, MGlobBC)
-        ' KGlob must be copied before any restraint is applied. AdjustLoadsForRestraint reads the
-        ' unrestrained column KGlob(j, r) to move a prescribed displacement to the load side, and
-        ' by then KGlobBC has that column zeroed.
+        ' KGlob must be copied before any restraint is applied, so it keeps the unrestrained
+        ' stiffness after KGlobBC has restrained rows and columns zeroed.
         KGlob = KGlobBC.Clone
         'Restraints can cause a previous gap to become engaged, like how a displacement-only guy will keep loading until
         'A gap becomes engaged.
@@ -701,12 +700,12 @@ Public Class ClsRisFEA
         ' ForceType 1–6 maps to Fx, Fy, Fz, Mx, My and Mz. Example: joint index 2, ForceType 3 →
         ' row 14.
         Dim RowColIndex As Integer = 6 * JtIndex + (ForceType - 1)
+        AdjustLoadsForRestraint(Loads_bc, JtIndex, RestraintDisplacement, RowColIndex, ForceType)
         ZeroOutMatrixColumns(RowColIndex)
         'For the KGlobBC matrix
         KGlobBC(RowColIndex, RowColIndex) = 1
         'For the MGlobBC matrix
         MGlobBC(RowColIndex, RowColIndex) = 1
-        AdjustLoadsForRestraint(Loads_bc, JtIndex, RestraintDisplacement, RowColIndex, ForceType)
     End Sub
 
     ''' <summary>
@@ -742,10 +741,12 @@ Public Class ClsRisFEA
             If RestraintDisplacement.IsNotZero Then
                 For j As Integer = 0 To Loads_bc.RowCount - 1 'for each displaced row, adjust all others with the displacement value
                     ' For a prescribed displacement d at row r, every other row j has K(j,r)·d
-                    ' subtracted and row r is set to d. Row r of KGlobBC is zero except the unit
-                    ' diagonal, so the solved value there equals the final load entry in that row.
+                    ' subtracted and row r is set to d. K(j,r) is read from KGlobBC before column r
+                    ' is zeroed, so rows restrained earlier (already zero there) are left alone. Row
+                    ' r of KGlobBC is then zero except the unit diagonal, so the solved value there
+                    ' equals the final load entry in that row.
                     ' Example: d = 0.25 in, K(j,r) = 4000 lb/in → 1000 lb removed from row j.
-                    Loads_bc(j, i) = If(j = RestrainedRow, RestraintDisplacement, Loads_bc(j, i) - KGlob(j, RestrainedRow) * RestraintDisplacement)
+                    Loads_bc(j, i) = If(j = RestrainedRow, RestraintDisplacement, Loads_bc(j, i) - KGlobBC(j, RestrainedRow) * RestraintDisplacement)
                 Next
             Else
                 ' With zero displacement only the restrained row is cleared, since K(j,r)·0 leaves
