@@ -164,7 +164,6 @@ Imports ZalsaDex.Reports.Add
                 End Select
             End With
             Output = Output
-            Exit For
         Next
         Return Output
     End Function
