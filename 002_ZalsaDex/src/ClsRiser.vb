@@ -463,7 +463,7 @@ Public Class ClsRiser
                                     Me.Create_Composite_Rect_Col("Breach VStiff", StiffCol, OD, ThkCorroded, OrienHalfNegative, Composite_Corroded, Composite_Uncorroded, .VStiff)
                                     Dim StiffCol_Zp = StiffCol.Clone()
                                     StiffCol_Zp.Mirror_About_Xaxis()
-                                    Me.Create_Composite_Rect_Col("Breach VStiff", StiffCol_Zp, OD, ThkUncorroded, OrienHalfPositive, Composite_Corroded, Composite_Uncorroded, .VStiff)
+                                    Me.Create_Composite_Rect_Col("Breach VStiff", StiffCol_Zp, OD, ThkCorroded, OrienHalfPositive, Composite_Corroded, Composite_Uncorroded, .VStiff)
                                 End If
 
                             Else
@@ -488,6 +488,7 @@ Public Class ClsRiser
                                             Breach_Removal(BreachList, BreachStiffProp.Wid * 12, BreachStiffProp.Orien + 180, OD)
                                             If BreachStiffProp.Area > 0 Then
                                                 Composite_Corroded.Add_Breach_Stiff(BreachStiffProp.Wid * 12, BreachStiffProp.Area, BreachStiffProp.Orien + 180, OD)
+                                                Composite_Uncorroded.Add_Breach_Stiff(BreachStiffProp.Wid * 12, BreachStiffProp.Area, BreachStiffProp.Orien + 180, OD)
                                             End If
                                         End If
                                     End If
@@ -517,7 +518,7 @@ Public Class ClsRiser
                                     Composite_Uncorroded.Add_Repad(Rw_Outer, Rw_Inner, .Rt.Inches, .Orientation.Degrees, OD)
                                 End If
                             End If
-                            .DisableValidation = True
+                            .DisableValidation = False
                         End With
                     Next
                 End Using
@@ -536,7 +537,7 @@ Public Class ClsRiser
                                     Me.Create_Composite_Rect_Col("VerStiff", Rect_Col, OD, ThkCorroded, Orien, Composite_Corroded, Composite_Uncorroded, VerStiff.Stiffener)
                                 Next
                             End If
-                            .DisableValidation = True
+                            .DisableValidation = False
                         End With
                     Next
                 End Using
@@ -582,7 +583,7 @@ Public Class ClsRiser
                                     Composite_Uncorroded.Add_BP_2Gus(((.OD.Inches.Value - OD) * 0.5), .Tg.Inches.Value, .Wg.Inches.Value, 0, CInt(.Nbolt.All.Value), OD)
                             End Select
                         End If
-                        .DisableValidation = True
+                        .DisableValidation = False
                     End With
                 End Using
             End If
