@@ -27,10 +27,10 @@ Public Class ClsSettings_Guy
         End Get
         Set(ByVal value As Double)
             _Guy_SF_ASD = value
-            ' Resizing only happens when the parent is exactly ClsGuySet, not a subclass. Each guy
+            ' Resizing only happens when the parent is a ClsGuySys. Each guy
             ' set with hardware then has its turnbuckle and stack shackle auto-sized again, since
             ' their selection depends on this safety factor.
-            If Parent?.GetType() Is GetType(ClsGuySet) AndAlso Parent?.GuySets IsNot Nothing Then
+            If TypeOf Parent Is ClsGuySys AndAlso Parent?.GuySets IsNot Nothing Then
                 For Each mGuy In Parent.GuySets
                     If mGuy.GuyHardware IsNot Nothing Then
                         mGuy.GuyHardware.AutoSizeTurnbuckle()
@@ -172,7 +172,7 @@ Public Class ClsSettings_Guy
         Hole_Min.Inches.Value = 0.125
         Hole_Max.Inches.Value = 0.25
         Jaw_Min.Inches.Value = 0.125
-        Jaw_Max.Inches.Value = 1.0
+        Jaw_Max.Inches.Value = 0.5
         Inside_Clearance.Inches.Value = 0.25
 
         Guy_SF_ASD = 3.0
