@@ -19,7 +19,7 @@ Public Class ClsLiveLoad
 
             Item.AddLineMulti("", Nothing, System.Windows.HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular, 105)
 
-            Return HelpBuilders.HelpBuilder.Standard(New ClsWind_ASCE716, "", "", "", "", Item.With, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilders.HelpBuilder.Standard(New ClsLiveLoad, "", "", "", "", Item.With, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
 
     End Property

@@ -105,7 +105,7 @@ Public Class ClsPipeData
 
     Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return HelpBuilder.Standard(New ClsPiping(), "Pipe Entry Help", "Piping Entry Help", "", "When a stack is constructed of pipe, this form can be used to look up the diameter and thickness based upon the Nominal Diameter and Schedule specified by the user.  The elevation is used to enter the pipe diameter and thickness in the correct place in the diameter and thickness list.", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilder.Standard(New ClsPipeData(), "Pipe Entry Help", "Piping Entry Help", "", "When a stack is constructed of pipe, this form can be used to look up the diameter and thickness based upon the Nominal Diameter and Schedule specified by the user.  The elevation is used to enter the pipe diameter and thickness in the correct place in the diameter and thickness list.", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 

@@ -48,7 +48,7 @@ Public Class ClsShapeFactorManual
     End Property
     Public ReadOnly Property Help(Optional TOCLevel As Integer = Nothing, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return HelpBuilders.HelpBuilder.Standard(New ClsVerStiffManualOrientation, "Shape Factor Inputs", "Shape Factor Inputs", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilders.HelpBuilder.Standard(New ClsShapeFactorManual, "Shape Factor Inputs", "Shape Factor Inputs", "", "", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
     Public Overrides Sub Validate()
