@@ -295,7 +295,7 @@ Imports System.Windows.Media
         ' Acceptance uses 0.1, looser than the 0.01 loop target, but reaching the 50-pass cap
         ' always counts as not converged.
         IsConverged = ((Tolerance <= 0.1) AndAlso (Fs() >= 0) AndAlso (m < 50))
-        IsTension = ((Tolerance <= 0.1) AndAlso (Fs() >= 0) AndAlso (m < 50))
+        IsTension = (Fs().PSI > 0)
 
     End Sub
 
