@@ -44,7 +44,7 @@ Public Class ClsSpelter
         Dim DiaTemp As Double
         For Each r As DataRow In Table.Rows
             'Getting the closest dia
-            If GuyType.ToLower = "rope" Then
+            If Not (GuyType.ToLower = "strand" Or GuyType.ToLower = "user_strand") Then
                 DiaTemp = Val(r("Dia_Rope"))
             Else
                 DiaTemp = Val(r("Dia_Strand"))
@@ -61,6 +61,7 @@ Public Class ClsSpelter
             End If
         Next
         Dim ClosestNumber As Double = MathNet.Numerics.Statistics.Statistics.MinimumAbsolute(DiffsList)
+        If ClosestNumber = 9.0E+99 Then Return Dia
         Index = 0
         For Each Diff1 In DiffsList.Where(Function(D) D = ClosestNumber Or Math.Abs(D) = ClosestNumber)
             Index = DiffsList.IndexOf(Diff1)
