@@ -43,7 +43,7 @@ Public Class ClsStiffVerAutoButton
 
     Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return HelpBuilders.HelpBuilder.Standard(New ClsDiameter(), "Auto Generate Vertical Stiffeners", "Auto Generate Vertical Stiffeners", "", "Auto Generate Vertical Stiffeners", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
+            Return HelpBuilders.HelpBuilder.Standard(New ClsStiffVerAutoButton(), "Auto Generate Vertical Stiffeners", "Auto Generate Vertical Stiffeners", "", "Auto Generate Vertical Stiffeners", Nothing, TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 
