@@ -91,8 +91,6 @@ Public Class ClsStress_AISC360_16
             Combos.Description.Add("Seismic Combinations:")
             Select Case Codes.SeismicDescriptions.Basis
                 Case "ASD"
-                    Dim Wind As New ClsWind_ASCE710
-                    Wind.StdWindCombinations(Combos, True, SigmaFac, IsGuyed) 'ASD combos but use 1.5 Sigma factor
                     Combos.Description.Add(" Since Seismic is ASD we use load factors of 1")
                     Factors.Clear()
                     Factors.AddDead(1)
@@ -255,11 +253,11 @@ Public Class ClsStress_AISC360_16
                         End With
 
                         Dim Ratio As Double
-                        ' Pr keeps its sign here while Pc is positive, so any compressive
-                        ' (negative) Pr gives a negative ratio and takes the H1-1b branch.
+                        ' The ratio uses the magnitude of Pr, so compressive (negative) Pr
+                        ' selects the branch the same way as tensile Pr.
                         ' Example: Pr = 30 kips, Pc = 100 kips gives 0.3, so H1-1a: 0.3 + 8/9 ×
                         ' 0.45 = 0.70 when Mr/Mc = 0.45.
-                        If ActStressI.Pr / LoadCaseAllow.Pc >= 0.2 Then
+                        If Math.Abs(ActStressI.Pr) / LoadCaseAllow.Pc >= 0.2 Then
                             Ratio = Math.Abs(ActStressI.Pr) / ActStressI.Pc + 8 / 9 * 'Ratio of required axial strength to available
                            (Math.Abs(ActStressI.Mr) / ActStressI.Mc)  'Ratio of required flexural strength to available flexural strength - Usually this one
                         Else 'When Pr/Pc < 0.2
@@ -284,9 +282,9 @@ Public Class ClsStress_AISC360_16
                         .ControllingCase = "Flexural & Bending"
                         .Ratio.Places3.Value = ActStressI.UR
                     End With
-                    ' WorstRisStresses needs an entry for every pass, including the extra one at I
-                    ' = RisElems.Count.
-                    WorstRisStresses(I).CheckWorst(WorstRisStress)
+                    ' WorstRisStresses holds one entry per element, so the extra pass at I =
+                    ' RisElems.Count goes to the last element's entry.
+                    WorstRisStresses(Math.Min(I, RisElems.Count - 1)).CheckWorst(WorstRisStress)
                 Next
 
                 If IsLiftAnal = True Then
@@ -368,7 +366,6 @@ Public Class ClsStress_AISC360_16
         If LiftAnal Then
             With Table.Cols
                 .AddDouble("Elev", "", Unit.Elevation.Places3, ElBot)
-                .AddDouble("Shear", "", Unit.Force.Kip_KN, Shear)
             End With
         Else
             Table.Cols.AddDouble("Bot", "Elev", Unit.Elevation.Places3, ElBot)
@@ -468,7 +465,7 @@ Public Class ClsStress_AISC360_16
 
                         'Calcs (Eq. H1-1) -  H1.1 Double Symmetric Rectangular Shapes Bending about each Axis Seperately
                         'For Each Axis the Axis that can resist less Axial or Bending Force is the one that controls – For ECH side of the pipe
-                        If .Pr / LoadCaseAllow.Pc >= 0.2 Then
+                        If Math.Abs(.Pr) / LoadCaseAllow.Pc >= 0.2 Then
                             .UR = Math.Abs(.Pr) / LoadCaseAllow.Pc + 8 / 9 * 'Ratio of required axial strength to available
                                (Math.Abs(.Mr) / LoadCaseAllow.Mc)           'Ratio of required flexural strength to available flexural strength - Usually this one
                         Else 'When Pr/Pc < 0.2
@@ -647,7 +644,7 @@ Public Class ClsStress_AISC360_16
 
                 'Compute Lc
                 Dim DiaMax As Double = RisElemI.Dia
-                Dim SupElev As Integer = 0
+                Dim SupElev As Double = 0
                 Dim MinelemElev As Double = 9.0E+99
 
                 ' SupElev becomes the highest elevation of any element matching this diameter
