@@ -140,7 +140,7 @@ Public Class ClsStress_BS4076
                         ' kPa, shown as 137.5 MPa.
                         .Allow = 0.5 * Fyield * .A * .B         'Tension Allowable Not Critical on Circular VesselsThis Is the Longitudinal Tension Only
                     End With    'Assign Array value at that element
-                    Elevs.Add(Element + RefElevs.Elev_Adj)
+                    Elevs.Add(Element + RefElevs.Elev_Adj * 0.304801)
                     HtRatios.Add(Hseff / NewAllowable.D)
                     DTRatios.Add(NewAllowable.D / NewAllowable.T)
                     dA.Add(NewAllowable.A)
@@ -442,6 +442,7 @@ Public Class ClsStress_BS4076
             Dim Istiff = New List(Of Object), LMaxAct = New List(Of Double), LsLmax = New List(Of Double)
             Dim Name As New List(Of String)   'Name of Stiffener
             If RiserStiffRings.Count = 0 Then Return Nothing
+            Check = "PASS"  'Default, nothing leaps our attention as bad
             For R1Iter As Integer = 0 To RiserStiffRings.Count - 1    'Cycle through each Riser Component
                 Dim RingNum As Integer = R1Iter + 1      'For the sake of user 1 based numbering system
                 LmaxS.Add(RingNum) 'Display Stiff Ring Number
@@ -470,8 +471,9 @@ Public Class ClsStress_BS4076
                     Lss.Add(Ls)
                     ' Area holds the Ie/Is ratio reported in the last column.
                     Area = Ixx / sect
+                    FS = Area
 
-                    If FS < 1 Then Shell_Width = "PASS" Else Shell_Width = "FAIL"
+                    If FS < 1 Then Shell_Width = "PASS" Else Shell_Width = "FAIL" : Check = "FAIL"
                     Inertias3.Add(Area)
                     Inertias1.Add(Shell_Width)
 
