@@ -810,8 +810,8 @@ Public Class ClsStress_CICIND10
     End Function
 
     ''' <summary>
-    ''' Result_Oval_Static_ISStiffened is assigned only when at least one ring exists. With no
-    ''' rings, Status is "FAIL" and the un-stiffened shell check below fills Fo_list.
+    ''' With no rings, Result_Oval_Static_ISStiffened is set False, Status is "FAIL" and the
+    ''' un-stiffened shell check below fills Fo_list.
     ''' </summary>
     Public Overrides Function StiffeningRingStatic(TOCLevel As Integer) As OutputResult
         'Check the Stiffening Ring Static sections, assuming the stack is 'stiffened'
@@ -860,6 +860,7 @@ Public Class ClsStress_CICIND10
         Dim T_in As New Parameter("t", "Thickness of Shell")
         Dim Txt_Fyld As New Parameter(Html.Subscript("F", "yld"), "Yield Stress")
         Dim Txt_Fk As New Parameter(Html.Subscript("f", "k"), Txt_Fyld.ToString & " / 1.1")
+        Setup_Partial_SF()
         Dim G1 As New Parameter("γ", $"Partial Safety Factor {Partial_SF_Wind}")
         Dim Rho As New Parameter("ρ", "Density of Material")
         Dim Txt_lambda As New Parameter(Html.Subscript("V", "z"), "Wind Speed at Elevation")
@@ -900,6 +901,7 @@ Public Class ClsStress_CICIND10
 
         If RingCount = 0 Then 'stack is not stiffened as there are no stiffening rings
             Status = "FAIL"
+            Result_Oval_Static_ISStiffened = False
         Else
             'Write the details for each ring in the loop below
             For y As Integer = 0 To RingCount - 1
@@ -970,7 +972,7 @@ Public Class ClsStress_CICIND10
                     ' to psf.
                     wov.Add(wov_v1 * 0.0208854)        'from metric n/m2 to US lb/ft^2
 
-                    Dim Wind_Pa As Object = Winds(y) * 47.88
+                    Dim Wind_Pa As Object = Winds(MyBase.RisElems.IndexOf(Elem)) * 47.88
                     wo.Add(Wind_Pa / 47.88)
 
                     Dim Mr_Nm As Object = 0.027 * Wind_Pa * diameter_m ^ 2 * (diameter_m + 6 * b_r_m) *
@@ -1283,6 +1285,7 @@ Public Class ClsStress_CICIND10
                         Dim ChimneyRadius As New List(Of Double)
                         Dim DStack As New List(Of Double)
                         Dim RatioStress As New List(Of Double)
+                        thicks.Clear()
 
                         For ElemNum As Integer = 0 To MyBase.RisElems.Count - 1
                             Dim RisElem As ClsRisElem = MyBase.RisElems(ElemNum)
