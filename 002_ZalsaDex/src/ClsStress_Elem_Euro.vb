@@ -422,13 +422,13 @@ Imports System.Windows.Media.Animation
         ' A Cq of 0 (case 5 or an unlisted case) makes W / Cq infinite, so the first branch is
         ' skipped then.
         If (20 <= W / Cq) And (W / Cq <= 1.63 * R / T) Then
-            Return 0.92 * E * (Ct() / W) * (T / R)
-        ElseIf W / Ct() < 20 Then
+            Return 0.92 * E * (Cq() / W) * (T / R)
+        ElseIf W / Cq() < 20 Then
             Return 0.92 * E * ((Cqs) / W) * (T / R)
         Else
             Dim A = E * (T / R) ^ 2
             Cqs()
-            Dim B As Double = 0.275 + 2.03 * ((Cqs()) / W * (R / T)) ^ 4
+            Dim B As Double = 0.275 + 2.03 * ((Cq()) / W * (R / T)) ^ 4
             Return A * B
         End If
     End Function
@@ -442,11 +442,11 @@ Imports System.Windows.Media.Animation
         Return R / T > (0.23 * (E / Fyk) ^ 0.5)
     End Function
     ''' <summary>
-    ''' Clamped to 0.65–1.0. Example: Ct 1, ω 42.4 and R/T 50 give 0.46 · (1 + 0.1 · √1.18) ≈ 0.51,
+    ''' Clamped to 0.65–1.0. Example: Cq 1, ω 42.4 and R/T 50 give 0.46 · (1 + 0.1 · √1.18) ≈ 0.51,
     ''' which the clamp raises to 0.65.
     ''' </summary>
     Public Function Kw() As Double '--Buckling length Factor for Internal Pressure (Cl 10.4.4.3)
-        Kw = 0.46 * (1 + 0.1 * (Me.Ct / Me.W * (Me.R / Me.T)) ^ 0.5)
+        Kw = 0.46 * (1 + 0.1 * (Me.Cq / Me.W * (Me.R / Me.T)) ^ 0.5)
         If Kw < 0.65 Then
             Kw = 0.65
         ElseIf Kw > 1 Then
@@ -502,7 +502,7 @@ Imports System.Windows.Media.Animation
                 (SS_xRcr() ^ 2 + (1.21 * Lxo() ^ 2) / (Ep * (Ep + 1)))
     End Function
     Private Function F_xqEd() As Double '-- Design Shear stress due to shear load and torque [Pa N/m²]
-        Dim I As Double = RisElem.PolarMomofInertia(Corroded)
+        Dim I As Double = RisElem.PolarMomofInertia(Corroded) / 20736 * 0.008631088109185387
         F_xqEd = Torsion * R / I
         Return F_xqEd
     End Function
@@ -542,25 +542,25 @@ Imports System.Windows.Media.Animation
         Return (Me.Fyk / Me.SS_qRcr) ^ 0.5
     End Function
     Private Function Lt() As Double '--Relative Slenderness ratio for Shear Stress
-        Return Me.Fyk / Math.Sqrt(3) / Me.TT_xqRcr
+        Return (Me.Fyk / Math.Sqrt(3) / Me.TT_xqRcr) ^ 0.5
     End Function
     Public Function Lpx() As Double '--Relative Slenderness at Elastic Limit Kx used in Alternative Formulation
         Return Lp(Ax, B)
     End Function
     Public Function Lpq() As Double '--Relative Slenderness at Elastic Limit Kx used in Alternative Formulation
-        Return Lp(Aq, B)
+        Return Lp(Aq, 0.6)
     End Function
     Public Function Lpt() As Double '--Relative Slenderness at Elastic Limit Kx used in Alternative Formulation
-        Return Lp(At, B)
+        Return Lp(At, 0.6)
     End Function
     Public Function Xx() As Double '--Buckling Reduction Factor for Axial Stress
         Return X(Lx(), Lxo(), Ax(), B(), N())
     End Function
     Private Function Xt() As Double '--Buckling Reduction Factor for Shear
-        Return Me.X(Me.Lt, Me.Lto, At, Me.B, Me.N)
+        Return Me.X(Me.Lt, Me.Lto, At, 0.6, 1.0)
     End Function
     Public Function Xq() As Double '--Buckling Reduction Factor for Circumferential Stress
-        Return X(Lq(), Lqo(), Aq, B(), N())
+        Return X(Lq(), Lqo(), Aq, 0.6, 1.0)
     End Function
     ''' <summary>
     ''' With Xx between 0 and 1, this exponent lies between 1.25 and 2.0; Kt likewise lies between
