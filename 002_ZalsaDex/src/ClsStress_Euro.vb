@@ -764,7 +764,7 @@ Partial Public Class ClsStress_Euro
         results = "PASS"
         Dim beamResults As String
         Dim output As New ClsOutput_Collection
-        ' With no rings the ring table is skipped and results stays "PASS". Pass = False sends the
+        ' With no rings the ring table is skipped. Pass = False sends the
         ' run to the beam-theory check below.
         If NumStiffRings = 0 Then
             Pass = False
@@ -932,7 +932,7 @@ Partial Public Class ClsStress_Euro
                         ' 0.304801 converts feet to metres, as in the force conversions above.
                         Dim elBot As Double = RisElems.ElBot(e) * 0.304801
                         Dim diBot As Double = (e.OD * 0.304801)
-                        Dim diTop As Double = e.OD * 0.304801
+                        Dim diTop As Double = If(eNext Is Nothing, e.OD, eNext.OD) * 0.304801
                         ' Only rows meeting this test are reported; the last element always is.
                         If diBot.IsNotEqual(diTop, 0.01) Or eNext Is Nothing Then
                             Dim rt = diBot / 2
@@ -976,7 +976,8 @@ Partial Public Class ClsStress_Euro
             output.AddBlank()
         End If
 
-        ' results carries only the ring outcome; beamResults appears only in the report header.
+        ' results carries the ring outcome and also fails when beam theory cannot be used.
+        If beamResults = "FAIL" Then results = "FAIL"
         Return New OutputResult(output, results)
     End Function
 #End Region
