@@ -155,7 +155,7 @@ Imports System.Windows.Media
 
                 ' The constant drops from 0.83 to 0.7 once R/t exceeds 212. For example, R/t = 100
                 ' gives 0.83 / √2 = 0.587, and then Ah = 0.1887 + 0.8113 * 0.587 = 0.665.
-                .Ao = If(.Rt <= 212, 0.83 / (1 + 0.01 * .Rt) ^ 0.5, 0.7 / (1 + 0.01 * .Rt) ^ 0.5)
+                .Ao = If(.Rt <= 212, 0.83 / (1 + 0.01 * .Rt) ^ 0.5, 0.7 / (0.1 + 0.01 * .Rt) ^ 0.5)
                 .Ah = 0.1887 + 0.8113 * .Ao
                 ' For example, E = 29,000,000 psi, t = 0.25 in and R = 25 in give 0.605 * 29e6 *
                 ' 0.01 = 175,450 psi, which the table shows as 175.45 ksi.
@@ -262,11 +262,11 @@ Imports System.Windows.Media
                         ' 3.99) / 8 = 0.646. When fa + fb = 0 the Double division gives NaN rather
                         ' than an exception, and that NaN carries into Su, Allow and Case1.
                         .A = (AllowStress.Ao * .Fa + AllowStress.Ah * .Fb) / (.Fa + .Fb)
-                        ' The elastic branch is chosen by comparing Scr alone with Fy/2. For
+                        ' The elastic branch is chosen by comparing A*Scr with Fy/2. For
                         ' example, Fy = 36,000 psi, Scr = 175,450 psi and A = 0.646 take the
                         ' inelastic branch. Then Fy/(A*Scr) = 0.318, raised to 0.6 gives 0.503,
                         ' and Su = 36,000 * (1 - 0.4123 * 0.503) ≈ 28,540 psi.
-                        .Su = If(AllowStress.Scr < Fy / 2,
+                        .Su = If(.A * AllowStress.Scr < Fy / 2,
                                      3 * .A * AllowStress.Scr / 4,
                                      Fy * (1 - 0.4123 * (Fy / (.A * AllowStress.Scr)) ^ 0.6))
                         .Allow = .Su / SF
@@ -691,7 +691,7 @@ Imports System.Windows.Media
 
             With New Reports.Add.ClsTableData(Me, TOCLevel, $"{RiserName}Stiffening Ring Analysis Static", $"{RiserName}Check Stiffening Rings per ISO 13705 Para 13.4.9", "If R/t <= 160 OR t <= (5*M / (5*Fy))^0.5 then Rings not required", False, True, True)
                 .Cols.AddDouble("Elev", "", PublicUnits.Unit.Elevation.Places3, ElevList)
-                .Cols.AddDouble("R", "", PublicUnits.Unit.Area.In_Cm, RList)
+                .Cols.AddDouble("R", "", PublicUnits.Unit.Length.In_mm, RList)
                 .Cols.AddDouble("t", "", PublicUnits.Unit.Length.In_mm, TList)
                 .Cols.AddDouble("R/t", "", PublicUnits.Unit.None.Places1, RTList)
                 .Cols.AddDouble("Press", "", PublicUnits.Unit.WindPress.Psf_KPa, PressST)
@@ -726,6 +726,7 @@ Imports System.Windows.Media
             Dim SrNumList_ As New List(Of Integer)
 
             If RiserStiffRings.Count = 0 Then Return Nothing
+            Result = "PASS"
             For i = 0 To RiserStiffRings.Count - 1
                 Dim RingNum = i + 1
                 SrNumList_.Add(RingNum)
@@ -741,7 +742,7 @@ Imports System.Windows.Media
                     dList.Add(OD)
                     Dim t = RisElem.Thick(Config.Corroded)
                     ThkList.Add(t)
-                    Dim WindPressX = WindPress(i)
+                    Dim WindPressX = WindPress(Elev_Index)
                     WindPressList.Add(WindPressX)
                     Dim WindMoment = 0.08 * WindPressX * (OD / 12) ^ 2
                     WindMList.Add(WindMoment)
@@ -755,6 +756,7 @@ Imports System.Windows.Media
                     ' with d = 10 ft gives 2, which passes.
                     Dim SpacingResult = If(Hs_D >= 1 And Hs_D < 3, "PASS", "FAIL")
                     SrResultList.Add(SpacingResult)
+                    If SpacingResult = "FAIL" Then Result = "FAIL"
 
                     'Calculate Required Section Modulus (See Para 13.4.9 of ISO 13705)
                     Dim ReqdZ = Hs * 12 * WindMoment / (0.6 * Fy)
@@ -767,6 +769,7 @@ Imports System.Windows.Media
                     ' A ratio above 1 means the ring provides less section modulus than required.
                     Dim Ratio = ReqdZ / Sy
                     RatioList.Add(Ratio)
+                    If Ratio > 1 Then Result = "FAIL"
                 End With
             Next
 
@@ -774,7 +777,7 @@ Imports System.Windows.Media
                 .Cols.AddInteger(SrNumList_, "Num", "")
                 .Cols.AddCol("Stiff", "Ring", PublicUnits.Unit.String, 1, 0, StiffList)
                 .Cols.AddCol("Elev", "", PublicUnits.Unit.Elevation.Places3, 2, 1, ElevsList)
-                .Cols.AddCol("d", "", PublicUnits.Unit.Length.Ft_m_3places, 2, 1, dList)
+                .Cols.AddCol("d", "", PublicUnits.Unit.Length.In_mm, 2, 1, dList)
                 .Cols.AddCol("Press", "", PublicUnits.Unit.WindPress.Psf_KPa, 2, 1, WindPressList)
                 .Cols.AddCol("Hs", "", PublicUnits.Unit.Length.Ft_m_3places, 2, 1, HsList)
                 .Cols.AddCol("Hs/d", "", PublicUnits.Unit.None.Places2, 2, 1, Hs_D_List)
@@ -861,7 +864,6 @@ Imports System.Windows.Media
                         Combos.Description.Add("  The stress criteria is ISO 13705 (ASD) and a seismic criteria was selected which is")
                         Combos.Description.Add("  also based upon ASD.  The load combinations are therefore adopted using the")
                         Combos.Description.Add("  load factors of 1 with a stress factor = " & Fac1.ToString)
-                        Convert = True
                     Else
                         Fac1 = 1
                         ' Under the limit-state method an ASD seismic load is scaled by 1.5,
