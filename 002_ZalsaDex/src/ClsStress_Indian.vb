@@ -386,9 +386,9 @@ Imports PLUSManaged
                 'If there is a pressure load, calculate the change in stress.
                 Dim Pressure As Double = Jcombo.Load_Factors.Get_Factor("Pressure")
                 Dim PressureExists As Boolean = IsNotZero(Pressure) And FEA.IsPressure
-                ' Pressure stresses are computed only in a lift analysis. The Pa lists are
+                ' Pressure stresses are computed in both lift and normal analyses. The Pa lists are
                 ' converted to psi before they are passed on.
-                If PressureExists And IsLiftAnal Then 'Lifting pressures are at bottoms of elements so the worst case pdm is the bottom element
+                If PressureExists Then 'Lifting pressures are at bottoms of elements so the worst case pdm is the bottom element
                     Dim fa As List(Of Double) = List_Factor(ActStress_Indian_Collect.List_fa, Unit.Stress.Psi_KPa.English_Per_Metric / 1000)
                     Dim fb As List(Of Double) = List_Factor(ActStress_Indian_Collect.List_fb, Unit.Stress.Psi_KPa.English_Per_Metric / 1000)
 
@@ -407,6 +407,7 @@ Imports PLUSManaged
         ' A lift analysis reports only the per-combination tables, with no worst-case table.
         If IsLiftAnal Then
             Result.Add(OutStressBC)
+            Result.Add(OutStressBC_SC)
         Else
             Result.Add(Actual_Stress_Table(CStr(TOCLevel), T_Line1, T_Line2, T_TOC_Entry, ActStress_WorstCaseBC, IsLiftAnal))
             Result.Add(OutStressBC)
@@ -515,7 +516,7 @@ Imports PLUSManaged
 
                 Dim Checker As Object
 
-                If Thick > Min_Thick Then
+                If Thick > Codecriteria Then
                     Checker = $"Pass: t Greater than {Min_Thick}"
                 Else
                     Checker = $"Fail, Ring Req'd (t less than {Min_Thick})"
@@ -525,7 +526,7 @@ Imports PLUSManaged
                 Elev.Add(ElBot)
                 Dima_in.Add(dia)
                 Thick_in.Add(Thick)
-                CheckCol_t.Add(Min_Thick)
+                CheckCol_t.Add(Codecriteria)
                 Control_ratio.Add(CheckY)
                 Result_vec.Add(Checker)
 
@@ -563,6 +564,7 @@ Imports PLUSManaged
             Dim Ringcount As New List(Of Integer)
 
             If RiserStiffRings.Count = 0 Then Return Nothing
+            PassFail = "PASS"
             'Loop per ring
             For j = 0 To RiserStiffRings.Count - 1
                 Dim JJ As Integer = j + 1
@@ -595,7 +597,7 @@ Imports PLUSManaged
                     RingRatio = CSng(Ie / InertiaRing)
                     ' A ring passes only when its inertia exceeds the required Ie, so a ratio of
                     ' exactly 1 fails.
-                    If RingRatio < 1 Then RatioStr = "PASS" Else RatioStr = "FAIL"
+                    If RingRatio < 1 Then RatioStr = "PASS" Else RatioStr = "FAIL" : PassFail = "FAIL"
                     Ratio_IeIs.Add(RingRatio)
                     Result_ratio.Add(RatioStr)
 
@@ -622,6 +624,7 @@ Imports PLUSManaged
             Tbl.Cols.AddDouble("Is", "", Unit.MomOfInertia.In_Cm, Inertia_s, "METRIC", "METRIC")
             Tbl.Cols.AddDouble("Ratio", "Ls/Lmax", Unit.Unity.Places3, Ratio_LsLmax)
             Tbl.Cols.AddDouble("Ratio", "Ie/Is", Unit.Unity.Places3, Ratio_IeIs)
+            Tbl.Cols.AddCol("Result", "", Unit.String, 0, 1, Result_ratio, "NONE", "NONE")
 
             Tbl.Notes.AddLine({"Ls   = Sum Of 1/2 Of Distances On Each side Of Stiffening Ring"})
             Tbl.Notes.AddLine({"Lmax = Maximum spacing of stiffeners:  1500*t "})
