@@ -176,8 +176,9 @@ Public Class ClsStress_NBCC10
             LoadSet = New ClsLoadFac_Collection
             LoadSet.AddDead(1.0)
             LoadSet.AddSeismic(1.0)
-            ' In this 2010 class, the seismic strength case carries no live load.
-            Combos.AddGuyorSelf("D+E", True, False, StressFac, LoadSet, IsGuyed)
+            ' The 2010 seismic strength case adds 0.5L.
+            LoadSet.AddLive(0.5)
+            Combos.AddGuyorSelf("D+E+0.5L", True, False, StressFac, LoadSet, IsGuyed)
 
             LoadSet = New ClsLoadFac_Collection
             LoadSet.AddDead(1.0)
