@@ -257,7 +257,7 @@ Public Class ClsStress_STS16
         Tbl.Notes.AddLine({$"* {Lsr(Nothing)} considers 1/2 of distance above and below the stiffener to the next stiffer.  If no stiffener above, then length from top of stack to stiffener is used for the tributary length above the ring."})
 
 
-        MinimumThicknessAndStiffeners = New OutputResult(Tbl.Output(Nothing, True), Result_Elem)
+        MinimumThicknessAndStiffeners = New OutputResult(Tbl.Output(Nothing, True), Result_Collection.ToResult)
     End Function
 
     ''' <summary>
@@ -540,7 +540,7 @@ Public Class ClsStress_STS16
 
                 Dim MembEndForces_PerLoadNum As ClsMembEndForce_Collection = FEA.MemberEndForces.MembEndForces_by_LoadNum(LoadNum)
 
-                For RisIndex As Integer = 0 To RisElems.Count - 1
+                For RisIndex As Integer = 0 To If(IsLiftAnal, RisElems.Count, RisElems.Count - 1)
 
                     Dim RisElem As Object
                     Dim ElevTopAct As Double
@@ -717,7 +717,7 @@ Public Class ClsStress_STS16
 
                     ' WorstRisStresses must hold at least RisElems.Count entries, because it is
                     ' indexed by element.
-                    WorstRisStresses(RisIndex).CheckWorst(WorstRisStress)
+                    WorstRisStresses(Math.Min(RisIndex, RisElems.Count - 1)).CheckWorst(WorstRisStress)
 
                 Next
 
@@ -1395,8 +1395,6 @@ Public Class ClsStress_STS16
         Tbl_Par_stk.Cols.AddCol(Param_Qz.Parameter, "", PublicUnits.Unit.WindPress.Psf_KPa, 2, 1, Pressure)
         Tbl_Par_stk.Cols.AddCol(FS.Parameter, "", PublicUnits.Unit.None.Places3, 2, 1, FS_List)
         Tbl_Par_stk.Notes.Add(Param_Lsr_above, Param_Lsr_below, Param_Lsr, Param_Dia_Max, Param_Fy_min_bet_srings, Param_E_min_bet_srings, FS, Param_Qz)
-        Tbl_Par_stk.Notes.Add(Param_Lsr_below)
-        Tbl_Par_stk.Notes.Add(Param_Lsr)
 
         Output.Add(Tbl_Par_stk.Output(Nothing, True))
 
