@@ -488,8 +488,8 @@ Partial Public Class ClsStrucFlange
             ' flange past the stack. For OD 66, stack 60 and Hg 6, the limit is 3 in.
             Dim SFlatMax = Math.Min(_Hg.Inches, (FlangeOD.Inches - Dstack.Inches) * 0.5)
             SFlat.Inches.ValueMeets("<=", SFlatMax)
-            SFlat.Inches.ValueMeets(">")
-            SFlat.Inches.ValueMeets(">")
+            SFlat.Inches.ValueMeets(">=")
+            SFlat.Inches.ValueMeets(">=")
             'Validate gusset height
             If IsAngle Then Hg.Inches.ValueMeets("<=", Angle.Inches - Tf.Inches, "Ideally the gusset should be no higher than the top of the angle", True, True, 0.01)
         End If
@@ -523,9 +523,8 @@ Partial Public Class ClsStrucFlange
         'Other validations, especially cross checks that compare values.
         Tf.Inches.ValueMeets(">")
         If IsInsideStack Then
-            ' Inside the stack, an angle leg takes up two flange thicknesses and two shell
-            ' thicknesses of diameter.
-            Dim sstack = If(IsAngle, Dstack.Inches - 2 * Tf.Inches - 2 * Tstack.Inches, Dstack.Inches) 'Stack Diameter available for flange BCD
+            ' Inside the stack, an angle leg takes up two flange thicknesses of diameter.
+            Dim sstack = If(IsAngle, Dstack.Inches - 2 * Tf.Inches, Dstack.Inches) 'Stack Diameter available for flange BCD
             ' Example with no angle, a 60 in stack, a 0.375 in shell, a 1 in bolt and a 0.25 in
             ' weld: 60 - 0.75 - (2×0.78125 + 0.25) = 57.4375 in.
             Dim AvailForBoltHoles = sstack - 2 * Tstack.Inches - ((MinMargin + 0.5 * Dhole) * 2 + Twi.Inches) 'Flange BCD must be less than this number given the minimum margin required and the weld size keep out
@@ -996,13 +995,13 @@ Partial Public Class ClsStrucFlange
         If _Alphap Is Nothing Then
             If _P Is Nothing Then _P = P()
             Dim Ap As Parameter
-            If Beta() >= 1 Then
+            If Beta(_P) >= 1 Then
                 Ap = New Parameter("1", "", 1, Unit:=Unit.None.Places3) 'No prying when beta >= 1
             Else
                 Dim AlphaPrime = New Parameter($"1/{Delta()}•({Beta(_P)}/(1-{Beta(_P)}))", "", 1 / Delta() * (Beta(_P) / (1 - Beta(_P))), Unit:=Unit.None.Places3)
                 Ap = New Parameter($"{If(AlphaPrime <= 1, AlphaPrime, 1)}", "", If(AlphaPrime <= 1, AlphaPrime.Value, 1), Unit:=Unit.None.Places3)
             End If
-            _Alphap = New Parameter("α'", $"α where {TreqdName} is minimum: {_Alphap}", Ap, Unit:=Unit.None.Places4)
+            _Alphap = New Parameter("α'", $"α where {TreqdName} is minimum: {Ap}", Ap, Unit:=Unit.None.Places4)
         End If
         Return _Alphap
     End Function
@@ -1213,8 +1212,8 @@ Partial Public Class ClsStrucFlange
     End Function
     Private Function Ig() As Units.MomOfInertia
         If _Ig Is Nothing Then
-            _Ig = New Units.MomOfInertia(Me, Html.Subscript("I", "g"), $"Moment of Inertia of Gusset: {Tg}•{Wg()}{Html.Subscript("", "2")}/6", parameter:="Ig") With
-                {.SetDefaultValue = Units.MomOfInertia.From.InchesToFourth(Tg.Inches * Wg.Inches ^ 2 / 6)}
+            _Ig = New Units.MomOfInertia(Me, Html.Subscript("I", "g"), $"Moment of Inertia of Gusset: {Tg}•{Wg()}{Html.Superscript("", "3")}/12", parameter:="Ig") With
+                {.SetDefaultValue = Units.MomOfInertia.From.InchesToFourth(Tg.Inches * Wg.Inches ^ 3 / 12)}
         End If
         Return _Ig
     End Function
