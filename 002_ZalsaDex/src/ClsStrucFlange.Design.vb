@@ -43,7 +43,7 @@ Partial Public Class ClsStrucFlange
         Get
             Return FlangeOD.IsEqual(StandardFlange.OD) AndAlso
                 FlangeBCD.IsEqual(StandardFlange.BCD) AndAlso
-                Dbolt.IsEqual(StandardFlange.BoltDia) AndAlso
+                Dbolt.IsEqual(If(StandardFlange.Specification = "Plate Flange" OrElse StandardFlange.Specification = "Angle Flange", StandardFlange.Dbolt, StandardFlange.BoltDia)) AndAlso
                 Tf.IsEqual(StandardFlange.T) AndAlso
                 NboltValue = StandardFlange.NumBolts
         End Get
@@ -372,6 +372,8 @@ Partial Public Class ClsStrucFlange
     Private _MatlBoltBtnUI As UIButton
     Private Sub MatlBoltBtnClick()
         If WPFUserInput.Edit(Matl_Bolt, "Bolt Material") Then
+            RaisePropertyChanged(NameOf(MatlBoltBtn))
+            Validate()
         End If
     End Sub
 
@@ -602,7 +604,7 @@ Partial Public Class ClsStrucFlange
             If StandardFlange.IsANSIFlange Then
                 Return StandardFlange.Weight.Lb.Value
             Else
-                Dim Wt As Double = PI / 4 * (FlangeOD.Inches.Value ^ 2 - StackOD.Inches ^ 2) * Tf.Inches * 0.0005787037037037037 * 490 'shell thickness is ignored
+                Dim Wt As Double = PI / 4 * Abs(FlangeOD.Inches.Value ^ 2 - StackOD.Inches.Value ^ 2) * Tf.Inches * 0.0005787037037037037 * 490 'shell thickness is ignored
                 ' The angle leg is a ring from the stack OD outward by Tf, with height Angle minus
                 ' Tf. It adds nothing unless IsAngle is set.
                 Dim WtAngle As Double = If(IsAngle, PI / 4 * ((StackOD.Inches + 2 * Tf.Inches) ^ 2 - StackOD.Inches ^ 2) * (Angle.Inches.Value - Tf.Inches) * 0.0005787037037037037 * 490, 0)
@@ -646,7 +648,7 @@ Partial Public Class ClsStrucFlange
     ''' </summary>
     Public ReadOnly Property WtGussets() As Double
         Get
-            Dim Lgus As Double = (FlangeOD.Inches - StackOD.Inches) * 0.5
+            Dim Lgus As Double = Abs(FlangeOD.Inches.Value - StackOD.Inches.Value) * 0.5
             Dim Wgus As Double
             Wgus += (Lgus * SFlat.Inches + (Hg.Inches - SFlat.Inches) * SFlat.Inches + 0.5 * (Lgus - SFlat.Inches) * (Hg.Inches - SFlat.Inches)) * Tg.Inches * Material.DensityValue * 0.0005787037037037037 * NboltValue
             Return If(Not IsGusset, 0, Wgus)
