@@ -202,7 +202,7 @@ Partial Public Class ClsStrucFlange
                 FlangeGusset2.Rotate(RotateDist, Vector3D.AxisY)
                 If Mate Then EntList.Add(FlangeGusset2, "Structural Flange")
                 'Rotate around flange and translate
-                For i = 0 To NboltValue - 1
+                For i = 0 To NboltValue - 2
                     Dim newgusset As Entity = CType(FlangeGusset.Clone(), Entity)
                     ' Each copy is turned by a further bolt pitch about the vertical axis.
                     newgusset.Rotate(BoltAngle * (i + 1), Vector3D.AxisY, Point3D.Origin)
@@ -231,7 +231,7 @@ Partial Public Class ClsStrucFlange
     ''' <returns></returns>
     Private Function EntitiesDimensions(textSize As Double) As EntityList
         Dim ReturnList As New EntityList
-        Dim Ds_ft As CommonUnit = FindOD(0, 0).Feet
+        Dim Ds_ft As CommonUnit = FindOD(Elevation, 3).Feet
         Dim arrowsize As Double = ValretroFunctions.Interpolate_LinLin(15, Ds_ft, 2.7, 1.5, 0.3, True)
         Dim ArrowSize2 As Double = ValretroFunctions.Interpolate_LinLin(15, Ds_ft, 2.7, 1.65, 0.4, True)
 
