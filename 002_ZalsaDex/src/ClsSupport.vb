@@ -310,8 +310,6 @@ Public Class ClsSupport
 
         DisableValidation = False
 
-        Springs = New ClsSupportSpring()
-
     End Sub
     ''' <summary>
     ''' Builds a support with a fixed description instead of an elevation, so Elevation stays at 0.
@@ -330,8 +328,6 @@ Public Class ClsSupport
 
         DisableValidation = False
 
-        Springs = New ClsSupportSpring()
-
     End Sub
     Public Sub New(_Support As String, _Elev As Double, _Fx As Double, _Fy As Double, _Fz As Double, _Mx As Double, _My As Double, _Mz As Double, _Displacement As Double)
 
@@ -348,8 +344,6 @@ Public Class ClsSupport
         DisplacementX.Inches.Value = _Displacement
 
         DisableValidation = False
-
-        Springs = New ClsSupportSpring()
 
     End Sub
     ''' <summary>
