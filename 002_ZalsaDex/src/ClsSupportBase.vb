@@ -728,7 +728,6 @@ Imports System.Windows.Media.Imaging
     Public Function Analysis(TOCLevel As Integer, FEA As ClsRisFEA, LoadCombos As ClsLoadCombo_Collection, _ASD As Boolean, CheckOut As ClsCheckOutput_Collection) As OutputResult
         Try
             'Just one level attachment to shell so one analysis
-            Dim WorstCases As ClsWorstCase_Collection
             WorstCases = New ClsWorstCase_Collection
 
             ' Maxima are cleared before the early return, so values from an earlier run never
