@@ -310,9 +310,9 @@ Public Class ClsSupportChair
                     Pl = Math.PI / 4 * (ODBaseplate ^ 2 - Dstk.Inches ^ 2) * Ts.Inches.Value * (1 / 1728) * Density 'Lugs placed on baseplate
                     Pg = Math.PI / 4 * (ODStiffTop ^ 2 - Dstk.Inches ^ 2) * Ts.Inches.Value * (1 / 1728) * Density 'Instead of a top plate, each gusset gets a circle section
                     Vg = ((ODBaseplate - Dstk.Inches) / 2 + (ODStiffTop - Dstk.Inches) / 2) * 0.5 * Hs.Inches.Value * Tg.Inches.Value * (1 / 1728) * Density
-                    Vg = Vg * Nbolt.All * NumGusset * 2 'Now there are four gussets (2/bolt) on each baseplate
+                    Vg = Vg * Nlugs.All * 2 'Now there are two gussets on each lug
                     Watt.Add("Bottom Plate") : Elev = Ts.Feet / 2 + SupportLugElev() : Welev.Add(Elev) : Wval.Add(Pl) : WDetail.COG += Pl * Elev
-                    Watt.Add("Top Plate") : Elev = Hs.Feet - 1.5 * Ts.Feet + SupportLugElev() : Welev.Add(Elev) : Wval.Add(Pg) : WDetail.COG += Elev * Pg
+                    Watt.Add("Top Plate") : Elev = Hs.Feet + 1.5 * Ts.Feet + SupportLugElev() : Welev.Add(Elev) : Wval.Add(Pg) : WDetail.COG += Elev * Pg
                     Watt.Add("Gussets") : Elev = Hs.Feet / 2 + Ts.Feet + SupportLugElev() : Wval.Add(Vg) : Welev.Add(Elev) : WDetail.COG += Elev * Vg
                     WDetail.Weight = Pl + Pg + Vg
                     ' COG is the weight-weighted mean elevation. It is meaningful only when the
@@ -962,7 +962,7 @@ Public Class ClsSupportChair
 
         Dim BoltWidth As Double = Dstk.Feet + 2 * (Gap.Feet + Wf.Feet - Ed.Feet)
 
-        RetVal.Add(New LinearDim(planeDim, New Point3D(BoltWidth / 2.0, Ts.Inches.Value, 0), New Point3D(-BoltWidth / 2.0, CDbl(Ts), 0), New Point3D(0, Ts.Inches.Value + 0.01, 0.5 * (Loc1 + Loc2)), textSize) With {.TextOverride = "Bolt Width = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(BoltWidth * 12, True, False), .LayerName = "Dimensions"})
+        RetVal.Add(New LinearDim(planeDim, New Point3D(BoltWidth / 2.0, Ts.Feet, 0), New Point3D(-BoltWidth / 2.0, Ts.Feet, 0), New Point3D(0, Ts.Feet + 0.01, 0.5 * (Loc1 + Loc2)), textSize) With {.TextOverride = "Bolt Width = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(BoltWidth * 12, True, False), .LayerName = "Dimensions"})
         Dim TopPlateOD As Double = Dstk.Feet + 2 * Dus.Feet
         RetVal.Add(New LinearDim(planeDim, New Point3D(TopPlateOD / 2.0, (Hs.Inches.Value + 2 * Ts.Inches.Value) / 12, 0), New Point3D(-TopPlateOD / 2.0, (Hs.Inches.Value + 2 * Ts.Inches.Value) / 12, 0), New Point3D(0, (Hs.Inches.Value + 2 * Ts.Inches.Value) / 12, Loc1), textSize) With {.TextOverride = "Top Plate OD = " & PublicUnits.Unit.Length.In_mm.SendStrToForm(TopPlateOD * 12, True, False), .LayerName = "Dimensions"})
 
