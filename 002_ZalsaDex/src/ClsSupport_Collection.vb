@@ -76,7 +76,8 @@ Public Class ClsSupport_Collection
             Next
         End If
 
-        For K As Integer = 0 To num - 1
+        Dim Idx As Integer = 0
+        For K As Integer = 0 To If(ValretroFileIO.ReadOrWrite = "WRITE", Me.Count, num) - 1
 
             Dim Support As New clsSupport
 
@@ -87,13 +88,14 @@ Public Class ClsSupport_Collection
             With Support
 
                 If LayerInRange(K) Then
-                    Dim ArrayPrefix As String = prefix & String.Format("{0}_", K)
+                    Dim ArrayPrefix As String = prefix & String.Format("{0}_", Idx)
                     ValretroFileIO.LineIO(ArrayPrefix & "Support", .SupportType, "Fixed")
                     ValretroFileIO.LineIO(ArrayPrefix & "Elev", .Elevation, 0)
                     .DisplacementX.Inches.LineIO(ArrayPrefix & "DisplacementX", 0)
                     .Gap.Inches.LineIO(ArrayPrefix & "Gap", 0)
                     ValretroFileIO.LineIO(ArrayPrefix & "Joint", .Joint, 0)
                     .Springs.FileIO(ArrayPrefix & "Springs_")
+                    Idx += 1
                 End If
 
             End With
@@ -107,9 +109,9 @@ Public Class ClsSupport_Collection
 
         Next
 
-        ' If no entries were written or read, the list gets one default Fixed support at elevation
-        ' 0, the same as a new collection.
-        If num = 0 Then Me.Add(New clsSupport("Fixed", 0, 1, 1, 1, 1, 1, 1))
+        ' If no entries were read, or a plain write had none, the list gets one default Fixed
+        ' support at elevation 0, the same as a new collection.
+        If num = 0 And Not (ValretroFileIO.ReadOrWrite = "WRITE" And LiftExtraction.Extract) Then Me.Add(New clsSupport("Fixed", 0, 1, 1, 1, 1, 1, 1))
 
 
     End Sub
@@ -173,7 +175,10 @@ Public Class ClsSupport_Collection
             DisableValidation = True
             ClearErrorsAll()
             ClearSubCollectionErrorsAll()
-            If GlobalVars.IsLiftAnalysis Then Exit Sub
+            If GlobalVars.IsLiftAnalysis Then
+                DisableValidation = False
+                Exit Sub
+            End If
 
 
             ' Liner risers follow their own rules: at most one Fixed support and at least one
