@@ -31,7 +31,7 @@
         Dim lstDataDia As New List(Of Double)
         For Each row As System.Data.DataRow In Table.Rows
             Dim RowDia As Double
-            If GuyType.ToLower = "rope" Then
+            If GuyType.ToLower <> "strand" Then
                 RowDia = Val(row.Item("Dia_Rope"))
             Else
                 RowDia = Val(row.Item("Dia_Strand"))
@@ -48,9 +48,10 @@
             End If
 
         Next
-        ' IndexOf returns the first row with the minimum gap. If no row is large enough, every
-        ' gap is equal and the first row's diameter is returned. An empty table makes Min
-        ' throw, which the caller's Catch reports.
+        ' IndexOf returns the first row with the minimum gap. If no row is large enough, Dia is
+        ' returned, so no row matches. An empty table makes Min throw, which the caller's Catch
+        ' reports.
+        If lstDiff.Min = 9.0E+99 Then Return Dia
         Return lstDataDia(lstDiff.IndexOf(lstDiff.Min))
     End Function
 
@@ -111,7 +112,7 @@
                 Y_Carriage_Width = Convert.ToDouble(f(0)("Y_Carriage_Width"))
                 Half_Len = Convert.ToDouble(f(0)("Half_Len"))
                 Capacity = Convert.ToInt32(f(0)("Capacity"))
-                Weight = Convert.ToInt32(f(0)("Weight"))
+                Weight = Convert.ToDouble(f(0)("Weight"))
             End If
         Catch exp As Exception
             WPFError.ShowMessage(exp)
