@@ -107,7 +107,7 @@ Public Class ClsTableCol
 				Try
 					LIST_TO_COMPARE.Add(Units.SendStrToForm(Val(Data), Units_Output, False, Units.UseReferenceElevation, "", True))
 				Catch ex As Exception
-					Stop
+					If Valretro_ApplicationInfo.IsValretroMasterUser Then Stop
 				End Try
 			End If
 		Next
