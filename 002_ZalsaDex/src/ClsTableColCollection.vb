@@ -25,7 +25,7 @@ Public Class ClsTableColCollection
     End Function
 
     Public Overloads Sub Add(UI As IEntry, Optional BottomRow As Object = Nothing)
-        Add(New IEntry() {UI}, New Object() {BottomRow}, False)
+        Add(New IEntry() {UI}, If(BottomRow Is Nothing, Nothing, New Object() {BottomRow}), False)
     End Sub
 
     ''' <summary>Adds an entry to the table creating a column.
@@ -99,9 +99,9 @@ Public Class ClsTableColCollection
                 If DuplicateWithDashList Then
                     ' The dash row is as wide as the longest formatted value, so values "1.25" and
                     ' "10.5" give a width of 4.
-                    data_list.AddDashes(data_list.Max(Function(x) x.ToString.Length))
+                    data_list.AddDashes(data_list.DefaultIfEmpty("").Max(Function(x) x.ToString.Length))
                     For Each row In GetTable()
-                        EntryVal = _prop.GetValue(row)
+                        EntryVal = If(hasIndexer, _prop.GetValue(row, _idx_vals), _prop.GetValue(row))
                         data_list.Add(EntryVal.DisplayValueFormatted)
                     Next
                 End If
