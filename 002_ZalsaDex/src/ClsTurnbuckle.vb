@@ -89,8 +89,8 @@ Public Class ClsTurnbuckle
         ' No row covers the load, so the row with the largest work load is used. If none is found,
         ' the single space is returned.
         If AdjSize = " " Or AdjSize Is Nothing Then
-            Dim MaxWorkLoad As Integer = CInt(TurnBuckleData.Compute("MAX([Work_Load])", ""))
-            Dim tBuckleRows As DataRow() = TurnBuckleData.Select("Work_Load = '" & MaxWorkLoad.ToString & "'")
+            Dim MaxWorkLoad As Object = TurnBuckleData.Compute("MAX([Work_Load])", "")
+            Dim tBuckleRows As DataRow() = TurnBuckleData.Select("Work_Load = '" & Convert.ToString(MaxWorkLoad, System.Globalization.CultureInfo.InvariantCulture) & "'")
             If tBuckleRows IsNot Nothing AndAlso tBuckleRows.Length > 0 Then
                 AdjSize = tBuckleRows(0)("Dia").ToString & "X" & tBuckleRows(0)("Take_Up").ToString
             End If
