@@ -46,7 +46,7 @@
 
         Dim WC_Ahat = Me.Max(Function(x) Math.Abs(x.Ahat))
         ' When several entries share the value, the first one in list order is returned.
-        Return Me.FirstOrDefault(Function(x) x.Ahat = WC_Ahat, New ClsVariable_STS)
+        Return Me.FirstOrDefault(Function(x) Math.Abs(x.Ahat) = WC_Ahat, New ClsVariable_STS)
 
     End Function
 
