@@ -186,8 +186,8 @@ Imports System.Windows.Media
         Dim bs As Double = DampCriteria(DynMode.ModeNum)
         Dim rho As Double = Calc_Rho()
         ' Mass per length is converted from lb/ft to kg/m to match Rho in kg/m^3 and OD in m.
-        ' Example: me = 500, bs = 0.005, Rho = 1.225, b = 1.5 gives Sc ≈ 1.81.
-        Dim retval = 2 * me1 * bs / (rho * OD ^ 2)
+        ' Example: me = 500, bs = 0.005, Rho = 1.225, b = 1.5 gives Sc ≈ 11.4.
+        Dim retval = 2 * me1 * bs * 2 * Math.PI / (rho * OD ^ 2)
         Output?.Add("Sc", "Scruton Number: 2 * me * Bs * 2 * PI / (Rho * D1^2)", retval, Units, PublicUnits.Unit.None.Places2)
         Return retval
     End Function
@@ -355,7 +355,7 @@ Imports System.Windows.Media
         If DynMode Is Nothing Then Return Nothing
 
         ' Arrangement is overwritten for each entry because Calc_S branches on it. The caller's
-        ' value is kept in CurrentTempArrangement for the summary output.
+        ' value is kept in CurrentTempArrangement for the summary output and restored after the loop.
         StackArrangements = New StackArrangementCollection(Arrangement, DynMode)
         Dim CurrentTempArrangement As String = Arrangement
         For Each StackArrtmp In StackArrangements
@@ -372,6 +372,7 @@ Imports System.Windows.Media
                 .AlongLoads = AlongLoads.Clone
             End With
         Next
+        Arrangement = CurrentTempArrangement
         Output.Add(StackArrangementsOutput(CurrentTempArrangement))
         Return Output
     End Function
@@ -430,7 +431,7 @@ Imports System.Windows.Media
         Dim St As Double = Calc_S(OD_Local, UnitsGlobal, Abort, O)
         If Abort = True Then
             Warning = "Fail"
-            Return Nothing
+            Return retval
         End If
         ' Vcrit has to be set here, before GetNCycles runs further down. GetNCycles reads this
         ' field rather than taking it as an argument.
@@ -465,7 +466,7 @@ Imports System.Windows.Media
 
         ' Sc and Ka come from Eqns 4.4.47–4.4.53. Ka = Kamax * f(Iv), so a turbulent site (small
         ' f) lowers Ka and raises the Sc/Ka ratio inside the arctan.
-        Dim kp As Double = 2 ^ 0.5 * (1.0 + 1.2 * Math.Atan(0.75 * (Sc / (4 * Math.PI * Ka) ^ 4)))
+        Dim kp As Double = 2 ^ 0.5 * (1.0 + 1.2 * Math.Atan(0.75 * (Sc / (4 * Math.PI * Ka)) ^ 4))
         O.Add("kp", "Peak: 2^0.5*{1+1.2*arctan(0.75*Bs*me/(Ka*Rho*b^2) {Eqn 4.4.53}", kp, "METRIC", PublicUnits.Unit.None.Places3)
         Dim c1 As Double = (aL ^ 2 / 2) * (1 - (bs * [me] / (Ka * Rho * (OD_Local ^ 2))))
         O.Add("c1", "Constant: (aL^2/2)*(1 - (Bs*me)/(Ka*Rho*b^2)) {Eqn 4.4.47}", c1, "NONE", PublicUnits.Unit.Scientific.Places3)
