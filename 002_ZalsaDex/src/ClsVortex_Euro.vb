@@ -46,7 +46,7 @@ Imports System.Windows.Media
     Public Overloads Function Clone() As ClsVortex_Euro
         Dim V_Copy As New ClsVortex_Euro
 
-        V_Copy.Simplified = Simplified
+        V_Copy.Simplified.Value = Simplified.Value
         ' The correlation lengths are cloned so the copy keeps the converged iteration results.
         V_Copy._CorrelationLengths = If(_CorrelationLengths Is Nothing, Nothing, _CorrelationLengths.Clone())
 
@@ -130,6 +130,7 @@ Imports System.Windows.Media
                 _CorrelationLengths = New CorrelationLengthCollection(Antinodes, XP, Riser)
 
                 For Each Cor As CorrelationLength In _CorrelationLengths
+                    XP = 0.1
                     Dim Iterations As Integer = 0
                     Dim i As Integer = 0
 
@@ -296,7 +297,7 @@ Imports System.Windows.Media
         DisableValidation = True
 
         ClearErrorsAll()
-        ValueMeets("NumOfModes_Vortex", NumOfModes_Vortex, ">=", 2, PublicUnits.Unit.None.Places0, Header, "", True, True, 0.01)
+        If Not Simplified.Value Then ValueMeets("NumOfModes_Vortex", NumOfModes_Vortex, ">=", 2, PublicUnits.Unit.None.Places0, Header, "", True, True, 0.01)
 
         Select Case Arrangement
             Case "Custom"
@@ -914,6 +915,7 @@ Imports System.Windows.Media
                 .AlongLoads = AlongLoads.Clone
             End With
         Next
+        Arrangement = csa
         Return StackArrangementsOutput(csa)
 
     End Function
