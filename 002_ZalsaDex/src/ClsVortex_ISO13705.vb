@@ -211,6 +211,7 @@ Imports ZalsaDex.Reports.Add
 
 
     Public Overrides Function StiffeningRingDynamic(ByVal _TOCLevel As Integer) As OutputResult
+        TOCLevel = _TOCLevel
         Dim Ful As New ClsOutput_Collection
         Dim PF As String = Results.Pass
 
@@ -306,7 +307,7 @@ Imports ZalsaDex.Reports.Add
             Ful.AddLine("per Equation H.28/H.29.")
             Ful.AddBlank()
 
-            ' PF changes to FAIL only here: rings are required but none exist.
+            ' PF changes to FAIL here when rings are required but none exist, and below when a ring is inadequate.
             If RiserStiffRings.Count = 0 Then
                 Ful.AddLine("The stack does not have any stiffening rings, and so the Minimum stiffener section")
                 Ful.AddLine("modulus per Eqn H.28/H.29 can not be met.")
@@ -337,9 +338,8 @@ Imports ZalsaDex.Reports.Add
                     Dim El = RisElems.FindElem(Elev_Ring)
                     Dim D_ring = El.OD
                     Dim t_ring = El.Thick(IsCorroded)
-                    ' S is taken by ring index from the per-element list, so the ring count must
-                    ' not exceed the number of elements with positive OD.
-                    Dim S_ring = CDbl(S(L))
+                    ' Every element gets the same S, so the first entry of the list serves each ring.
+                    Dim S_ring = CDbl(S(0))
 
                     Dim Lsr = El.Lsr
 
@@ -375,6 +375,7 @@ Imports ZalsaDex.Reports.Add
                     ' Example: Sreqd 1.50 and Sact 3.00 give 0.5. An Sact of zero gives Infinity
                     ' rather than an exception.
                     ratio.Add(Sreqd_ring / Sact_ring)
+                    If Sreqd_ring / Sact_ring > 1 Then PF = Results.Fail
 
                 Next
 
