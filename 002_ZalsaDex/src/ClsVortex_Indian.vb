@@ -31,9 +31,9 @@ Imports System.Windows.Media
     Private Property Lined As Boolean
     Private Property Cy As Parameter
     Private Function Wind_Indian() As IStackWindIndian
-        ' Any code other than "Code_Wind_Indian" falls through to the 2016 wind object, including
+        ' Any code other than "Code_Wind_Indian16" falls through to the Indian wind object, including
         ' non-Indian codes.
-        Return If(Codes.Code_Wind = "Code_Wind_Indian", Codes.Wind_Indian, Codes.Wind_Indian16)
+        Return If(Codes.Code_Wind = "Code_Wind_Indian16", Codes.Wind_Indian16, Codes.Wind_Indian)
     End Function
 
 #End Region
@@ -81,8 +81,8 @@ Imports System.Windows.Media
         Else
             StackArrangements = New StackArrangementCollection(Me.Arrangement, DynMode)
             Dim PrimaryArrangement = Me.Arrangement
-            ' Each pass overwrites Arrangement and DynMode on this object. After the loop they
-            ' hold the last arrangement, so the primary one is passed to the report explicitly.
+            ' Each pass overwrites Arrangement on this object. After the loop it is restored to
+            ' the primary one, which is also passed to the report explicitly.
             For Each SA In StackArrangements
                 Me.Arrangement = SA.Arrangement : Me.DynMode = SA.DynMode
                 Dim SAOutput = Me.Vortex
@@ -97,6 +97,7 @@ Imports System.Windows.Media
                     .AlongLoads = AlongLoads.Clone
                 End With
             Next
+            Me.Arrangement = PrimaryArrangement
             Output.Add(StackArrangementsOutput(PrimaryArrangement))
             Return Output
         End If
