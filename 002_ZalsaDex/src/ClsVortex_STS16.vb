@@ -382,8 +382,6 @@ Public Class ClsVortex_STS16
 
     Public Function Clone() As ClsVortex_STS16
         Dim newClone As New ClsVortex_STS16 With {
-            .Const_Dia = Const_Dia,
-            .UseAvgPhi = UseAvgPhi,
             .Cycles_Override = Cycles_Override,
             .FileIOHeader = FileIOHeader,
             .DynModeCol = DynModeCol?.Clone
@@ -392,6 +390,8 @@ Public Class ClsVortex_STS16
         ' carried over.
         newClone.ElevationTop.Value = ElevationTop.Value
         newClone.ElevationBottom.Value = ElevationBottom.Value
+        newClone.Const_Dia.Value = Const_Dia.Value
+        newClone.UseAvgPhi.Value = UseAvgPhi.Value
         newClone.Wind = Wind?.Clone
 
         CloneBase(newClone.[With]())
@@ -1167,6 +1167,7 @@ Public Class ClsVortex_STS16
         ' After all arrangements, the shared DynMode is replaced by the clone from the
         ' governing arrangement.
         DynMode = StackArrangements.FindWorstCase.DynMode
+        Arrangement = CurrentArrangement
 
         _Output.Add(StackArrangementsOutput(CurrentArrangement))
 
@@ -1268,11 +1269,11 @@ Public Class ClsVortex_STS16
         Initialize()
         output.AddBlank()
 
-        ' For a variable stack z1 and z2 index DynMode.RisElems. For a constant stack the
+        ' For a variable stack z1 and z2 index ElevList. For a constant stack the
         ' range is fixed at H down to 2H/3.
         If IsVariable() And Not Const_Dia Then
-            ElevationTop.UnAdjusted.Feet.Value = DynMode.RisElems(z1).Elevation
-            ElevationBottom.UnAdjusted.Feet.Value = DynMode.RisElems(z2).Elevation
+            ElevationTop.UnAdjusted.Feet.Value = ElevList().Item(z1)
+            ElevationBottom.UnAdjusted.Feet.Value = ElevList().Item(z2)
         Else
             ElevationTop.UnAdjusted.Feet.Value = H.Feet
             ElevationBottom.UnAdjusted.Feet.Value = 0.6666666666666666 * H.Feet
@@ -1879,6 +1880,7 @@ Public Class ClsVortex_STS16
 
         For Beta = 0.002 To 8 Step 0.001
             DynMode.Bs = Beta
+            Initialize()
             output.Add(Cm.Output)
             output.Add(C1.Output)
             output.Add(C2.Output)
