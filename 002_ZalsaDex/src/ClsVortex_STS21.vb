@@ -43,8 +43,8 @@
 
         With NewClone
 
-            .Const_Dia = Const_Dia
-            .UseAvgPhi = UseAvgPhi
+            .Const_Dia.Value = Const_Dia.Value
+            .UseAvgPhi.Value = UseAvgPhi.Value
             .Cycles_Override = Cycles_Override
 
             .FileIOHeader = FileIOHeader
