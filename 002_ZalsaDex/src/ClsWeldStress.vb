@@ -107,38 +107,38 @@ Imports ZalsaDex.Units
 
         'Weld Stress Based On Axis Oriented Perpendicular to Plane of Weld
         Select Case LineModulus.Axis_Polar.ToUpper
-            ' Moments enter by magnitude, but forces keep their sign, so a negative force lowers
+            ' Moments and forces both enter by magnitude, so each term adds to
             ' its component. An axis other than X, Y or Z matches no case and leaves Stressfx,
             ' Stressfy and Stressfz as they were.
             Case "Z"
                 Stressfx = New Stress(Me, Html.Subscript("f", "xl"), $"Stress: {Fx}/{Aw}+{Mz}•Cos({t})/{Sz}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfx.SetDefaultValue = Stress.From.PSI(Fx.Pounds / Aw.SquareInches + Mz.PoundInch.Value.Abs() * Cos(t.Radians) / Sz.CubicInches)
+                Stressfx.SetDefaultValue = Stress.From.PSI(Abs(Fx.Pounds) / Aw.SquareInches + Mz.PoundInch.Value.Abs() * Cos(t.Radians) / Sz.CubicInches)
 
                 Stressfy = New Stress(Me, Html.Subscript("f", "yl"), $"Stress: {Fy}/{Aw}+{Mz}•Sin({t})/{Sz}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfy.SetDefaultValue = Stress.From.PSI(Fy.Pounds / Aw.SquareInches + Mz.PoundInch.Value.Abs() * Sin(t.Radians) / Sz.CubicInches)
+                Stressfy.SetDefaultValue = Stress.From.PSI(Abs(Fy.Pounds) / Aw.SquareInches + Mz.PoundInch.Value.Abs() * Sin(t.Radians) / Sz.CubicInches)
 
                 Stressfz = New Stress(Me, Html.Subscript("f", "zl"), $"Stress: {Fz}/{Aw}+{Mx}/{Sx}+{My}/{Sy}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfz.SetDefaultValue = Stress.From.PSI(Fz.Pounds / Aw.SquareInches + Mx.PoundInch.Value.Abs() / Sx.CubicInches + My.PoundInch.Value.Abs() / Sy.CubicInches)
+                Stressfz.SetDefaultValue = Stress.From.PSI(Abs(Fz.Pounds) / Aw.SquareInches + Mx.PoundInch.Value.Abs() / Sx.CubicInches + My.PoundInch.Value.Abs() / Sy.CubicInches)
 
             Case "Y"
                 Stressfx = New Stress(Me, Html.Subscript("f", "xl"), $"Stress: {Fx}/{Aw}+{My}•Cos({t})/{Sy}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfx.SetDefaultValue = Stress.From.PSI(Fx.Pounds / Aw.SquareInches + My.PoundInch.Value.Abs() * Cos(t.Radians) / Sy.CubicInches)
+                Stressfx.SetDefaultValue = Stress.From.PSI(Abs(Fx.Pounds) / Aw.SquareInches + My.PoundInch.Value.Abs() * Cos(t.Radians) / Sy.CubicInches)
 
                 Stressfy = New Stress(Me, Html.Subscript("f", "yl"), $"Stress: {Fy}/{Aw}+{Mx}/{Sx}+{Mz}/{Sz}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfy.SetDefaultValue = Stress.From.PSI(Fy.Pounds / Aw.SquareInches + Mx.PoundInch.Value.Abs() / Sx.CubicInches + Mz.PoundInch.Value.Abs() / Sz.CubicInches)
+                Stressfy.SetDefaultValue = Stress.From.PSI(Abs(Fy.Pounds) / Aw.SquareInches + Mx.PoundInch.Value.Abs() / Sx.CubicInches + Mz.PoundInch.Value.Abs() / Sz.CubicInches)
 
                 Stressfz = New Stress(Me, Html.Subscript("f", "zl"), $"Stress: {Fz}/{Aw}+{My}*Sin({t})/{Sy}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfz.SetDefaultValue = Stress.From.PSI(Fz.Pounds / Aw.SquareInches + My.PoundInch.Value.Abs() * Sin(t.Radians) / Sy.CubicInches)
+                Stressfz.SetDefaultValue = Stress.From.PSI(Abs(Fz.Pounds) / Aw.SquareInches + My.PoundInch.Value.Abs() * Sin(t.Radians) / Sy.CubicInches)
 
             Case "X"
                 Stressfx = New Stress(Me, Html.Subscript("f", "xl"), $"Stress: {Fx}/{Aw}+{My}/{Sy}+{Mz}/{Sz}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfx.SetDefaultValue = Stress.From.PSI(Fx.Pounds / Aw.SquareInches + My.PoundInch.Value.Abs() / Sy.CubicInches + Mz.PoundInch.Value.Abs() / Sz.CubicInches)
+                Stressfx.SetDefaultValue = Stress.From.PSI(Abs(Fx.Pounds) / Aw.SquareInches + My.PoundInch.Value.Abs() / Sy.CubicInches + Mz.PoundInch.Value.Abs() / Sz.CubicInches)
 
                 Stressfy = New Stress(Me, Html.Subscript("f", "yl"), $"Stress: {Fy}/{Aw}+{Mx}•Sin({t})/{Sx}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfy.SetDefaultValue = Stress.From.PSI(Fy.Pounds / Aw.SquareInches + Mx.PoundInch.Value.Abs() * Sin(t.Radians) / Sx.CubicInches)
+                Stressfy.SetDefaultValue = Stress.From.PSI(Abs(Fy.Pounds) / Aw.SquareInches + Mx.PoundInch.Value.Abs() * Sin(t.Radians) / Sx.CubicInches)
 
                 Stressfz = New Stress(Me, Html.Subscript("f", "zl"), $"Stress: {Fz}/{Aw}+{Mx}*Cos({t})/{Sx}", Nothing, Sign.Signed, "UnityRatio")
-                Stressfz.SetDefaultValue = Stress.From.PSI(Fz.Pounds / Aw.SquareInches + Mx.PoundInch.Value.Abs() * Cos(t.Radians) / Sx.CubicInches)
+                Stressfz.SetDefaultValue = Stress.From.PSI(Abs(Fz.Pounds) / Aw.SquareInches + Mx.PoundInch.Value.Abs() * Cos(t.Radians) / Sx.CubicInches)
         End Select
 
         'Resultant Axial Stress Modulus
