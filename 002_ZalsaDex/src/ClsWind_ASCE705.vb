@@ -375,11 +375,11 @@ Imports System.Windows
             .V = V
             .Exposure = Exposure
             .Category = Category
-            .Disable_STS_Wind = Disable_STS_Wind
-            .EnteredUltimateWindSpeed = EnteredUltimateWindSpeed
-            .Kd = Kd
-            .Always_Use_Flex_Gf = Always_Use_Flex_Gf
-            .Kzt = Kzt
+            .Disable_STS_Wind.Value = Disable_STS_Wind.NativeValue
+            .EnteredUltimateWindSpeed.Value = EnteredUltimateWindSpeed.Value
+            .Kd.Places3.Value = Kd.Places3.Value
+            .Always_Use_Flex_Gf.Value = Always_Use_Flex_Gf.Value
+            .Kzt.Places3.Value = Kzt.Places3.Value
             .STS_Basis = STS_Basis
             .RisElems = RisElems.Clone
             .Damping_Aero = Damping_Aero
@@ -610,7 +610,7 @@ Imports System.Windows
                 End If
             End If
         End If
-        Return New Parameter("Fac_Group", "Group Factor", result, Unit.None.Places3)
+        Return New Parameter("Fac_Group", "Group Factor", result, Unit.None.Places3) With {.OutputPre = out}
     End Function
 
     Public Overridable Function IsFlexible() As Units.Boolean
@@ -629,7 +629,7 @@ Imports System.Windows
     Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, IsLined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
         ' STS_Basis is recomputed on every call. It is True only for an STS design standard whose
         ' model has at most one restraint.
-        STS_Basis = (Codes.Code_Standard.ToLower.Contains("code_std_sts") AndAlso Not FEA.Restraints.Count > 1) ' Make sure there is only one restraint before we use the STS basis
+        STS_Basis = (Codes.Code_Standard.ToLower.Contains("code_std_sts") AndAlso Not _FEA.Restraints.Count > 1) ' Make sure there is only one restraint before we use the STS basis
         Riser = _Riser
         Dim OutStr As New ClsOutput_Collection
         If STS_Basis Then
@@ -637,12 +637,12 @@ Imports System.Windows
             ' after this call.
             If Riser.IsGuyed Then Disable_STS_Wind.Value = True
             If Disable_STS_Wind Then
-                OutStr.Add(Calc_Wind_Press_ASCE(FEA, IsLined, False, _DynMode))
+                OutStr.Add(Calc_Wind_Press_ASCE(_FEA, IsLined, False, _DynMode))
             Else
-                OutStr.Add(Calc_Wind_Press_STS(FEA, _DynMode))
+                OutStr.Add(Calc_Wind_Press_STS(_FEA, _DynMode))
             End If
         Else
-            OutStr.Add(Calc_Wind_Press_ASCE(FEA, IsLined, False, _DynMode))
+            OutStr.Add(Calc_Wind_Press_ASCE(_FEA, IsLined, False, _DynMode))
         End If
         Return OutStr.With
     End Function
@@ -1004,19 +1004,21 @@ Imports System.Windows
     ''' Fixed-point iteration. Each pass guesses V, recomputes G (which depends on V through Vzm and
     ''' the damping), then solves Press = G·0.00256·Kz·I·V² for V. It stops when the change is under
     ''' 0.25 mph. Kd and Kzt are not part of this back-calculation. Each pass writes V, which runs
-    ''' Validate, so V is left holding the previous guess.
+    ''' Validate, and V is restored to its entered value at the end.
     ''' </summary>
     Public Function Equiv_Speed_ASCE705(Elev As Double, Press As Double) As Double
         Dim Ig As Double = 1.0
         Dim Kh As Double = 1.0
         Dim OldSpeed As Double = 100
         Dim NewSpeed As Double
+        Dim SavedV As Double = V
         Do
             V = OldSpeed
             Dim qs = Press / G().Value
             NewSpeed = (qs / (0.00256 * Kz(Elev) * Kh * Ig * ImportanceFactor())) ^ 0.5
             OldSpeed = NewSpeed
         Loop Until (Math.Abs(NewSpeed - V) < 0.25)
+        V = SavedV
         Return NewSpeed
     End Function
 End Class
