@@ -348,6 +348,7 @@ Partial Public Class ClsWind_BS6399
     Public Overrides Function Calc_Wind_Press(_Riser As ClsRiser, _FEA As ClsRisFEA, Lined As Boolean, Dummy As Boolean, _DynMode As ClsDynMode) As ClsOutput_Collection
         Dim Press_BS6399 As New ClsOutput_Collection
         Riser = _Riser
+        FEA = _FEA
         ' Fac_BS4076 must be set on this pass before Calc_Vs reads it further down. Otherwise a
         ' factor left over from an earlier run would scale Vs. Without BS 4076 it is forced to
         ' 1.0, so the modified Eqn 8 branch and the extra table notes are skipped.
@@ -364,7 +365,6 @@ Partial Public Class ClsWind_BS6399
         End If
 
 
-        FEA = _FEA
         ' N() and Bs() read DynMode, so it is assigned before the header rows call them.
         DynMode = _DynMode
         ' Both collections are cleared so that repeated runs replace the results rather than
@@ -592,7 +592,7 @@ Partial Public Class ClsWind_BS6399
             Dim PressureN_Per_m2 As Double = qsNperm2 * 1.0 * Ca * DynFac
             ' One entry per element, in RisElems order. It uses the same qs*Ca*DynFac as the load,
             ' without the area.
-            WindPress.Add(PressureN_Per_m2 * PublicUnits.Unit.WindPress.Psf_KPa.English_Per_Metric)
+            WindPress.Add(PressureN_Per_m2 / 1000 * PublicUnits.Unit.WindPress.Psf_KPa.English_Per_Metric)
             Area_m2.Add(Area_i)
 
             'New Method Cpe

@@ -261,10 +261,10 @@ Public Class ClsWind_BSCP3
                 ' Any BS 6399 terrain other than "A" maps to Terrain 3.
                 If BS6399.Terrain = "A" Then
                     Terrain = 1
-                    Output.Add("Terrain", "BS 6399 'Site in Town' assumed equivalent to BS CP3 Terrain 1", Terrain, "NONE", PublicUnits.Unit.None.Places0)
+                    Output.Add("Terrain", "BS 6399 'Site in Country' assumed equivalent to BS CP3 Terrain 1", Terrain, "NONE", PublicUnits.Unit.None.Places0)
                 Else
                     Terrain = 3
-                    Output.Add("Terrain", "BS 6399 'Site in Country' assumed equivalent to BS CP3 Terrain 3", Terrain, "NONE", PublicUnits.Unit.None.Places0)
+                    Output.Add("Terrain", "BS 6399 'Site in Town' assumed equivalent to BS CP3 Terrain 3", Terrain, "NONE", PublicUnits.Unit.None.Places0)
                 End If
 
                 S1 = BS6399.Calc_Sa()
@@ -701,6 +701,8 @@ Public Class ClsWind_BSCP3
                                     _DynMode As ClsDynMode) As ClsOutput_Collection
         Dim Output As New ClsOutput_Collection
         Riser = _Riser
+        FEA = _FEA
+        DynMode = _DynMode
         ' Fac_BS4076 comes from the vortex routine only when the BS 4076 vortex code is
         ' selected. Otherwise it is 1 and leaves Vs unchanged.
         If Codes.Code_Vortex = "Code_Vortex_BS4076" Then
@@ -709,8 +711,6 @@ Public Class ClsWind_BSCP3
         Else
             Fac_BS4076 = 1
         End If
-        FEA = _FEA
-        DynMode = _DynMode
         ' Both lists are emptied so that loads from an earlier run do not accumulate.
         WindLoads.Clear()
         WindPress.Clear()
@@ -764,7 +764,7 @@ Public Class ClsWind_BSCP3
             ' 0.5517 kN/m².
             Dim q As Double = 0.613 * _Vs ^ 2
             WindPress_nsm.Add(q / 1000) 'N/sm --> kN/sm
-            WindPress.Add(q * PublicUnits.Unit.WindPress.Psf_KPa.English_Per_Metric) 'N/sm --> psf
+            WindPress.Add(q / 1000 * PublicUnits.Unit.WindPress.Psf_KPa.English_Per_Metric) 'N/sm --> psf
 
             ' A single length factor is applied, so Total is treated as area per unit length.
             ' q times it gives the uniform load in N/m.
