@@ -150,7 +150,7 @@
             .Altitude.Meters.Value = 0
             .Tamb.Celsius.Value = 20
             .AlwaysDyn.Value = True
-            .Hr.Inches.Value = 0.15
+            .Hr.Millimeters.Value = 0.15
         End With
     End Sub
 
@@ -221,11 +221,11 @@
         If H() > 50 Then
             Output?.AddLine("Per Para 5.3.2, since h > 50 m the structure is Class C")
             Return "C"
-        ElseIf H() > 20 And H() < 50 Then
+        ElseIf H() > 20 And H() <= 50 Then
             Output?.AddLine("Per Para 5.3.2, since 20 m < h <= 50 m the structure is Class B")
             Return "B"
         Else
-            Output?.AddLine("Per Para 5.3.2, since h <= 50 m the structure is Class B")
+            Output?.AddLine("Per Para 5.3.2, since h <= 20 m the structure is Class A")
             Return "A"
         End If
     End Function
@@ -729,7 +729,7 @@
         ' Example: Vd = 193.3 and G = 1.017 give 0.047 × 1.017 × 37365 ≈ 1786. Callers divide by
         ' 1000 for the kPa columns.
         Dim qz = 0.047 * G * Vd ^ 2
-        Output?.Add("qz", "Dynamic base pressure: 0.047*G*Vd^2  {Eqn 4.2.9}", Vd, "METRIC", PublicUnits.Unit.WindPress.Psf_KPa)
+        Output?.Add("qz", "Dynamic base pressure: 0.047*G*Vd^2  {Eqn 4.2.9}", qz, "METRIC", PublicUnits.Unit.WindPress.Psf_KPa)
         Return qz
     End Function
 
@@ -747,12 +747,12 @@
 
         'Table 4.3.19 
         Dim kkb As Double
-        If Hr.Inches / b_mm <= 0.00002 Then
+        If Hr.Millimeters / b_mm <= 0.00002 Then
             kkb = 0.5
         Else
             ' Example: a ratio of 0.001 gives 1.6 + 0.105 × ln 0.001 ≈ 1.6 − 0.725 = 0.875. Ratios
             ' at or below 0.00002 use 0.5.
-            kkb = 1.6 + 0.105 * Math.Log(Hr.Inches / b_mm)
+            kkb = 1.6 + 0.105 * Math.Log(Hr.Millimeters / b_mm)
         End If
 
         ' dot is the diameter in metres times the velocity. Below 4 the factor is 1.2, above 10 it
@@ -903,7 +903,7 @@
 
     Private Function Calc_B2(Optional ByVal output As ClsOutput_Collection = Nothing) As Double
         Dim Fn = DynMode.Frequency
-        Dim D = FEA.RisElems.AvgOD("Whole Stack", "WindOD")
+        Dim D = Calc_D()
         Dim Zs = Calc_Zs()
         Dim Btot = Calc_Btot()
         Dim L = Calc_L()
@@ -939,7 +939,7 @@
         output?.Add("v", "Max(v1, v2)  {Eqn 4.4.15}", v, "METRIC", PublicUnits.Unit.None.Places3)
         output?.Add("T", "Time interval for which max response is calculated: 600 s", T, "METRIC", PublicUnits.Unit.Time.Seconds)
         output?.Add("kp1", "Peak Factor: (2*ln(v*T))^0.5 + 0.6/(2*ln(v*T))^0.5 {Eqn 4.4.14}", Kp1, "METRIC", PublicUnits.Unit.None.Places3)
-        output?.Add("kp2", "3.0 {Eqn 4.4.14}", Kp1, "METRIC", PublicUnits.Unit.None.Places3)
+        output?.Add("kp2", "0.08 (ASCE-7-93 value)", Kp2, "METRIC", PublicUnits.Unit.None.Places3)
         output?.Add("kp", "Max(kp1, kp2)  {Eqn 4.4.14}", Kp, "METRIC", PublicUnits.Unit.None.Places3)
 
         Return Kp
