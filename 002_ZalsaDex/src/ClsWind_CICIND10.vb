@@ -256,7 +256,7 @@ Imports System.Windows.Controls
     Public Function K(Z As Double) As Parameter   'GOOD
         ' Z is measured from the stack base. Base_Dist is added to get the height above grade
         ' before clamping at Zmin. Example: Category I, z1 = 50 m gives 1.18·5^0.12 ≈ 1.431.
-        Dim Z1 As Double = Math.Max(Zmin, Z + GlobalVars.RefElevs.Base_Dist)
+        Dim Z1 As Double = Math.Max(Zmin, Z + GlobalVars.RefElevs.Base_Dist * PublicUnits.Unit.Elevation.Flex3.Metric_Per_English)
         Return New Parameter(Html.Subscript("K", "z"), $"Height Factor: {A}*{Html.Superscript("(z1/10)", "b")} where z1=Max(z, {Zmin})  [Eqn 7.2]", A * ((Z1 / 10) ^ B), PublicUnits.Unit.None.Places3, "ENGLISH")
     End Function
 
@@ -320,8 +320,8 @@ Imports System.Windows.Controls
     End Function
 
     Private Function BB() As Parameter    'GOOD
-        Dim _Value As Double = 1 / (1 + 0.9 * (((B + H) / L(Zs())) ^ 0.63))
-        Return New Parameter(Html.Superscript("B", "2"), $"Background Factor: 1/(1+0.9•({B}+{H}/{L(Zs())}){Html.Superscript("", "0.63")}) [Eqn 7.17]", 1 / (1 + 0.9 * (((B + H) / L(Zs())) ^ 0.63)), "METRIC", PublicUnits.Unit.None.Places3)
+        Dim _Value As Double = 1 / (1 + 0.9 * (((Davg() + H) / L(Zs())) ^ 0.63))
+        Return New Parameter(Html.Superscript("B", "2"), $"Background Factor: 1/(1+0.9•({Davg()}+{H}/{L(Zs())}){Html.Superscript("", "0.63")}) [Eqn 7.17]", 1 / (1 + 0.9 * (((Davg() + H) / L(Zs())) ^ 0.63)), "METRIC", PublicUnits.Unit.None.Places3)
     End Function
 
     Public Overrides Property DynMode As ClsDynMode           'GOOD
