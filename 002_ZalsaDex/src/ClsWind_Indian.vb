@@ -727,7 +727,7 @@ Partial Public Class ClsWind_Indian
                     ' because the member loads are uniform loads.
                     Dim WindLoad As Double = p.Pst / p.H * Unit.UniformForce.Lb_ft.English_Per_Metric
                     Dim WindArea As Double = re.WindAreas.Total
-                    Dim WindPressure As Double = WindLoad / WindArea
+                    Dim WindPressure As Double = If(WindArea > 0, WindLoad / WindArea, 0)
 
                     WindLoadsStatic.AddMembUni_lb_per_ft("Static Wind Load Memb # " & Idx.ToString, FEA.Members(Idx).Num,
                                                       WindLoad, "Vortex")
@@ -756,7 +756,7 @@ Partial Public Class ClsWind_Indian
                     ' η is the same ratio Σnum/Σden for every element of the mode, scaled by
                     ' that element's own mode-shape value φ. Both sums run over all elements,
                     ' so they must be taken before this loop.
-                    .n = .Phi * iSum / iSumDen
+                    .n = If(iSumDen <> 0, .Phi * iSum / iSumDen, 0)
                     ' Pdyn = M·ξ1·η·ν. ξ1 and ν are recomputed for each element but depend
                     ' only on the period, the speed and the stack height, so they are the same
                     ' down the stack.
@@ -850,7 +850,7 @@ Partial Public Class ClsWind_Indian
 
         PressuresDynamicAllModes = New List(Of GenericCollection(Of PressureDynamic))
 
-        For i As Integer = MinMode To MaxMode()
+        For i As Integer = MinMode To Math.Min(MaxMode(), FEA.DynModes.Count - 1)
             If FEA.DynModes.Count > 0 AndAlso FEA.DynModes(i) IsNot Nothing Then
                 Dim CurMode As ClsDynMode = FEA.DynModes(i)
                 If CurMode Is Nothing Then
@@ -928,7 +928,7 @@ Partial Public Class ClsWind_Indian
     ''' </summary>
     Protected Function PdynSummationSquared(Index As Integer) As Double
         PdynSummationSquared = 0
-        For j = MinMode To MaxMode()
+        For j = MinMode To Math.Min(MaxMode(), PressuresDynamicAllModes.Count - 1)
             PdynSummationSquared += If(
                 PressuresDynamicAllModes.Count = 0, 0, (PressuresDynamicAllModes(j).Items(Index)).Pdyn ^ 2)
         Next
