@@ -308,30 +308,29 @@ Imports ZalsaDex.Reports.Add
         Dim Dynamic As Boolean
 
         If Override_Flex_Criteria Then
-            ' With the override, the structure is dynamic only when 0.25 <= No <= 1 Hz or H > 60
-            ' m; the aspect ratio is not used.
-            If (No <= 1 And No >= 0.25) Or H_m > 60 Then
+            ' With the override, the structure is dynamic only when H/w > 4 and No < 1 Hz.
+            If H_m / w_m > 4 And No < 1 Then
                 Dynamic = True
                 Dim sNote = MultiLine({
                                       "NBCC 2010 Commentaries (Part 4 of Section B) Figure I-1 indicates that if either H/w>4 **OR** NF < 1 Hz then" & vbCrLf &
                                       "                                            the structure is to follow the dynamic procedure.  Since stacks are normally always slender, nearly every stack would meet the" & vbCrLf &
                                       "                                            H/w > 4 criteria and would be required to follow the Dynamic Procedure.  The designer has elected to override this" & vbCrLf &
-                                      "                                            criteria and so structures with H > 60 m AND 0.25 Hz <= no <= 1 Hz are considered to be flexible."})
+                                      "                                            criteria and so structures with H/w > 4 AND no < 1 Hz are considered to be flexible."})
                 Out.AddBlank()
                 Out.AddLine(sNote, Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
                 Out.AddBlank()
             Else
                 Dynamic = False
             End If
-            Out.Add("Dynamic", "Is H>60 m and 0.25 Hz <= no <= 1 Hz?", Boolean_To_String(Dynamic), "NONE", Unit.String, "NONE")
+            Out.Add("Dynamic", "Is H/w>4 and no < 1 Hz?", Boolean_To_String(Dynamic), "NONE", Unit.String, "NONE")
         Else
-            ' Without the override, the structure is dynamic when No <= 1 Hz or H/w > 4.
-            If No <= 1 Or H_m / w_m > 4 Then
+            ' Without the override, the structure is dynamic when No <= 1 Hz, H/w > 4 or H > 60 m.
+            If No <= 1 Or H_m / w_m > 4 Or H_m > 60 Then
                 Dynamic = True
             Else
                 Dynamic = False
             End If
-            Out.Add("Dynamic", "Structure is considered dynamic if No <= 1 Hz and H / w > 4", Boolean_To_String(Dynamic), "NONE", Unit.String, "NONE")
+            Out.Add("Dynamic", "Structure is considered dynamic if No <= 1 Hz or H / w > 4 or H > 60 m", Boolean_To_String(Dynamic), "NONE", Unit.String, "NONE")
         End If
 
         '------- Reference Fig I-17 
