@@ -303,8 +303,8 @@
 	End Property
 
 	Public Overrides Sub Validate()
-		' The unity ratio must stay below 1 for the entry to validate.
-		UnityRatioUI.Places3.ValueMeets("<", 1, "The Unity ratio exceeded the passing ratio and values need to be adjusted for it to pass.")
+		' The unity ratio must not exceed 1 for the entry to validate.
+		UnityRatioUI.Places3.ValueMeets("<=", 1, "The Unity ratio exceeded the passing ratio and values need to be adjusted for it to pass.", True, False, 0)
 		IEntryHelper.RaisePropertyChangedAll(Me)
 	End Sub
 
