@@ -69,7 +69,7 @@ Public Class CodeBase : Inherits WPFNotificationsBaseRiser
         Return Member(RisElem)?.JointStart
     End Function
     Public Function JointEnd(RisElem As ClsRisElem) As ClsJoint
-        Return Member(RisElem)?.JointStart
+        Return Member(RisElem)?.JointEnd
     End Function
 
     Protected Property PrimaryLoads As ClsLoadPrimary_Collection
