@@ -41,7 +41,7 @@ Public Class Computer_Sys_Info
         Try
             Dim Mos As New ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
             Dim MosResults As ManagementObjectCollection = Mos.Get
-            _OsVersion = MosResults(0)("Version").ToString.Split(".")
+            _OsVersion = MosResults.Cast(Of ManagementObject)().First()("Version").ToString.Split(".")
         Catch ex As Exception
             _OsVersion = {"Error", "Error", "Error"}
         End Try
@@ -164,7 +164,7 @@ Public Class Computer_Sys_Info
     End Function
 
     Private Function Read_Code_OS(ByVal Code As String) As String
-        ' Codes 0 and 6 fall through to "Windows Unknown".
+        ' Code 0 falls through to "Windows Unknown".
         Select Case Code
             Case "1"
                 Return "Windows 7 (6.1)"
@@ -176,6 +176,8 @@ Public Class Computer_Sys_Info
                 Return "Windows 10 (10.0.1511 or Less)"
             Case "5"
                 Return "Windows 10 (10.0.1607 or Greater)"
+            Case "6"
+                Return "Windows 11 (10.0.22000 or Greater)"
             Case Else
                 Return "Windows Unknown"
         End Select
