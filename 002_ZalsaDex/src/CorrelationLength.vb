@@ -115,7 +115,7 @@ Partial Public Class CorrelationLength
                     ' And binds tighter than Or here: a zero-length band or a NaN top falls back
                     ' to the whole-stack average.
                     If Lj_Top.Value.IsZero((0.0001)) And Lj_Bot.Value.IsZero(0.0001) Or Double.IsNaN(Lj_Top) Then
-                        Value = GlobalValretroStack.StackSys.Riser.RisElems.AvgODRange(ElevationHelper.StackHtGlobal * 0.304801, 0.0, "WindOD")
+                        Value = GlobalValretroStack.StackSys.Riser.RisElems.AvgODRange(ElevationHelper.StackHtGlobal, 0.0, "WindOD") * 0.304801
                     Else
                         ' Band ends are converted from metres to feet for the riser query, and the
                         ' result is converted back to metres.
