@@ -21,8 +21,8 @@ Partial Public Class CylinderAttachmentGeometry
         XOutside = Units.Length.From.Inches(X.Inches + XOffset.Inches)
         XInside = Units.Length.From.Inches(X.Inches - XOffset.Inches)
         Y = Units.Length.From.Inches(Radius.Inches * Math.Cos(CDbl(Angle.Radians)))
-        AngleOutside = Units.Angular.From.Radians(Math.Asin(XOutside.Inches / Radius.Inches))
-        AngleInside = Units.Angular.From.Radians(Math.Asin(XInside.Inches / Radius.Inches))
+        AngleOutside = Units.Angular.From.Radians(Math.Asin(Math.Max(-1.0, Math.Min(1.0, XOutside.Inches / Radius.Inches))))
+        AngleInside = Units.Angular.From.Radians(Math.Asin(Math.Max(-1.0, Math.Min(1.0, XInside.Inches / Radius.Inches))))
         YOutside = Units.Length.From.Inches(Radius.Inches * Math.Cos(CDbl(AngleOutside.Radians)))
         YInside = Units.Length.From.Inches(Radius.Inches * Math.Cos(CDbl(AngleInside.Radians)))
     End Sub
