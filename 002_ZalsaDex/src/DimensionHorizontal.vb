@@ -56,10 +56,11 @@ Public Class DimensionHorizontal
                 DimValue = 0.5 * (Pt1.Z + Pt2.Z) + MULT
                 ' YZ and ZY always get a quarter turn about X first. Any flip is applied on top of
                 ' that turn.
+                Dim IsYZ As Boolean = (DimPlane = Plane.YZ)
                 DimPlane.Rotate(-Math.PI / 2, Vector3D.AxisX)
                 DimLoc = New Point3D(Pt1.X, Pt1.Y + TextLoc * ptPlus, DimValue)
                 If FlipText Then  'Fixes flipped text
-                    If DimPlane = Plane.YZ Then
+                    If IsYZ Then
                         DimPlane.Rotate(-Math.PI, Vector3D.AxisY)
                     Else
                         DimPlane.Rotate(-Math.PI, Vector3D.AxisZ)
@@ -149,10 +150,11 @@ Public Class DimensionHorizontal
 
             Case Plane.YZ, Plane.ZY
                 DimValue = 0.5 * (Pt1.Z + Pt2.Z) + MULT
+                Dim IsYZ As Boolean = (DimPlane = Plane.YZ)
                 DimPlane.Rotate(-Math.PI / 2, Vector3D.AxisX)
                 DimLoc = New Point3D(Pt1.X, Pt1.Y + TextLoc * ptPlus, DimValue)
                 If FlipText Then  'Fixes flipped text
-                    If DimPlane = Plane.YZ Then
+                    If IsYZ Then
                         DimPlane.Rotate(-Math.PI, Vector3D.AxisY)
                     Else
                         DimPlane.Rotate(-Math.PI, Vector3D.AxisZ)
