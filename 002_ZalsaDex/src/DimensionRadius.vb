@@ -39,7 +39,7 @@ Public Class DimensionRadius
 
         ''''Use for Leaders
         Dim RadPoint As New Circle(DimPlane, Ctr, Rad)
-        Dim leaderPt As Point3D = Ctr
+        Dim leaderPt As New Point3D(Ctr.X, Ctr.Y, Ctr.Z)
         Dim ShiftRoC As Vector3D = ShiftVectorRoC
         ' DimAngle is in degrees. For example, 90 on XY turns AxisX about AxisZ onto AxisY.
         ShiftRoC.TransformBy(New Rotation(DimAngle * (Math.PI / 180), normalVector))
