@@ -46,7 +46,7 @@ Public Class DimensionVertical
         Else
             DimValue = 0.5 * (Pt1.X + Pt2.X) + MULT * 0.5
 
-            DimLoc = New Point3D(DimValue, Pt1.X, Pt1.Z + TextLoc)
+            DimLoc = New Point3D(DimValue, Pt1.Y, Pt1.Z + TextLoc)
 
         End If
 
@@ -111,7 +111,7 @@ Public Class DimensionVertical
         Else
             DimValue = 0.5 * (Pt1.X + Pt2.X) + MULT * 0.5
 
-            DimLoc = New Point3D(DimValue, Pt1.X, Pt1.Z + TextLoc)
+            DimLoc = New Point3D(DimValue, Pt1.Y, Pt1.Z + TextLoc)
 
         End If
 
