@@ -204,7 +204,7 @@ Public Class EQ_Indian2015
 
         ValueMeets("Damp", Damp, ">", 0, PublicUnits.Unit.None.Places3, Header, "", True, False, 0.01)
 
-        ValueMeets("R", R, ">=", 1.25, PublicUnits.Unit.None.Places3, Header, "", True, True, 0.01)
+        ValueMeets("R", R, ">=", 1.0, PublicUnits.Unit.None.Places3, Header, "", True, True, 0.01)
         ValueMeets("R", R, "<=", 2.00, PublicUnits.Unit.None.Places3, Header, "", False, True, 0.01)
 
         ' Raised after all checks, so bound UI fields refresh their error state together.
@@ -352,7 +352,7 @@ Public Class EQ_Indian2015
             .SoilType = Me.SoilType
             .SagSiteSpecific = Me.SagSiteSpecific
             .FoundType = Me.FoundType
-            .SiteSpecific = Me.SiteSpecific
+            .SiteSpecific.Value = Me.SiteSpecific.Value
         End With
         Me.CloneBase(New_EQ_IS.[With]())
         Return New_EQ_IS.[With]()
@@ -400,7 +400,9 @@ Public Class EQ_Indian2015
         ' Zones II, III and IV map to Table 14 values. Zone V and any other value not matched
         ' below take 0.36.
         Dim Z_14 As Double
-        If Zone = "II" Then
+        If Zone = "0" Then
+            Z_14 = 0.0
+        ElseIf Zone = "II" Then
             Z_14 = 0.1
         ElseIf Zone = "III" Then
             Z_14 = 0.16
