@@ -448,7 +448,9 @@ Imports ZalsaDex.Reports.Templates
         Dim _Ta_05 As Double = Calc_Ta(Output)
         Output.AddBlank()
 
-        If UseSimplified(Output) Then 'Use Simplified Method
+        If SiteClass = "F" Then
+            Output.AddLine("Site Class F requires a site-specific evaluation {Table 4.1.8.4.A}; the site coefficients Fa and Fv are not defined here.", Colors.Red, HorizontalAlignment.Center, 12, General.HTMLFontStyle.Regular)
+        ElseIf UseSimplified(Output) Then 'Use Simplified Method
             Dim _Mv As Double = Calc_Mv(Output)
 
             'develop Fx
@@ -487,8 +489,8 @@ Imports ZalsaDex.Reports.Templates
             Dim V1 As Double = S(_Ta_05).Value * _Mv * IE * W / (Rd * Ro)
             Output.Add("V1", "Minimum Lateral Force: S(Ta)*Mv*IE*W/(Rd*Ro) {8.1.8.11(2)}", V1, "ENGLISH", PublicUnits.Unit.Force.Lb_N)
             'Para 4.1.8.11(2c)
-            Dim Vmin As Double = SA_20.Places3 * _Mv * IE * W / (Rd * Ro)
-            Output.Add("Vmin", "V not less than: Sa(2.0)*Mv*Ie*W/(Rd*Ro)  {8.1.8.11(2c)}", Vmin, "ENGLISH", PublicUnits.Unit.Force.Lb_N)
+            Dim Vmin As Double = S(2.0).Value * _Mv * IE * W / (Rd * Ro)
+            Output.Add("Vmin", "V not less than: S(2.0)*Mv*Ie*W/(Rd*Ro)  {8.1.8.11(2c)}", Vmin, "ENGLISH", PublicUnits.Unit.Force.Lb_N)
             'Calc V
             Dim V As Double = Math.Max(V1, Vmin)
             Output.Add("V", "The greater of V1 or Vmin", V, "ENGLISH", PublicUnits.Unit.Force.Lb_N)
@@ -512,10 +514,12 @@ Imports ZalsaDex.Reports.Templates
             Dim WxHxSum As Double = List_Elev_WxHx.Sum
 
             Dim New_LoadsLbs As New List(Of Double)
+            Dim k As Integer = 0
             For i = 0 To FEA.RisElems.Count - 1
-                ' Indexing by i assumes the Wx*hx list has one entry per riser element. That holds
-                ' only when every member passed the cylinder test in the first loop.
-                Dim WxHx As Double = List_Elev_WxHx(i)
+                ' The Wx*hx list holds one entry per member that passed the cylinder test in the
+                ' first loop, so other members are skipped and k counts the entries used.
+                If Not (FEA.Members(i).MembType = "CYLINDER" Or FEA.Members(i).MembType = "MODIFIED CYLINDER") Then Continue For
+                Dim WxHx As Double = List_Elev_WxHx(k)
                 ' Each section gets a share of V - Ft in proportion to its Wx*hx, so the Fx values
                 ' add up to V - Ft. For example, with V - Ft = 4000 lb and two sections whose
                 ' Wx*hx are 100 and 300, Fx is 1000 lb and 3000 lb.
@@ -525,7 +529,8 @@ Imports ZalsaDex.Reports.Templates
                 ' List_Fx holds the section height, not a force, so this turns Fx into a uniform
                 ' load over the section. For example, 3000 lb over a 10 ft section gives 300
                 ' lb/ft.
-                Dim _loadTemp As Double = (Fx / List_Fx(i))
+                Dim _loadTemp As Double = (Fx / List_Fx(k))
+                k += 1
 
                 SeismicLoads.AddMembUni_lb_per_ft("Seismic Load", FEA.Members(i).Num, _loadTemp, "Seismic")
             Next
