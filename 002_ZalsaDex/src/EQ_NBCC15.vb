@@ -365,6 +365,8 @@ Public Class EQ_NBCC15
                 Val = 1.0
             ElseIf TaParam >= 2.0 Then
                 Val = 2.25
+            ElseIf TaParam <= 1.0 Then
+                Val = ValretroFunctions.Interpolate_LinLin(0.5, Ta(), 1.0, 1.0, 1.55)
             Else
                 Val = ValretroFunctions.Interpolate_LinLin(1.0, Ta(), 2.0, 1.55, 2.25)
             End If
@@ -394,7 +396,7 @@ Public Class EQ_NBCC15
     Private Function Mv20() As Double
         If Ta() >= 2.0 Then
             Return 1.18
-        ElseIf Ta() <= 0.5 Then
+        ElseIf Ta() <= 1.0 Then
             Return 1.0
         Else
             Return ValretroFunctions.Interpolate_LinLin(1.0, Ta(), 2.0, 1.0, 1.18)
@@ -406,6 +408,8 @@ Public Class EQ_NBCC15
             Return 1.75
         ElseIf Ta() <= 0.5 Then
             Return 1.0
+        ElseIf Ta() <= 1.0 Then
+            Return ValretroFunctions.Interpolate_LinLin(0.5, Ta(), 1.0, 1.0, 1.19)
         Else
             Return ValretroFunctions.Interpolate_LinLin(1.0, Ta(), 2.0, 1.19, 1.75)
         End If
@@ -417,6 +421,8 @@ Public Class EQ_NBCC15
             Return 2.25
         ElseIf Ta() <= 0.5 Then
             Return 1.0
+        ElseIf Ta() <= 1.0 Then
+            Return ValretroFunctions.Interpolate_LinLin(0.5, Ta(), 1.0, 1.0, 1.55)
         Else
             Return ValretroFunctions.Interpolate_LinLin(1.0, Ta(), 2.0, 1.55, 2.25)
         End If
@@ -480,7 +486,9 @@ Public Class EQ_NBCC15
         Output.AddBlank()
         Output.Add(SimpleOutput)
 
-        If Simplified Then
+        If SiteClass = "F" Then
+            Output.AddLine("Site Class F requires a site-specific evaluation {Table 4.1.8.4.A}; the site coefficients are not defined here.", Colors.Red, HorizontalAlignment.Center, 12, General.HTMLFontStyle.Regular)
+        ElseIf Simplified Then
             Output.Add(CalculationsSimplified(_FEA))
         Else
             Output.Add(CalculationsDetailed(_FEA))
@@ -503,6 +511,7 @@ Public Class EQ_NBCC15
         Dim Wx_Hx_in_lb As New List(Of Double)
         Dim Wx_lb As New List(Of Double)
         Dim HTx_in As New List(Of Object)
+        Dim MembIdx As New List(Of Integer)
 
         Dim W As Parameter
 
@@ -525,6 +534,7 @@ Public Class EQ_NBCC15
                 Hx_in.Add(Ht_Mid_in)
                 Wx_Hx_in_lb.Add(Wi_lb * Ht_Mid_in)
                 HTx_in.Add(Len_in)
+                MembIdx.Add(i)
             End If
         Next
 
@@ -532,7 +542,7 @@ Public Class EQ_NBCC15
         Dim Vmin As Parameter
         ' Example: S(Ta) 0.4, Mv 1.0, IE 1.3, W 100000 lb and Rd·Ro of 1 give 52000 lb.
         Dim Base_Shear = New Parameter(Html.Subscript("V", "1"), $"Minimum Lateral Force: {S(Ta)}*{Mv()}*{IEUI}*{W}/({RdUI}*{RoUI}) [4.1.8.11(2)]", S(Ta).Value * Mv() * IE * W / (Rd * Ro), Unit.Force.Lb_N, "ENGLISH")
-        Vmin = New Parameter(Html.Subscript("V", "min"), $"V not less than: {SA_20}*{Mv()}*{IEUI}*{W}/({RdUI}*{RoUI}) [4.1.8.11(2c)]", SA_20.Places3 * Mv() * IE * W / (Rd * Ro), Unit.Force.Lb_N, "ENGLISH")
+        Vmin = New Parameter(Html.Subscript("V", "min"), $"V not less than: S(2.0)*{Mv()}*{IEUI}*{W}/({RdUI}*{RoUI}) [4.1.8.11(2c)]", S(2.0).Value * Mv() * IE * W / (Rd * Ro), Unit.Force.Lb_N, "ENGLISH")
 
         ' The larger of the two shears governs.
         Dim Vbase = New Parameter("V", $"The greater of {Base_Shear} or {Vmin}", Math.Max(Base_Shear.Value, Vmin.Value), Unit.Force.Lb_N, "ENGLISH")
@@ -552,7 +562,7 @@ Public Class EQ_NBCC15
 
         Dim SummWxHx_ = Wx_Hx_in_lb.Sum()
         Dim SummFx_ As New List(Of Double)
-        For i = 0 To FEA.RisElems.Count - 1
+        For i = 0 To MembIdx.Count - 1
             Dim Wx_Hx = Wx_Hx_in_lb(i)
 
             ' The remaining shear V−Ft is shared in proportion to Wx·hx. Example: V−Ft of 10000 lb
@@ -562,7 +572,7 @@ Public Class EQ_NBCC15
             ' The segment force is spread as a uniform load over the segment length.
             Dim Px_lb_per_ft As Double = Fx_lb / HTx_in(i)
 
-            SeismicLoads.AddMembUni_lb_per_ft("Seismic Load", FEA.Members(i).Num, Px_lb_per_ft, "Seismic")
+            SeismicLoads.AddMembUni_lb_per_ft("Seismic Load", FEA.Members(MembIdx(i)).Num, Px_lb_per_ft, "Seismic")
         Next
 #End Region
 
@@ -600,10 +610,11 @@ Public Class EQ_NBCC15
             .Clear()
 
             ' The 0 s point repeats the 0.2 s value and the 9.0E+99 point repeats the 10 s value,
-            ' which holds the spectrum flat at both ends. Unlike S(T), the 0.2 s point here is
-            ' F(0.2)·Sa(0.2) alone.
-            .Add(0.0, F02() * SA_02.Places5)
-            .Add(0.2, F02() * SA_02.Places5)
+            ' which holds the spectrum flat at both ends. As in S(T), the 0.2 s point here is
+            ' the greater of F(0.2)·Sa(0.2) and F(0.5)·Sa(0.5).
+            Dim SA_MaxVal As Double = Math.Max(F02() * SA_02.Places5.Value, F05() * SA_05.Places5.Value)
+            .Add(0.0, SA_MaxVal)
+            .Add(0.2, SA_MaxVal)
             .Add(0.5, F05() * SA_05.Places5)
             .Add(1.0, F10() * SA_10.Places5)
             .Add(2.0, F20() * SA_20.Places5)
