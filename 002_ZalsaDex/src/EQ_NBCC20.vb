@@ -380,6 +380,8 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
                         x = 1
                     Case Is >= 2
                         x = 2.3
+                    Case Is <= 1
+                        x = Interpolate_LinLin(0.5, Ta(), 1, 1, 1.37, True)
                     Case Else
                         ' These are the same values that Mv70 returns.
                         x = Interpolate_LinLin(1, Ta(), 2, 1.37, 2.3, True)
@@ -412,14 +414,14 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
 
     ''' <summary>
     ''' Each of these functions is one column of the higher-mode table. It has a fixed value at Ta()
-    ''' of 0.5 s or less and at 2 s or more, and otherwise interpolates against Ta() between 1 s and
-    ''' 2 s.
+    ''' of 0.5 s or less and at 2 s or more, and otherwise interpolates against Ta() between the 0.5 s,
+    ''' 1 s and 2 s values.
     ''' </summary>
     Private Function Mv20() As Double
 
         If Ta() >= 2 Then
             Return 1.18
-        ElseIf Ta() <= 0.5 Then
+        ElseIf Ta() <= 1 Then
             Return 1
         Else
             Return Interpolate_LinLin(1, Ta(), 2, 1, 1.18, True)
@@ -434,7 +436,7 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
         ElseIf Ta() <= 0.5 Then
             Return 1
         Else
-            Return Interpolate_LinLin(1, Ta(), 2, 1.25, 1.85, True)
+            Return Interpolate_LinLin(1, Ta(), 2, 1.25, 1.75, True)
         End If
 
     End Function
@@ -445,6 +447,8 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
             Return 2.3
         ElseIf Ta() <= 0.5 Then
             Return 1
+        ElseIf Ta() <= 1 Then
+            Return Interpolate_LinLin(0.5, Ta(), 1, 1, 1.37, True)
         Else
             Return Interpolate_LinLin(1, Ta(), 2, 1.37, 2.3, True)
         End If
