@@ -20,10 +20,10 @@ Partial Public Class EditValues
                                        Optional VisibleCol3 As Boolean = True, Optional Col2MinWidth As Integer = 10) As Boolean
 
         Dim viewmodel As New SingleInputClass With {
-            .SingleItem = source,
             .UiType = uiType,
             .UnitType = unitType,
             .HeaderText = headerText,
+            .SingleItem = source,
             .ToolTip = ToolTip,
              .Description = Description,
             .EnableEdit = EnableEdit
