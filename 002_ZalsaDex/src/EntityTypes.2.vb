@@ -8,5 +8,5 @@ Imports devDept.Eyeshot.Entities
     Public Shared ReadOnly Dimension As Type = GetType(LinearDim)
     Public Shared ReadOnly Text As Type = GetType(devDept.Eyeshot.Entities.Text)
     Public Shared ReadOnly Solid As Type = GetType(devDept.Eyeshot.Entities.Solid)
-    Public Shared ReadOnly Line As Type = GetType(System.Windows.Shapes.Line)
+    Public Shared ReadOnly Line As Type = GetType(devDept.Eyeshot.Entities.Line)
 End Class
