@@ -807,7 +807,7 @@ Public MustInherit Class Entry(Of T)
             Select Case BindVisibility
                 'It is expected that visibility value is invisible, hideimmediate, hideontable, otherwise visible
                 'Hideontable will be deleted in input process
-                Case 1, 2 'hideImmediate, hideontable
+                Case "1", "2" 'hideImmediate, hideontable
                     Dim returnSetter As New Setter
                     returnSetter.Property = RowDefinition.HeightProperty
                     returnSetter.Value = New GridLength(0)
@@ -815,7 +815,7 @@ Public MustInherit Class Entry(Of T)
                 ' "0" from BindVisibility means no SetVisibility delegate. The row keeps automatic
                 ' height and the element stays visible. Any other path is bound through
                 ' RowVisibilityConverter below.
-                Case 0, "", Nothing 'notfound, display
+                Case "0", "", Nothing 'notfound, display
                     Dim returnSetter As New Setter
                     returnSetter.Property = RowDefinition.HeightProperty
                     returnSetter.Value = GridLength.Auto
@@ -840,12 +840,12 @@ Public MustInherit Class Entry(Of T)
             Select Case BindVisibility
                 'It is expected that visibility value is invisible, hideimmediate, hideontable, otherwise visible
                 'Hideontable will be deleted in input process
-                Case 1, 2 'hideImmediate, hideontable
+                Case "1", "2" 'hideImmediate, hideontable
                     Dim returnSetter As New Setter
                     returnSetter.Property = UIElement.VisibilityProperty
                     returnSetter.Value = Visibility.Hidden
                     Return returnSetter
-                Case 0, "", Nothing 'notfound, display
+                Case "0", "", Nothing 'notfound, display
                     Dim returnSetter As New Setter
                     returnSetter.Property = UIElement.VisibilityProperty
                     returnSetter.Value = Visibility.Visible
