@@ -77,7 +77,7 @@ Public Class EntryLite
         ReportUnitOverride = UnitsOutputOverride
 
         ' A CommonUnit value is taken as is, without conversion.
-        If Value.GetType Is GetType(CommonUnit) Then
+        If Value IsNot Nothing AndAlso Value.GetType Is GetType(CommonUnit) Then
             ReportValue = Value.Value
         Else
             ReportValue = RevisedValue(Unit_Type, Value)
@@ -85,7 +85,7 @@ Public Class EntryLite
         ValuePrefix = ValPrefix
         ' This must follow the conversion, because RevisedValue may already have set
         ' UnitSystemNative to the output system. & "" turns Nothing into "".
-        DisplayUnit = Unit_Type.SendStrToFormMaster(UnitSystemNative, UnitSystemOutput, ReportValue, True) & ""
+        DisplayUnit = Unit_Type?.SendStrToFormMaster(UnitSystemNative, UnitSystemOutput, ReportValue, True) & ""
         DynamicTextColor = FindColor(Unit_Type)
 
     End Sub
