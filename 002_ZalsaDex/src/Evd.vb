@@ -18,7 +18,7 @@ Public Module Evd
             Dim component1 As Double = Math.Abs(eigenVector(1))
             Dim component2 As Double = Math.Abs(eigenVector(2))
             Dim alpha As Double = Math.Pow(Math.Pow(component0, 2) + Math.Pow(component2, 2), 0.5) / component1
-            If imaginary > 0 Then Continue For     ' skip complex results
+            If imaginary <> 0 Then Continue For     ' skip complex results
             If Double.IsNaN(frequency) = True OrElse frequency <= 0 Then Continue For
             If Double.IsNaN(alpha) = True OrElse alpha < 1 Then Continue For
             If component0 < 0.0001 And component2 < 0.0001 Then Continue For
