@@ -44,6 +44,7 @@ Public Module Extensions
 
         ValidationClass.DisableGlobalValidation = True
         Dim result As T
+        Try
 
         Dim ObjType As Type = originalObject.GetType()
         ' Looks for a public method named Clone on the runtime type. If the type has more than one
@@ -71,7 +72,9 @@ Public Module Extensions
 
         End If
 
-        ValidationClass.DisableGlobalValidation = DisabelGlobalValidationSaved
+        Finally
+            ValidationClass.DisableGlobalValidation = DisabelGlobalValidationSaved
+        End Try
         Return result
     End Function
 
@@ -2241,8 +2244,7 @@ Public Module Extensions
             Return False
         End If
 
-        Dim bmp1 As New System.Drawing.Bitmap(image1)
-        Dim bmp2 As New System.Drawing.Bitmap(image2)
+        Using bmp1 As New System.Drawing.Bitmap(image1), bmp2 As New System.Drawing.Bitmap(image2)
 
         For x As Integer = 0 To bmp1.Width - 1
             For y As Integer = 0 To bmp1.Height - 1
@@ -2251,6 +2253,7 @@ Public Module Extensions
                 End If
             Next
         Next
+        End Using
 
         Return True
     End Function
