@@ -252,8 +252,6 @@ Public Class ClsExtLoad
         ' with its UnSigned setting.
         If Shear.Pounds < 0 Then Shear.Pounds.Value = Math.Abs(CDbl(Shear.Pounds))
 
-        If Moment.PoundFoot < 0 Then Moment.PoundFoot.Value = Math.Abs(CDbl(Moment.PoundFoot))
-
     End Sub
 
 End Class
@@ -298,6 +296,7 @@ Public Class ClsExtLoad_Collection
         If FEA IsNot Nothing AndAlso FEA.Joints.HasItems() Then size = FEA.Joints.Count * 6
 
         Dim VecExtLoads As New MathNet.Numerics.LinearAlgebra.Double.DenseVector(size)
+        If FEA Is Nothing Then Return VecExtLoads
 
         Dim Dir As MathNet.Numerics.LinearAlgebra.Double.DenseVector
 
@@ -331,7 +330,7 @@ Public Class ClsExtLoad_Collection
 
                     'Add Radial Moment to fz (bending moment about z-direction)    
                     Dir = Direction_Vector(0, 0, -1)
-                    FEA.Apply_Joint_Moment(JointIndex, Dir, VecExtLoads, Math.Abs(CDbl(.Moment.PoundInch)))
+                    FEA.Apply_Joint_Moment(JointIndex, Dir, VecExtLoads, CDbl(.Moment.PoundInch))
 
                 End If
 
