@@ -118,7 +118,7 @@ End Class
     Public Overrides ReadOnly Property DisplayValueFormatted As String
         Get
             Dim x As Object = GetPropertyValue(Me.ParentUserInput)
-            Return x.ToString
+            Return If(x Is Nothing, String.Empty, x.ToString)
         End Get
     End Property
 
@@ -149,7 +149,7 @@ End Class
     Public Overrides ReadOnly Property DisplayValueFormatted As String
         Get
             Dim x As Object = GetPropertyValue(Me.ParentUserInput)
-            Return x.ToString
+            Return If(x Is Nothing, String.Empty, x.ToString)
         End Get
     End Property
 
