@@ -200,7 +200,7 @@ Public Module Eyeshot_Methods
     Public Sub MirrorEntities(plane As Plane, entList As IList(Of Entity))
         Try
             If entList Is Nothing Then Return
-            entList.Where(Function(entity) entity.IsType(Of Surface, Solid)).ForEach(
+            entList.Where(Function(entity) entity.IsType(Of Surface, Solid)).ToList.ForEach(
                 Sub(entity)
                     ' Each mirrored copy is added to the same list that holds the originals.
                     entList.Add(Eyeshot_Methods.MirrorEntity(plane, entity))
@@ -419,7 +419,7 @@ Public Module Eyeshot_Methods
             Dim Con As New Region(ConeSide)
             Dim cone As Solid = Con.RevolveAsSolid(0, Math.PI * 2, Vector3D.AxisY, Point3D.Origin, 100, 0.01)
 
-            If dx_ft.IsZero(0.0001) Or Not dy_ft.IsZero(0.0001) Or Not dz_ft.IsZero(0.0001) Then
+            If Not dx_ft.IsZero(0.0001) Or Not dy_ft.IsZero(0.0001) Or Not dz_ft.IsZero(0.0001) Or Not Elev_Adj.IsZero(0.0001) Then
                 cone.Translate(dx_ft, dy_ft + Elev_Adj, dz_ft)
             End If
 
@@ -743,9 +743,10 @@ Public Module Eyeshot_Methods
                 Dim scale As Double = dpi / dpi_int
                 Dim width = CInt(vpd.ActualWidth * scale)
                 Dim height = CInt(vpd.ActualHeight * scale)
-                Dim bitmap As System.Drawing.Bitmap = vpd.RenderToBitmap(New System.Drawing.Size(width, height), False, True)
-                bitmap.SetResolution(dpi, dpi)
-                pictureBox.Source = bitmap.ToBitmapImage()
+                Using bitmap As System.Drawing.Bitmap = vpd.RenderToBitmap(New System.Drawing.Size(width, height), False, True)
+                    bitmap.SetResolution(dpi, dpi)
+                    pictureBox.Source = bitmap.ToBitmapImage()
+                End Using
             End If
             ' The snapshot image stands in for the viewport while the window is printed. The
             ' Finally block restores the viewport whether the print succeeds, is cancelled or
@@ -765,6 +766,7 @@ Public Module Eyeshot_Methods
                 'Scale the window to fit the printable area
                 Dim scaleFactor As Double = Math.Min(pageWidth / ownerWindow.ActualWidth, pageHeight / ownerWindow.ActualHeight)
                 ownerWindow.LayoutTransform = New ScaleTransform(scaleFactor, scaleFactor)
+                Try
 
                 'Create a new size.  This will be determining how big the actual print area is on the page
                 Dim printSize As New System.Windows.Size(ownerWindow.ActualWidth, ownerWindow.ActualHeight)
@@ -778,8 +780,10 @@ Public Module Eyeshot_Methods
                 'Finally print the page.
                 printDlg.PrintVisual(ownerWindow, "Eyeshot Snapshot")
 
+                Finally
                 'Change layouttransform back to original setting after printing
                 ownerWindow.LayoutTransform = originalLayoutTransform
+                End Try
             End If
         Catch ex As Exception
             ' Errors whose message contains "derive" get the open-PDF hint. All other errors go to
