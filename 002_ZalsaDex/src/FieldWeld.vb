@@ -246,9 +246,8 @@ Public Class ClsFieldWeld_Collection
         End If
 
         Dim ElevList = (From FW In Me Select FW.Elevation).ToList()
-        Dim ObjElevList = ElevList.ToListOfObject
 
-        List_Sort_Descending(ObjElevList)
+        List_Sort_Descending(ElevList)
 
         Dim TblData = New ClsTableData(Me, TOCLevel + 1, $"{Riser().RiserType}Field Weld Elevations", Nothing, "", False, False, True)
 
