@@ -30,6 +30,8 @@ Public Module FileExtensions
             FileIsLocked = stream Is Nothing
         Catch ex As IOException
             FileIsLocked = True
+        Catch ex As UnauthorizedAccessException
+            FileIsLocked = True
         End Try
     End Function
 
@@ -53,7 +55,8 @@ Public Module FileExtensions
 
     <Runtime.CompilerServices.Extension()>
     Public Function FileReplaceExtension(FileName As String, Optional NewExtension As String = "") As String
-        Return FileName.Replace(FileGetExtension(FileName, True), NewExtension)
+        Dim OldExtension As String = FileGetExtension(FileName, True)
+        Return FileName.Substring(0, FileName.Length - OldExtension.Length) & NewExtension
     End Function
 
     <Runtime.CompilerServices.Extension()>
@@ -75,25 +78,33 @@ Public Module FileExtensions
                 File.Delete(CopyFile)
             End If
             File.Copy(FileName, CopyFile)
-            Process.Start(CopyFile)
-            ' The one-second wait gives the viewer time to open the copy before it is deleted.
-            System.Threading.Thread.Sleep(1000)
-            File.Delete(CopyFile)
+            Dim viewer As Process = Process.Start(CopyFile)
+            ' The copy is deleted in the background once the viewer has closed.
+            System.Threading.Tasks.Task.Run(Sub()
+                                                If viewer IsNot Nothing Then
+                                                    viewer.WaitForExit()
+                                                    FileDelete(CopyFile)
+                                                End If
+                                            End Sub)
         Else
             If FileGetExtension(FileName, True).ToLower = ".txt" Then
                 Process.Start(FileName)
             Else
-                ' Non-.txt files are copied to .txt so they open in the .txt handler. An existing
-                ' file with that name is deleted first because File.Copy fails if the target
-                ' exists.
-                Dim CopyFile As String = FileReplaceExtension(FileName, ".txt")
+                ' Non-.txt files are copied to a uniquely named .txt file in the temp folder so
+                ' they open in the .txt handler. An existing file with that name is deleted first
+                ' because File.Copy fails if the target exists.
+                Dim CopyFile As String = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(FileName) & "_" & Guid.NewGuid().ToString("N") & ".txt")
                 If File.Exists(CopyFile) Then
                     File.Delete(CopyFile)
                 End If
                 File.Copy(FileName, CopyFile)
-                Process.Start(CopyFile)
-                System.Threading.Thread.Sleep(1000)
-                File.Delete(CopyFile)
+                Dim viewer As Process = Process.Start(CopyFile)
+                System.Threading.Tasks.Task.Run(Sub()
+                                                    If viewer IsNot Nothing Then
+                                                        viewer.WaitForExit()
+                                                        FileDelete(CopyFile)
+                                                    End If
+                                                End Sub)
             End If
         End If
     End Sub
