@@ -179,7 +179,7 @@ Partial Public Class FileIOUpdater
         If vibService = "0" Then Exit Sub
 
         Dim FatigueCode As String = ""
-        ValretroFileIO.FileIODictionary.TryGetValue("CODES.VORTEX", FatigueCode)
+        ValretroFileIO.FileIODictionary.TryGetValue("CODES.FATIGUE", FatigueCode)
         Select Case FatigueCode
             Case "Code_Fatigue_AISC36010"
                 ValretroFileIO.FileIODictionary("CODES.FATIGUE.AISC36010.LIFE") = vibService
@@ -357,6 +357,7 @@ Partial Public Class FileIOUpdater
                 For j As Double = 0 To CDbl(ValretroFileIO.FileIODictionary(StiffRingCountKey)) - 1
                     Dim NumHolesKey As String = String.Format("R0_{0}_{1}_{2}Custom_Rectangle_Count", BaseNames(i), j, SuffixNames(i))
                     If ValretroFileIO.FileIODictionary.ContainsKey(NumHolesKey) AndAlso CDbl(ValretroFileIO.FileIODictionary(NumHolesKey)) > 0 Then
+                        Dim Kept As Double = 0
                         For k As Double = 0 To CDbl(ValretroFileIO.FileIODictionary(NumHolesKey)) - 1
                             Dim KeyPartA As String = String.Format("R0_{0}_{1}_{2}Custom_Rectangle_{3}", BaseNames(i), j, SuffixNames(i), k)
                             Dim DX As Double = CDbl(ValretroFileIO.FileIODictionary($"{KeyPartA}_Dx"))
@@ -371,6 +372,18 @@ Partial Public Class FileIOUpdater
                                 ValretroFileIO.FileIODictionary.Remove($"{KeyPartA}_Xc")
                                 ValretroFileIO.FileIODictionary.Remove($"{KeyPartA}_Yc")
                                 ValretroFileIO.FileIODictionary(NumHolesKey) -= 1
+                            Else
+                                ' Kept rectangles move down to close any gap left by dropped ones.
+                                If k <> Kept Then
+                                    Dim KeyPartB As String = String.Format("R0_{0}_{1}_{2}Custom_Rectangle_{3}", BaseNames(i), j, SuffixNames(i), Kept)
+                                    For Each Suffix In {"_Description", "_Dx", "_Dy", "_Xc", "_Yc"}
+                                        If ValretroFileIO.FileIODictionary.ContainsKey(KeyPartA & Suffix) Then
+                                            ValretroFileIO.FileIODictionary(KeyPartB & Suffix) = ValretroFileIO.FileIODictionary(KeyPartA & Suffix)
+                                            ValretroFileIO.FileIODictionary.Remove(KeyPartA & Suffix)
+                                        End If
+                                    Next
+                                End If
+                                Kept += 1
                             End If
                         Next
                     End If
