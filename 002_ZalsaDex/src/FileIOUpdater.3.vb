@@ -137,7 +137,7 @@ Partial Public Class FileIOUpdater
         If ValretroFileIO.FileIODictionary("Units") = "METRIC" Then
             For x As Double = 0 To CDbl(ValretroFileIO.FileIODictionary("R0_Jacket_NUM")) - 1
                 Dim key = $"R0_Jacket_{x}_WT"
-                ValretroFileIO.FileIODictionary(key) = CStr(CDbl(ValretroFileIO.FileIODictionary(key)) / 2.20462)
+                ValretroFileIO.FileIODictionary(key) = CStr(CDbl(ValretroFileIO.FileIODictionary(key)) * 2.20462)
             Next
         End If
 
@@ -335,7 +335,7 @@ Partial Public Class FileIOUpdater
         ReplaceKeys("^CODES_Stress_STS11(.*)$", "Code_Stress_STS16$1", True)
         ReplaceKeys("^Code_Stress_(.*)\.USEFLGBOLTSPACING$", "Code_Stress_$1.DisableFlangeMaxBoltSpacing", True)
         ReplaceKeys("^Code_Stress_(.*)\.FLG_BOLT_SPACING$", "Code_Stress_$1.FlangeMaxBoltSpacingMultiple", True)
-        ReplaceKeys("^Code_Stress_(.*)\.FlangeMaxBoltSpacing", "Code_Stress_$1.FlangeMaxBoltSpacingMultiple", True)
+        ReplaceKeys("^Code_Stress_(.*)\.FlangeMaxBoltSpacing$", "Code_Stress_$1.FlangeMaxBoltSpacingMultiple", True)
         ' This must run before the general ASCE705 move below, so the key ends up as
         ' CODES.WIND.ASCE705.V.
         ReplaceKeys("^CODES.WIND_ASCE705.V_INPUT$", "CODES.WIND_ASCE705.V", True)
