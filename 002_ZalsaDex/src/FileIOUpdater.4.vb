@@ -151,9 +151,9 @@ Partial Public Class FileIOUpdater
         If Not ValretroFileIO.FileIODictionary.ContainsKey("EN1993-1-6INCLMOMECC") Then ValretroFileIO.FileIODictionary("EN1993-1-6INCLMOMECC") = "False"
         ' The three casings of the prefix are listed separately, and each gets its own INCLMOMECC
         ' key.
-        NewKeyFromOldKeys("^CODES.STRESS_(.*)\.(.*)", "CODES.STRESS_$1\.INCLMOMECC", "False")
-        NewKeyFromOldKeys("^CODES.Stress_(.*)\.(.*)", "CODES.Stress_$1\.INCLMOMECC", "False")
-        NewKeyFromOldKeys("^Codes.Stress_(.*)\.(.*)", "Codes.Stress_$1\.INCLMOMECC", "False")
+        NewKeyFromOldKeys("^CODES.STRESS_(.*)\.(.*)", "CODES.STRESS_$1.INCLMOMECC", "False")
+        NewKeyFromOldKeys("^CODES.Stress_(.*)\.(.*)", "CODES.Stress_$1.INCLMOMECC", "False")
+        NewKeyFromOldKeys("^Codes.Stress_(.*)\.(.*)", "Codes.Stress_$1.INCLMOMECC", "False")
     End Sub
 #End Region
 #Region "Stack Changes"
@@ -167,9 +167,9 @@ Partial Public Class FileIOUpdater
         'Update Vertical Stiffeners
         ReplaceKeyContains("R0_VerStiff_NUM", "R0_StiffVer_Count")
         ReplaceKeyContains("R0_VerStiff_Asymmetric", "R0_StiffVer_Asymmetric")
-        ReplaceKeyContains("R0_VerStiff_(.*)_Orientation", "R0_StiffVer_$1_OrienFirst")
+        ReplaceKeys("^R0_VerStiff_(.*)_Orientation_Count$", "R0_StiffVer_$1_Orientations_Count", True)
+        ReplaceKeys("^R0_VerStiff_(.*)_Orientation$", "R0_StiffVer_$1_OrienFirst", True)
         ReplaceKeyContains("R0_VerStiff_Qty", "R0_StiffVer_Qty")
-        ReplaceKeyContains("R0_VerStiff_(.*)_Orientation_Count", "R0_StiffVer_$1_Orientations_Count")
         ReplaceKeys("^R0_VerStiff_(.*)_TOP_ELEV$", "R0_StiffVer_$1_Top Elev", True)
         ReplaceKeys("^R0_VerStiff_(.*)_BOT_ELEV$", "R0_StiffVer_$1_Bot Elev", True)
         ' This runs after the count key is renamed, so it reads R0_StiffVer_Count, and that key
