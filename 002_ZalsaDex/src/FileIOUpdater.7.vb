@@ -159,9 +159,9 @@ Partial Public Class FileIOUpdater
             FileIODictionary("Setting.StrucType") = GetValue("OtherStruc.OtherType", "Freestanding Wall")
         End If
 
-        ' This reads OtherType again with an empty default. A file with StrucType "Other" but
-        ' no OtherType gets the fallback type above, yet its SolidSign entries are not moved.
-        If GetValue("OtherStruc.OtherType", "") = "Freestanding Wall" Then
+        ' This reads OtherType again, defaulting to the structure type. A file with StrucType "Other" but
+        ' no OtherType gets the fallback type above, and its SolidSign entries are moved too.
+        If GetValue("OtherStruc.OtherType", If(GetValue("Setting.StrucType", "") = "Freestanding Wall", "Freestanding Wall", "")) = "Freestanding Wall" Then
             ReplaceKeys("^OtherStruc\.SolidSign\.(\d+)$", "OtherStruc.FreestandingWall.$1", True)
         End If
 
