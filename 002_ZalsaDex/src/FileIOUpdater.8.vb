@@ -126,10 +126,17 @@ Public Module FileMgmt
                 Exit Sub
             End If
 
-            ' The write runs before CurrentFileName and the remembered setting change. If it
-            ' throws, both keep their old values and the error is shown.
-            fileIOTop.Invoke("WRITE")
+            ' CurrentFileName is set before the write so the callback writes to the new name. If
+            ' the write throws, the old name is restored, the setting is left alone and the error
+            ' is shown.
+            Dim previousFileName As String = CurrentFileName
             CurrentFileName = fileName
+            Try
+                fileIOTop.Invoke("WRITE")
+            Catch
+                CurrentFileName = previousFileName
+                Throw
+            End Try
 
             DefaultFileSettingSave(settingName)
         Catch ex As Exception
