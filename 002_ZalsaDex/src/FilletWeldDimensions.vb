@@ -38,10 +38,11 @@ Public Class FilletWeldDimensions
         Get
             ' Under 1/4 the maximum equals the thickness; otherwise it is 1/16 less. Example: 0.5
             ' gives 0.4375.
-            If MinimumThk < 0.25 Then
-                Return MinimumThk
+            Dim lapThk As Double = If(part1IsLap, part1Thk, part2Thk)
+            If lapThk < 0.25 Then
+                Return lapThk
             Else
-                Return MinimumThk - 0.0625
+                Return lapThk - 0.0625
             End If
         End Get
     End Property
