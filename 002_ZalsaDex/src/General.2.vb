@@ -322,6 +322,8 @@ Public Module Print
     ''' </summary>
     Private Const PrinterResolution As Integer = 600
 
+    Private Declare Function DeleteObject Lib "gdi32" (hObject As IntPtr) As Boolean
+
     ''' <summary>
     ''' Renders the design at the box size times ResolutionMultiply for sharper printed output.
     ''' </summary>
@@ -364,6 +366,7 @@ Public Module Print
         height = height - If(border, 10, 0)
         Dim BMP = GetEyeShotBMP(vpd, view, width, height)
         Dim image = ConvertDrawingImageToWPFImage(BMP)
+        BMP.Dispose()
         ' The image is shown at the unscaled box size, so the 4x bitmap is drawn downscaled. This
         ' gives 4 pixels per unit on the page.
         image.Width = width
@@ -381,11 +384,17 @@ Public Module Print
     ''' </summary>
     Private Function ConvertDrawingImageToWPFImage(bmp As System.Drawing.Bitmap) As Controls.Image
 
-        Dim bmpSrc As BitmapSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
-                                    bmp.GetHbitmap(),
+        Dim hBmp As IntPtr = bmp.GetHbitmap()
+        Dim bmpSrc As BitmapSource = Nothing
+        Try
+            bmpSrc = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
+                                    hBmp,
                                         IntPtr.Zero,
                                         System.Windows.Int32Rect.Empty,
                                         BitmapSizeOptions.FromEmptyOptions())
+        Finally
+            DeleteObject(hBmp)
+        End Try
         Dim image As New Controls.Image
         image.Source = bmpSrc
         Return image
