@@ -58,9 +58,9 @@ Public Module Html
 
         If IsNotBlank(Title1) Then
 
-            ' The first title, with apostrophes removed, becomes the div id so the quoted
-            ' attribute stays intact.
-            Dim Div As String = Title1.Replace("'", "")
+            ' The first title, with apostrophes and double quotes removed, becomes the div id so
+            ' the quoted attribute stays intact.
+            Dim Div As String = Title1.Replace("'", "").Replace("""", "")
             ' A font size of zero or less falls back to 12.
             htmlSB?.Append($"<div class=""pre"" id=""{Div}""{HTMLInlineStyle(Align, textcolor, CSng(If(FontSize <= 0, 12, FontSize)), FontStyle)}>" & AddFormattingTags(FontStyle, Title1) & $"</div>{Environment.NewLine}")
 

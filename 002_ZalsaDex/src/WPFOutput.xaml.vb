@@ -285,7 +285,7 @@ Partial Public Class WPFOutput
     End Sub
     Private Sub TreeView2_SelectedItemChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles TreeView2.SelectedItemChanged
         Dim tvm = DirectCast(TreeView2.SelectedItem, TreeViewModel)
-        Dim id = tvm.ReportItem.JScriptID
+        Dim id = tvm.ReportItem.JScriptID.Replace("""", "")
         If tvm.IsChecked Then
             ' These scripts rely on the page providing jQuery as $. The attribute selector matches
             ' the id literally, and [0] fails in the page when no element has that id.
@@ -309,8 +309,8 @@ Partial Public Class WPFOutput
     End Sub
     Private Sub IntTreeViewHTMLUpdate(treeItem As TreeViewModel)
         ' Single quotes are removed because the ID is placed inside a single-quoted JavaScript
-        ' string below.
-        Dim ID = treeItem.ReportItem.JScriptID.Replace("'", "")
+        ' string below. Double quotes are removed as SB_Header removes them from the div id.
+        Dim ID = treeItem.ReportItem.JScriptID.Replace("'", "").Replace("""", "")
         If treeItem.IsChecked Then
             'the following Removes the 'hide' css style to any previously hidden elements
             Dim script As String = $"(function() {{ $('[id=""{ID}""]').nextUntil('[id]').addBack().removeClass(""hide""); }})();"
