@@ -47,7 +47,7 @@ Public Class ImperialMetricConverter
             value = unit.Conversion(value, OutputUnits, InputUnits)
         End If
         If unit.UseReferenceElevation Then
-            value = Val(value) - ClsReferenceElevations.ReferenceElevation
+            value = CDbl(value) - ClsReferenceElevations.ReferenceElevation
         End If
 
         Return value
