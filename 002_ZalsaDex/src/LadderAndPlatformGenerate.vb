@@ -91,7 +91,7 @@ Public Class LadderAndPlatformGenerate
         ValueMeets("Orientation", Orientation, "<", 360, Unit.Angular.Degrees.Places2, GroupName, "", False, False, 0.01)
 
         '********************SPACING********************
-        ValueMeets("Spacing", Spacing, "<=", ElevationHelper.StackHtGlobal - 3.5, Unit.Length.Ft_m_3places, GroupName, "", True, False, 0.01)
+        If ElevationHelper.StackHtGlobal.IsNotZero() Then ValueMeets("Spacing", Spacing, "<=", ElevationHelper.StackHtGlobal - 3.5, Unit.Length.Ft_m_3places, GroupName, "", True, False, 0.01)
 
     End Sub
 
