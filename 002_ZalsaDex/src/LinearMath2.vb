@@ -13,6 +13,7 @@ Module LinearMath2
             matrix1.SetRow(row2, temp)
         Catch ex As Exception
             ValretroBox.Show("aaa", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
+            Throw
         End Try
     End Sub
 
@@ -26,6 +27,7 @@ Module LinearMath2
             matrix1.SetColumn(column2, temp)
         Catch ex As Exception
             ValretroBox.Show("aaa", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
+            Throw
         End Try
     End Sub
 
