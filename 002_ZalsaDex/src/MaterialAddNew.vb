@@ -92,12 +92,14 @@ Public Class MaterialAddNew
         Dim Temps As New List(Of Double)
         ' A Double step need not land on TempMax. With 70, 600 and 100 this yields 70, 170, 270,
         ' 370, 470 and 570, and the next line then appends 600.
-        For Tempx As Double = TempMin To TempMax Step TempInc
-            Temps.Add(Tempx)
-        Next
+        If TempInc <> 0 Then
+            For Tempx As Double = TempMin To TempMax Step TempInc
+                Temps.Add(Tempx)
+            Next
+        End If
         ' This guarantees the table always ends exactly at TempMax, which CreateMaterial also
         ' stores as HighestTemperature.
-        If Temps.Last < TempMax Then Temps.Add(TempMax)
+        If Temps.Count = 0 OrElse Temps.Last < TempMax Then Temps.Add(TempMax)
         Return Temps
     End Function
 
