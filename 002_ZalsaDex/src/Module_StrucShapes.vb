@@ -23,7 +23,7 @@ Partial Public Module Module_StrucShapes
 
         'Column flange width
         Public Property Bf As Length = New Length(Me, Html.Subscript("B", "f"), "Flange Width")
-        Protected Bf2TfStr As String = $"{Bf}/(2•{Tf})"
+        Protected Bf2TfStr As String = $"{Bf}/(2•{Html.Subscript("T", "f")})"
         ''' <summary>
         ''' A Tf of zero gives infinity, because the division is in Double.
         ''' </summary>
@@ -141,7 +141,7 @@ Partial Public Module Module_StrucShapes
             End Set
         End Property
         'Ratio web to flange
-        Protected HTwStr As String = $"{_H}/{Tw}"
+        Protected HTwStr As String = $"{_H}/{Html.Subscript("T", "w")}"
         Public Property H_tw As Dimensionless = New Dimensionless(Me, HTwStr, $"Ratio: {HTwStr}")
         'Moment of Inertia
         Public Property Ix As MomOfInertia = New MomOfInertia(Me, Html.Subscript("I", "x"), "X Moment of Inertia") With {
@@ -204,7 +204,7 @@ Partial Public Module Module_StrucShapes
         ''' <summary>
         ''' A NaN product of inertia from the rectangle collection is reported as 0.
         ''' </summary>
-        Public Property Ixy As MomOfInertia = New MomOfInertia(Me, Html.Subscript("I", "xy"), $"Product of Inertia: {A}•{Xc}•{Yc}") With {
+        Public Property Ixy As MomOfInertia = New MomOfInertia(Me, Html.Subscript("I", "xy"), $"Product of Inertia: {A}•{Html.Subscript("X", "c")}•{Html.Subscript("Y", "c")}") With {
             .SetDefaultInCmPrecise = True,
             .BaseOverrideGet = Function(x As ShapeProperties) If(Double.IsNaN(x.RectangleCol?.Comb_Ixy), 0, x.RectangleCol?.Comb_Ixy)
         }
