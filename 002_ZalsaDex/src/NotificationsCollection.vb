@@ -185,7 +185,7 @@ Public Class ClsRisMatl_Collection : Inherits WPFNotificationsCollectionBaseRise
                     ' under the table.
                     If Tc_F < 32 Then ColdTempFlag = True
                 Else
-                    If Tc_F < 0 Then ColdTempFlag = True
+                    If Tc_F < 32 Then ColdTempFlag = True
                 End If
 
                 ElevData.Add(Unit.Elevation.Flex3.SendStrToForm(.Elevation))
