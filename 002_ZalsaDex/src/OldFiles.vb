@@ -17,7 +17,7 @@ Public Module OldFiles
         Dim templine As String
         Dim testline As String
         retval = 0
-        Do
+        Do Until EOF(index)
             templine = LineInput(index)
             testline = StripQuotesEnds(templine)
             buffer = Left(testline, 1)
@@ -26,7 +26,7 @@ Public Module OldFiles
                 temp = Right(testline, CShort(Len(testline)))
                 If UCase(Trim$(temp.ToCharArray)) = UCase(Trim$(keyword.ToCharArray)) Then Exit Sub
             End If
-        Loop Until EOF(index)
+        Loop
         If EOF(index) Then
             retval = 99
         End If
