@@ -22,6 +22,7 @@ Public Module PDFMaker
             ' The licence is set before the converter is created.
             SautinSoft.PdfFocus.SetLicense("PDFFOCUS_SERIAL_PLACEHOLDER")
             Dim m As New SautinSoft.PdfFocus
+            Try
             m.OpenPdf(pdfPath)
 
             If m.PageCount > 0 Then
@@ -33,7 +34,9 @@ Public Module PDFMaker
                 Dim outputRtf As Integer = m.ToWord(path)
 
             End If
-            m.ClosePdf()
+            Finally
+                m.ClosePdf()
+            End Try
 
         Catch ex As Exception
             If Valretro_ApplicationInfo.IsValretroMasterUser Then Stop
