@@ -485,7 +485,7 @@ Public Class Parameter
     End Operator
 
     Public Shared Operator And(ByVal b1 As Boolean, ByVal p2 As Parameter) As Boolean
-        Return b1 AndAlso p2.Value.IsNotEqual(0, 0.01)
+        Return b1 AndAlso ToBool(p2)
     End Operator
 
     Public Shared Operator Or(ByVal b1 As Boolean, ByVal p2 As Parameter) As Boolean
