@@ -88,7 +88,7 @@ Public Class PerformanceLogger
     Public Shared Sub DisplayAllMarkers()
         if not Enabled then Exit sub
         ' Find the largest elapsed time among all markers
-        Dim maxElapsedTime As Long = markers.Values.Max(Function(m) m.TotalElapsed)
+        Dim maxElapsedTime As Long = markers.Values.Select(Function(m) m.TotalElapsed).DefaultIfEmpty(0).Max()
 
         For Each markerName As String In markers.Keys
             Select Case markerName
@@ -112,7 +112,7 @@ Public Class PerformanceLogger
     Public Shared Sub ResetAllMarkers()
         if not Enabled then Exit sub
         For Each markerName As String In markers.Keys.ToList()
-            markers(markerName).Stopwatch.Reset()
+            If markers(markerName).Stopwatch.IsRunning Then markers(markerName).Stopwatch.Restart() Else markers(markerName).Stopwatch.Reset()
             markers(markerName) = (markers(markerName).Stopwatch, 0, 0)
         Next
     End Sub
