@@ -225,7 +225,8 @@ Public Partial Class PrintPreview : Inherits Window
 
     Private Shared Function GetImage() As Image
         ' render the current view of the framework element as an image
-        Dim bmp = New RenderTargetBitmap(CInt(WPFElement.ActualWidth - 16), CInt(WPFElement.ActualHeight - 39), 96, 96, PixelFormats.Pbgra32)
+        Dim isWindow = TypeOf WPFElement Is Window
+        Dim bmp = New RenderTargetBitmap(Math.Max(1, CInt(WPFElement.ActualWidth - If(isWindow, 16, 0))), Math.Max(1, CInt(WPFElement.ActualHeight - If(isWindow, 39, 0))), 96, 96, PixelFormats.Pbgra32)
         bmp.Render(WPFElement)
         Dim ie = New BmpBitmapEncoder()
         ie.Frames.Add(BitmapFrame.Create(bmp))
@@ -306,11 +307,17 @@ Public Partial Class PrintPreview : Inherits Window
         pdlg.PrintTicket.PageBorderless = PageBorderless.None
         ' PrintDialog starts on the default queue; this switches to the printer chosen in the
         ' list.
-        pdlg.PrintQueue = New PrintQueue(New PrintServer(), CStr(PrinterSelected.SelectedItem))
+        Dim printerName = CStr(PrinterSelected.SelectedItem)
+        Dim splitAt = If(printerName.StartsWith("\\"), printerName.IndexOf("\"c, 2), -1)
+        Using server = If(splitAt > 0, New PrintServer(printerName.Substring(0, splitAt)), New PrintServer())
+            Using queue = New PrintQueue(server, If(splitAt > 0, printerName.Substring(splitAt + 1), printerName))
+                pdlg.PrintQueue = queue
 
-        _document.PrintTicket = pdlg.PrintTicket
-        Dim w = PrintQueue.CreateXpsDocumentWriter(pdlg.PrintQueue)
-        w.Write(_document, pdlg.PrintTicket)
+                _document.PrintTicket = pdlg.PrintTicket
+                Dim w = PrintQueue.CreateXpsDocumentWriter(pdlg.PrintQueue)
+                w.Write(_document, pdlg.PrintTicket)
+            End Using
+        End Using
     End Sub
 
     Private Sub SelectedPrinter_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles PrinterSelected.SelectionChanged
