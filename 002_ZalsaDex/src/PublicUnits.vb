@@ -271,7 +271,7 @@ Public Module PublicUnits
                 Public Shared Property Places1 As New ClsUnit(UnitTypes.Stress, "ksi", "MPa", 0.14503773773, "#,##0.0", "#,##0.0", False)
                 Public Shared Property Places2 As New ClsUnit(UnitTypes.Stress, "ksi", "MPa", 0.14503773773, "#,##0.00", "#,##0.00", False)
                 Public Shared Property Places3 As New ClsUnit(UnitTypes.Stress, "ksi", "MPa", 0.14503773773, "#,##0.000", "#,##0.0000", False)
-                Public Shared Property Places4 As New ClsUnit(UnitTypes.Stress, "ksi", "MPa", 0.14503773773, "#,##0.000", "#,##0.0000", False)
+                Public Shared Property Places4 As New ClsUnit(UnitTypes.Stress, "ksi", "MPa", 0.14503773773, "#,##0.0000", "#,##0.0000", False)
             End Structure
         End Structure
         Public Structure None
