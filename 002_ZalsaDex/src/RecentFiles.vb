@@ -123,7 +123,7 @@ Public Class RecentFileMenuItem
     Private Sub RecentFileUpdate(item As MenuItem, filePath As Setting)
         ' An empty slot and one holding "..." are both hidden.
         If filePath <> "" AndAlso filePath <> "..." Then
-            Dim fileName = IO.Path.GetFileName(filePath).Replace("_", "__")
+            Dim fileName = IO.Path.GetFileName(filePath)
             Dim tb = New TextBlock With {.Text = fileName}
             item.Header = tb
             item.ToolTip = filePath.Value
