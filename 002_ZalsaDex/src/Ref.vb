@@ -51,7 +51,7 @@ Public Class Ref
         Public Shared ReadOnly Property Gr As New RefEntry($"{Eqn}6-9", $"{Eqn}26.9-11", $"{Eqn}26.11-11", $"{Eqn}26.11-11")
         Public Shared ReadOnly Property R As New RefEntry($"{Eqn}6-10", $"{Eqn}26.9-12", $"{Eqn}26.11-12", $"{Eqn}26.11-12")
         Public Shared ReadOnly Property Rn As New RefEntry($"{Eqn}6-11", $"{Eqn}26.9-13", $"{Eqn}26.11-13", $"{Eqn}26.11-13")
-        Public Shared ReadOnly Property Izm As New RefEntry($"{Eqn}6-5", $"{Eqn}26.9-1", $"{Eqn}26.11-1", $"{Eqn}26.11-7")
+        Public Shared ReadOnly Property Izm As New RefEntry($"{Eqn}6-5", $"{Eqn}26.9-7", $"{Eqn}26.11-7", $"{Eqn}26.11-7")
         Public Shared ReadOnly Property Lzm As New RefEntry($"{Eqn}6-7", $"{Eqn}26.9-9", $"{Eqn}26.11-9", $"{Eqn}26.11-9")
         Public Shared ReadOnly Property Q As New RefEntry($"{Eqn}6-6", $"{Eqn}26.9-8", $"{Eqn}26.11-8", $"{Eqn}26.11-8")
         Public Shared ReadOnly Property Vzm As New RefEntry($"{Eqn}6-14", $"{Eqn}26.9-16", $"{Eqn}26.11-16", $"{Eqn}26.11-16")
@@ -104,7 +104,7 @@ Public Class Ref
         ''' This must be declared before Ch27 to Ch30, which index it. Indexes 0 to 3 give the 7-10
         ''' table for chapters 27 to 30, so a new chapter needs a new item appended in order.
         ''' </summary>
-        Private Shared Property KzA10 As New List(Of String) From {"Tbl 27.3-1", "Tbl 28.3-1", "Tbl 29.3-1", "Tbl 30.3-1"}
+        Private Shared Property KzA10 As New List(Of String) From {$"{Tbl}27.3-1", $"{Tbl}28.3-1", $"{Tbl}29.3-1", $"{Tbl}30.3-1"}
 
         ''' <summary>
         ''' Only the second position differs between these four entries.
@@ -173,7 +173,7 @@ Public Class Ref
             ''' <summary>
             ''' This property also hides the class Ref within Pt1. Use unqualified prefixes here.
             ''' </summary>
-            Public Shared ReadOnly Property Ref As New RefEntry("Method 2 (Analytical Low-Rise", "Ch 28 Pt 1", "Ch 28 Pt 1", "Ch 28")
+            Public Shared ReadOnly Property Ref As New RefEntry("Method 2 (Analytical Low-Rise)", "Ch 28 Pt 1", "Ch 28 Pt 1", "Ch 28")
 
             Public Shared ReadOnly Property WallsRoofEqn As New RefEntry($"{Eqn}6-18", $"{Eqn}28.4-1", $"{Eqn}28.3-1", $"{Eqn}28.3-1")
             Public Shared ReadOnly Property ParapetEqn As New RefEntry($"{Eqn}6-20", $"{Eqn}28.4-2", $"{Eqn}28.3-2", $"{Eqn}28.3-2")
@@ -439,7 +439,7 @@ Public Class Ref
 
             Public Shared ReadOnly Property LateralEqn As New RefEntry($"{Eqn}6-28", $"{Eqn}29.5-2", $"{Eqn}29.4-2", $"{Eqn}29.4-2")
             Public Shared ReadOnly Property UpliftEqn As New RefEntry($"N/A", $"{Eqn}29.5-3", $"{Eqn}29.4-3", $"{Eqn}29.4-3")
-            Public Shared ReadOnly Property Ref As New RefEntry($"{Sec}6.5.15.1", $"{Sec}29.5-1", $"{Sec}29.4-1", $"{Sec}29.4-1")
+            Public Shared ReadOnly Property Ref As New RefEntry($"{Sec}6.5.15.1", $"{Sec}29.5.1", $"{Sec}29.4.1", $"{Sec}29.4.1")
 
         End Structure
 
