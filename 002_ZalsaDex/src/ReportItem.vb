@@ -238,9 +238,9 @@ Public MustInherit Class ReportItem
             Dim linkNo = 0
             For i As Integer = 0 To pieces.Count - 1
                 Dim piece = pieces(i)
-                ' Only a piece starting with "http:" is taken as an href. Skipping one index
+                ' Every third piece, starting at index 1, is an href. Skipping one index
                 ' passes over its text piece, which AddLink has already written.
-                If piece.StartsWith("http:", StringComparison.CurrentCultureIgnoreCase) Then
+                If i Mod 3 = 1 AndAlso linkNo < links.Count Then
                     AddLink(paragraph, links(linkNo).Groups(1).ToString, links(linkNo).Groups(2).ToString)
                     linkNo += 1
                     i += 1
@@ -339,7 +339,7 @@ Public MustInherit Class ReportItem
         Dim i As Integer = 0
         Try
             While i < htmlCode.Length
-                If htmlCode(i) = "<"c AndAlso htmlCode(i + 1) = "/"c AndAlso htmlCode(i + 2) = "s"c AndAlso htmlCode(i + 3) = "u"c AndAlso (htmlCode(i + 4) = "b"c OrElse htmlCode(i + 4) = "p"c) AndAlso htmlCode(i + 5) = ">"c Then
+                If i + 5 < htmlCode.Length AndAlso htmlCode(i) = "<"c AndAlso htmlCode(i + 1) = "/"c AndAlso htmlCode(i + 2) = "s"c AndAlso htmlCode(i + 3) = "u"c AndAlso (htmlCode(i + 4) = "b"c OrElse htmlCode(i + 4) = "p"c) AndAlso htmlCode(i + 5) = ">"c Then
                     'End Tag
                     Dim startIndex = i
                     Dim endIndex = htmlCode.IndexOf(">", startIndex + 1)
@@ -352,7 +352,7 @@ Public MustInherit Class ReportItem
                         End If
                         i = endIndex
                     End If
-                ElseIf (htmlCode(i) = "<"c AndAlso htmlCode(i + 1) = "s"c AndAlso htmlCode(i + 2) = "u"c AndAlso (htmlCode(i + 3) = "b"c OrElse htmlCode(i + 3) = "p"c) AndAlso htmlCode(i + 4) = ">"c) Then
+                ElseIf (i + 4 < htmlCode.Length AndAlso htmlCode(i) = "<"c AndAlso htmlCode(i + 1) = "s"c AndAlso htmlCode(i + 2) = "u"c AndAlso (htmlCode(i + 3) = "b"c OrElse htmlCode(i + 3) = "p"c) AndAlso htmlCode(i + 4) = ">"c) Then
                     ' Start Tag
                     Dim startIndex = i
                     Dim endIndex = htmlCode.IndexOf(">", startIndex + 1)
