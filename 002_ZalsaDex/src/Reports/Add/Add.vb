@@ -110,6 +110,10 @@ Namespace Reports.Add
         Public Overrides Sub HTMLLineAdd(ByRef htmlSB As StringBuilder)
             'Scrub inputs
             FixLtGt(Description)
+            With EntryLite3
+                FixLtGt(.Header)
+                FixLtGt(.Description)
+            End With
 
             'Break out Style to allow trimming within code
             Dim style As String = HTMLInlineStyle(HorizontalAlignment.Left, PublicConst.HTMLFonts.Normal.Color, 12.0F, PublicConst.HTMLFonts.Normal.Style)
@@ -185,9 +189,10 @@ Namespace Reports.Add
                 If _CheckOuts.HasItems Then Return _CheckOuts
 
                 Dim l = New Dictionary(Of String, Object)
-                ' Every entry adds a key, blank headers included. Two entries whose keys come out
+                ' Every entry with a non-blank header adds a key. Two entries whose keys come out
                 ' equal make Add throw.
                 For Each e In EntryLites
+                    If e.Header.IsBlank Then Continue For
                     Dim chkOutKey = $"{e.Header}"
                     l.Add(BuildKey(chkOutKey), e.ReportValue)
                 Next
