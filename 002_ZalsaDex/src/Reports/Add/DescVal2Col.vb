@@ -118,10 +118,10 @@ Namespace Reports.Add
             htmlString &= $"<td>{Html.HTMLBlankFix(EntryLite.Description)}</td>"
             htmlString &= "<td>=</td>"
             htmlString &= $"<td>{Value}</td>"
-            ' HTML drops the whole second half when Description2 is blank, even if its value is
-            ' not. PDF always writes all six cells.
-            If Not EntryLite2.Description.IsBlank Then
-                Dim Value2 = $"{EntryLite2.ValuePrefix}{EntryLite2.DisplayUnit}"
+            ' HTML writes the second half when Description2 or its value is non-blank.
+            ' PDF always writes all six cells.
+            Dim Value2 = $"{EntryLite2.ValuePrefix}{EntryLite2.DisplayUnit}"
+            If Not EntryLite2.Description.IsBlank OrElse Not Value2.IsBlank Then
                 htmlString &= $"<td>{Html.HTMLBlankFix(EntryLite2.Description)}</td>"
                 htmlString &= $"<td>{If(EntryLite2.Description.IsBlank And Value2.IsBlank, " ", "=")}</td>"
                 htmlString &= $"<td>{Value2}</td>"
