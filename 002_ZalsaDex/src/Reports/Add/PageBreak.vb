@@ -41,10 +41,15 @@ Namespace Reports.Add
 
         Public Overrides Sub ExcelLineAdd(workBook As XLWorkbook)
             If workBook IsNot Nothing Then
-                Dim ws = workBook.Worksheets(0)
-                ' The break always goes after row 1 of the first worksheet, wherever this item
-                ' sits in the report.
-                ws.PageSetup.AddHorizontalPageBreak(1)
+                If workBook.Worksheets.Count > 0 Then
+                    Dim ws = workBook.Worksheet(workBook.Worksheets.Count)
+                    ' The break goes after the last used row of the last worksheet, where this
+                    ' item sits in the report.
+                    Dim lastRow = ws.LastRowUsed()
+                    If lastRow IsNot Nothing Then
+                        ws.PageSetup.AddHorizontalPageBreak(lastRow.RowNumber())
+                    End If
+                End If
             End If
         End Sub
 
