@@ -66,8 +66,8 @@ Namespace Reports.Add
 
     Public Overrides Sub PDFLineAdd(document As Document)
         Dim paragraph = document.LastSection.AddParagraph()
-        ' The PDF link points to Description, while the HTML links are built from ImageName.
-        Dim hyperLink = paragraph.AddHyperlink(Description)
+        ' The PDF link, like the HTML links, is built from ImageName.
+        Dim hyperLink = paragraph.AddHyperlink($"https://www.youtube.com/watch?v={ImageName}", HyperlinkType.Web)
         Dim formattedText = hyperLink.AddFormattedText("Watch YouTube Video", TextFormat.Underline)
         formattedText.Font.Color = Colors.Blue
         formattedText.Font.Italic = True
