@@ -134,6 +134,9 @@ Public Class ClsRefractory
         DisableValidation = True
 
         ValidationDescription("Description", Description, Header)
+        ' Writes the field rather than TopElev so the setter does not call Validate again.
+        ' This keeps the floor top in step when bottom or thickness has just changed.
+        If IsFloor Then _ElevTop = _ElevBot + Thickness / 12
         ValidationElevationRange("ElevTop", TopElev, "ElevBot", ElevBot, Header)
         ' Zero or negative thickness fails. Above 12 in is only flagged as appearing high.
         ValueMeets("Thickness", Thickness, ">", 0, PublicUnits.Unit.Length.In_mm, Header, "", True, False, 0.01)
@@ -149,11 +152,6 @@ Public Class ClsRefractory
         If Riser?.Floor.IsFloor Then
             ValueMeets("ElevBot", ElevBot, ">=", Riser.Floor.Elevation, PublicUnits.Unit.Elevation.Flex3, Header, "Refractory bottom elevation should match the floor elevation.", True, True, 0.01)
             If Riser?.Floor.IsFlat = False Then IsFloor.AddWarning("Refractory on the floor is normally associated with flat or inclined floor, but a head has been specified.")
-        End If
-        If IsFloor Then
-            ' Writes the field rather than TopElev so the setter does not call Validate again.
-            ' This keeps the floor top in step when bottom or thickness has just changed.
-            _ElevTop = _ElevBot + Thickness / 12
         End If
 
         'Update dropdown options
