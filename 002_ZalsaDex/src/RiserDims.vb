@@ -84,8 +84,7 @@ Public Module RiserDims
             Set(value As String)
                 _GlobalDiaType = value
                 ' DiameterCol keeps its own copy of the basis, which InputEcho reads for the
-                ' column heading. Only this setter keeps the two in step; Defaults does not copy
-                ' the value into a new collection.
+                ' column heading. This setter and Defaults keep the two in step.
                 If DiameterCol IsNot Nothing Then DiameterCol.GlobalDiaType = value
                 Call RaisePropertyChanged("GlobalDiaType")
                 Call UpdateProperties()
@@ -490,7 +489,7 @@ Public Module RiserDims
         ''' </summary>
         Private Sub Defaults()
             Layer = "Dimensions"
-            DiameterCol = New ClsDiameter_Collection(Me) With {.FindThickness = New FindThicknessDelegate(AddressOf FindThk)}
+            DiameterCol = New ClsDiameter_Collection(Me) With {.FindThickness = New FindThicknessDelegate(AddressOf FindThk), .GlobalDiaType = _GlobalDiaType}
             ThicknessCol = New ClsThickness_Collection(Me) With {.FindDiameter = New FindDiameterDelegate(AddressOf FindOD),
                                                                  .FindCorrosion = New FindCorrosionDelegate(AddressOf FindCor)}
             CorrosionCol = New ClsCorrosion_Collection(Me) With {.FindThickness = New FindThicknessDelegate(AddressOf FindThk)}
