@@ -154,8 +154,8 @@ Public Class RiserSettings
 
         Header = "Riser Settings"
 
-        ' Name must not be Nothing when validation runs, because its length is read directly.
-        Dim NameLength As Integer = Name.Length
+        ' A name that is still Nothing counts as length 0.
+        Dim NameLength As Integer = If(Name Is Nothing, 0, Name.Length)
         ' Over 20 characters is an error and 11 to 20 is only a warning. A 15-character name gets
         ' a warning, and a 10-character name gets nothing.
         If NameLength > 20 Then
