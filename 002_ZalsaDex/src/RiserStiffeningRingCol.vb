@@ -160,7 +160,7 @@ Public Class RiserStiffeningRingCol
                     Dim rect = New Stiffener(GuyLugStiffHt, GuyLugStiffThk, "A-36", 0, "Stiffening Ring") With {.DisableValidation = True}
 
                     Dim AboveElev = (RiserHt - Elev_Top) * 12
-                    Dim BelowElev = (Elev + Elev_Bot) * 12
+                    Dim BelowElev = (Elev_Bot - 0) * 12
 
                     ' Both double-lug rings share one Stiffener object and the same above/below
                     ' lengths. Each is added only if it lies above 0 and the stiffener has
@@ -366,7 +366,7 @@ Public Class RiserStiffeningRingCol
         For Each Support In Riser.Supports
             ' Supports are added only to the clone, so they shorten Lsr but never appear in the
             ' ring list, the report or the drawn entities.
-            ringsClone.Add(New RiserStiffeningRing(Support.Elevation, "Baseplate", "STS21", New Stiffener(3, 0.5, "AddressOf-36", 100, "Stiffening Ring"), 0, 0, 12, 0.25, False, "") With {.DisableValidation = True})
+            ringsClone.Add(New RiserStiffeningRing(Support.Elevation, "Baseplate", "STS21", New Stiffener(3, 0.5, "A-36", 100, "Stiffening Ring"), 0, 0, 12, 0.25, False, "") With {.DisableValidation = True})
         Next
 
         ''calculate lsr with ring supports and other supports
