@@ -330,7 +330,7 @@ Public Class RiserUI : Inherits WPFNotificationsBase : Implements IUserInput
         With {
         .Description = "Insulation or Refractory",
         .SetEnable = Function(x As RiserUI) True,
-        .SetVisibility = Function(x As RiserUI) x.RiserType.In({"Stack "}) OrElse (x.Include And x.GenAttachConc.Visible),
+        .SetVisibility = Function(x As RiserUI) x.RiserType.In({"Stack "}) OrElse (x.Include And x.Refractory.Visible),
         .ClickMethod = AddressOf RefractoryClick, .Col0Color = GroupAttachmentColor}
     Private Sub RefractoryClick()
         If Refractory.Edit Then Refractory.Parent = Me : Refractory.EntitiesChanged = True : Validate()
