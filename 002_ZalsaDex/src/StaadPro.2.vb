@@ -311,7 +311,7 @@ Public Class StaadPro
             'Operating
             BuildOutput(Joints, PrimaryLoads, Output, LoadNum, LoadNums, "Operating", "")
 
-            Dim StartCombo As Integer = LoadNum + 1
+            Dim StartCombo As Integer = LoadNum
             If ComboLoads IsNot Nothing Then
                 For i As Integer = 0 To ComboLoads.Count - 1
                     Dim ComboLoad As ClsLoadCombo = ComboLoads.Item(i)
