@@ -98,7 +98,7 @@ Public MustInherit Class StackAttachBaseCollection(Of T As {StackAttachBase})
     Protected Overridable Function COGLive() As Double
         Dim totalWeight As Double = Me.WeightLive()
         If Not totalWeight.IsZero() Then
-            Return TableLoadType().Sum(Function(x) x.WtCOGLive) / totalWeight
+            Return Me.Sum(Function(x) x.WtCOGLive) / totalWeight
         Else
             Return 0
         End If
