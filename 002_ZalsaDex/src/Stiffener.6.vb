@@ -119,9 +119,12 @@ Partial Public Class Stiffener
 
 		' Angles with legs more than 0.01 apart are treated as unequal with the long leg inward;
 		' for example, Bf 4 and D 3 take this branch, while Bf 4 and D 4.005 keep the existing
-		' configuration. The value goes to _Config, so nothing is recalculated after
-		' UpdateSectionProperties.
-		If _Shape.In({"ANGLE"}) AndAlso Bf.Value.IsNotEqual(D.Value, 0.01) Then _Config = "Unequal Angle w/ Long Leg Inward"
+		' configuration. The value goes through Config, and the section properties are then
+		' recalculated.
+		If _Shape.In({"ANGLE"}) AndAlso Bf.Value.IsNotEqual(D.Value, 0.01) Then
+			Config = "Unequal Angle w/ Long Leg Inward"
+			UpdateSectionProperties(False)
+		End If
 		' Validation is switched on only as the last step, after every default has been assigned.
 		DisableValidation = False
 	End Sub
