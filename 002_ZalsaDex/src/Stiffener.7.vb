@@ -542,11 +542,11 @@ Partial Public Class Stiffener
                 FlatDepth.Inches.ValueMeets(">", 0)
                 FlatThk.Inches.ValueMeets(">", 0)
                 If FlatQtyValid Then
+                    FlatQty.All.ValueMeets(">", 0)
                     If FlatQty.Value > 1 Then
                         ' With more than one bar, the spacing must exceed the bar thickness, e.g.
                         ' 0.5 in bars need spacing above 0.5 in.
                         FlatSpacing.Inches.ValueMeets(">", FlatThk.Inches)
-                        FlatQty.All.ValueMeets(">", 0)
                     End If
                 End If
             Case Else
