@@ -45,24 +45,31 @@ Partial Public Class Stiffener
           Dim ThickSum As Double = Me.FlatThk.Inches + (Me.FlatQty.Value - 1) * Me.FlatSpacing.Inches
           ' The shell strip is centered at -StackThk/2, so it spans x = -StackThk to 0, behind the
           ' flats.
-          Rect_Collection.AddRect("Shell", StackThk, ThickSum, -StackThk / 2, ThickSum / 2, 0, True, 0)
+          Rect_Collection.AddRect("Shell", StackThk, ThickSum, -StackThk / 2, 0, 0, True, 0)
         End If
         Rect_Collection.Analyze()
         Return Rect_Collection
 
 
       Case "Structural Shape"
+        Dim OldCA As Double = Me.CAValue
         With Me
           ' Validation is suspended only long enough to write CA, then restored to its earlier
           ' state rather than forced on.
           Dim OldDisableValidation As Boolean = .DisableValidation
           .DisableValidation = True
-          ' This leaves CA stored in CAValue, so a call with UseCorrosionAllowance False sets
-          ' CAValue to 0 on this object. StrucShapeSimple.RectangleCol reads it from Me.
+          ' CA is written to CAValue for the call below, and the stored value is put back
+          ' afterwards. StrucShapeSimple.RectangleCol reads it from Me.
           .CAValue = CA
           .DisableValidation = OldDisableValidation
         End With
         Rect_Collection = StrucShapeSimple.RectangleCol(Me)
+        With Me
+          Dim OldDisableValidation As Boolean = .DisableValidation
+          .DisableValidation = True
+          .CAValue = OldCA
+          .DisableValidation = OldDisableValidation
+        End With
         Rect_Collection.Analyze()
         Return Rect_Collection
       Case "Custom"
@@ -308,7 +315,7 @@ Partial Public Class Stiffener
         Region.Rotate(ValretroFunctions.DegToRad(Orientation), New Point3D(0, 0, 0), New Point3D(0, 0, 1))
         If Me.IsInside Then
           Select Case Me.StiffenerApplication
-            Case "Stiffening Ring"
+            Case "Stiffening Ring", "Breach Circumferential Stiffener"
               ' A half turn about Y mirrors x, putting inside rings on the opposite side of the
               ' shell line.
               Region.Rotate(Math.PI, Vector3D.AxisY)
