@@ -174,9 +174,9 @@ Partial Public Class Stiffener
             Return Y
 
         Catch ex As Exception
-            ' Any exception yields a default Length, without the formula text appended to
-            ' Y.Description.
-            Return New Units.Length
+            ' Any exception is passed on to the caller, so no partial or default Length is
+            ' returned.
+            Throw
         End Try
     End Function
 End Class
