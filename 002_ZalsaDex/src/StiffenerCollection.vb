@@ -28,6 +28,7 @@
 		End If
 
 		Dim s As String = prefix & "_"
+		Dim ViewportCol As StiffenerCollection = Me
 		If ReadOrWrite = "WRITE" And LiftExtraction.Extract = False Then
 			LineIO(s & "StiffRing_Count", Count)
 			For I As Integer = 0 To Count - 1
@@ -69,6 +70,7 @@
 
 			' The count must be the number of kept rings, since READ loads exactly this many.
 			LineIO(s & "StiffRing_Count", NewListStiff.Count)
+			ViewportCol = NewListStiff
 			For I As Integer = 0 To NewListStiff.Count - 1
 				Dim item As Stiffener = NewListStiff(I)
 				item.FileIO(prefix & $"_StiffRing_{I}_")
@@ -84,8 +86,8 @@
 		End If
 		' This runs after the ring loop, so that on READ every ring it fills has already been
 		' created.
-		For I As Integer = 0 To Count - 1
-			Dim item As Stiffener = Me(I)
+		For I As Integer = 0 To ViewportCol.Count - 1
+			Dim item As Stiffener = ViewportCol(I)
 			item.ChgViewport.FileIO(s & $"StiffRing_{I}_ENTITYCHG_")
 		Next
 	End Sub
@@ -111,7 +113,7 @@
 		Dim InsideStackList As New List(Of Object)
 		Dim LetterList As New List(Of Object)
 
-		Dim VirtualCol = Me.Clone()
+		Dim VirtualCol = Virtual_Stiffener_Collection(Breach_Col)
 
 		For I = 0 To VirtualCol.Count - 1
 			Dim Stiff = VirtualCol(I)
