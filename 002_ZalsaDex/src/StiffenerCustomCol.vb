@@ -219,6 +219,7 @@ Public Class StiffenerCustomCol
         Call LineIO($"{RectangleBase}Dy", StiffCustom.Dy, 0)
         Call LineIO($"{RectangleBase}Xc", StiffCustom.Xc, 0)
         Call LineIO($"{RectangleBase}Yc", StiffCustom.Yc, 0)
+        StiffCustom.GlobalDisableValidation(False)
     End Sub
 
 End Class
