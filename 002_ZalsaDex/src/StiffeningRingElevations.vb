@@ -259,9 +259,9 @@ Public Class StiffeningRingElevationAuto
                     If AvgDia > 8.5 And AvgDia <= 18 Then Return AvgDia * 2
                     Return AvgDia * 1.5
                 Case "CICIND"
-                    ' 0.56 * D * sqrt(D / t), with D in feet and t in inches as read above. For D
-                    ' 10 ft and t 0.25 in, sqrt(40) = 6.325, so 0.56 * 10 * 6.325 = 35.42 ft.
-                    Return AvgDia * 0.56 * (AvgDia / Shell) ^ 0.5
+                    ' 0.56 * D * sqrt(D / t), with D taken in inches inside the ratio to match t. For D
+                    ' 10 ft and t 0.25 in, sqrt(480) = 21.909, so 0.56 * 10 * 21.909 = 122.69 ft.
+                    Return AvgDia * 0.56 * (AvgDia * 12 / Shell) ^ 0.5
             End Select
 
             ' Reached for "Manual" or for any basis not listed above.
