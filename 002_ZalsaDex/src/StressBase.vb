@@ -58,7 +58,7 @@ Partial Public MustInherit Class StressBase
             .Code_Stress = Me.Code_Stress
             .Header = Me.Header
             .InclMomEcc.Value = Me.InclMomEcc.Value
-            .FlangeMaxBoltSpacing = Me.FlangeMaxBoltSpacing.Clone
+            .FlangeMaxBoltSpacing = Me.FlangeMaxBoltSpacing
             .FlangeMaxBoltSpacingMultiple = Me.FlangeMaxBoltSpacingMultiple
             .DisableFlangeMaxBoltSpacing.Value = Me.DisableFlangeMaxBoltSpacing.Value
             .Disable_STS_Mins.Value = Me.Disable_STS_Mins.Value
@@ -150,7 +150,7 @@ Partial Public MustInherit Class StressBase
         ' Code_Stress must hold the same value on read as on write.
         prefix &= Me.Code_Stress & "."
         Me.DisableFlangeMaxBoltSpacing.All.LineIO(prefix & "DisableFlangeMaxBoltSpacing", False)
-        ValretroFileIO.LineIO(prefix & "FlangeMaxBoltSpacingMultiple", Me.FlangeMaxBoltSpacing, 0)
+        ValretroFileIO.LineIO(prefix & "FlangeMaxBoltSpacingMultiple", Me.FlangeMaxBoltSpacingMultiple, 0)
         Me.InclMomEcc.All.LineIO(prefix & "INCLMOMECC", True)
         ' The write path passes the Boolean unit itself. The read path loads a plain Boolean first
         ' and then assigns it to Value, defaulting to False.
@@ -220,7 +220,7 @@ Partial Public MustInherit Class StressBase
                     Dim s1 = u1.SendStrToForm(StressFacNormal, False, False)
                     Dim s2 = u1.SendStrToForm(_stressFactor, False, False)
                     .AddLineMulti($"The normal Stress Factor Is {s1}, but this load combo has a stress factor of {s2}", Nothing, System.Windows.HorizontalAlignment.Left, 12.0, General.HTMLFontStyle.Regular, 105)
-                    .Add("SF", $"Allowable Stress Multiplication Factor {s1}/{s2}", _stressFactor, u1)
+                    .Add("SF", $"Allowable Stress Multiplication Factor {s1}/{s2}", SF, u1)
                     .AddBlank()
                 End With
             Else
