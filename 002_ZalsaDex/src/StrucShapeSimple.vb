@@ -124,7 +124,7 @@ Public Class StrucShapeSimple
                     .Bf_2Tf.Places0.Value = .Bf.Inches / (2 * .Tf.Inches)
                     .H_tw.Flex3.Value = (.D.Inches - 2 * .Tf.Inches) / .Tw.Inches
                 Case = "CHANNEL"
-                    .Bf_2Tf.Places0.Value = .Bf.Inches / 2
+                    .Bf_2Tf.Places0.Value = .Bf.Inches / .Tf.Inches
                     .H_tw.Flex3.Value = (.D.Inches - 2 * .Tf.Inches) / .Tw.Inches
                 Case Else
             End Select
@@ -313,11 +313,12 @@ Public Class StrucShapeSimple
                 Dim Thk As Double = Corrode(.Tf.Inches, 1)
 
                 .Tf.Inches.Value = Corrode(.Tf.Inches, 2)
+                .Tw.Inches.Value = Corrode(.Tw.Inches, 2)
                 .Bf.Inches.Value = Corrode(.Bf.Inches, 2)
                 .D.Inches.Value = Corrode(.D.Inches, 1)
-                RectCol.AddRect("Flange_Near", Thk, .Bf.Inches, .Tf.Inches / 2, 0, 0, True, 0)
+                RectCol.AddRect("Flange_Near", Thk, .Bf.Inches, Thk / 2, 0, 0, True, 0)
                 RectCol.AddRect("Flange_Far", .Tf.Inches, .Bf.Inches, .D.Inches - .Tf.Inches / 2, 0, 0, True, 0)
-                RectCol.AddRect("Web", .D.Inches - 2 * .Tf.Inches, .Tw.Inches, .D.Inches / 2, 0, 0, True, 0)
+                RectCol.AddRect("Web", .D.Inches - .Tf.Inches - Thk, .Tw.Inches, Thk + (.D.Inches - .Tf.Inches - Thk) / 2, 0, 0, True, 0)
 
                 ' The line scale is one twentieth of the largest rectangle dimension.
                 Dim LineScale = 0.25 * (RectCol.Max_Dim / 5)
@@ -325,7 +326,7 @@ Public Class StrucShapeSimple
                     Dim D1 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, .Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, .Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches / 2, .Bf.Inches * 0.75), Unit.Length.In_mm.SendStrToForm(.D.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
                     Dim D2 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches, .Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, -.Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 1.25, 0), Unit.Length.In_mm.SendStrToForm(.Bf.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
                     Dim D3 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, -.Bf.Inches / 2), New devDept.Geometry.Point3D(0 + .Tf.Inches, -.Bf.Inches / 2), New devDept.Geometry.Point3D(0.25 * .Bf.Inches, -0.85 * .Bf.Inches), Unit.Length.In_mm.SendStrToForm(.Tf.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
-                    Dim D4 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches * 0.66, .Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.66, -.Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.66, -.Bf.Inches / 4), Unit.Length.In_mm.SendStrToForm(.Tw.Inches, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
+                    Dim D4 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches * 0.66, .Tw.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.66, -.Tw.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.66, -.Bf.Inches / 4), Unit.Length.In_mm.SendStrToForm(.Tw.Inches, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
                     LineDim.Add(D1)
                     LineDim.Add(D2)
                     LineDim.Add(D3)
@@ -335,6 +336,7 @@ Public Class StrucShapeSimple
                 .Tf.Inches.Value = Corrode(.Tf.Inches, 2)
                 .Bf.Inches.Value = Corrode(.Bf.Inches, 1)
                 .D.Inches.Value = Corrode(.D.Inches, 2)
+                .Tw.Inches.Value = Corrode(.Tw.Inches, 2)
                 RectCol.AddRect("Flange_Top", .Bf.Inches, .Tf.Inches, .Bf.Inches / 2, .D.Inches / 2 - .Tf.Inches / 2, 0, True, 0)
                 RectCol.AddRect("Flange_Bot", .Bf.Inches, .Tf.Inches, .Bf.Inches / 2, -(.D.Inches / 2 - .Tf.Inches / 2), 0, True, 0)
                 RectCol.AddRect("Web", .Tw.Inches, .D.Inches - 2 * .Tf.Inches, .Bf.Inches / 2, 0, 0, True, 0)
@@ -382,7 +384,7 @@ Public Class StrucShapeSimple
                 Dim D1 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, .Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, .Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches / 2, .Bf.Inches * 0.75), Unit.Length.In_mm.SendStrToForm(.D.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
                 Dim D2 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches, .Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, -.Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 1.25, 0), Unit.Length.In_mm.SendStrToForm(.Bf.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
                 Dim D3 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches - .Tf.Inches, -.Bf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, -.Bf.Inches / 2), New devDept.Geometry.Point3D(1.25 * .D.Inches, -0.85 * .Bf.Inches), Unit.Length.In_mm.SendStrToForm(.Tf.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
-                Dim D4 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches * 0.5, .Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.5, -.Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.5, -.Bf.Inches / 4), Unit.Length.In_mm.SendStrToForm(.Tw.Inches, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
+                Dim D4 As New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches * 0.5, .Tw.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.5, -.Tw.Inches / 2), New devDept.Geometry.Point3D(.D.Inches * 0.5, -.Bf.Inches / 4), Unit.Length.In_mm.SendStrToForm(.Tw.Inches, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LineScale)
                 LineDim.Add(D1)
                 LineDim.Add(D2)
                 LineDim.Add(D3)
@@ -538,7 +540,7 @@ Public Class StrucShapeSimple
         ' of x = 0.
         If Shape.FlatIncludeShell And Qty > 1 Then
             Dim StackHeight = Shape.FlatThk.Inches + (Shape.FlatQty.Value - 1) * Shape.FlatSpacing.Inches
-            RectCol.AddRect("Shell", Shape.StackThk, StackHeight, -Shape.StackThk / 2, StackHeight / 2, 0, True, 0)
+            RectCol.AddRect("Shell", Shape.StackThk, StackHeight, -Shape.StackThk / 2, 0, 0, True, 0)
         End If
 
         RectCol.Analyze()
@@ -560,6 +562,8 @@ Public Class StrucShapeSimple
 
             Dim Dim0 = New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, .Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, .Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches / 2, .D.Inches * 0.5), Unit.Length.In_mm.SendStrToForm(.D.Inches.Value, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LinearScale)
             Dim Dim1 = New ClsLinearDim(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(.D.Inches, -.Tf.Inches / 2), New devDept.Geometry.Point3D(.D.Inches, .Tf.Inches / 2), New devDept.Geometry.Point3D(1.25 * .D.Inches, 0.5 * .D.Inches), Unit.Length.In_mm.SendStrToForm(.Tf.Inches, GlobalVars.UnitsGlobal, True, False, "", False), "Dimensions", LinearScale)
+            LineDimCol.Add(Dim0)
+            LineDimCol.Add(Dim1)
 
         End With
 
