@@ -35,6 +35,6 @@ Module TextBlockExtensions
     Private Sub OnBindableInlinesChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim text = TryCast(d, TextBlock)
         text?.Inlines?.Clear()
-        text?.Inlines?.AddRange(DirectCast(e.NewValue, IEnumerable))
+        If e.NewValue IsNot Nothing Then text?.Inlines?.AddRange(DirectCast(e.NewValue, IEnumerable))
     End Sub
 End Module

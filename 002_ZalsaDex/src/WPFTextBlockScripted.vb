@@ -199,7 +199,7 @@ Public Class ScriptTextBlock
     Private Shared Sub OnInlinesChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim text = TryCast(d, TextBlock)
         text?.Inlines?.Clear()
-        text?.Inlines?.AddRange(DirectCast(e.NewValue, IEnumerable))
+        If e.NewValue IsNot Nothing Then text?.Inlines?.AddRange(DirectCast(e.NewValue, IEnumerable))
     End Sub
 End Class
 
