@@ -19,9 +19,9 @@ Public Class TextBoxValidator
     ''' <remarks>This is the explicit way of <see cref="TextBoxValidator"/> that implements the logic common to other methods.</remarks>
     Private Shared Sub [Validate_NumericInput](sender As Object, e As Input.KeyEventArgs, inputType As NumericInputType)
         Try
-            ' A lone Alt, Ctrl or Shift modifier leaves the key unfiltered. Combinations such as
-            ' Ctrl+Shift are not in the list and go on to the checks below.
-            If e.KeyboardDevice.Modifiers.In({ModifierKeys.Alt, ModifierKeys.Control, ModifierKeys.Shift}) Then Exit Sub
+            ' A lone Alt or Ctrl modifier, or Shift+Insert (paste), leaves the key unfiltered. Other
+            ' Shift keys and combinations such as Ctrl+Shift go on to the checks below.
+            If e.KeyboardDevice.Modifiers.In({ModifierKeys.Alt, ModifierKeys.Control}) OrElse (e.KeyboardDevice.Modifiers = ModifierKeys.Shift AndAlso e.Key = Key.Insert) Then Exit Sub
 
             Dim txtBox As TextBox = DirectCast(sender, TextBox)
 
@@ -180,6 +180,7 @@ Public Class TextBoxValidator
                                 e.Handled = True
                             ElseIf txt.SelectionStart = 0 Then
                                 e.Handled = False
+                                If textAfterCursor = "+" Then Forms.SendKeys.SendWait("{DELETE}")
                             ElseIf textAfterCursor = "+" And txt.SelectionStart > 0 Then
                                 e.Handled = False
                                 Forms.SendKeys.SendWait("{DELETE}")
@@ -280,7 +281,7 @@ Public Class TextBoxValidator
         Dim tb As TextBox = DirectCast(sender, TextBox)
         ' Val reads only the leading number and gives 0 when there is none. For example, "1."
         ' becomes "1", ".1" becomes "0.1", "" becomes "0", and "1e3" becomes "1000".
-        Dim txt As String = Val(tb.Text).ToString
+        Dim txt As String = Val(tb.Text).ToString("R", System.Globalization.CultureInfo.InvariantCulture)
         ' The text is assigned only when it differs, so an unchanged box raises no TextChanged.
         If tb.Text <> txt Then tb.Text = txt
     End Sub
