@@ -96,7 +96,7 @@ Public Class TreeViewModel
             If Children.Any(Function(x) x.Result = "FAIL") Or ReportItem.Result = "FAIL" Then
                 Return "FAIL"
             ElseIf Children.Any(Function(x) x.Result = "WARNING") Or ReportItem.Result = "WARNING" Then
-                Return "PASS"
+                Return "WARNING"
             ElseIf Children.Any(Function(x) x.Result = "PASS") Or ReportItem.Result = "PASS" Then
                 Return "PASS"
             End If
