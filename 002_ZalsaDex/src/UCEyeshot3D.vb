@@ -228,9 +228,9 @@ Public Class UCEyeshot3D
             Dim PrevDiagram = RdKeyDiagram.IsChecked
             Dim PrevCCcheck = RdCCDiagram.IsChecked
             Dim PrevVPdesign = Rd3DGraphics.IsChecked
-            ' Checking the 3D radio raises Rd3DGraphics_Checked, which can rebuild the whole model
-            ' before printing. The previous radio states are restored at the end.
-            Rd3DGraphics.IsChecked = True
+            ' When no diagram is shown, checking the 3D radio raises Rd3DGraphics_Checked, which can
+            ' rebuild the whole model before printing. The previous radio states are restored at the end.
+            If Not RdKeyDiagram.IsChecked AndAlso Not RdCCDiagram.IsChecked Then Rd3DGraphics.IsChecked = True
 
             Dim ViewportDisplayMode = VPDesign.Viewports(0)
             VPDesign.Viewports(0) = VPDesign.Viewports(0).Clone
@@ -473,6 +473,7 @@ Public Class UCEyeshot3D
             ValretroLogAppend("End Graphics_Refresh Method.", False)
             Mouse.OverrideCursor = Nothing
         Catch ex As Exception
+            Mouse.OverrideCursor = Nothing
             If Valretro_ApplicationInfo.IsValretroMasterUser Then
                 WPFError.ShowMessage(ex)
             Else
@@ -574,7 +575,7 @@ Public Class UCEyeshot3D
         Dict_DimLinePosition.Clear()
         For Each ent In VPDesign.Entities.Where(Function(ent2) ent2.GetType = GetType(LinearDim))
             Dim LinDim As LinearDim = ent
-            Dict_DimLinePosition(LinDim) = LinDim.DimLinePosition
+            Dict_DimLinePosition(LinDim) = New Point3D(LinDim.DimLinePosition.X, LinDim.DimLinePosition.Y, LinDim.DimLinePosition.Z)
         Next
         For Each ent In VPDesign.Entities.Where(Function(ent2) ent2.GetType = GetType(DiametricDim))
             Dim LinDim As DiametricDim = ent
