@@ -28,11 +28,5 @@ Partial Public Class UCStructureUserInputAndDG
         Grid.SetRow(UCUserInputsDG, 3)
         Grid.SetColumn(UCUserInputsDG, 0)
         Me.GridUC.Children.Add(UCUserInputsDG)
-        ' From here UserInput holds the snapshot, while the parameter list keeps editing the
-        ' original.
-        UserInput = UserInputClone
-        ' The caller's variable now receives the snapshot; the table control still edits the
-        ' object passed in.
-        _userInputDG = UserInputDGClone
     End Sub
 End Class
