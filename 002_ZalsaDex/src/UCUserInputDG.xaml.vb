@@ -245,7 +245,7 @@ Public Class UCUserInputDG
         Dim disableValidation As Boolean = validationClass.DisableValidation
         validationClass.DisableValidation = True
         For Each itemRow In DirectCast(Me.SourceClass, IList)
-            Me.GridClass.Add(itemRow)
+            Me.GridClass.Add(Extensions.DeepCloneObject(itemRow))
         Next
         validationClass.DisableValidation = disableValidation
     End Sub
@@ -356,7 +356,7 @@ Public Class UCUserInputDG
 
         Me.GridClass.Clear()
         For Each itemRow In DirectCast(Me.SourceClass, IList)
-            Me.GridClass.Add(itemRow)
+            Me.GridClass.Add(Extensions.DeepCloneObject(itemRow))
         Next
         ' Unlike Cancel, validation stays on while refilling, and the whole list is validated
         ' again afterwards.
