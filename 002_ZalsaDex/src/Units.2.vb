@@ -63,7 +63,7 @@ Partial Public Class Units
             Set
                 Select Case Value
                     Case "MeterPerSecSquared" : DisplayMetric = MeterPerSecSquared
-                    Case "g's" : DisplayImperial = Gs
+                    Case "g's" : DisplayMetric = Gs
                 End Select
             End Set
         End Property
@@ -256,7 +256,7 @@ Partial Public Class Units
             Set
                 Select Case Value
                     Case "Square Millimeters" : DisplayMetric = SquareMillimeters
-                    Case "square Centimeters" : DisplayMetric = SquareCentimeters
+                    Case "Square Centimeters", "square Centimeters" : DisplayMetric = SquareCentimeters
                     Case "Square Meters" : DisplayMetric = SquareMeters
                     Case "Square Meters (1 Place)" : DisplayMetric = SquareMetersPlaces1
                 End Select
@@ -1103,7 +1103,7 @@ Partial Public Class Units
         ''' <summary>
         ''' 1 unit of this entry stores about 3.684 lb/in³.
         ''' </summary>
-        Public ReadOnly Property NewtonPerCubicCentimeters As New CommonUnit(Me, Html.Superscript("lb/cm", "3"), 3.683951594229616, "#,##0.00", "#,##0.##")
+        Public ReadOnly Property NewtonPerCubicCentimeters As New CommonUnit(Me, Html.Superscript("N/cm", "3"), 3.683951594229616, "#,##0.00", "#,##0.##")
         ''' <summary>
         ''' kN per Cubic Centimeters.
         ''' </summary>
