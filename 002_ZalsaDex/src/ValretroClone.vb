@@ -115,12 +115,26 @@ Public Module ValretroClone
     End Function
 
     ''' <summary>
+    ''' Matches sources by reference, so equal but distinct objects keep their own clones.
+    ''' </summary>
+    Private Class ReferenceComparer
+        Implements IEqualityComparer(Of Object)
+        Public Overloads Function Equals(x As Object, y As Object) As Boolean Implements IEqualityComparer(Of Object).Equals
+            Return x Is y
+        End Function
+        Public Overloads Function GetHashCode(obj As Object) As Integer Implements IEqualityComparer(Of Object).GetHashCode
+            Return System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(obj)
+        End Function
+    End Class
+
+    ''' <summary>
     ''' Performs a deep copy through reflection.
     ''' </summary>
     Public Function DeepClone(Of T)(Source As T, Optional existingObjects As Dictionary(Of Object, Object) = Nothing) As T
         Try
             If Source Is Nothing Then Return Nothing
-            If existingObjects Is Nothing Then existingObjects = New Dictionary(Of Object, Object)()
+            If existingObjects Is Nothing Then existingObjects = New Dictionary(Of Object, Object)(New ReferenceComparer)
+            If existingObjects.ContainsKey(Source) Then Return CType(existingObjects(Source), T)
             Dim sw As Stopwatch = Stopwatch.StartNew
             Dim sourceType = Source.GetType
 
@@ -145,6 +159,7 @@ Public Module ValretroClone
                     Return newList
                 ElseIf sourceType.In(GetType(List(Of Object))) Then
                     Dim newList = Activator.CreateInstance(Source.GetType())
+                    existingObjects(Source) = newList
                     For Each item In CType(Source, IEnumerable)
                         ' Values and strings are shared. Other items are cloned and parented to
                         ' the new list.
@@ -165,7 +180,13 @@ Public Module ValretroClone
                 ElseIf TypeOf Source Is IDictionary Then
                     ' This needs a parameterless constructor. Keys and values are both cloned and
                     ' parented to the new dictionary.
-                    result = Activator.CreateInstance(sourceType)
+                    Dim comparerProperty = sourceType.GetProperty("Comparer")
+                    If comparerProperty IsNot Nothing Then
+                        result = Activator.CreateInstance(sourceType, New Object() {comparerProperty.GetValue(Source)})
+                    Else
+                        result = Activator.CreateInstance(sourceType)
+                    End If
+                    existingObjects(Source) = result
 
                     For Each item In CType(Source, IDictionary)
                         Dim clonedKey = DeepClone(item.key, existingObjects)
@@ -181,7 +202,7 @@ Public Module ValretroClone
                     Return result
                 End If
             Catch ex As Exception
-                Stop
+                If IsValretroMasterUser Then Stop
             End Try
 
             Try
@@ -204,6 +225,7 @@ Public Module ValretroClone
                     If IsValretroMasterUser Then Stop
                     Return DeepCloneObject(Source)
                 End Try
+                existingObjects(Source) = result
 
 
                 If Source.GetType IsNot result.GetType Then Stop
@@ -215,7 +237,8 @@ Public Module ValretroClone
 
                 ' Instance fields of every visibility are included. Static fields are never
                 ' copied.
-                Dim fields = GetFilteredFields(Source, CloneExcludedNamesFields, CloneExcludedAttributeTypesFields, Nothing, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, False)
+                Dim excludedNames As Object = If(TypeOf Source Is IList, CloneExcludedNamesFields, CType(CloneExcludedNamesFields, IEnumerable).Cast(Of String).Except({"_items", "items", "_size"}).ToArray())
+                Dim fields = GetFilteredFields(Source, excludedNames, CloneExcludedAttributeTypesFields, Nothing, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, False)
                 For Each field In fields
                     ' A failing field is skipped, and the rest are still copied.
                     Try
@@ -286,7 +309,7 @@ Public Module ValretroClone
                     End If
                 End If
             Catch ex As Exception
-                Debugger.Break()
+                If IsValretroMasterUser Then Debugger.Break()
             End Try
 
             ' This is Nothing if creation or the custom Clone threw before assignment.
