@@ -13,6 +13,7 @@ Partial Public Class Vortex_CICIND10
     ''' even when rings exist.
     ''' </summary>
     Public Overrides Function StiffeningRingDynamic(_TOCLevel As Integer) As OutputResult
+        TOCLevel = _TOCLevel
         ''''''''''''''''''''''''''''''''''
         'Stiff Ring Locations
         Dim L_Stiff_Ring As New Generic.List(Of Object)
