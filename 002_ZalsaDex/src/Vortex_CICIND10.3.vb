@@ -212,8 +212,8 @@ Partial Public Class Vortex_CICIND10
                 .AlongLoads = AlongLoads.Clone
             End With
         Next
-        ' Arrangement is left at the last arrangement after the loop, so the starting one is
-        ' passed in explicitly.
+        ' The starting arrangement is restored after the loop and passed in explicitly.
+        Arrangement = InitialArrangement
         Op.Add(StackArrangementsOutput(InitialArrangement))
         Return Op
 
