@@ -87,6 +87,22 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub OldStk_5490StepKeepsTheStiffenerOrientationCount()
+        ' The orientation count key must not be caught by the rename of the orientation key.
+        FileIOUpdater.StackListUpdate()
+        Dim step5490 = FileIOUpdater.FileIOUpdaterList.Single(Function(u) u.NewVersionID = "5490")
+        ValretroFileIO.FileIODictionary.Clear()
+        ValretroFileIO.FileIODictionary("R0_VerStiff_NUM") = "1"
+        ValretroFileIO.FileIODictionary("R0_VerStiff_0_Orientation") = "15"
+        ValretroFileIO.FileIODictionary("R0_VerStiff_0_Orientation_Count") = "3"
+
+        step5490.Updater.Invoke()
+
+        Assert.Equal("3", ValretroFileIO.FileIODictionary("R0_StiffVer_0_Orientations_Count"))
+        Assert.Equal("15", ValretroFileIO.FileIODictionary("R0_StiffVer_0_OrienFirst"))
+    End Sub
+
+    <Fact>
     Public Sub OldLug_1067StepMovesConfigKeysToTheNewLugID()
         ' Before 1067 a lug file named its type in Config_selected and prefixed its keys with it.
         FileIOUpdater.LugListUpdate()
