@@ -3,7 +3,7 @@ Option Strict Off
 ''' <summary>
 ''' Stack-design arithmetic that runs without WPF. The wind standards, the tuned mass damper and the
 ''' WRC checks are built from Entry objects (Units, Parameter), which need WPF, so only the WRC 537
-''' figure reader is reached here.
+''' figure reader and the natural-frequency table of the eigen solution are reached here.
 ''' </summary>
 Public Class StackEngineTests
 
@@ -26,6 +26,14 @@ Public Class StackEngineTests
         Assert.Equal(300.0, Last.Gamma)
         Assert.Equal(0.01, Last.Beta_Lwr)
         Assert.Equal(0.2, Last.Beta_Upr)
+    End Sub
+
+    <Fact>
+    Public Sub Evd_FrequencyTableSkipsBothMembersOfAComplexPair()
+        ' Eigenvalues 1 + i and 1 - i sit on coordinates 0 and 2; the real 0.5 on coordinate 1 is
+        ' dropped by alpha < 1, so no row may remain.
+        Dim a = MathNet.Numerics.LinearAlgebra.Double.DenseMatrix.OfArray(New Double(,) {{1, 0, -1}, {0, 0.5, 0}, {1, 0, 1}})
+        Assert.Equal(0, ZalsaDex.Evd.BuildEvdDataTable(a.Evd()).Rows.Count)
     End Sub
 
 End Class
