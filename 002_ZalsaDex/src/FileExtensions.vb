@@ -78,14 +78,7 @@ Public Module FileExtensions
                 File.Delete(CopyFile)
             End If
             File.Copy(FileName, CopyFile)
-            Dim viewer As Process = Process.Start(CopyFile)
-            ' The copy is deleted in the background once the viewer has closed.
-            System.Threading.Tasks.Task.Run(Sub()
-                                                If viewer IsNot Nothing Then
-                                                    viewer.WaitForExit()
-                                                    FileDelete(CopyFile)
-                                                End If
-                                            End Sub)
+            OpenCopyDeleteOnExit(CopyFile)
         Else
             If FileGetExtension(FileName, True).ToLower = ".txt" Then
                 Process.Start(FileName)
@@ -98,15 +91,22 @@ Public Module FileExtensions
                     File.Delete(CopyFile)
                 End If
                 File.Copy(FileName, CopyFile)
-                Dim viewer As Process = Process.Start(CopyFile)
-                System.Threading.Tasks.Task.Run(Sub()
-                                                    If viewer IsNot Nothing Then
-                                                        viewer.WaitForExit()
-                                                        FileDelete(CopyFile)
-                                                    End If
-                                                End Sub)
+                OpenCopyDeleteOnExit(CopyFile)
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Opens the copy and deletes it in the background once the viewer has closed.
+    ''' </summary>
+    Private Sub OpenCopyDeleteOnExit(CopyFile As String)
+        Dim viewer As Process = Process.Start(CopyFile)
+        System.Threading.Tasks.Task.Run(Sub()
+                                            If viewer IsNot Nothing Then
+                                                viewer.WaitForExit()
+                                                FileDelete(CopyFile)
+                                            End If
+                                        End Sub)
     End Sub
 
 End Module
