@@ -459,6 +459,7 @@ Imports ZalsaDex.Reports.Templates
             Dim List_Elev_Wx As New List(Of Double)
             Dim List_Elev_WxHx As New List(Of Double)
             Dim List_Hx As New List(Of Double)
+            Dim MembIdx As New List(Of Integer)
 
             For y = 0 To FEA.RisElems.Count - 1
                 ' Members(y) and RisElems(y) are paired by index, so both collections must list
@@ -480,6 +481,7 @@ Imports ZalsaDex.Reports.Templates
                     List_Hx.Add(Ave_Ht)
                     List_Elev_WxHx.Add(Wx * Ave_Ht)
                     List_Fx.Add(Ht)
+                    MembIdx.Add(y)
                 End If
             Next
             Dim W As Double = List_Elev_Wx.Sum
@@ -514,11 +516,9 @@ Imports ZalsaDex.Reports.Templates
             Dim WxHxSum As Double = List_Elev_WxHx.Sum
 
             Dim New_LoadsLbs As New List(Of Double)
-            Dim k As Integer = 0
-            For i = 0 To FEA.RisElems.Count - 1
+            For k = 0 To MembIdx.Count - 1
                 ' The Wx*hx list holds one entry per member that passed the cylinder test in the
-                ' first loop, so other members are skipped and k counts the entries used.
-                If Not (FEA.Members(i).MembType = "CYLINDER" Or FEA.Members(i).MembType = "MODIFIED CYLINDER") Then Continue For
+                ' first loop, and MembIdx holds that member's index.
                 Dim WxHx As Double = List_Elev_WxHx(k)
                 ' Each section gets a share of V - Ft in proportion to its Wx*hx, so the Fx values
                 ' add up to V - Ft. For example, with V - Ft = 4000 lb and two sections whose
@@ -530,9 +530,8 @@ Imports ZalsaDex.Reports.Templates
                 ' load over the section. For example, 3000 lb over a 10 ft section gives 300
                 ' lb/ft.
                 Dim _loadTemp As Double = (Fx / List_Fx(k))
-                k += 1
 
-                SeismicLoads.AddMembUni_lb_per_ft("Seismic Load", FEA.Members(i).Num, _loadTemp, "Seismic")
+                SeismicLoads.AddMembUni_lb_per_ft("Seismic Load", FEA.Members(MembIdx(k)).Num, _loadTemp, "Seismic")
             Next
 
             'Add Summary and Table
