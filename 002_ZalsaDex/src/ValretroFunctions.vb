@@ -169,7 +169,7 @@ Public Module ValretroFunctions
 						last_split_pos = Line.Length - 1
 					Else
 						'no split case, this wont find a proper period to split on.  We force it.
-						last_split_pos = Max_Chars_Per_Line + Counter
+						last_split_pos = Max_Chars_Per_Line + Counter - 1
 					End If
 				End If
 				' J runs inclusive from Counter to last_split_pos, so the next piece starts right
@@ -231,10 +231,10 @@ Public Module ValretroFunctions
 
 		Dim Num_of_Tabs As Double = Math.Ceiling(Num_Cols_Tot / Max_Cols_Per_Table)
 		' For example, 14 columns with a maximum of 6 give ceil(14/6) = 3 tables and floor(14/3) =
-		' 4 each, with remainder 14 Mod 4 = 2, so the first two tables get one extra column:
+		' 4 each, with remainder 14 Mod 3 = 2, so the first two tables get one extra column:
 		' {5,5,4}.
 		Dim Num_Cols_Even As Double = Math.Floor(Num_Cols_Tot / Num_of_Tabs)
-		Dim Num_Remainder As Double = Num_Cols_Tot Mod Num_Cols_Even
+		Dim Num_Remainder As Double = Num_Cols_Tot Mod Num_of_Tabs
 
 		Dim Output_List As New List(Of Integer)
 
@@ -381,7 +381,7 @@ Public Module ValretroFunctions
 	Public Function ExpandReferences(Reference As String) As String
 		'Replaces Eqn with Equation and Tbl with Table
 		Dim TempStr As String = Reference.Replace("Eqn", "Equation")
-		TempStr = TempStr.Replace("Eq", "Equation")
+		TempStr = Regex.Replace(TempStr, "Eq(?!uation)", "Equation")
 		TempStr = TempStr.Replace("E.", "Equation")
 		TempStr = TempStr.Replace("Tbl", "Table")
 		TempStr = TempStr.Replace("Fig", "Figure")
@@ -456,14 +456,14 @@ Public Module ValretroFunctions
 	End Function
 
 	Public Function Interpolate_LinLog(x1 As Double, x As Double, x2 As Double, y1 As Double, y2 As Double) As Double
-		'Performs Linear Interpolation (1 for 1)
+		'Performs Linear-Log Interpolation (1 for 1)
 		If IsMatch(x1, x2, 0.01) Then Return y2  'Do not divide by zero
 		Dim a As Double = (x - x1)
 		Dim b As Double = (x2 - x)
 		Dim c As Double = a + b
 		Dim w1 As Double = a / c
 		Dim w2 As Double = 1 - w1
-		Dim result As Double = y2 * w1 + y1 * w2
+		Dim result As Double = (y2 ^ w1) * (y1 ^ w2)
 		Return result
 	End Function
 
@@ -520,9 +520,11 @@ Public Module ValretroFunctions
 			' Extrapolation always uses the first two or the last two points, so it needs at least
 			' two entries.
 			If Extrapolate And (x < vX.Min) Then
-				Return Interpolate_LinLin(vX(0), x, vX(1), vY(0), vY(1), True)
+				If isAscend Then Return Interpolate_LinLin(vX(0), x, vX(1), vY(0), vY(1), True)
+				Return Interpolate_LinLin(vX(vX.Count - 2), x, vX(vX.Count - 1), vY(vX.Count - 2), vY(vX.Count - 1), True)
 			End If
 			If Extrapolate And (x > vX.Max) Then
+				If Not isAscend Then Return Interpolate_LinLin(vX(0), x, vX(1), vY(0), vY(1), True)
 				Return Interpolate_LinLin(vX(vX.Count - 2), x, vX(vX.Count - 1), vY(vX.Count - 2), vY(vX.Count - 1), True)
 			End If
 
@@ -1868,7 +1870,7 @@ Public Module ValretroFunctions
 			For i As Integer = 0 To matrix.RowCount - 1
 				Dim rowValues As New List(Of String)()
 				For j As Integer = 0 To matrix.ColumnCount - 1
-					rowValues.Add(matrix(i, j).ToString())
+					rowValues.Add(matrix(i, j).ToString(System.Globalization.CultureInfo.InvariantCulture))
 				Next
 				' Join the row values with commas and write to file
 				Dim rowString As String = String.Join(",", rowValues)
