@@ -63,13 +63,32 @@ Public Module ValretroLog
     Public Sub ValretroLogStop()
         Try
             'Writes close of File.
-            '_fileLock is NOT guarenteeded to be complete during ValretroLogStop.
+            '_fileLock is taken after the appends queued before it, so they finish before the close.
             ValretroLogAppend("ValretroLogStop: " & Now.ToString)
-            Writer.Close()
-            Writer.Dispose()
+            WaitPumping(_fileLock.WaitAsync())
+            Try
+                Writer.Close()
+                Writer.Dispose()
+            Finally
+                _fileLock.Release()
+            End Try
             DirectoryCleanup(ValretroLogFolderPath)
         Catch
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Blocks until the task completes, pumping the dispatcher when called on the UI thread.
+    ''' </summary>
+    Private Sub WaitPumping(ByVal task As System.Threading.Tasks.Task)
+        Dim app = System.Windows.Application.Current
+        If app IsNot Nothing AndAlso app.Dispatcher.CheckAccess() Then
+            Dim frame As New System.Windows.Threading.DispatcherFrame()
+            task.ContinueWith(Sub(t) frame.Continue = False, System.Threading.Tasks.TaskScheduler.Default)
+            System.Windows.Threading.Dispatcher.PushFrame(frame)
+        Else
+            task.Wait()
+        End If
     End Sub
 
 
