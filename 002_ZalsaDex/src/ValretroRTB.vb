@@ -9,9 +9,9 @@ Public Module ValretroRTB
 
     Private Sub SaveFile(rtb As RichTextBox, filePath As String)
         Dim textRange As New System.Windows.Documents.TextRange(rtb.Document.ContentStart, rtb.Document.ContentEnd)
-        Dim fileStream As New FileStream(filePath, FileMode.Create)
-        textRange.Save(fileStream, DataFormats.Text)
-        fileStream.Close()
+        Using fileStream As New FileStream(filePath, FileMode.Create)
+            textRange.Save(fileStream, DataFormats.Text)
+        End Using
     End Sub
 
     Public Sub SaveRTBFile(out As ClsOutput_Collection, filePath As String)
