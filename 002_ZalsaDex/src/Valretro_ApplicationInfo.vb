@@ -134,7 +134,7 @@ Public Module Valretro_ApplicationInfo
             _CurrentVersionString = ver1.ToString & "." & ver2.ToString & "." & ver3.ToString & "." & ver4.ToString
         End Sub
         Public Function WindowTitleVersion(title As String) As String
-            Return String.Format("{0} v{1}", title, CurrentVersion)
+            Return String.Format("{0} v{1}", title, CurrentVersionString)
         End Function
         Public Function WindowTitleShort(Optional suffix As String = Nothing) As String
             Dim value = If(LicenseLevel = LicenseLevels.Demo, "**DEMO** ", "") & AppInfo.Name
@@ -239,10 +239,14 @@ Public Module Valretro_ApplicationInfo
 
         Private Shared Sub RegistryKeyAdd(subKey As String, value As String)
             Try
-                If My.Computer.Registry.ClassesRoot.OpenSubKey(subKey, False) Is Nothing Then
-                    ValretroLogAppend($"Registry: Adding SubKey {subKey}")
-                    My.Computer.Registry.ClassesRoot.CreateSubKey(subKey).SetValue("", value, Microsoft.Win32.RegistryValueKind.String)
-                End If
+                Using existingKey = My.Computer.Registry.ClassesRoot.OpenSubKey(subKey, False)
+                    If existingKey Is Nothing Then
+                        ValretroLogAppend($"Registry: Adding SubKey {subKey}")
+                        Using createdKey = My.Computer.Registry.ClassesRoot.CreateSubKey(subKey)
+                            createdKey.SetValue("", value, Microsoft.Win32.RegistryValueKind.String)
+                        End Using
+                    End If
+                End Using
             Catch ex As Exception
                 ValretroLogAppend($"Registry: Adding SubKey {subKey} Failed")
             End Try
