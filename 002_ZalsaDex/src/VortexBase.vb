@@ -395,7 +395,7 @@ Public MustInherit Class VortexBase
             .Custom_S = Custom_S
             .Disable_Vortex.Value = Disable_Vortex.Value
             .OverrideDiameter.Value = OverrideDiameter.Value
-            .DoverValue = DoverValue
+            .DoverValue = _DoverValue
             .NumOfModes_Vortex = NumOfModes_Vortex
             .ShowAllCases.Value = ShowAllCases.Value
             .FatigueLoads = FatigueLoads?.Clone
