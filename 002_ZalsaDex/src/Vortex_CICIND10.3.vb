@@ -251,7 +251,7 @@ Partial Public Class Vortex_CICIND10
             ' 98.4 ft.
             Dim tipDeflMax As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * 3.280829131138021, H * 3.280829131138021) 'must be in feet
             ' When no analysis is needed, zero deflection is recorded against the allowable limit.
-            DynMode.SetResults(Bs, Units.Length.From.Feet(0.0), tipDeflMax, "PASS", Units.Velocity.From.MeterPerSec(Vcr), Nothing, Nothing, Mred * PublicUnits.Unit.Weight.Lb_Kg.Places0.English_Per_Metric, AnalysisPass)
+            DynMode.SetResults(Bs, Units.Length.From.Feet(0.0), tipDeflMax, "PASS", Units.Velocity.From.MeterPerSec(Vcr), Nothing, Nothing, Mred * PublicUnits.Unit.Weight.Lb_Kg.Places0.English_Per_Metric, "PASS")
             Return ThisAnalysis
         End If
         Dim Ymax As Parameter = Yn_max
@@ -279,9 +279,6 @@ Partial Public Class Vortex_CICIND10
             .Cols.AddCol(Fn_z.Parameter, "", PublicUnits.Unit.UniformForce.Lb_ft(), 2, 1, Fn_list, "METRIC", "METRIC")
             .Cols.AddCol(Fn_Tot_z.Parameter, "", PublicUnits.Unit.Force.Lb_N(), 2, 1, Fn_Tot_col, "METRIC", "ENGLISH")
             .Cols.AddCol(Fn_Tot_z.Parameter, "", PublicUnits.Unit.Force.Lb_N(), 2, 1, Fn_Tot_col, "METRIC", "METRIC")
-            If UnitsGlobal = "ENGLISH" Then
-                .Cols.AddCol(Fn_Tot_z.Parameter, "", PublicUnits.Unit.Force.Lb_N(), 2, 1, Fn_Tot_col, "METRIC", "ENGLISH")
-            End If
             .Notes.Add(z, un, Yn, MM, Fn_z, Fn_Tot_z)
             Op.Add(.Output(Nothing, True))
         End With
