@@ -35,8 +35,8 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
                 Dim LoadAtNode_50y = Full_Fn.At(i, FullYnMaxCol)
                 LoadsList_50y.Add(LoadAtNode_50y)
                 ' Each stack element's total force is its uniform load times the element length
-                ' times the fixed factor. Elements of zero length add nothing here, so this list
-                ' is not row-aligned with LoadsList_50y.
+                ' times the fixed factor. Elements of zero length add a zero below, so this list
+                ' is row-aligned with LoadsList_50y.
                 LoadsList_50y_TotKips.Add(LoadAtNode_50y * RisLen * 0.304801)
 
                 '------------------------------------------------------------
@@ -52,6 +52,7 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
                 ' A zero is still added so that LoadsList_50y keeps one entry per row and lines up
                 ' with Zelevs in the deflection table.
                 LoadsList_50y.Add(0)  '0 Forces while merging anchor node w/ front of stack
+                LoadsList_50y_TotKips.Add(0)
             End If
         Next
 
@@ -59,7 +60,7 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
         ' final row, and the call to DynMode.SetResults reads it back through .Last.
         LoadsList_50y_TotKips.Add(LoadsList_50y_TotKips.Sum)
 
-        ' This value reaches the report only on the no-intersection early return. The full
+        ' The no-intersection early return reports PASS directly. The full
         ' analysis recomputes Pass from the deflection limit.
         If DampCriteria.Vortex_Device = "Helical Strakes" Or Vcr > Vlimit Then
             Pass = "PASS" 'There is no fatigue unless underneath strakes, (but increase welds there for fatigue)
@@ -103,7 +104,7 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
                 Output.AddBlank()
                 Output.AddLine($"It was determined per Fig C3.3.4 that the line {Kao_line()} never intersects the curve and", Colors.Green)
                 Output.AddLine("therefore there is no chance of lock-in & lock-out and so vortex shedding can be ignored.", Colors.Green)
-                DynMode.SetResults(Bs, Units.Length.From.Feet(0), MaxTipDefl_Vortex, Pass, Units.Velocity.From.MeterPerSec(Vcr),
+                DynMode.SetResults(Bs, Units.Length.From.Feet(0), MaxTipDefl_Vortex, "PASS", Units.Velocity.From.MeterPerSec(Vcr),
                                    Nothing, Nothing, Nothing, "Kao_z doesn't intersect Fig C3.3.4")
 
                 RunSummary.Output = Output
