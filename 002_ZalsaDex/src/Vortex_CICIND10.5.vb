@@ -270,6 +270,8 @@ Partial Public Class Vortex_CICIND10
                 PCSI = False
                 PC_Check_Message = String.Format("** PASS, {0} > {1} for all Elevations, no potential for ovalling vibration. **", Vr, Vz)
                 PCSI_Color = Windows.Media.Colors.Green
+                UnityStiffRingLmax = "PASS"
+                UnityStiffRingIreqd = "PASS"
             Else
                 PC = True
                 PCS = True
@@ -468,6 +470,8 @@ Partial Public Class Vortex_CICIND10
                 End If
             Catch ex As Exception
                 If Valretro_ApplicationInfo.IsValretroMasterUser Then Debugger.Break()
+                _FullVr = Nothing
+                Throw
             End Try
 
             Return _FullVr
