@@ -156,9 +156,11 @@ Partial Public Class Vortex_CICIND10
         End Get
     End Property
     Public Function Yn_maxCalc(kk As Integer) As Double
+        Dim ColMaxVal As Double = -1
         For jj = 0 To Rows - 1
             Dim Output = Math.Abs(Full_Yn(jj, kk))
-            If Output > FullYnMaxVal Then
+            If Output > ColMaxVal Then
+                ColMaxVal = Output
                 Yn_maxCalc = jj
             End If
         Next
