@@ -56,8 +56,7 @@ Public Module WPF
         For i As Integer = 0 To childrenCount - 1 Step 1
             Dim child = VisualTreeHelper.GetChild(parent, i)
             Dim childType = TryCast(child, T)
-            ' Only children that are not T are searched further, so a T with the wrong name hides
-            ' any matching T beneath it.
+            ' Children that are not T, and T children with the wrong name, are searched further.
             If childType Is Nothing Then
                 foundChild = FindChild(Of T)(child, childName)
                 If foundChild IsNot Nothing Then
@@ -68,6 +67,9 @@ Public Module WPF
                 If frameworkElement IsNot Nothing AndAlso frameworkElement.Name = childName Then
                     foundChild = CType(child, T)
                     Exit For
+                Else
+                    foundChild = FindChild(Of T)(child, childName)
+                    If foundChild IsNot Nothing Then Exit For
                 End If
             Else
                 foundChild = CType(child, T)
