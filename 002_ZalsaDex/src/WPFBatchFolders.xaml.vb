@@ -77,9 +77,13 @@ Public Class WPFBatchFolders
         End If
 
         ' A missing destination is created, so only the source must already exist.
-        Dim newFolderDest = Directory.CreateDirectory(Destination.Text)
-        Dim dirDest As DirectoryInfo = New DirectoryInfo(Destination.Text)
-        If dirDest.Exists = False Then
+        Dim dirDest As DirectoryInfo = Nothing
+        Try
+            Dim newFolderDest = Directory.CreateDirectory(Destination.Text)
+            dirDest = New DirectoryInfo(Destination.Text)
+        Catch ex As Exception
+        End Try
+        If dirDest Is Nothing OrElse dirDest.Exists = False Then
             ValretroBox.Show($"The Destination folder is invalid, try again:  {Environment.NewLine} {Destination.Text}", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
             Return
         End If
