@@ -203,6 +203,17 @@ Public Class WPFDdmConnHelp
 
         HardInst = GuySet.GuyHardware
 
+        ' Start from the efficiency of the termination already stored, so saving without a panel
+        ' click keeps a matching value.
+        Select Case HardInst.DMTermination
+            Case "Rope Clips"
+                Eff = 0.8
+            Case "Spelter", "Not Applicable"
+                Eff = 1
+            Case Else
+                Eff = _GuySet.DeMEff
+        End Select
+
         ' For these two cable types the rope-clip option is removed. Collapsed rather than Hidden
         ' lets the SizeToContent window close up the gap.
         Select Case GuySet.Cable.CableType
@@ -227,8 +238,8 @@ Public Class WPFDdmConnHelp
             If _GuySet IsNot Nothing Then
                 _GuySet.GuyHardware = Me.HardInst
                 _GuySet.GuyHardware.Parent = _GuySet
-                ' Eff is set only by the panel click handlers. If none was clicked before saving,
-                ' this writes the Double default of 0.
+                ' Eff starts from the stored termination at open and is updated by the panel click
+                ' handlers.
                 _GuySet.DeMEff = Eff
             End If
         End If
