@@ -88,7 +88,7 @@ Public Class WPFLadGenerate
             Dim LadNumber As Integer = 0
             Dim St_Ang As Double
             Dim End_Ang As Double
-            Dim Width As Double
+            Dim Width As Double = 3.5
 
             ' One ladder per step, starting at 0, so Spacing is expected to be positive.
             For LadElevation As Double = 0 To InitElevation Step InitSpacing
@@ -125,7 +125,7 @@ Public Class WPFLadGenerate
                 Dim swLadder As Boolean = True
                 Dim Elev As Double
                 'if we just missed the ladder then we can skip adding a ladder, but if platform is to high than we need to still allow it a ladder.
-                If LadElevation + InitSpacing > InitElevation Then
+                If LadElevation + InitSpacing >= InitElevation Then
                     swLadder = False
                 Else
                     Elev = LadElevation + InitSpacing
@@ -172,7 +172,7 @@ Public Class WPFLadGenerate
             Next
             Dim PlatElev = InitElevation
             ' The top platform is a full 0 to 360 ring at the clamped top elevation, using the
-            ' Width left from the loop.
+            ' platform Width.
             Dim TopPlatform As New ClsPlatform With {.Elevation = PlatElev, .Start_Ang = 0, .End_Ang = 360, .Width = Width}
             Dim TopPlatformWt As Double = TopPlatform.Platform_Wt(0)
 
