@@ -332,6 +332,7 @@ Partial Public Class WPFLicense
         Dim LocalFile As String = AppInfo("Demo.html")
         Dim URI As String = "https://YOUR-ACCOUNT.infusionsoft.com/app/form/process/YOUR-FORM-ID"
         BuildDemoLink(URI, LocalFile)
+        Process.Start(LocalFile)
     End Sub
 
     Private Sub DemoPasswordBox_PasswordChanged(sender As Object, e As RoutedEventArgs) Handles DemoPasswordBox.PasswordChanged
