@@ -131,10 +131,11 @@ Class WPFLoadCombos
 
             ReadOrWrite = "READ"
             LoadCombo_Col.FileIO("")
-            ' Combinations read from a file are treated as manual, and checking Manual refreshes
-            ' the enabled state through the Checked handler.
+            ' Combinations read from a file are treated as manual, and the controls are refreshed
+            ' here as well, since Checked does not fire when Manual is already checked.
             LoadCombo_Col.Automatic = False
             RdManual.IsChecked = True
+            LoadControls()
 
         Catch ex As Exception
             WPFError.ShowMessage(ex)
