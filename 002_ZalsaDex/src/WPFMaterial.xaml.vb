@@ -155,7 +155,7 @@ Partial Public Class WPFMaterial
             Return Saved
         Catch ex As Exception
             WPFError.ShowMessage(ex)
-            Return True
+            Return False
         End Try
     End Function
 
