@@ -96,10 +96,9 @@ Public Class WPFNotificationsBase
     ''' </summary>
     Public ReadOnly Property HasErrors As Boolean Implements INotifyDataErrorInfo.HasErrors, IValidation.HasErrors
         Get
-            ' True as soon as any property key is present or any measurement is registered; the
-            ' contents of the error lists are not inspected, and ClearErrors and
-            ' ClearCollectionErrors leave the key in place even when its list becomes empty.
-            Return PropertyCustomErrors.Any() OrElse MeasurementsList.HasItems()
+            ' True when any property list or any measurement actually holds an issue; ClearErrors
+            ' and ClearCollectionErrors leave the key in place even when its list becomes empty.
+            Return PropertyCustomErrors.Any(Function(keyValuePair) keyValuePair.Value.Count > 0) OrElse MeasurementsList.Any(Function(measurement) measurement IsNot Nothing AndAlso measurement.PropertyCustomErrors.Cast(Of CustomErrorType)().Any())
         End Get
     End Property
 
@@ -269,13 +268,13 @@ Public Class WPFNotificationsBase
             PropertyCustomErrors(propertyName) = New List(Of CustomErrorType)
         End If
 
-        ' Duplicates are found by exact text against the stored messages, and stored messages
-        ' carry the header prefix added below.
-        If PropertyCustomErrors(propertyName).Any(Function(customErrorType) customErrorType.ValidationMessage = errorMessage) Then
+        Dim bheader As String = If(IsBlank(header), "", $"{header}: ")
+
+        ' Duplicates are found by exact text against the stored messages, which carry the
+        ' header prefix, so the same prefixed text is compared.
+        If PropertyCustomErrors(propertyName).Any(Function(customErrorType) customErrorType.ValidationMessage = $"{bheader}{errorMessage}") Then
             Exit Sub 'don't add duplicate error messages
         End If
-
-        Dim bheader As String = If(IsBlank(header), "", $"{header}: ")
         ' Example: header "Stack" with message "Must be > 0" is stored as "Stack: Must be > 0".
         Dim newErrorType As New CustomErrorType($"{bheader}{errorMessage}", severity, collectionError, globalValidation)
 
@@ -348,8 +347,7 @@ Public Class WPFNotificationsBase
                 ' ClearAll(False) removes the ordinary errors and keeps collection errors;
                 ' ClearAll(True) does the reverse.
                 PropertyCustomErrors.ForEach(Sub(dict) dict.Value.RemoveAll(Function(x) x.CollectionError = collectionError))
-                ' Keys left with no errors are dropped here, and only here, which is what lets
-                ' HasErrors go back to False after a clear.
+                ' Keys left with no errors are dropped here, and only here.
                 PropertyCustomErrors.RemoveAll(Function(dict) dict.Value.HasItems = False) 'remove keys with no errors
 
                 ' Raised for every name captured before the removal, including keys just dropped,
