@@ -98,7 +98,7 @@ Public MustInherit Class WPFNotificationsBaseRiser
     End Function
 
     Public Overridable Function FindCor(Elev As Double, Optional DefaultValueInches As Double = 0) As Units.Length
-        Return Riser.Dims.FindCor(Elev, DefaultValueInches)
+        Return If(Riser?.Dims?.FindCor(Elev, DefaultValueInches), Units.Length.From.Inches(0))
     End Function
 
     Public Overridable Function FindMaterial(Elev As Double) As ClsRisMatl
