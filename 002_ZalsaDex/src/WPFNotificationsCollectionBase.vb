@@ -65,10 +65,10 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
 
     Public ReadOnly Property HasErrors() As Boolean Implements System.ComponentModel.INotifyDataErrorInfo.HasErrors, IValidation.HasErrors
         Get
-            ' Every item must implement INotifyDataErrorInfo or the Cast throws. A non-empty
-            ' MeasurementsList by itself makes this True.
+            ' Every item must implement INotifyDataErrorInfo or the Cast throws. A measurement
+            ' makes this True only when it has errors.
             Return Items.Cast(Of INotifyDataErrorInfo).Any(Function(Item) Item.HasErrors) OrElse PropertyCustomErrors.Any _
-                OrElse MeasurementsList.HasItems
+                OrElse MeasurementsList.Any(Function(measurement) measurement IsNot Nothing AndAlso measurement.PropertyCustomErrors.Any)
         End Get
     End Property
     Public ReadOnly Property HasErrorType(severity As Severity) As Boolean Implements IValidation.HasErrorType
