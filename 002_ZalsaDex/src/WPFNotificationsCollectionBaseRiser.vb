@@ -76,7 +76,7 @@ Public MustInherit Class WPFNotificationsCollectionBaseRiser(Of T As IEyeshotEnt
     End Function
 
     Public Overridable Function FindID(Elev As Double, Optional DefaultValueFeet As Double = 0) As Units.Length
-        Return Riser.Dims.FindID(Elev, DefaultValueFeet)
+        Return Riser?.Dims.FindID(Elev, DefaultValueFeet)
     End Function
 
     Protected Overridable Function FindThk(Elev As Double, IsCorroded As Boolean, Optional DefaultValueInches As Double = 0) As Units.Length
@@ -88,6 +88,7 @@ Public MustInherit Class WPFNotificationsCollectionBaseRiser(Of T As IEyeshotEnt
     End Function
 
     Public Overridable Function FindMaterial(Elev As Double) As ClsRisMatl
+        If Riser Is Nothing Then Return New ClsRisMatl
         Dim tempRisMatl As ClsRisMatl = ElevationFinder.FindAtElevation(Of ClsRisMatl)(Riser.RisMatls, Elev)
         ' When no material covers this elevation, a new empty material is returned instead of
         ' Nothing.
