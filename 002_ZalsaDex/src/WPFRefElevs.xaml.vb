@@ -34,12 +34,16 @@ Public Class WPFRefElevs
     End Sub
     Private Sub BtnSave_Click(eventSender As Object, eventArgs As EventArgs) Handles BtnSave.Click
         Try
-            Saved = True
+            Dim baseDist = PublicUnits.Unit.Length.Ft_m_3places.GetValFromForm(TxtRef.Text)
+            Dim enclElev = PublicUnits.Unit.Length.Ft_m_3places.GetValFromForm(TxtEncl.Text)
+            Dim gradeElev = PublicUnits.Unit.Length.Ft_m_3places.GetValFromForm(TxtGrade.Text)
+            Dim plantElevs = RdPlantElev.IsChecked.Value
             With GlobalVars.RefElevs
-                .Base_Dist = PublicUnits.Unit.Length.Ft_m_3places.GetValFromForm(TxtRef.Text)
-                .Encl_Elev = PublicUnits.Unit.Length.Ft_m_3places.GetValFromForm(TxtEncl.Text)
-                .Grade_Elev = PublicUnits.Unit.Length.Ft_m_3places.GetValFromForm(TxtGrade.Text)
-                .Plant_Elevs = RdPlantElev.IsChecked.Value
+                .Base_Dist = baseDist
+                .Encl_Elev = enclElev
+                .Grade_Elev = gradeElev
+                .Plant_Elevs = plantElevs
+                Saved = True
                 Me.Close()
             End With
         Catch ex As Exception
