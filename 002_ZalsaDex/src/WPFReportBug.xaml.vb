@@ -59,7 +59,7 @@ Public Class WPFReportBug
         Else
             ' In this branch DebugFile stays empty and the generated name remains the current file
             ' name after the save.
-            FileMgmt.CurrentFileName = String.Format("VALRETRO_BugReport_{0}", DateTime.Now.Date)
+            FileMgmt.CurrentFileName = String.Format("VALRETRO_BugReport_{0}", DateTime.Now.Date.ToString("yyyy-MM-dd"))
             SaveFileNew()
         End If
         PopulateBasicInfo()
