@@ -239,7 +239,7 @@ Public Class WPFStkConnHelp
                     End If
                     Eff = 0.8
                 Case "Custom"
-                    If CustomEffTextBox.Text = "0%" Then
+                    If CustomEffTextBox.Text = "0%" OrElse CustomEffTextBox.Text = "%" Then
                         ValretroBox.Show("Please Enter the Custom Efficiency Percentage before Using the Custom Connection Type.")
                         CustomEffTextBox.Focus()
                         Exit Sub
@@ -280,7 +280,7 @@ Public Class WPFStkConnHelp
         Integer.TryParse(tempstring, value)
 
         ' Values above 100 are reverted to the text from before the keystroke.
-        If Not (value >= 0 And value <= 100) Then
+        If Not (value >= 0 And value <= 100) OrElse (txtbox.Text.Contains("%") AndAlso Not txtbox.Text.EndsWith("%")) Then
             CustomEffTextBox.Text = OldValue
             CustomEffTextBox.SelectionStart = _start
         End If
