@@ -279,11 +279,11 @@ Public Module WPF2
     Sub Parse(TextContent As String, InLines As List(Of Inline), alt As String, Optional ByVal fontSizeScript As Double = 12)
         If TextContent?.Contains("<" + alt + ">") Then
             ' At most 99 pieces are split; any later text stays inside the last piece. Empty
-            ' pieces are dropped, so adjacent tags produce no empty Runs.
-            Dim parts As String() = TextContent.Split(New String() {"<" + alt + ">"}, 99, StringSplitOptions.RemoveEmptyEntries)
+            ' pieces add no Run, so adjacent tags produce no empty Runs.
+            Dim parts As String() = TextContent.Split(New String() {"<" + alt + ">"}, 99, StringSplitOptions.None)
 
             'first part before sub
-            If parts.Count > 0 Then
+            If parts.Count > 0 AndAlso parts(0).Length > 0 Then
                 If parts(0).Contains("<sub>") Then
                     Parse(parts(0), InLines, "sub", fontSizeScript)
                 ElseIf parts(0).Contains("<sup>") Then
