@@ -104,7 +104,7 @@ Public Class WPFUserInputAndDG
             Return Saved
         Catch ex As Exception
             WPFError.ShowMessage(ex)
-            Return True
+            Return False
         End Try
 
     End Function
