@@ -38,7 +38,7 @@ Public Class WPFUserInputDG
             ValretroLog.ValretroLogAppend($"Error with WPF UserInput DG: {windowTitle} for {userInputClass.GetType}", False)
             ValretroLog.ValretroLogAppend(ex.Message, False)
             WPFError.ShowMessage(ex)
-            Return True
+            Return False
         End Try
     End Function
 
