@@ -130,7 +130,7 @@ Public Class WPFUserInputEyeshot
 
         Catch ex As Exception
             WPFError.ShowMessage(ex)
-            Return True
+            Return False
         End Try
 
     End Function
