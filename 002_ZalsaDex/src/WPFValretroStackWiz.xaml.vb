@@ -28,9 +28,9 @@ Partial Public Class WPFValretroStackWiz
     ''' are to be sizeable (Hide)</param>
     ''' <param name="FormTitle">Origin Form or application calling the form.  This affects the Stack General Options Name Labels.</param>
     Public Sub LaunchForm(ByRef _ValretroStackFile As String, ByRef _Lift_ID As String, ByRef _Tail_ID As String, _ShowFile As Boolean, FormTitle As String, appSource As String)
-        ' The incoming file value is not shown; the field starts at the drive root of the
-        ' APPINFO("") path.
-        ValretroStackFile = IO.Directory.GetDirectoryRoot(APPINFO("").ToString)
+        ' The field starts with the incoming file value, or at the drive root of the
+        ' APPINFO("") path when none is given.
+        ValretroStackFile = If(String.IsNullOrEmpty(_ValretroStackFile), IO.Directory.GetDirectoryRoot(APPINFO("").ToString), _ValretroStackFile)
         LiftID = _Lift_ID
         TailID = _Tail_ID
         ShowFile = _ShowFile
