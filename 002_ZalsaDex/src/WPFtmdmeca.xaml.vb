@@ -235,6 +235,7 @@ Public Class WPFtmdmeca
     End Sub
 
     Private Sub BtnOptimize_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnOptimize.Click
+        Try
 
         GetValsFromDgv_dgvInput()
 
@@ -319,7 +320,7 @@ Public Class WPFtmdmeca
 
         ' Damping score is each Btmd (held in ListMassHt) divided by the largest, so the
         ' best-damped candidate scores 1. If no candidate survived the filter, Max and Min on
-        ' the empty lists throw.
+        ' the empty lists throw, and the Catch below shows the error.
         Dim fa_fao_Max As Double = ListMassHt.Max
         List_fa_fao_scrs.AddRange(ListMassHt.Select(Function(item) item / fa_fao_Max))
 
@@ -347,6 +348,9 @@ Public Class WPFtmdmeca
             ListSolution(i).Score = Format(ListScore(i), "0.000")
         Next
 
+        Catch ex As Exception
+            WPFError.ShowMessage(ex)
+        End Try
     End Sub
 
     ''' <summary>
@@ -511,7 +515,7 @@ Public Class WPFtmdmeca
         TMD.Tmass.DisplayValue = ListParameters(ParametersInd).Value
 
         ParametersInd += 1
-        TMD.Cutout_Width.Inches.Value = ListParameters(ParametersInd).Value
+        TMD.Cutout_Width.DisplayValue = ListParameters(ParametersInd).Value
 
         ParametersInd += 1
         TMD.Nstiff = Unit.Integer.GetValFromForm(ListParameters(ParametersInd).Value)
@@ -963,6 +967,7 @@ Public Class WPFtmdmeca
 
 
         Dim xlWorksheet As IXLWorksheet
+        Dim xlWorkBook As XLWorkbook = Nothing
 
         Try
 
@@ -999,7 +1004,7 @@ Public Class WPFtmdmeca
             End Select
 
 
-            Dim xlWorkBook As New XLWorkbook(xlFile)
+            xlWorkBook = New XLWorkbook(xlFile)
             xlWorksheet = xlWorkBook.Worksheet("TMD Quote")
             Dim DynMode As ClsDynMode = Get_DynMode()
             Dim Water_Elev_Max As Double = DynMode.RisElems.RiserHt
@@ -1053,6 +1058,7 @@ Public Class WPFtmdmeca
         Catch ex As Exception
             WPFError.ShowMessage(ex)
         Finally
+            If xlWorkBook IsNot Nothing Then xlWorkBook.Dispose()
             GC.Collect()
             GC.WaitForPendingFinalizers()
 
@@ -1079,6 +1085,8 @@ Public Class WPFtmdmeca
     Private Sub DgvSolutions_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles DgvSolutions.MouseDoubleClick
 
         Dim DgvSolutions As DataGrid = CType(sender, DataGrid)
+        Dim Selected As Solutions = TryCast(DgvSolutions.SelectedItem, Solutions)
+        If Selected Is Nothing Then Exit Sub
 
         ' Cancel leaves TMD as it was. Yes takes the chosen candidate and resizes its rods for
         ' the current mode, and No takes it unchanged.
@@ -1090,10 +1098,9 @@ Public Class WPFtmdmeca
             Case MessageBoxResult.Yes
                 'Replace the Parameters in the dgvParameters
                 GetValsFromDgv_dgvParameters()
-                ' The Yes branch maps the 1-based Soln to the TMD_Col position, while the No
-                ' branch uses the row index directly. Both pick the same candidate while rows
-                ' stay in the order they were added.
-                Dim Soln As Integer = ListSolution(DgvSolutions.SelectedIndex).Soln
+                ' Both branches map the 1-based Soln of the chosen row to its TMD_Col
+                ' position, so the candidate is the same whatever the row order.
+                Dim Soln As Integer = Selected.Soln
                 If Soln <> 0 Then
                     TMD = TMD_Col(Soln - 1)
                     TMD.Size_Rods(Get_DynMode)
@@ -1102,7 +1109,7 @@ Public Class WPFtmdmeca
             Case MessageBoxResult.No
                 'Replace the Parameters in the dgvParameters
                 GetValsFromDgv_dgvParameters()
-                TMD = TMD_Col(DgvSolutions.SelectedIndex)
+                TMD = TMD_Col(Selected.Soln - 1)
                 SendValstoDgv_dgvParameters()
         End Select
 
