@@ -164,11 +164,11 @@ Partial Public Class WeightDetailsCollection
                             Dim TmpWt As Double = Load.UniformLoad * (Top - Bot)
                             Wt += TmpWt
                             Mom += TmpWt * (Top + Bot) / 2
+                            If Wt.IsNotZero Then JtLds.AddMembUni_lb_per_ft(Load.Desc, Top, Bot, Load.UniformLoad,
+                                                                        Load.LoadType,
+                                                                        Load.UniformLoadCorroded,
+                                                                        Load.Filter, Load.InclLift)
                         End If
-                        If Wt.IsNotZero Then JtLds.AddMembUni_lb_per_ft(Load.Desc, Top, Bot, Load.UniformLoad,
-                                                                    Load.LoadType,
-                                                                    Load.UniformLoadCorroded,
-                                                                    Load.Filter, Load.InclLift)
 
                     Case "Joint Load"
                         Dim Fact As Double
