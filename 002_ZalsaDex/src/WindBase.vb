@@ -55,7 +55,7 @@ Partial Public MustInherit Class WindBase
             .Header = Header
 
             .WindLoads = WindLoads.Clone()
-            .WindLoadsStatic = WindLoadsStatic.Clone
+            .WindLoadsStatic = WindLoadsStatic?.Clone
 
             ' The list is shared with the clone, so a change to either shows in both. List_qz is
             ' shared the same way.
