@@ -943,7 +943,7 @@ Public Class Wind_Euro
     '7.9.2 Condition for Vortex Excitation
     '    (1)  Requires that Eqn 7.11 be met
     Public Function Zcr() As Parameter
-        Return New Parameter(Html.Subscript("Z", "cr"), $"(5/6)•{H()}+{Zbase()}", (5.0 / 6.0 * H() + RefElevs.Base_Dist), PublicUnits.Unit.Elevation.Places3, "METRIC")
+        Return New Parameter(Html.Subscript("Z", "cr"), $"(5/6)•{H()}+{Zbase()}", (5.0 / 6.0 * H() + RefElevs.Base_Dist * PublicUnits.Unit.Length.Ft_m_3places.Metric_Per_English), PublicUnits.Unit.Elevation.Places3, "METRIC")
     End Function
 
     'Eqn 4.5
@@ -1106,7 +1106,7 @@ Public Class Wind_Euro
         For dIndex As Integer = 0 To FEA.RisElems.Count - 1
             Dim E As ClsRisElem = FEA.RisElems(dIndex)
 
-            Z1 = Zparam(List_Elev(dIndex), "Z")
+            Z1 = Zparam(E.Elevation + RefElevs.Base_Dist, "Z")
             Z1.Value *= 0.304801
 
             Dim b_ As Double = FEA.RisElems(dIndex).OD * 0.304801
