@@ -112,6 +112,11 @@ Public Class ClsWind_Manual_Collection
             .DynMode = DynMode?.Clone
         }
 
+        System.Clear()
+        For Each entry In Me
+            System.Add(entry.Clone)
+        Next
+
         Return Extensions.[With](System)
     End Function
 
