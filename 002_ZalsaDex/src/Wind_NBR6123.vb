@@ -322,19 +322,19 @@ Public Class Wind_NBR6123
         Dim Cv As Double
         ' At or below the lower limit the first list is used, and at or above the upper limit the
         ' second. Values strictly between are blended by Interpolate_LinLin.
-        If Reynolds <= 3.5000000000000004E-05 Then
+        If Reynolds <= 350000.0 Then
             Cv = Cv_ge7
-        ElseIf Reynolds >= 4.2000000000000004E-05 Then
+        ElseIf Reynolds >= 420000.0 Then
             Cv = Cv_lt7
         Else
-            Cv = ValretroFunctions.Interpolate_LinLin(4.2000000000000004E-05, Cv_ge7, Cv_lt7, 30, Reynolds, True)
+            Cv = ValretroFunctions.Interpolate_LinLin(350000.0, Reynolds, 420000.0, Cv_ge7, Cv_lt7, True)
         End If
 
 
         Dim z As New Parameter("z", "Elevation under consideration", Elev_m, PublicUnits.Unit.Length.Ft_m_3places, "METRIC")
         Dim S2 As New Parameter(Html.Subscript("S", "2"), "Factor", Calc_S2(Elev_m), PublicUnits.Unit.None.Places3, "METRIC")
-        Dim Ca_lwr As New Parameter(Html.Subscript("C", "a_lwr"), $"Shape factor interpolated from Table 10 ({Reynolds}≤3.5E-5)", Cv_ge7, PublicUnits.Unit.None.Places3, "METRIC")
-        Dim Ca_upr As New Parameter(Html.Subscript("C", "a_upr"), $"Shape factor interpolated from Table 10 ({Reynolds}>=4.2E-5)", Cv_lt7, PublicUnits.Unit.None.Places3, "METRIC")
+        Dim Ca_lwr As New Parameter(Html.Subscript("C", "a_lwr"), $"Shape factor interpolated from Table 10 ({Reynolds}≤3.5E5)", Cv_ge7, PublicUnits.Unit.None.Places3, "METRIC")
+        Dim Ca_upr As New Parameter(Html.Subscript("C", "a_upr"), $"Shape factor interpolated from Table 10 ({Reynolds}>=4.2E5)", Cv_lt7, PublicUnits.Unit.None.Places3, "METRIC")
 
         Dim Ca As New Parameter(Html.Subscript("C", "a"), "Shape factor interpolated from Table 10", Cv, PublicUnits.Unit.None.Places3, "METRIC")
         Ca.OutputPre.Add(New IOutput() {Vk, Reynolds, l1, h_l1, z, S2, Ca_lwr, Ca_upr})
