@@ -37,7 +37,7 @@ Public Module Wt
                 Return True
             ElseIf Tag IsNot Nothing Then
                 For i = 0 To Tag.Count - 1
-                    If Tag(i) Is Tag_Filter Then Return True
+                    If Tag_Filter.Equals(Tag(i)) Then Return True
                 Next
                 Return False
             Else
