@@ -42,7 +42,7 @@ Public Class XMLReadMultipleFiles
             Dim Datatable_Dropdown As New DataTable(TableName)
             Datatable_Dropdown.Columns.Add("Dropdown", GetType(Object))
             For Each Item_Dropdown As Object In List_Dropdown
-                If Item_Dropdown IsNot Nothing AndAlso Item_Dropdown IsNot "" Then
+                If Item_Dropdown IsNot Nothing AndAlso Item_Dropdown.ToString <> "" Then
                     Datatable_Dropdown.Rows.Add(Val(Item_Dropdown))
                 End If
             Next
@@ -63,7 +63,7 @@ Public Class XMLReadMultipleFiles
 
             ' search for result
             For Each datarow_Temp As DataRow In Datatable_Temp.Rows
-                If ColumnLookupName.GetType Is GetType(String) Then
+                If Not IsNumeric(ColumnLookupValue) OrElse TypeOf ColumnLookupValue Is String Then
                     If ColumnLookupValue IsNot Nothing AndAlso ColumnLookupValue.ToString.ToLower = datarow_Temp(ColumnLookupName).ToString.ToLower Then
                         Return datarow_Temp
                     End If
@@ -135,7 +135,7 @@ Public Class XMLReadMultipleFiles
         If Datatable_Temp IsNot Nothing Then
             ' look at table for result
             For Each datarow_Temp As DataRow In Datatable_Temp.Rows
-                Dim ColumnValue As String = CType(datarow_Temp(ColumnName), String).ToUpper
+                Dim ColumnValue As String = datarow_Temp(ColumnName).ToString.ToUpper
                 If ColumnValue.Contains(ColumnContains.ToUpper) Then
                     Datatable_Result.ImportRow(datarow_Temp)
                 End If
