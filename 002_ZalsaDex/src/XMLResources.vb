@@ -29,7 +29,7 @@ Public Class XMLResources
         Try
 
             Dim ds As DataSet = GetDataSet(xmlSource)
-            Return ds.Tables(tableName)
+            Return If(ds.Tables(tableName), New DataTable)
 
         Catch ex As Exception
 
