@@ -149,7 +149,7 @@ Public Class ClsCompanyInfo
         If IsBlank(CompanyName) Then AddError("CompanyName", "Must have a company name entered.", category)
         If IsBlank(CompanyAddress1) Then AddWarning("CompanyAddress1", "Typically at least the first line of address is specified.", category)
         If IsBlank(CompanyCity) Then AddWarning("CompanyCity", "Recommend that the City is entered so that the output looks complete.", category)
-        If IsBlank(CompanyState) Then AddWarning("CompanyState", "Recommend that the State is entered so that the output looks complete.", "")
+        If IsBlank(CompanyState) Then AddWarning("CompanyState", "Recommend that the State is entered so that the output looks complete.", category)
     End Sub
 
     ''' <summary>
