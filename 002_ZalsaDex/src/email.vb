@@ -21,12 +21,12 @@ Public Module email
         ' being thrown.
         Try
             ' if you dont wish to use TLS change EnableSSl to False (although recommended)
-            Dim server As New System.Net.Mail.SmtpClient(email.SmtpClientHost) With {.UseDefaultCredentials = False,
+            Using server As New System.Net.Mail.SmtpClient(email.SmtpClientHost) With {.UseDefaultCredentials = False,
                                                                                     .Port = 587,
                                                                                     .EnableSsl = True,
                                                                                     .Credentials = New Net.NetworkCredential(email.SmtpClientUserName, email.SmtpClientPassword)}
-            server.Send(message)
-            server.Dispose()
+                server.Send(message)
+            End Using
             Return True
         Catch ex As Exception
             ValretroLog.ValretroLogAppend("Failed to Send Email:")
@@ -49,25 +49,25 @@ Public Module email
         Try
             ' IsBodyHtml is True, so MessageBody is sent as HTML and plain line breaks will not
             ' show.
-            Dim message As New System.Net.Mail.MailMessage With {.Subject = Subject, .From = New Mail.MailAddress(MailFrom), .IsBodyHtml = True, .Body = MessageBody}
-            ' MailTo may hold several comma-separated addresses. A malformed address throws here
-            ' and ends in the Catch below.
-            message.To.Add(MailTo)
+            Using message As New System.Net.Mail.MailMessage With {.Subject = Subject, .From = New Mail.MailAddress(MailFrom), .IsBodyHtml = True, .Body = MessageBody}
+                ' MailTo may hold several comma-separated addresses. A malformed address throws here
+                ' and ends in the Catch below.
+                message.To.Add(MailTo)
 
-            'Add files as attachments, if any.
-            If (fileAttachments IsNot Nothing) Then
-                ' Paths that do not exist are skipped without notice. A Nothing list sends no
-                ' attachments.
-                For Each ff As String In fileAttachments.Where(Function(x As String) IO.File.Exists(x))
-                    message.Attachments.Add(New System.Net.Mail.Attachment(ff))
-                Next
-            End If
+                'Add files as attachments, if any.
+                If (fileAttachments IsNot Nothing) Then
+                    ' Paths that do not exist are skipped without notice. A Nothing list sends no
+                    ' attachments.
+                    For Each ff As String In fileAttachments.Where(Function(x As String) IO.File.Exists(x))
+                        message.Attachments.Add(New System.Net.Mail.Attachment(ff))
+                    Next
+                End If
 
-            SendEmail = email.MailServerSend(message)
+                SendEmail = email.MailServerSend(message)
 
-            ' Disposing the message also disposes its attachments, which releases the attached
-            ' files.
-            message.Dispose()
+                ' Disposing the message also disposes its attachments, which releases the attached
+                ' files.
+            End Using
 
         Catch ex As Exception
             ValretroLog.ValretroLogAppend("Failed to Send Email:")
