@@ -25,6 +25,8 @@ Public Class WPFUpdateVersion
             Process.Start(FileMgmt.CurrentFileName)
             Close()
         Else
+            ButtonBar.Visibility = Visibility.Visible
+            WindowStyle = WindowStyle.SingleBorderWindow
             ValretroBox.Show("Unable to download exe, please check your connection", "Download failed!", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
         End If
     End Sub
@@ -56,7 +58,11 @@ Public Class WPFUpdateVersion
         Dim tPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Temp\Valretro\")
         'Clear all files from "Temp\Valretro\" directory 
 
-        If IO.Directory.Exists(tPath) Then IO.Directory.Delete(tPath, True)
+        Try
+            If IO.Directory.Exists(tPath) Then IO.Directory.Delete(tPath, True)
+        Catch ex As IO.IOException
+        Catch ex As UnauthorizedAccessException
+        End Try
         IO.Directory.CreateDirectory(tempPath)
         FileMgmt.CurrentFileName = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"{tempPath}{File}")
         Dim wc As System.Net.WebClient = New WebClient
