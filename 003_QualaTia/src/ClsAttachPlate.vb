@@ -53,7 +53,7 @@ Public Class ClsAttachPlate
         ' positive. With LugLength 10, La must exceed 10 in.
         La.Inches.ValueMeets(">", If(LugLength > 0, LugLength, 0), "", True, False, 0.01)
         Wa.Inches.ValueMeets(">", If(LugWidth > 0, LugWidth, 0), "", True, False, 0.01)
-        Ta.Inches.ValueMeets(">=", 0, "", True, False, 0.01)
+        Ta.Inches.ValueMeets(">", 0, "", True, False, 0.01)
 
         DisableValidation = False
     End Sub
