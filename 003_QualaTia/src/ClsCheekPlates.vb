@@ -48,7 +48,7 @@ Public Class ClsCheekPlates : Inherits WPFNotificationsBase : Implements IUserIn
                     " 1) Decrease Cheek Diameter ({5}), 2) Increase Lug Radius ({6}), 3) Decrease Cheek Weld Size ({7})", Dc, Twc, PublicUnits.Unit.Length.In_mm.SendStrToForm(Dc.Inches / 2 + Twc.Inches),
                 Parent.Radius, PublicUnits.Unit.Length.In_mm.SendStrToForm(Parent.Radius.inches.Value), Dc, Parent.Radius, Twc)
             Else
-                Return String.Format("There is not sufficient room for the Cheek plate, please either decrease cheek plate diameter ({0}) of increase lug radius ({1}).", Dc, Parent.Radius)
+                Return String.Format("There is not sufficient room for the Cheek plate, please either decrease cheek plate diameter ({0}) of increase lug radius.", Dc)
             End If
         End Get
     End Property
