@@ -160,9 +160,9 @@ Public Class ClsConfig_ChanEnd
 
 
 	Public Overrides Function Entities_Dimension(LugShiftRotate As ClsEntityTransformation, Chg_vpLug As ClsEntityChange_Collection, TextSize As Single) As devDept.Eyeshot.EntityList
-		Try
-			Dim EntColl = New devDept.Eyeshot.EntityList
+		Dim EntColl = New devDept.Eyeshot.EntityList
 
+		Try
 			EntColl.AddRange(MyBase.Entities_Dimension(LugShiftRotate, Chg_vpLug, TextSize))
 
 			EntColl.AddRange(Entities_Dimension_Hl(HoleCenterPoint, LugShiftRotate, TextSize), "Dimensions")
@@ -170,9 +170,8 @@ Public Class ClsConfig_ChanEnd
 			Return EntColl
 
 		Catch ex As Exception
-			' On any exception this returns Nothing, while the web configuration returns the
-			' partial list.
-			Return Nothing
+			' On any exception this returns the partial list, as the web configuration does.
+			Return EntColl
 		End Try
 	End Function
 
