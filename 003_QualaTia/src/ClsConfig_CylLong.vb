@@ -622,8 +622,9 @@ Public Class ClsConfig_CylLong
                 Dim EntitiesWeldUp As New EntityList
                 For Each WeldSolid As Solid In Welds_PartialStiffener(CenterPoint).SelectMany(Function(Sweep) Sweep.SweepsList(), Function(Sweep, Weld1) Weld1)
                     EntitiesOut.Add(WeldSolid, "Welds")
-                    If IsPair Then EntitiesWeldUp.Add(WeldSolid, "Welds")
+                    If IsPair Then EntitiesWeldUp.Add(MirrorEntity(Plane.XY, WeldSolid), "Welds")
                 Next
+                EntitiesOut.AddRange(EntitiesWeldUp, "Welds")
                 Return EntitiesOut
             Catch ex As Exception
                 Return New EntityList
@@ -1044,12 +1045,12 @@ Public Class ClsConfig_CylLong
             If IsPair And Not IsRadial Then
                 Dim h As Double = _DrValue + Dcyl.Inches / 2
                 Dim x As Double = 0.5 * Dcyl.Inches * Math.Cos(PairHalfAngle.Radians)
-                Dim y As Double = PairSpacing.Inches / 2
+                Dim y As Double = PairSpacing.Inches / 2 + T.Inches / 2
                 Stiffeners.DsOverride.Value = True
                 Stiffeners.Ds.Inches.Value = _DrValue
                 ' This inverts the getter's geometry. With h = Dr + Dcyl/2, L1 = √(h² −
-                ' (PairSpacing/2)²) − (Dcyl/2)·cos(PairHalfAngle). For example, Dr 3, Dcyl 48,
-                ' spacing 20 and a 30° half angle give h 27, L1 = 25.08 − 20.78 = 4.30.
+                ' (PairSpacing/2 + T/2)²) − (Dcyl/2)·cos(PairHalfAngle). For example, Dr 3, Dcyl 48,
+                ' spacing 20, T 1 and a 30° half angle give h 27, L1 = 24.87 − 20.78 = 4.09.
                 _L1Value = Math.Sqrt(h ^ 2 - y ^ 2) - x
             Else
                 L1.Inches.Value = value
