@@ -140,13 +140,13 @@ Public Class ClsConfig_CylTran : Inherits LugBase
         With Me
             If IsRepad Then
                 ' The lug, both stiffener plates and both weld legs must fit within the pad
-                ' length. For example, Rl = 10, Ts = 0.5 and Twa = 0.25 allow W1 up to 10 - 1 -
+                ' width. For example, Rw = 10, Ts = 0.5 and Twa = 0.25 allow W1 up to 10 - 1 -
                 ' 0.5 = 8.5.
-                .W1.Inches.ValueMeets("<=", .Rl.Inches - 2 * .Ts.Inches - 2 * .Twa.Inches, AttachCylinder.ErrorLugFitOnRepadWidth)
-                ' This is the same fit, solved for the stiffener thickness. With Rl = 10, W1 = 8
+                .W1.Inches.ValueMeets("<=", .Rw.Inches - 2 * .Ts.Inches - 2 * .Twa.Inches, AttachCylinder.ErrorLugFitOnRepadWidth)
+                ' This is the same fit, solved for the stiffener thickness. With Rw = 10, W1 = 8
                 ' and Twa = 0.25, Ts must stay below (10 - 8 - 0.5) / 2 = 0.75.
-                .Ts.Inches.ValueMeets("<", (.Rl.Inches - .W1.Inches.Value - 2 * .Twa.Inches) / 2, AttachCylinder.ErrorLugFitOnRepadWidth)
-                .Ws.Inches.ValueMeets("<=", .Rw.Inches, AttachCylinder.ErrorLugFitOnRepadLength)
+                .Ts.Inches.ValueMeets("<", (.Rw.Inches - .W1.Inches.Value - 2 * .Twa.Inches) / 2, AttachCylinder.ErrorLugFitOnRepadWidth)
+                .Ws.Inches.ValueMeets("<=", .Rl.Inches, AttachCylinder.ErrorLugFitOnRepadLength)
             End If
 
             ' The full welded width across the axis, W1 + 2·Ts + 2·Twa, must stay below the
@@ -304,7 +304,7 @@ Public Class ClsConfig_CylTran : Inherits LugBase
                 ' The base arc follows the shell outer surface, or the pad surface when a repad is
                 ' present. Its center lies on the cylinder axis.
                 Dim OD_HoleFix As Double = Dcyl.Inches / 2 + If(IsRepad, Rt.Inches, 0)
-                Dim PtCornerCenter As Point3D = RelativePoint(LugCenter, -W2.Inches, -OD_HoleFix, 0)
+                Dim PtCornerCenter As Point3D = RelativePoint(LugCenter, -W2.Inches, -OD_HoleFix + Drop, 0)
                 .Add(New Arc(PtCornerCenter, Pt(0), Pt(5)))
             End With
 
