@@ -252,7 +252,7 @@ Public Class ClsConfig_CylVer
                                             CDbl(Stiffeners.FlatThk.Inches), Unit.Length.In_mm, "Ts", LugShiftRotate, CSng(TextSize), CDbl(Stiffeners.FlatDepth.Inches) * 3,
                                             False, True), "Dimensions")
         entityList.Add(DimensionHorizontal.Create(Plane.XY,
-                                                  New Point3D(CylinderCenter.X - Dcyl.Inches / 2, CylinderCenter.Y - Ls.Inches - Ts.Inches, CylinderCenter.Z),
+                                                  New Point3D(CylinderCenter.X - Dcyl.Inches / 2, CylinderCenter.Y - Ls.Inches - Stiffeners.FlatThk.Inches, CylinderCenter.Z),
                                                   New Point3D(CylinderCenter.X - Dcyl.Inches / 2 - Stiffeners.FlatDepth.Inches, CylinderCenter.Y - Ls.Inches - Stiffeners.FlatThk.Inches, CylinderCenter.Z),
                                                   CDbl(Stiffeners.FlatDepth.Inches),
                                                   Unit.Length.In_mm, "Ds",
@@ -282,7 +282,7 @@ Public Class ClsConfig_CylVer
     ''' </summary>
     Private Function ZDist() As Units.Length
         If Loc = "Inside" Then
-            Dim R1 As Double = (Dcyl.Feet - 2 * Ts.Feet) / 2
+            Dim R1 As Double = (Dcyl.Feet - 2 * Tcyl.Feet) / 2
             Dim y As Double = W1.Feet * (1 / 2)
             Return Units.Length.From.Feet(Math.Pow(Math.Pow(R1, 2) - Math.Pow(y, 2), 0.5) - T.Feet / 2)
         Else
