@@ -59,7 +59,7 @@ Public Class ClsConfig_IBeamEnd
 
         ' The hole-offset advice is offered only when the lug width plus weld already fits in half
         ' the clear depth.
-        If W2OffsetAvail >= 0 Then Msg += $", {vbCrLf}Decrease Lug hole Offset (W2 < {W2Max.ToString_Len})"
+        If W2OffsetAvail >= 0 Then Msg += $", {vbCrLf}Decrease Lug hole Offset (W2 < {W2OffsetAvail.ToString_Len})"
 
 
         ' The lug half depth (W1/2 plus |W2| plus the weld size Twa) must fit in half the clear
@@ -67,7 +67,7 @@ Public Class ClsConfig_IBeamEnd
         ' of at least 4.5.
         If D < 2 * (W1.Inches.Value / 2 + Twa.Inches.Value + Abs(W2.Inches.Value)) Then
             AddError("Value", Msg, Header)
-            If W2OffsetAvail > 0 Then AddError("Value", Msg, Header)
+            If W2OffsetAvail > 0 Then W2.AddError(Msg)
             AddError(NameOf(AttachBeamDesc), Msg, Header)
         End If
         Parents.GetParent(Of ClsLug)(Me)?.RaiseKeyDiagram()
