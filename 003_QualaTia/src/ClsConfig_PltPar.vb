@@ -73,8 +73,8 @@ Public Class ClsConfig_PltPar : Inherits LugBase
     End Sub
 
     Public Overrides Function Entities_Dimension(ByVal LugShiftRotate As ClsEntityTransformation, ByVal Chg_vpLug As ClsEntityChange_Collection, ByVal TextSize As Single) As EntityList
+        Dim entArrow As New EntityList
         Try
-            Dim entArrow As New EntityList
             'Call Dimensions from Base Class
             entArrow.AddRange(MyBase.Entities_Dimension(LugShiftRotate, Chg_vpLug, CSng(TextSize)))
 
@@ -83,7 +83,7 @@ Public Class ClsConfig_PltPar : Inherits LugBase
 
             Return entArrow
         Catch ex As Exception
-            Return Nothing
+            Return entArrow
         End Try
     End Function
 
