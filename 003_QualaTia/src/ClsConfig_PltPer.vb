@@ -100,7 +100,7 @@ Public Class ClsConfig_PltPer : Inherits LugBase
             entArrow.AddRange(MyBase.Entities_Dimension(LugShiftRotate, Chg_vpLug, TextSize))
 
             'Base Plate La Wa
-            entArrow.Add(DimensionHorizontal.Create(Plane.XY, New Point3D(-La.Inches / 2, -L1.Inches - L2.Inches, Wa.Inches / 2), New Point3D(La.Inches / 2, -L1.Inches - L2, Wa.Inches / 2), La.Inches.Value, PublicUnits.Unit.Length.In_mm, "La", LugShiftRotate, CDbl(TextSize), 4 * Ta.Inches, True, False, False, True), "Dimensions")
+            entArrow.Add(DimensionHorizontal.Create(Plane.XY, New Point3D(-La.Inches / 2, -L1.Inches - L2.Inches, Wa.Inches / 2), New Point3D(La.Inches / 2, -L1.Inches - L2.Inches, Wa.Inches / 2), La.Inches.Value, PublicUnits.Unit.Length.In_mm, "La", LugShiftRotate, CDbl(TextSize), 4 * Ta.Inches, True, False, False, True), "Dimensions")
             entArrow.Add(DimensionHorizontal.Create(Plane.YZ, New Point3D(La.Inches / 2, -L1.Inches - L2.Inches, -Wa.Inches / 2), New Point3D(La.Inches / 2, -L1.Inches - L2.Inches, Wa.Inches / 2), Wa.Inches.Value, PublicUnits.Unit.Length.In_mm, "Wa", LugShiftRotate, CDbl(TextSize), Ta.Inches * 4, True, False, False, True), "Dimensions")
             'Plate Thickness Parameter
             Dim pDimPt2 As New Point3D(-La.Inches / 2, -L1.Inches - L2.Inches, Wa.Inches / 2)
