@@ -121,7 +121,7 @@ Public Class ClsConfig_Stub
         Dim LugAll As New EntityList
         Dim Pt(20) As Point3D
 
-        Dim PTempEnd As New Point3D
+        Dim PTempEnd As New Point3D(Dcyl.Inches / 2 + Lt.Inches, 0, 0)
         If Dk.Inches > 0 AndAlso Tko.Inches > 0 Then
             PTempEnd = New Point3D(Dcyl.Inches / 2 + Lt.Inches, 0, 0)
             Dim LugCircle As New Entities.Circle(Plane.YZ, PTempEnd, Dk.Inches / 2)
@@ -578,7 +578,7 @@ Public Class ClsConfig_Stub
         With Twk
             If Twk.IsVisible Then
                 .Inches.ValueMeets(">", 0, "Weld size must be > 0")
-                .Inches.ValueMeets(">=", 0, "Keeper plates are typically ≥ 0.25 in [6 mm].", False, True, 0.01)
+                .Inches.ValueMeets(">=", 0.25, "Keeper plates are typically ≥ 0.25 in [6 mm].", False, True, 0.01)
             End If
 
         End With
