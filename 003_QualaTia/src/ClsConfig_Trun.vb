@@ -771,7 +771,7 @@ Public Class ClsConfig_Trun
             ' The hole load acts Hl from the pipe axis and T/2 from the lug inner face, which is
             ' the pipe end. Example: Fx 10 kips, Hl 10 gives Mz = -100 kip-in before the Fy term.
             .Mx.KipInch.Value = .Fz.Kips * Hl.Inches
-            .My.KipInch.Value = Load.Fz.Kips * T.Inches / 2
+            .My.KipInch.Value = (-Load.Fz.Kips) * T.Inches / 2
             .Mz.KipInch.Value = (-.Fx.Kips * Hl.Inches) + (.Fy.Kips * (T.Inches / 2))
             .Num = Load.Num
             .LugDescription = Load.LugDescription
@@ -816,7 +816,7 @@ Public Class ClsConfig_Trun
         Parent?.Validate()
 
         ' Base checks run first, then the trunnion limits below. Hl must clear Dt/2 plus either
-        ' the cheek radius and its weld or the hole radius and Twa. Rl must exceed Dt/2 + Twa.
+        ' the cheek radius and its weld or the hole radius and Twa. Rlwr must exceed Dt/2 + Twa.
         ' Both allow a 0.01 tolerance.
         MyBase.Validate()
 
@@ -824,7 +824,7 @@ Public Class ClsConfig_Trun
         Hl.Inches.ValueMeets(">", (Dt.Inches * 0.5) + If(IsCheek, CheekPlate.Dc.Inches / 2 + CheekPlate.Twc.Inches, Dh.Inches / 2 + Twa.Inches), "", True, False, 0.01)
 
         ' Is radius of the arms sufficient at the pipe
-        Rl.Inches.ValueMeets(">", (Dt.Inches * 0.5) + Twa.Inches, "", True, False, 0.01)
+        Rlwr.Inches.ValueMeets(">", (Dt.Inches * 0.5) + Twa.Inches, "", True, False, 0.01)
 
         DisableValidation = False
     End Sub
@@ -896,9 +896,9 @@ Public Class ClsConfig_Trun
 
     Public Overrides ReadOnly Property LoadPoints As IEnumerable(Of EyeGeom.Point3D)
         Get
-            ' Load points sit at each lug mid-thickness on both sides. Example: Dcyl 48, Rt 0.5,
-            ' Lt 9, T 0.5 gives Ox = 33.25.
-            Dim Ox As Double = Dcyl.Inches / 2 + Rt.Inches + Lt.Inches - T.Inches / 2
+            ' Load points sit at each lug mid-thickness on both sides. Example: Dcyl 48,
+            ' Lt 9, T 0.5 gives Ox = 32.75.
+            Dim Ox As Double = Dcyl.Inches / 2 + Lt.Inches - T.Inches / 2
             Return {New EyeGeom.Point3D(-Ox, 0, 0), New EyeGeom.Point3D(Ox, 0, 0)}
         End Get
     End Property
