@@ -23,7 +23,7 @@ Public Class ClsCountPostData
         SoloPostCode_bit = Sli.Post_Code_64bit
         SoloPostCode_Mem = Sli.Post_Code_Memory
         'Combine Product ID and Code in String then convert back to int
-        Count1 = SoloPostID + SoloPostCode_OS + SoloPostCode_bit + SoloPostCode_Mem
+        Count1 = SoloPostID & SoloPostCode_OS & SoloPostCode_bit & SoloPostCode_Mem
 
         With Lift.SelectedLift
             ' A lug slot with no selection sends 0 rather than Nothing.
