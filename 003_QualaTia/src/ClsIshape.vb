@@ -91,7 +91,7 @@ Imports ZalsaDex
 
     'radius of gyration for weak direction
     Private Function Rweak() As Units.Length
-        Dim _Rweak As New Units.Length(Me, Html.Subscript("R", "w"), $"Radius of Gyration Weak Dir: ({Iweak()}/{Area()}){Html.Superscript("", "0.5")}") : _Rweak.SetDefaultValue = Units.Length.From.Millimeters((Iweak.InchesToFourth / (Area().SquareInches)) ^ 0.5)
+        Dim _Rweak As New Units.Length(Me, Html.Subscript("R", "w"), $"Radius of Gyration Weak Dir: ({Iweak()}/{Area()}){Html.Superscript("", "0.5")}") : _Rweak.SetDefaultValue = Units.Length.From.Inches((Iweak.InchesToFourth / (Area().SquareInches)) ^ 0.5)
         Return _Rweak
     End Function
 
@@ -135,8 +135,8 @@ Imports ZalsaDex
 
         Dim _Area = b * tf_ + r * tw_
 
-        Dim _CofGc = CType(d, Parameter) - (((_ct ^ 2 * tw_ + (tf_ ^ 2) * (b - tw_)) / (2 * (b * tf_ + r * tw_))))
-        Dim _Ix = 1 / 3 * (tw_ * _CofGc ^ 3 + b * (d - _CofGc) ^ 3 - ((b - tw_) * (_ct - _CofGc - tf_) ^ 3))
+        Dim _CofGc = _ct - (((_ct ^ 2 * tw_ + (tf_ ^ 2) * (b - tw_)) / (2 * (b * tf_ + r * tw_))))
+        Dim _Ix = 1 / 3 * (tw_ * _CofGc ^ 3 + b * (_ct - _CofGc) ^ 3 - ((b - tw_) * (_ct - _CofGc - tf_) ^ 3))
         Dim _result = ((_Ix / _Area) ^ 0.5)
         ' A negative or 0/0 ratio yields NaN. Replacing it with 0.001 keeps the later divisions by
         ' Rt finite.
