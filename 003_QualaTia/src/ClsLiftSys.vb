@@ -599,6 +599,7 @@ Imports ZalsaDex.Templates
             Create_LiftSys()
 
         Catch ex As Exception
+            ValidationClass.DisableGlobalValidation = False
             Throw
         Finally
             FileClose(FileNum)
@@ -905,9 +906,10 @@ Imports ZalsaDex.Templates
             StrucRotationAngleDeg = ang
             FEAAnalysis()
         Next
+        _LugsUsed = Nothing
         For Each liftPoint In LiftPts
-            ' LugsUsed() is cached. Calculations resets the cache only after this method has run,
-            ' so this loop uses whatever list was last built.
+            ' LugsUsed() is cached, so the cache is reset above and this loop uses a list built
+            ' from the current lift points.
             For Each lug As ClsLug In LugsUsed()
                 If liftPoint.LugNum = lug.ID.All Then
                     lug.DisableValidation = True
@@ -1109,9 +1111,9 @@ Imports ZalsaDex.Templates
             FEA.Restraints.Add(If(jointRestraint Is Nothing, 1, jointRestraint.Num), liftPoint.Crane.Description, True, True, True, True, True, True, 0, 0)
             Exit Sub
         End If
-        ' Is compares object identity, not coordinates. This branch matches only when PointInches
-        ' is the same Point3D instance as TailPointInches, and only at 90° within 0.01.
-        If liftPoint.PointInches Is TailPointInches AndAlso StrucRotationAngleDeg.IsEqual(90, 0.01) Then
+        ' Coordinates are compared, not object identity. This branch matches only when the lift
+        ' point's first load point lies at TailPointInches, and only at 90° within 0.01.
+        If liftPoint.LoadPoints(0).DistanceTo(TailPointInches).IsZero(0.0001) AndAlso StrucRotationAngleDeg.IsEqual(90, 0.01) Then
             FEA.Restraints.Add(jointRestraint.Num, liftPoint.Crane.Description, True, False, True, False, False, False, 0, 0)
         Else
             FEA.Restraints.Add(jointRestraint.Num, liftPoint.Crane.Description, True, True, True, False, False, False, 0, 0)
@@ -1150,12 +1152,13 @@ Imports ZalsaDex.Templates
 
     End Sub
     ''' <summary>
-    ''' Reaction joints are looked up by crane index C, but FEASetup tags CraneRestraint joints by
-    ''' lift-point index. The two coincide only when lift point C hangs from crane C.
+    ''' Reaction joints are looked up through the first lift point hanging from crane C, because
+    ''' FEASetup tags CraneRestraint joints by lift-point index.
     ''' </summary>
     Private Sub SetupReactions()
         For C = 0 To Cranes.Count - 1
-            Dim jt As ClsJoint = FEA.Joints.GetTag(JointTag(PublicConst.JointTags.CraneRestraint, C))
+            Dim LPIdx As Integer = LiftPts.ToList().FindIndex(Function(LP) LP.CraneNum = Cranes(C).CraneNo)
+            Dim jt As ClsJoint = FEA.Joints.GetTag(JointTag(PublicConst.JointTags.CraneRestraint, If(LPIdx < 0, C, LPIdx)))
             Dim RList As ClsReactions = FEA.Reactions.Find_Reactions(jt.Num, 1, 0)
             ' One reaction set is appended per crane per angle, labelled with that angle.
             RList.Description = $"Lift Angle {StrucRotationAngleDeg}°"
