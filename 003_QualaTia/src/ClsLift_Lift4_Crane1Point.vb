@@ -99,7 +99,7 @@ Public Class ClsLift_Lift4_Crane1Point
         rtn.Add(DimensionHorizontal.Create(Plane.ZX, PTWB, New Point3D(PT1.X, 0, PT1.Z), Wb.Feet, Unit.Length.Ft_m_Flex, "Wb", Nothing, TextSz, -DimOS, True, True, True, True), "Dimensions")
         rtn.Add(DimensionHorizontal.Create(Plane.ZX, PT0, PTWB, Wa.Feet + Wb.Feet, Unit.Length.Ft_m_Flex, "Wa+Wb", Nothing, TextSz, 2 * -DimOS, True, True, True, True), "Dimensions")
         rtn.Add(DimensionHorizontal.Create(Plane.ZX, New Point3D(PTcm.X, 0, PT0.Z), PTcm, Wcog.Feet, Unit.Length.Ft_m_Flex, "Wcog", Nothing, TextSz, DimOS, True, True, True, True), "Dimensions")
-        rtn.Add(DimensionHorizontal.Create(Plane.XZ, New Point3D(0, 0, -PT0.Z), New Point3D(PTcm.X, 0, PTcm.Z), Lcog.Feet, Unit.Length.Ft_m_Flex, "Lcog", Nothing, TextSz, 0.1 * L.Inches, False, False, True, True), "Dimensions")
+        rtn.Add(DimensionHorizontal.Create(Plane.XZ, New Point3D(0, 0, -PT0.Z), New Point3D(PTcm.X, 0, PTcm.Z), Lcog.Feet, Unit.Length.Ft_m_Flex, "Lcog", Nothing, TextSz, 0.1 * La.Inches, False, False, True, True), "Dimensions")
         ' Measured from the pick point straight down to its projection at lug level.
         rtn.Add(DimensionVertical.Create(Plane.YZ, PT1, New Point3D(PT1.X, 0, PT1.Z), H.Feet, Unit.Length.Ft_m_Flex, "H", Nothing, TextSz, 1.2 * Wb.Inches, True, True), "Dimensions")
         rtn.Add(DimensionHorizontal.Create(Plane.XZ, New Point3D(La.Inches, 0, Wa.Inches), PT0, La.Feet, Unit.Length.Ft_m_Flex, "La", Nothing, TextSz, -0.1 * La.Inches, False, False, True, True), "Dimensions")
