@@ -43,7 +43,7 @@ Inherits ClsStressCheckBase
                 ' Includes Rt, e.g. Dcyl 48, Rt 0.5 and Tcyl 0.5 give Rm 24 in.
                 Return New Length(Me, Subscript("R", "m"), $"Mean Radius: 0.5•({Lug.Dcyl}+{Lug.Rt}-{Lug.Tcyl})",,, NameOf(Rm)) With {.SetDefaultValue = Length.From.Inches(0.5 * (Lug.Dcyl.Inches + Lug.Rt.Inches - Lug.Tcyl.Inches))}
             Else
-                Return New Length(Me, Subscript("R", "m"), $"Mean Radius: 0.5•({Lug.Dcyl}+{Lug.Rt}-{Lug.Tcyl})",,, NameOf(Rm)) With {.SetDefaultValue = Length.From.Inches(0.5 * (Lug.Dcyl.Inches + Lug.Rt.Inches - Lug.Tcyl.Inches))}
+                Return New Length(Me, Subscript("R", "m"), $"Mean Radius: 0.5•({Lug.Dcyl}-{Lug.Tcyl})",,, NameOf(Rm)) With {.SetDefaultValue = Length.From.Inches(0.5 * (Lug.Dcyl.Inches - Lug.Tcyl.Inches))}
             End If
         End Get
     End Property
