@@ -208,10 +208,11 @@ Public Class ClsLug
                         .WorstCases.Clear()
                         .StressChecksReset()
                         _URWorstCase = .WorstCases.FindWorstCase()
-                        .SetDisableValidation(False)
                     End With
                 Catch ex As Exception
                     _URWorstCase = New ClsWorstCase
+                Finally
+                    SelectedLug.SetDisableValidation(False)
                 End Try
             End If
             Return _URWorstCase
@@ -475,7 +476,7 @@ Public Class ClsLug
 
     Public ReadOnly Property Help(Optional TOCLevel As Integer = 0, Optional HeaderTextHorizontalAlignment As HorizontalAlignment = HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return SelectedLug.Help(0, HorizontalAlignment.Center)
+            Return SelectedLug.Help(TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
 
@@ -843,10 +844,14 @@ Public Class ClsLug
                 If (TextStr.Contains("VERSION") And VersionStr < "1.0.0.0") Then
                     Dim result As MessageBoxResult =
                         ValretroBox.Show($"This file was created in earlier of the software.  Since the formatting of the input file has changed somewhat, we recommend changing the name so that the original file will not be altered.{Environment.NewLine}{Environment.NewLine} Would you like to proceed with saving the file with the new name?", , MessageBoxButton.YesNo, MessageBoxImage.Asterisk)
-                    If result = MessageBoxResult.No Then Exit Sub
+                    If result = MessageBoxResult.No Then
+                        ValidationClass.DisableGlobalValidation = False
+                        Exit Sub
+                    End If
                 End If
             End If
         Catch ex As Exception
+            ValidationClass.DisableGlobalValidation = False
             Throw
         Finally
             FileClose(FileNumber)
