@@ -72,8 +72,9 @@ Partial Public Class ClsLugSectionPropertiesCollection
             If CantileverLength > 0 Then
                 ' Both ends are included, so a 16 in cantilever with 8 sections gives nine
                 ' sections at 0, 2, 4 … 16.
-                For Value As Double = 0.0# To CantileverLength Step DistBetweenSections
-                    result.Add(Value)
+                For SectionIndex As Integer = 0 To CInt(Math.Floor(NumSections))
+                    ' With 0 elements the step is infinite, so the hole section is added as 0, not 0•∞.
+                    result.Add(If(SectionIndex = 0, 0.0#, SectionIndex * DistBetweenSections))
                 Next
             End If
         ElseIf Lug.L2.Inches > 0 Then ' If no stiffener exists then keep the default section calcs at hole and cheek plate.  no additional calc sections.
