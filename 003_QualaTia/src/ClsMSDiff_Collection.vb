@@ -31,9 +31,9 @@ Imports ZalsaDex
 
         Dim UpdateIO As New ValretroFileIO.ClsFileFindReplace_Collection
 
-        ' Only entries not set to keep the ValretroStack value are written back, each as its QualaTia
-        ' value under its ValretroStack variable name.
-        For Each MS_Diff In Me.Where(Function(MS_Diff1) Not MS_Diff1.UseValretroStack)
+        ' Only entries not set to keep the ValretroStack value, and whose ValretroStack value may be
+        ' changed, are written back, each as its QualaTia value under its ValretroStack variable name.
+        For Each MS_Diff In Me.Where(Function(MS_Diff1) Not MS_Diff1.UseValretroStack AndAlso MS_Diff1.ValretroStackChangeAllowed)
             UpdateIO.Add(MS_Diff.ValretroStack_Variable, MS_Diff.QualaTia)
         Next
 
