@@ -146,7 +146,7 @@ Partial Public Class ClsPipeAxialBending
 
     Private ReadOnly Property Fx As Units.Force
         Get
-            ' The sign is kept. Compression gives a negative ft, which lowers the unity ratio.
+            ' The sign is kept. Compression gives a negative ft; the unity ratio uses its magnitude.
             Fx = New Units.Force(Me, Html.Subscript("F", "x"), "Pipe Tension (- is Compression)") With {
                                  .SetDefaultValue = Units.Force.From.Pounds(CDbl(PipeLoad.Fx.Pounds)),
                                  .SetDefaultKipKN = True}
@@ -174,7 +174,7 @@ Partial Public Class ClsPipeAxialBending
             ' give 2000/18000 + 10000/19800 = 0.111 + 0.505 = 0.616. Each read rebuilds the whole
             ' chain except PipeLoad.
             UnityRatio = New Units.Unity(Me, "UR", $"Unity Ratio: {Ft}/{FtAllow}+{Fb}/{FbAllow}") With {
-                                           .SetDefaultValue = Units.Unity.From.Places3(Ft.PSI / FtAllow.PSI + Fb.PSI / FbAllow.PSI)}
+                                           .SetDefaultValue = Units.Unity.From.Places3(Math.Abs(Ft.PSI) / FtAllow.PSI + Fb.PSI / FbAllow.PSI)}
         End Get
     End Property
 
