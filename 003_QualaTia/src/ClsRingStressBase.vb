@@ -128,8 +128,8 @@ Public MustInherit Class ClsRingStressBase
     Protected _fb As Units.Stress
     Protected ReadOnly Property fb As Units.Stress
         Get
-            ' MMax keeps its sign, so fb and the unity ratio carry that sign too.
-            If _fb Is Nothing Then _fb = New Units.Stress(Me, Html.Subscript("f", "b"), $"Bending Stress: {MMax}/{S}", Nothing, , "fb") With {.SetDefaultValue = Units.Stress.From.PSI(MMax.PoundInch / S.CubicInches)}
+            ' fb uses the magnitude of MMax, so fb and the unity ratio are never negative.
+            If _fb Is Nothing Then _fb = New Units.Stress(Me, Html.Subscript("f", "b"), $"Bending Stress: {MMax}/{S}", Nothing, , "fb") With {.SetDefaultValue = Units.Stress.From.PSI(Math.Abs(MMax.PoundInch) / S.CubicInches)}
             Return _fb
         End Get
     End Property
