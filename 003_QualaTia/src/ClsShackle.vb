@@ -83,7 +83,7 @@ Public Class ClsShackle
         Next
     End Sub
 
-    Public Property Manual As New Units.Boolean(Me, "Manual", $"Manually Specify {Dpin}", "Checking this option indicates that you are manually going to specify the pin diameter of the shackle, and all other checks with regard to shackle dimensions are no longer performed.")
+    Public Property Manual As New Units.Boolean(Me, "Manual", $"Manually Specify {Html.Subscript("D", "pin")}", "Checking this option indicates that you are manually going to specify the pin diameter of the shackle, and all other checks with regard to shackle dimensions are no longer performed.")
 
 #Region "Shackle Type"
 
@@ -160,11 +160,9 @@ Public Class ClsShackle
         .SetEnable = Function(x As ClsShackle) False,
         .SetVisibility = Function(x As ClsShackle) Not x.Manual,
         .BaseOverrideGet = Function(x As ClsShackle)
-                               ' These two models always get a zero reduced limit, whatever the
-                               ' loads are. Validate relies on this zero to raise the model error.
-                               If x.Shackle_Model.In({"G-213/S-213", "G-215/S-215"}) Then
-                                   Return 0
-                               ElseIf x.Parent Is Nothing Then
+                               ' These two models get a zero reduced limit when any load case has
+                               ' side load. Validate relies on this zero to raise the model error.
+                               If x.Parent Is Nothing Then
                                    Return 0
                                ElseIf x.Loads.HasNoItems Then
                                    ' With no load cases there is no side load, so the full limit
@@ -173,7 +171,9 @@ Public Class ClsShackle
                                Else
                                    Dim ReducedLoads As New List(Of Double)
                                    For Each Ld In x.Loads
-                                       ReducedLoads.Add(x.FWLL.Pounds * (1 - x.GetSideLoadReduction(Ld).Places3 / 100))
+                                       Dim Reduction As Double = x.GetSideLoadReduction(Ld).Places3.Value
+                                       If x.Shackle_Model.In({"G-213/S-213", "G-215/S-215"}) And Reduction > 0 Then Reduction = 100
+                                       ReducedLoads.Add(x.FWLL.Pounds * (1 - Reduction / 100))
                                    Next
                                    ' The worst (smallest) reduced limit over all load cases
                                    ' governs. For example, with FWLL = 26448 lb and reductions of
@@ -479,8 +479,8 @@ Public Class ClsShackle
                 ' The capacity check runs only when load cases exist, because MaxResultant is 0
                 ' without them.
                 If Loads.HasItems Then RWLL.Kips.ValueMeets(">=", MaxResultant.Kips)
-                ' RWLL is always zero for these two models, so this error shows whenever one of
-                ' them is selected.
+                ' RWLL is zero for these two models when side load is present, so this error
+                ' shows in that case.
                 If RWLL.IsZero AndAlso Shackle_Model.In({"G-213/S-213", "G-215/S-215"}) Then
                     MyBase.AddError(NameOf(Shackle_Model), $"The shackle selected can not handle any side load and since there is side load present then another shackle model must be selected. Please select any shackle model besides G-213/S-213 or G-215/S-215, since these models can not take side load.", Header)
                 End If
