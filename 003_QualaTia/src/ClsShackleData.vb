@@ -160,16 +160,16 @@ Imports ZalsaDex
             Dim Crvs1 As New List(Of Eyeshot.Entities.ICurve) From {
                 New Eyeshot.Entities.Line(Vpt(12), Vpt(13)),
                 New Eyeshot.Entities.Line(Vpt(13), Vpt(14)),
-                New Eyeshot.Entities.Arc(Vpt(16), RShackle, 0, Math.PI),
+                New Eyeshot.Entities.Arc(Vpt(16), RShackle / 2, 0, Math.PI),
                New Eyeshot.Entities.Line(Vpt(15), Vpt(12))}
             Dim CompCrv = New Eyeshot.Entities.CompositeCurve(Crvs1)
             Dim Reg1 = New Eyeshot.Entities.Region(CompCrv)
             Dim Sld2 = Reg1.RevolveAsSolid(0, 2 * Math.PI, Geometry.Vector3D.AxisX, Vpt(17))
 
             Dim Sld3 = CType(Sld2.Clone, Eyeshot.Entities.Solid)
-            ' Copy for the opposite jaw, offset JawWidth + RShackle along local X before both take
+            ' Copy for the opposite jaw, offset JawWidth + 2 * RShackle along local X before both take
             ' Transf.
-            Sld3.Translate(JawWidth + RShackle, 0, 0)
+            Sld3.Translate(JawWidth + 2 * RShackle, 0, 0)
             Sld2.TransformBy(Transf)
             Sld3.TransformBy(Transf)
             Retval.Add(Sld2)
@@ -193,6 +193,7 @@ Imports ZalsaDex
                 Rad_To_Inside_Surf = CType(Intpts(0), Geometry.InterPoint).u
             End If
         Catch ex As Exception
+            Return New Eyeshot.EntityList
         End Try
         Return Retval
     End Function
