@@ -143,6 +143,17 @@ Public Class ClsShackleEntry
                                      String.Format("Radius Check: {0}/{1}", rmin, RClear))
         ' Radius has only a minimum limit, so only rmin over the clearance is reported.
         Radius_Ratio.SetDefaultValue = Unity.From.Places3(rmin.Inches / RClear.Inches)
+        ' A negative clearance gives a negative ratio, so that ratio is failed outright.
+        If Hole_Clearance.Inches.Value < 0 Then Hole_Ratio.ResultOverride = "FAIL"
+        If Jaw_Clear.Inches.Value < 0 Then Jaw_Ratio.ResultOverride = "FAIL"
+        If RClear.Inches.Value < 0 Then Radius_Ratio.ResultOverride = "FAIL"
+        ' Any clearance below its minimum (including a negative one) or beyond its maximum fails
+        ' the section.
+        If Jaw_Clear.Inches.Value < jmin.Inches.Value OrElse Not IsGreaterThanOrEqual(jmax.Inches.Value, Jaw_Clear.Inches.Value, 0.01) OrElse
+            Hole_Clearance.Inches.Value < dmin.Inches.Value OrElse Not IsGreaterThanOrEqual(dmax.Inches.Value, Hole_Clearance.Inches.Value, 0.01) OrElse
+            RClear.Inches.Value < rmin.Inches.Value Then
+            Result = "FAIL"
+        End If
 
         Dim _Output_Collection As New ClsOutput_Collection
         With _Output_Collection
@@ -155,7 +166,7 @@ Public Class ClsShackleEntry
             If IsCheek Then
                 tmpEntries.Add(Tc)
             End If
-            tmpEntries.AddRange({tot, JW, Pin_D, Hole_D, tmpInside_Depth, tmpLugRad})
+            tmpEntries.AddRange({tot, tmpInside_Depth, tmpLugRad})
             .AddEntries2Col(tmpEntries)
             .AddBlank()
             .AddEntries2Col({dmin, jmin, Hole_Clearance, Jaw_Clear, dmax, jmax, Hole_Ratio, Jaw_Ratio})
