@@ -176,8 +176,10 @@ Public Class ClsWeldStressKeeper
         ' gets a default line modulus.
         Return If(Lug.Id = "Lug_Cylinder_Stub", New ClsLineModulus("Circle", Lug.Dt, Lug.Twk, Axes.X, Axes.x_, Axes.Y), New ClsLineModulus)
     End Function
+    Private _eWeld As Units.Length
     Private Function eWeld() As Units.Length
-        Return New Units.Length(Me, Html.Subscript("e", "weld"), "Dist hole to weld")
+        If _eWeld Is Nothing Then _eWeld = New Units.Length(Me, Html.Subscript("e", "weld"), "Dist hole to weld")
+        Return _eWeld
     End Function
     ''' <summary>
     ''' The keeper weld is checked for Fw alone, applied as Fx.
@@ -189,7 +191,7 @@ Public Class ClsWeldStressKeeper
             .LugDescription = Load.LugDescription}.With
     End Function
     ''' <summary>
-    ''' Nothing is cached in the keeper check, so each access rebuilds the load and the weld stress.
+    ''' Only eWeld is cached in the keeper check, so each access rebuilds the load and the weld stress.
     ''' </summary>
     Private Function WeldStress() As ClsWeldStress
         Return New ClsWeldStress(Me.TOCLevel, WeldLoadsCorrected.LugLoadShort & Me.DescriptionShort, "Weld Stress for Keeper Plate " & WeldLoadsCorrected.LoadLugLong, Me.Fexx.PSI.Value, WeldLoadsCorrected, LineModulus, Me.Tattach.Inches.Value, Me.T.Inches.Value, Me.Nd.Value, eWeld)
