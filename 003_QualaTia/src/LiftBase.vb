@@ -71,7 +71,8 @@ Public MustInherit Class LiftBase
     Private ReadOnly TT_Lb As String = "The distance from Lifting Pt # 4 And the crane lifting point. The distance Is measured along the X axis, which runs between Lift Pt # 1 and Lift Pt # 2.  Ideally the crane point is located so that it Is directly above the center Of gravity (COG)."
     Public Property Lb As New Length(Me, Html.Subscript("L", "b"), "Distance between Lift Pt # 2 And the Crane Pick Point", TT_Lb, 1, NameOf(Lb)) With {.SetDefaultFeetMeters = True} Implements ILift.Lb
 
-    Public Property L As New Length(Me, "L", "Distance between Crane # 1 and Crane # 2", TT_L, 1, NameOf(L)) With {.SetDefaultFeetMeters = True} Implements ILift.L
+    Public Property L As New Length(Me, "L", "Distance between Crane # 1 and Crane # 2", "", 1, NameOf(L)) With {.SetDefaultFeetMeters = True,
+        .SetToolTip = Function(x As LiftBase) x.TT_L} Implements ILift.L
     Private ReadOnly TT_L As String = $"The distance between Crane # 1 and Crane # 2.  Normal practice Is To Set up the cranes so that the Center Of Gravity (COG) Is at the mid-point between these two cranes ({L}/2)."
 
     Public Property H As New Length(Me, "H", "", "", 1, NameOf(H)) With {.SetDefaultFeetMeters = True,
