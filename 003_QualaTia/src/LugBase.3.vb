@@ -140,7 +140,7 @@ Partial Public MustInherit Class LugBase
             oOut.AddBlank()
             oOut.AddHdr(TOCLevel + 1, $"{LugDesc}Design Category", $"Design Category{LugDesc.ColonFront}", "", "NEUTRAL", HorizontalAlignment.Left, Nothing, 12, General.HTMLFontStyle.Bold)
             oOut.AddParamDescVal2Col(CategoryUI.Header, CategoryUI.Description, Category, Unit.String, Nd.Parameter, Nd.Description, Nd.Value, Unit.None.Places1, Nothing)
-            oOut.AddEntries2Col({EyeshotLug.Lug.OutPlaneFactor})
+            oOut.AddEntries2Col({OutPlaneFactor})
             ' Stub-cylinder lugs leave out the shackle echo. The Id must match exactly.
             If Id.NotIn({"Lug_Cylinder_Stub"}) Then
                 oOut.Add(InputEchoBuilder.Standard(Shackle, TOCLevel + 1, $"{LugDesc}Shackle", $"Shackle{LugDesc.ColonFront}", "", "", True, Nothing, 12, General.HTMLFontStyle.Bold, False))
