@@ -189,8 +189,9 @@ Imports ZalsaDex
     End Property
     Public Overridable Function Cheek_Width(Dist_From_Base As Double) As Double
         ' The cheek plate is treated as a disc of diameter Dc centred at L1 + L2 from the base.
-        ' Below its lower edge the width is 0.
-        If IsCheek AndAlso Dist_From_Base >= L1.Inches + L2.Inches.Value - CheekPlate.Dc.Inches / 2 Then
+        ' Below its lower edge or above its upper edge the width is 0.
+        If IsCheek AndAlso Dist_From_Base >= L1.Inches + L2.Inches.Value - CheekPlate.Dc.Inches / 2 AndAlso
+                Dist_From_Base <= L1.Inches + L2.Inches.Value + CheekPlate.Dc.Inches / 2 Then
             Dim D As Double = L1.Inches + L2.Inches.Value - Dist_From_Base
             ' This is the chord width at distance D from the disc centre, e.g. Dc 4, centre at 10,
             ' Dist_From_Base 9: D = 1, width = 2*sqrt(4 - 1) ≈ 3.46.
