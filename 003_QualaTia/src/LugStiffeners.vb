@@ -123,7 +123,7 @@ Public Module LugStiffeners
         Property Ds As New Length(Me, Html.Subscript("D", "s"), "Stiffener Depth", ToolTip:="Depth of Stiffener Radially from Cylindrical shell.", sign:=PublicConst.Sign.Positive, parameter:="Ds") With {.SetEnable = Function(x As ClsLugStiffeners) (x.StiffType.In({LugStiffenerTypes.StiffeningRings}) And x.DsOverride), .SetVisibility = Function(x As ClsLugStiffeners) (x.StiffType.In({LugStiffenerTypes.StiffeningRings}))}
 
         Property Ls As New Length(Me, Html.Subscript("L", "s"), "Distance to Stiffening Ring", ToolTip:="Distance from top of attachment to the top of the stiffening ring.", sign:=PublicConst.Sign.Positive, parameter:="Ls") With {.SetVisibility = Function(x As ClsLugStiffeners) (x.StiffType.In({LugStiffenerTypes.StiffeningRing}) AndAlso x.IsStiff)}
-        Property Tsl As New Length(Me, Html.Subscript("T", "s"), "Lower (-X) Stiffener Thickness", ToolTip:="Enter the thickness Of the Stiffener On lower (-X) side Of the lug.  The stiffener is added To either strengthen the lug And/Or better distribute the local stresses into the attachment.  Please refer To the key diagram for a graphical representation Of the lug With stiffeners.", sign:=PublicConst.Sign.Positive, parameter:="Tsl") With {.SetVisibility = Function(x As ClsLugStiffeners) (x.StiffType = LugStiffenerTypes.StiffeningRings AndAlso x.IsStiff)}
+        Property Tsl As New Length(Me, Html.Subscript("T", "sl"), "Lower (-X) Stiffener Thickness", ToolTip:="Enter the thickness Of the Stiffener On lower (-X) side Of the lug.  The stiffener is added To either strengthen the lug And/Or better distribute the local stresses into the attachment.  Please refer To the key diagram for a graphical representation Of the lug With stiffeners.", sign:=PublicConst.Sign.Positive, parameter:="Tsl") With {.SetVisibility = Function(x As ClsLugStiffeners) (x.StiffType = LugStiffenerTypes.StiffeningRings AndAlso x.IsStiff)}
         Private Const TT_Tsu As String = "Enter the thickness Of the Stiffener On upper (+X) side Of the lug.  The stiffener is added To either strengthen the lug And/Or better distribute the local stresses into the attachment.  Please refer To the key diagram For a graphical representation Of the lug With stiffeners."
         Property Tsu As New Length(Me, Html.Subscript("T", "su"), "Upper (+X) Stiffener Thickness", ToolTip:=TT_Tsu, sign:=PublicConst.Sign.Positive, parameter:="Tsu") With {.SetVisibility = Function(x As ClsLugStiffeners) (x.StiffType = LugStiffenerTypes.StiffeningRings AndAlso x.IsStiff)}
         Private Const TT_Dsl As String = "Inside projection of lower stiffening ring.  Only the lower stiffening ring is allowed to have an ID that is inside of the shell.  The reason is that it is used to simulate a stack or vessel baseplate.  Dsl is the radial distance from the OD of the cylinder to the ID of the ring.  If a value of 0 is entered, then the ring is assumed to be welded to the OD of the cylinder."
@@ -266,9 +266,11 @@ Public Module LugStiffeners
             ' loaded.
             ValretroFileIO.LineIO(prefix & "StiffenerType", StiffType, LugStiffenerTypes.None)
             ValretroFileIO.LineIO(prefix & "Material", Material, "A-36")
-            If LugStiffenerTypes.StiffeningRing.In(StiffenerTypeList) Then
+            If LugStiffenerTypes.StiffeningRing.In(StiffenerTypeList) OrElse LugStiffenerTypes.StiffeningRings.In(StiffenerTypeList) OrElse LugStiffenerTypes.PartialStiffeners.In(StiffenerTypeList) Then
                 Ds.Inches.LineIO(prefix & "Ds", 3)
                 Ts.Inches.LineIO(prefix & "Ts", 0.5)
+            End If
+            If LugStiffenerTypes.StiffeningRing.In(StiffenerTypeList) Then
                 Ls.Inches.LineIO(prefix & "Ls", 1)
             End If
             If LugStiffenerTypes.StiffeningRings.In(StiffenerTypeList) Then
