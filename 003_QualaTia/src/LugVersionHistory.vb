@@ -434,7 +434,7 @@ Public Module LugVersionHistory
     Private Function Get1041() As ClsOutput_Collection
         'Basic setup for most what will be a simple collection of updates for each version
         Dim Output As New ClsOutput_Collection
-        Output.AddHdr(0, "1041", "1041", "", "NEUTRAL", HorizontalAlignment.Center)
+        Output.AddHdr(0, "1041", "Version 1041", "", "NEUTRAL", HorizontalAlignment.Center)
         Output.AddBlank()
         Output.AddLine("• Fix problem with specifying a manual pin diameter")
         Output.AddLine("• Fig G-2140 Inside_Dia values and add missing G-2140 sizes from 0.5 to 21 ton")
