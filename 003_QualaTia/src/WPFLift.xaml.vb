@@ -106,13 +106,13 @@ Class WPFLift
                     ' Strips surrounding quotes, as in a path copied with quotes: "C:\jobs\a.lft"
                     ' becomes C:\jobs\a.lft.
                     Dim path As String = Clipboard.GetText().Trim(""""c)
-                    If IO.File.Exists(path) Or IO.Directory.Exists(path) Then
+                    If IO.File.Exists(path) Then
                         ' LoadFile takes no argument and reads the path from CurrentFileName, so
                         ' this must be set first.
                         CurrentFileName = path
                         LoadFile()
                     Else
-                        ValretroBox.Show("Clipboard does not contain a valid file or folder path.", "Invalid Path")
+                        ValretroBox.Show("Clipboard does not contain a valid file path.", "Invalid Path")
                     End If
                 Else
                     ValretroBox.Show("Clipboard does not contain text.", "Clipboard Empty")
@@ -185,7 +185,7 @@ Class WPFLift
         'This can cause an eyeshot redraw, so needs to be after ShowModelUpdates set to True.
         FileMgmt.SelectAnalysisTypeForm.Hide()
 
-        Mouse.OverrideCursor = Cursors.Arrow
+        Mouse.OverrideCursor = Nothing
 
         '---Show the form
         Me.Show()
@@ -224,7 +224,7 @@ Class WPFLift
             Dim currentDirectory = IO.Directory.GetCurrentDirectory ' Get the current directory where the app is running
 
             ' The working directory is set to the current directory
-            Dim gitProcess As Process = Process.Start(New ProcessStartInfo() With {
+            Using gitProcess As Process = Process.Start(New ProcessStartInfo() With {
                 .FileName = "git",
                 .Arguments = "rev-parse --abbrev-ref HEAD",
                 .RedirectStandardOutput = True,
@@ -233,14 +233,15 @@ Class WPFLift
                 .WorkingDirectory = currentDirectory
             })
 
-            ' Standard output is read to the end before WaitForExit. Waiting first can block if
-            ' git fills the output buffer. Outside a repository git writes only to standard error,
-            ' which gives "Unknown Branch". If git cannot be started, the result is "Branch Not
-            ' Found".
-            Dim branchName As String = gitProcess.StandardOutput.ReadToEnd().Trim()
-            gitProcess.WaitForExit()
+                ' Standard output is read to the end before WaitForExit. Waiting first can block if
+                ' git fills the output buffer. Outside a repository git writes only to standard error,
+                ' which gives "Unknown Branch". If git cannot be started, the result is "Branch Not
+                ' Found".
+                Dim branchName As String = gitProcess.StandardOutput.ReadToEnd().Trim()
+                gitProcess.WaitForExit()
 
-            Return If(String.IsNullOrEmpty(branchName), "Unknown Branch", branchName)
+                Return If(String.IsNullOrEmpty(branchName), "Unknown Branch", branchName)
+            End Using
         Catch ex As Exception
             Return "Branch Not Found"
         End Try
@@ -594,6 +595,7 @@ Class WPFLift
             GridLiftType.Children.Clear()
             GridLiftType.Children.Add(New UCUserInput(MainMenuGlobal.LiftSys)) '<-'User Interface Link
 
+            RemoveHandler MainMenuGlobal.LiftSys.GridUpdate, AddressOf GridUCUpdate
             AddHandler MainMenuGlobal.LiftSys.GridUpdate, AddressOf GridUCUpdate
             EyeshotLift.EyeShotSetup(Eyeshot3D)
 
