@@ -29,6 +29,7 @@ Public Class WPFValretroStackFile
 #End Region
 
     Public Sub LaunchForm(ByRef _ValretroStackFile As String)
+        Dim originalLiftFile As String = ValretroStackFile
         ValretroStackFile = _ValretroStackFile
         ' If the file is missing, default to the saved ValretroStack source path
         If ValretroStackFile = "File Missing" Then
@@ -41,8 +42,11 @@ Public Class WPFValretroStackFile
         ' Saved is set only by OK, so Cancel or closing the window leaves both the default setting
         ' and the caller's string unchanged.
         If Saved Then
+            ValretroStackFile = TxtValretroStack.Text
             ValretroStackFileSettings.Source.Value = ValretroStackFile
             _ValretroStackFile = ValretroStackFile
+        Else
+            ValretroStackFile = originalLiftFile
         End If
 
     End Sub
