@@ -36,42 +36,40 @@ Public Module ValretroFileIO
 
             Dim tempFilePath As String = IO.Path.ChangeExtension(FilePath, ReplaceExtension)
 
-            Dim SR As New StreamReader(FilePath)
-            Dim SW As New StreamWriter(tempFilePath)
+            Using SR As New StreamReader(FilePath), SW As New StreamWriter(tempFilePath)
 
-            ReadOrWrite = "WRITE"
-            SR.DiscardBufferedData()
-            SR.BaseStream.Seek(0, SeekOrigin.Begin)
-            'Transfer File
-            While Not SR.EndOfStream
-                Dim Line As String = SR.ReadLine
-                ' Only the first comma field is the name. Quotes are removed and the name is
-                ' matched case-insensitively.
-                Dim splitLine As String() = Split(Line, ",")
-                Dim Variable As String
-                Variable = splitLine(0).Replace("""", "")
-                Dim FindReplaceFound As Boolean = False
-                Dim itmFindReplace As ClsFileFindReplace
-                For Index As Integer = 0 To Me.Count - 1
-                    itmFindReplace = Me(Index)
-                    With itmFindReplace
-                        Dim FindVariable As String = .Variable
-                        Dim FindValue As Object = .Value
-                        If UCase(FindVariable) = UCase(Variable) Then
-                            ' A matched line is not copied to the temp file. LineIO runs in write
-                            ' mode and adds its new text to FileIOWriterList instead. ReadOrWrite
-                            ' stays "WRITE" after this method returns.
-                            LineIO(FindVariable, FindValue, FindValue)
-                            FindReplaceFound = True
-                        End If
-                    End With
-                Next
-                If Not FindReplaceFound Then
-                    SW.WriteLine(Line)
-                End If
-            End While
-            SR.Dispose()
-            SW.Dispose()
+                ReadOrWrite = "WRITE"
+                SR.DiscardBufferedData()
+                SR.BaseStream.Seek(0, SeekOrigin.Begin)
+                'Transfer File
+                While Not SR.EndOfStream
+                    Dim Line As String = SR.ReadLine
+                    ' Only the first comma field is the name. Quotes are removed and the name is
+                    ' matched case-insensitively.
+                    Dim splitLine As String() = Split(Line, ",")
+                    Dim Variable As String
+                    Variable = splitLine(0).Replace("""", "")
+                    Dim FindReplaceFound As Boolean = False
+                    Dim itmFindReplace As ClsFileFindReplace
+                    For Index As Integer = 0 To Me.Count - 1
+                        itmFindReplace = Me(Index)
+                        With itmFindReplace
+                            Dim FindVariable As String = .Variable
+                            Dim FindValue As Object = .Value
+                            If UCase(FindVariable) = UCase(Variable) Then
+                                ' A matched line is not copied to the temp file. LineIO runs in write
+                                ' mode and adds its new text to FileIOWriterList instead. ReadOrWrite
+                                ' stays "WRITE" after this method returns.
+                                LineIO(FindVariable, FindValue, FindValue)
+                                FindReplaceFound = True
+                            End If
+                        End With
+                    Next
+                    If Not FindReplaceFound Then
+                        SW.WriteLine(Line)
+                    End If
+                End While
+            End Using
             ' The original is kept as .BAK before the temp file takes its name. An older .BAK is
             ' deleted first because File.Move fails if the destination exists.
             Dim FileNameBAK As String = IO.Path.ChangeExtension(FilePath, ".BAK")
