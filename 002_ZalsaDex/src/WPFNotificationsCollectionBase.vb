@@ -67,7 +67,7 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
         Get
             ' Every item must implement INotifyDataErrorInfo or the Cast throws. A measurement
             ' makes this True only when it has errors.
-            Return Items.Cast(Of INotifyDataErrorInfo).Any(Function(Item) Item.HasErrors) OrElse PropertyCustomErrors.Any _
+            Return Items.Cast(Of INotifyDataErrorInfo).Any(Function(Item) Item.HasErrors) OrElse PropertyCustomErrors.Any(Function(keyPair) keyPair.Value.Count > 0) _
                 OrElse MeasurementsList.Any(Function(measurement) measurement IsNot Nothing AndAlso measurement.PropertyCustomErrors.Any)
         End Get
     End Property
@@ -270,8 +270,7 @@ Public MustInherit Class WPFNotificationsCollectionBase(Of T)
             ' fires for properties whose lists were emptied.
             Dim propertyNames = PropertyCustomErrors.Select(Function(keyPair) keyPair.Key).ToList
             PropertyCustomErrors.ForEach(Sub(dict) dict.Value.RemoveAll(Function(x) x.CollectionError = collectionError))
-            ' Empty entries are dropped so that PropertyCustomErrors.Any in HasErrors does not
-            ' count them.
+            ' Empty entries are dropped.
             PropertyCustomErrors.RemoveAll(Function(dict) Not dict.Value.HasItems)
             For Each propertyName In propertyNames
                 RaiseEvent ErrorsChanged(Me, New System.ComponentModel.DataErrorsChangedEventArgs(propertyName))
