@@ -364,7 +364,7 @@ Public MustInherit Class Entry(Of T)
     Private Sub AddIssue(errorMessage As String, Optional issueSeverity As Severity = Severity.Error, Optional globalValidation As Boolean = True)
         Try
             'avoid duplicate entries
-            If PropertyCustomErrors.Any(Function(issue As CustomErrorType) issue.ValidationMessage = errorMessage) = True Then Exit Sub
+            If PropertyCustomErrors.Any(Function(issue As CustomErrorType) issue.ValidationMessage = ParentHeader() & errorMessage) = True Then Exit Sub
             ' The stored message is prefixed with the parent header, for example "Beam: Value too
             ' large" when the header is "Beam".
             Dim newError As New CustomErrorType(ParentHeader() & errorMessage, issueSeverity, False, globalValidation) 'add additional message
