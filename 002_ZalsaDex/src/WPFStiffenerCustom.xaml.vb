@@ -69,7 +69,7 @@ Public Class WPFStiffenerCustom
             Return WPFSTI.UserInputDG.Saved
         Catch ex As Exception
             WPFError.ShowMessage(ex)
-            Return True
+            Return False
         End Try
     End Function
 

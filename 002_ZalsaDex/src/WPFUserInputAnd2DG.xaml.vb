@@ -92,7 +92,7 @@ Public Class WPFUserInputAnd2DG
             Return Saved
         Catch ex As Exception
             WPFError.ShowMessage(ex)
-            Return True
+            Return False
         End Try
     End Function
 
