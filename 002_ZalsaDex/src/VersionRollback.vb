@@ -55,7 +55,11 @@ Public Class VersionRollback
     Private Function GetLocalLink(ByVal version As Integer) As String
         Dim subDirectory As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"Temp\Valretro\{Now():yyyy.MM.dd.HH.mm.ss.fff}\")
         Dim dir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Temp\Valretro\")
-        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Try
+            If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Catch ex As IOException
+        Catch ex As UnauthorizedAccessException
+        End Try
         Directory.CreateDirectory(subDirectory)
         Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"{subDirectory}{GetName(version)}")
     End Function
