@@ -441,12 +441,13 @@ Partial Public Class WPFOutput
             ' The worksheet counter is reset to 1 so each export starts counting afresh instead of
             ' continuing from the last one.
             PDFMaker.WorkSheetCounter = 1
-            Dim myWorkbook = New XLWorkbook()
-            Output.ExcelAdd(myWorkbook)
-            ' With no worksheets nothing is saved, and the file deleted above stays absent.
-            If myWorkbook.Worksheets.Count > 0 Then
-                myWorkbook.SaveAs(fileName)
-            End If
+            Using myWorkbook = New XLWorkbook()
+                Output.ExcelAdd(myWorkbook)
+                ' With no worksheets nothing is saved, and the file deleted above stays absent.
+                If myWorkbook.Worksheets.Count > 0 Then
+                    myWorkbook.SaveAs(fileName)
+                End If
+            End Using
 
         Catch ex As Exception
             ValretroLog.ValretroLogAppend($"Error Save Excel: {ex.Message}", False)
