@@ -604,7 +604,7 @@ Public Class ClsConfig_Stub
     Public Overrides ReadOnly Property LoadPoints As IEnumerable(Of Point3D)
         Get
             'Following works for both stubs and trunnions
-            Dim Len As Double = (Dcyl.Inches / 2) + Rt.Inches + Lt.Inches - T.Inches / 2
+            Dim Len As Double = (Dcyl.Inches / 2) + Lt.Inches - T.Inches / 2
             Dim Pts As New List(Of Point3D)
             ' There are two points, symmetric about the shell axis, one for each mirrored stub.
             Pts.Add(New Point3D(-Len, 0, 0))
