@@ -253,7 +253,7 @@ Imports ZalsaDex.Templates
 #Region "Generate Output"
     Public Overloads ReadOnly Property Help(Optional ByVal TOCLevel As Integer = Nothing, Optional ByVal HeaderTextHorizontalAlignment As System.Windows.HorizontalAlignment = System.Windows.HorizontalAlignment.Center) As ClsOutput_Collection Implements IUserInput.Help
         Get
-            Return Me.SelectedLift.Help(0, HorizontalAlignment.Center)
+            Return Me.SelectedLift.Help(TOCLevel, HeaderTextHorizontalAlignment)
         End Get
     End Property
     Public Sub DisplayHelp()
