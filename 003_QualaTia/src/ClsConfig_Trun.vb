@@ -747,7 +747,8 @@ Public Class ClsConfig_Trun
     ''' <summary>See base class definition.</summary>
     Public Overrides Function Cheek_Width(Dist_From_Base As Double) As Double
 
-        If IsCheek AndAlso Dist_From_Base >= CantileverLength() - CheekPlate.Dc.Inches / 2.0 Then
+        If IsCheek AndAlso Dist_From_Base >= CantileverLength() - CheekPlate.Dc.Inches / 2.0 AndAlso
+                Dist_From_Base <= CantileverLength() + CheekPlate.Dc.Inches / 2.0 Then
             Dim l As Double = CantileverLength() - Dist_From_Base
             'Calculates the chord width of the cheek plate given the distance from the back of the cylinder
             Cheek_Width = 2.0 * ((CheekPlate.Dc.Inches / 2.0) ^ 2.0 - l ^ 2.0) ^ 0.5
