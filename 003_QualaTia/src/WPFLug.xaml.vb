@@ -139,7 +139,7 @@ Partial Public Class WPFLug
         Eyeshot3D.Graphics_Refresh()
         Eyeshot3D.MoveToolBarToRight()
         FileMgmt.SelectAnalysisTypeForm.Hide()
-        Mouse.OverrideCursor = Cursors.Arrow
+        Mouse.OverrideCursor = Nothing
         Me.Show()
         Me.Activate()
         Me.Focus()
@@ -175,7 +175,7 @@ Partial Public Class WPFLug
 
         FileMgmt.LiftForm.Hide()
         Me.Show()
-        Mouse.OverrideCursor = Cursors.Arrow
+        Mouse.OverrideCursor = Nothing
 
     End Sub
     ''' <summary>
@@ -222,7 +222,7 @@ Partial Public Class WPFLug
         FileMgmt.LiftForm.Show()
         FileMgmt.LiftForm.Activate()
         FileMgmt.LiftForm.Focus()
-        Mouse.OverrideCursor = Cursors.Arrow
+        Mouse.OverrideCursor = Nothing
     End Sub
 
     Private Sub BtnAnalysis_Click(ByVal sender As Object, ByVal e As System.EventArgs)
