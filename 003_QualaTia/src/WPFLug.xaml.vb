@@ -265,11 +265,12 @@ Partial Public Class WPFLug
             ' Output is read to the end before WaitForExit. This avoids stalling on a full output
             ' pipe. Empty output gives "Unknown Branch", and any failure, such as git not being
             ' found, gives "Branch Not Found".
-            Dim gitProcess As Process = Process.Start(gitProcessInfo)
-            Dim branchName As String = gitProcess.StandardOutput.ReadToEnd().Trim()
-            gitProcess.WaitForExit()
+            Using gitProcess As Process = Process.Start(gitProcessInfo)
+                Dim branchName As String = gitProcess.StandardOutput.ReadToEnd().Trim()
+                gitProcess.WaitForExit()
 
-            Return If(String.IsNullOrEmpty(branchName), "Unknown Branch", branchName)
+                Return If(String.IsNullOrEmpty(branchName), "Unknown Branch", branchName)
+            End Using
         Catch ex As Exception
             Return "Branch Not Found"
         End Try
