@@ -87,14 +87,13 @@ Partial Public Class WPFLug
                 ' surrounding spaces or newlines make the existence check fail.
                 Dim FilePath As String = Clipboard.GetText.Trim(""""c)
 
-                ' A folder path is accepted as well as a file path.
-                If IO.File.Exists(FilePath) Or IO.Directory.Exists(FilePath) Then
+                If IO.File.Exists(FilePath) Then
                     ' LoadFile takes no path. It reads whichever file FileMgmt.CurrentFileName
                     ' names, so that must be set first, as here and in the recent-files menu.
                     ZalsaDex.FileMgmt.CurrentFileName = FilePath
                     LoadFile()
                 Else
-                    ValretroBox.Show("Clipboard does not contain a valid file or folder path.", "Invalid Path", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
+                    ValretroBox.Show("Clipboard does not contain a valid file path.", "Invalid Path", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
                 End If
             Else
                 ValretroBox.Show("Clipboard does not contain text.", "Clipboard Empty", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
