@@ -67,20 +67,19 @@ Public Class MainWindow
         If (Keyboard.Modifiers And ModifierKeys.Control) = ModifierKeys.Control AndAlso (Keyboard.Modifiers And ModifierKeys.Shift) = ModifierKeys.Shift AndAlso e.Key = Key.F Then
             ' Prevent triggering multiple times
             e.Handled = True
-            ' Check clipboard for valid file or folder path
+            ' Check clipboard for valid file path
             If Clipboard.ContainsText() Then
                 ' Only quote characters are trimmed, as added when a path is copied with quotes.
                 ' Surrounding whitespace was already removed by Trim? No, whitespace is left in
                 ' place.
                 Dim clipboardContent As String = Clipboard.GetText().Trim(""""c) ' Remove surrounding quotes if present
-                ' Both a file and a folder path are accepted.
-                If IO.File.Exists(clipboardContent) Or IO.Directory.Exists(clipboardContent) Then
+                If IO.File.Exists(clipboardContent) Then
                     ' LoadFile takes no argument and reads CurrentFileName, so the name must be
                     ' set first.
                     CurrentFileName = clipboardContent ' Set the current file name
                     LoadFile()
                 Else
-                    ValretroBox.Show("Clipboard does not contain a valid file or folder path.", "Invalid Path")
+                    ValretroBox.Show("Clipboard does not contain a valid file path.", "Invalid Path")
                 End If
             Else
                 ValretroBox.Show("Clipboard does not contain text.", "Clipboard Empty")
