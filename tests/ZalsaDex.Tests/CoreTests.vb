@@ -213,4 +213,17 @@ Public Class CoreTests
 
 #End Region
 
+#Region "Report layout"
+
+    <Fact>
+    Public Sub ReportLayout_KeepsEveryColumnAndCharacterWithinTheLimits()
+        ' The C&C summary (cc_anal_base.BuildTableSummary) splits its columns into tables of at
+        ' most four: 21 columns give six tables and none is lost.
+        Assert.Equal({4, 4, 4, 3, 3, 3}, ValretroFunctions.Num_of_Cols_Per_Table(21, 4).ToArray)
+        ' A word longer than the line is cut at the line length.
+        Assert.Equal({"ABCDE", "FGHIJ"}, ValretroFunctions.Split_Into_List("ABCDEFGHIJ", 5).ToArray)
+    End Sub
+
+#End Region
+
 End Class
