@@ -53,6 +53,14 @@ Public Class VersionRollback
     End Function
 
     Private Function GetLocalLink(ByVal version As Integer) As String
+        Return LocalDownloadPath(GetName(version))
+    End Function
+
+    ''' <summary>
+    ''' Clears the Temp\Valretro download folder and returns the path for fileName in a new
+    ''' time-stamped folder inside it. The update window downloads its installer here too.
+    ''' </summary>
+    Friend Shared Function LocalDownloadPath(ByVal fileName As String) As String
         Dim subDirectory As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"Temp\Valretro\{Now():yyyy.MM.dd.HH.mm.ss.fff}\")
         Dim dir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Temp\Valretro\")
         Try
@@ -61,7 +69,7 @@ Public Class VersionRollback
         Catch ex As UnauthorizedAccessException
         End Try
         Directory.CreateDirectory(subDirectory)
-        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"{subDirectory}{GetName(version)}")
+        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"{subDirectory}{fileName}")
     End Function
 
     Private Sub RollBack_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)

@@ -54,17 +54,8 @@ Public Class WPFUpdateVersion
         File = $"{Valretro_ApplicationInfo.AppInfo.Name.ToLower()}install.exe"
         Dim webAddress As String = $"https://www.vendor.example/downloads/software/{File}"
         Dim uri1 As Uri = New Uri(webAddress)
-        Dim tempPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"Temp\Valretro\{Now:yyyy.MM.dd.HH.mm.ss.fff}\")
-        Dim tPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Temp\Valretro\")
         'Clear all files from "Temp\Valretro\" directory 
-
-        Try
-            If IO.Directory.Exists(tPath) Then IO.Directory.Delete(tPath, True)
-        Catch ex As IO.IOException
-        Catch ex As UnauthorizedAccessException
-        End Try
-        IO.Directory.CreateDirectory(tempPath)
-        FileMgmt.CurrentFileName = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"{tempPath}{File}")
+        FileMgmt.CurrentFileName = VersionRollback.LocalDownloadPath(File)
         Dim wc As System.Net.WebClient = New WebClient
         wc.DownloadFileAsync(uri1, FileMgmt.CurrentFileName)
 
