@@ -363,11 +363,12 @@ Public MustInherit Class Entry(Of T)
     ''' </summary>
     Private Sub AddIssue(errorMessage As String, Optional issueSeverity As Severity = Severity.Error, Optional globalValidation As Boolean = True)
         Try
-            'avoid duplicate entries
-            If PropertyCustomErrors.Any(Function(issue As CustomErrorType) issue.ValidationMessage = ParentHeader() & errorMessage) = True Then Exit Sub
             ' The stored message is prefixed with the parent header, for example "Beam: Value too
             ' large" when the header is "Beam".
-            Dim newError As New CustomErrorType(ParentHeader() & errorMessage, issueSeverity, False, globalValidation) 'add additional message
+            Dim message As String = ParentHeader() & errorMessage
+            'avoid duplicate entries
+            If PropertyCustomErrors.Any(Function(issue As CustomErrorType) issue.ValidationMessage = message) = True Then Exit Sub
+            Dim newError As New CustomErrorType(message, issueSeverity, False, globalValidation) 'add additional message
             PropertyCustomErrors.Add(newError)
             Dim parent As IValidation = TryCast(ParentUserInput, IValidation)
             ' The parent's MeasurementsList gets this entry at most once, as long as it has any
