@@ -1,4 +1,4 @@
-Imports ZalsaDex.Extension123
+Imports ZalsaDex.DictionaryExtensions
 Imports ZalsaDex.General
 
 '[Opis globalni postavki izvjetaja]

@@ -1,4 +1,4 @@
-Public Module Extension123
+Public Module DictionaryExtensions
 
     ''' <summary>
     ''' Returns defaultValue when the key is Nothing or absent. A Nothing dict throws on
