@@ -194,7 +194,7 @@ Namespace devDept.Eyeshot.Entities
         ''' <summary>Intersections of two polylines, with the parameter along the first.</summary>
         Friend Function PolyIntersect(a As IList(Of Point3D), b As IList(Of Point3D)) As Point3D()
             Dim res As New List(Of Point3D)
-            Dim lenA = PolyLength(a), run As Double = 0
+            Dim run As Double = 0
             For i = 1 To a.Count - 1
                 Dim segA = New Segment3D(a(i - 1), a(i))
                 For j = 1 To b.Count - 1
@@ -456,7 +456,6 @@ Namespace devDept.Eyeshot.Entities
         End Function
 
         Public Overrides Sub TransformBy(t As Transformation)
-            Dim before = Plane.AxisX.Length
             Dim probe = CType(Plane.AxisX.Clone(), Vector3D)
             probe.TransformBy(t)
             MyBase.TransformBy(t)
@@ -899,8 +898,7 @@ Namespace devDept.Eyeshot.Entities
         Private Shared Function PlaneOf(curves As List(Of ICurve)) As Plane
             Dim planar = curves.OfType(Of PlanarEntity)().FirstOrDefault()
             If planar IsNot Nothing Then
-                Dim pl = ClonePlane(planar.Plane)
-                Return pl
+                Return ClonePlane(planar.Plane)
             End If
             Dim pts = curves.SelectMany(Function(c) c.GetPointsByLength(8)).ToList()
             If pts.Count < 3 Then Return Nothing

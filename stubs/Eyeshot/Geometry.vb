@@ -533,7 +533,7 @@ Namespace devDept.Geometry
 
         ''' <summary>Plane through a point with the given normal.</summary>
         Public Sub New(origin As Point3D, normal As Vector3D)
-            Me.Origin = CType(origin.Clone(), Point3D).ToPoint3D()
+            Me.Origin = origin.ToPoint3D()
             Dim n = New Vector3D(normal.X, normal.Y, normal.Z)
             n.Normalize()
             ' An X axis perpendicular to the normal: the world axis least aligned with it.
