@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports MathNet.Numerics.LinearAlgebra
 
-Module LinearMath2
+Module LinearMath
 
     '''<summary>
     ''' swap two rows in a double denseMatrix
