@@ -45,6 +45,6 @@ Public Module AppValretroStack
         Eyeshot3D.LayerColors("Elevations Platforms") = Eyeshot3D.LayerColors("Ladder")
         Eyeshot3D.LayerColors("Elevation Floor") = Eyeshot3D.LayerColors("Floor")
 
-        Eyeshot3D.LayerColors("FEA") = Media.Colors.Red                           '2019 07 23: #479: made red to stand out
+        Eyeshot3D.LayerColors("FEA") = Media.Colors.Red                           '2019 07 23: made red to stand out
     End Sub
 End Module
