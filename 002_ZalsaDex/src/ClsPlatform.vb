@@ -21,7 +21,7 @@ Imports ZalsaDex.Interfaces
         Get
             ' The 3.5 ft rail height above the deck, capped at Riser.Ht. The setter ignores
             ' assignments.
-            Return (Elevation + 3.5).AtMost(Riser.Ht)
+            Return (Elevation + PublicConst.Plat_Height).AtMost(Riser.Ht)
         End Get
         Set(value As Double)
         End Set
@@ -434,7 +434,7 @@ Imports ZalsaDex.Interfaces
             m_Region = New Region(m_CompositeCurve)
             m_Solid = m_Region.RevolveAsSolid(start_angle, end_angle - start_angle, Vector3D.AxisZ, Point3D.Origin, 20, PublicConst.DwgTol)
             ' Places the top of the top rail at the 3.5 ft rail height used by TopElev.
-            m_Solid.Translate(0, 0, Me.Elevation - (1 / 6) + 3.5)
+            m_Solid.Translate(0, 0, Me.Elevation - (1 / 6) + PublicConst.Plat_Height)
 
             m_Solid.Rotate(-(Math.PI / 2), Vector3D.AxisX)
             m_Entities.Add(m_Solid, "Platform")
@@ -464,7 +464,7 @@ Imports ZalsaDex.Interfaces
             m_CompositeCurve = New CompositeCurve(m_List)
             m_Region = New Region(m_CompositeCurve)
             ' Posts are extruded 3.5 ft, the rail height.
-            Dim m_Solid2 As Solid = m_Region.ExtrudeAsSolid(New Vector3D(0, 0, 3.5), 0.01)
+            Dim m_Solid2 As Solid = m_Region.ExtrudeAsSolid(New Vector3D(0, 0, PublicConst.Plat_Height), 0.01)
             m_Solid2.Translate(0, 0, Me.Elevation)
             m_Solid2.Rotate(start_angle, Vector3D.AxisZ)
 
@@ -499,8 +499,8 @@ Imports ZalsaDex.Interfaces
                 Solid3.Rotate(-(Math.PI / 2), Vector3D.AxisZ)
                 Solid3.Rotate((Math.PI / 2), Vector3D.AxisY)
                 ' The post is 3.5 ft long, so this stretches it to the platform width.
-                Solid3.Scale(Width / 3.5, 1, 1)
-                Solid3.Translate(RMid + 0.25 + 0.5 / 16, 0, Elevation + 3.5)
+                Solid3.Scale(Width / PublicConst.Plat_Height, 1, 1)
+                Solid3.Translate(RMid + 0.25 + 0.5 / 16, 0, Elevation + PublicConst.Plat_Height)
                 Solid3.Rotate(start_angle, Vector3D.AxisZ)
                 Solid3.Rotate(-(Math.PI / 2), Vector3D.AxisX)
                 m_Entities.Add(Solid3, "Platform")
