@@ -52,8 +52,7 @@ Public Class A722_CC_Ch30Pt4
 		If MainMenuGlobal.ASCE.Standard.CCAnalysis.CCType <> "Ch 30 Pt 4" Then Return MainMenuGlobal.ASCE.Standard.CCAnalysis.GetZones()
 
 		' If figure "1" is not found, Nothing is passed to GetCore.
-		Dim zones = CCHelper.GetCore(GetFigure("1")?.GetZones(), Nothing, True)
-		Return zones
+		Return CCHelper.GetCore(GetFigure("1")?.GetZones(), Nothing, True)
 
 	End Function
 

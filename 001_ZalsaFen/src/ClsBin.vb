@@ -99,8 +99,7 @@ Public Class ClsBin
     Public Property SlopeRoof As Angular = New Angular(Me, "θ", "Roof Slope", "This is automatically calculated based upon the input and is used for the purposes of determining which Components and Cladding Figures, if any, are valid.", Sign.Positive, NameOf(SlopeRoof)) With {.BaseOverrideGet = Function(x) x.SlopeRoofValue(), .SetEnable = Function(x) False}
     Public Function Slenderness() As Dimensionless
         ' The ratio is rounded to 2 places. For example, 20 / 10 gives 2.00.
-        Dim _slenderness = New Dimensionless(Me, "H/D", "Slenderness: H/D") With {.SetDefaultValue = Dimensionless.From.Places2(H_Solid_Cyl_Ht.Feet / D_Dia.Feet), .SetDefaultPlaces3 = True}
-        Return _slenderness
+        Return New Dimensionless(Me, "H/D", "Slenderness: H/D") With {.SetDefaultValue = Dimensionless.From.Places2(H_Solid_Cyl_Ht.Feet / D_Dia.Feet), .SetDefaultPlaces3 = True}
     End Function
 
     'Input 1.05
@@ -120,8 +119,7 @@ Public Class ClsBin
     Public Property Spacing As New Length(Me, "S", "Center to Center Spacing", "The Center to Center spacing between the equipment.  No guidance is provided by ASCE 7 on how to handle when the spacing varies; however, the most conservative approach is to enter the smallest spacing since that leads to the highest force coefficient.", Sign.Positive, NameOf(Spacing)) With {.SetVisibility = Function(x As ClsBin) x.Group, .SetDefaultFeetMeters = True}
     Public Function SpacingRatio() As Dimensionless
         ' The ratio is rounded to 3 places. For example, 50 / 10 gives 5.000.
-        Dim _ratio = New Dimensionless(Me, $"{Spacing}/{D_Dia}", "Center to Center Spacing Ratio") With {.SetDefaultValue = Dimensionless.From.Places3(Spacing.Feet / D_Dia.Feet), .SetDefaultPlaces3 = True}
-        Return _ratio
+        Return New Dimensionless(Me, $"{Spacing}/{D_Dia}", "Center to Center Spacing Ratio") With {.SetDefaultValue = Dimensionless.From.Places3(Spacing.Feet / D_Dia.Feet), .SetDefaultPlaces3 = True}
     End Function
 
     'WIND ROUGHNESS IS DEFINED IN 1.08

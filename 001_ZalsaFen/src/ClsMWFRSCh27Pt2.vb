@@ -83,8 +83,7 @@ Public Class ClsMWFRSCh27Pt2
 
 
     Private Function WindNormToRidge() As Boolean
-        Dim b = Wind_Direction = Ridge Or Wind_Direction = Eave
-        Return b
+        Return Wind_Direction = Ridge Or Wind_Direction = Eave
     End Function
 
     Private Function Building() As ClsBuilding

@@ -92,8 +92,7 @@ Imports ZalsaDex
 		' Horizontal roof edges lying across the wind mark the points where the profile along the
 		' wind changes.
 		ListRidgeEdges.AddRange(From Edge In EdgesRoof() Where Edge.IsHorizontal AndAlso Edge.IsNormalToWind(WindVector))
-		Dim ListSansDuplicates = ListRidgeEdges.RemoveDuplicates
-		Return ListSansDuplicates
+		Return ListRidgeEdges.RemoveDuplicates
 	End Function
 
 	Public Function RoofDefinitions() As ClsRoofDefinitionCollection

@@ -8,8 +8,7 @@ Partial Public MustInherit Class EnclosedRoofTypeBase : Inherits RoofTypeBase : 
         ' The ridge-normal names take the ridge length L as B; every other direction name,
         ' including unknown ones, takes W.
         Dim bWndToWind = If(Wind_Direction.In("Normal to Ridge", "Normal to Eave", "Transverse", "Wind Dir +Y", "Wind Dir -Y"), L.Feet.Value, W.Feet.Value)
-        Dim par = New Parameter(bWndToWind, "B", "Building Dimension Normal to Wind", PublicUnits.Unit.Length.Ft_m_3places)
-        Return par
+        Return New Parameter(bWndToWind, "B", "Building Dimension Normal to Wind", PublicUnits.Unit.Length.Ft_m_3places)
     End Function
     Public Overridable Function Length_Of_Ridge() As Double Implements IRoofTypeBase.Length_Of_Ridge
         Return CDbl(L.Feet)

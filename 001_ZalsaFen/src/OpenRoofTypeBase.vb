@@ -622,9 +622,7 @@ Partial Public MustInherit Class OpenRoofTypeBase
     ''' These names are the layer keys that DimensionsEntities uses for its dimension entities.
     ''' </summary>
     Public Overridable Function GetLayers() As String() Implements IRoofTypeBase.GetLayers
-        Dim RetVal = {"Dimensions", "Roof", "Other", "Fascia"}
-
-        Return RetVal
+        Return {"Dimensions", "Roof", "Other", "Fascia"}
     End Function
 
 #Region "Parapet"
@@ -747,12 +745,10 @@ Partial Public MustInherit Class OpenRoofTypeBase
         Return New Angular()
     End Function
     Public Function Xroof() As Units.Length Implements IRoofTypeBase.Xroof
-        Dim RetVal = New Units.Length(Me, Html.Subscript("W", "roof"), "Width of Roof Along Ridge",, , NameOf(Xroof)) With {.SetDefaultFeetMeters = True, .BaseOverrideGet = Function(x As OpenRoofTypeBase) x.D.Inches}
-        Return RetVal
+        Return New Units.Length(Me, Html.Subscript("W", "roof"), "Width of Roof Along Ridge",, , NameOf(Xroof)) With {.SetDefaultFeetMeters = True, .BaseOverrideGet = Function(x As OpenRoofTypeBase) x.D.Inches}
     End Function
     Public Function Yroof() As Units.Length Implements IRoofTypeBase.Yroof
-        Dim RetVal = New Units.Length(Me, Html.Subscript("L", "roof"), "Length of Roof Normal to Ridge",, , NameOf(Yroof)) With {.SetDefaultFeetMeters = True, .BaseOverrideGet = Function(x As OpenRoofTypeBase) x.L.Inches}
-        Return RetVal
+        Return New Units.Length(Me, Html.Subscript("L", "roof"), "Length of Roof Normal to Ridge",, , NameOf(Yroof)) With {.SetDefaultFeetMeters = True, .BaseOverrideGet = Function(x As OpenRoofTypeBase) x.L.Inches}
     End Function
     Public Function RoofCenter() As Point2D Implements IRoofTypeBase.RoofCenter
         Return Point2D.Origin
