@@ -60,7 +60,7 @@ Partial Public Class ClsLugSectionPropertiesCollection
     End Property
 
     Private Function ListDistFromHole() As List(Of Double)
-        Const SectionCount As Double = 8.0# ' same as GitHub Issue # 158 - prefernce was to use same number of sections as other beam property formulas use.
+        Const SectionCount As Double = 8.0# ' The preference was to use the same number of sections as the other beam property formulas use.
         Dim result As New List(Of Double)
         If Lug.IsLugSloped Then
             ' When the lug has no element count, eight sections are used by default.
