@@ -591,8 +591,7 @@ Public Class ClsLugSectionProperties
   ''' </summary>
   Public Overrides ReadOnly Property UnityRatio As Unity
     Get
-      Dim Result As New Unity(Me, Html.Subscript("UR", "max"), $"Unity Ratio: Max({UnityRatioTensileAndBending}, {UnityRatioNormalAndShear})", parameter:="UnityRatio") With {.SetDefaultValue = Unity.From.Places3(Math.Max(UnityRatioTensileAndBending.Value, UnityRatioNormalAndShear.Value))}
-      Return Result
+      Return New Unity(Me, Html.Subscript("UR", "max"), $"Unity Ratio: Max({UnityRatioTensileAndBending}, {UnityRatioNormalAndShear})", parameter:="UnityRatio") With {.SetDefaultValue = Unity.From.Places3(Math.Max(UnityRatioTensileAndBending.Value, UnityRatioNormalAndShear.Value))}
     End Get
   End Property
 End Class

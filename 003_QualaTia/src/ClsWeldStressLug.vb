@@ -243,8 +243,7 @@ Public Class ClsWeldStressLug
     End Property
 
     Protected Overrides Function ParameterCol() As Entries
-        Dim Col As New Entries From {eWeld(), dWeld, wWeld()}
-        Return Col
+        Return New Entries From {eWeld(), dWeld, wWeld()}
     End Function
 
     Public Overrides Function Output(ByVal zTOCLevel As Integer) As ClsOutput_Collection

@@ -72,8 +72,7 @@ Public Class ClsWeldStressRepad
     End Property
 
     Protected Overrides Function ParameterCol() As Entries
-        Dim Col As New Entries From {eWeld(), UnityRatio}
-        Return Col
+        Return New Entries From {eWeld(), UnityRatio}
     End Function
 
     Public Overrides Function Output(ByVal zTOCLevel As Integer) As ClsOutput_Collection

@@ -56,8 +56,7 @@ Partial Public MustInherit Class LugBase
         Return New ClsTensionOnNetArea(Me, Load, New ClsWorstCase_Collection)
     End Function
     Public Function TensionOnGrossArea(Load As ClsPtLoad) As ClsTensionOnGrossArea
-        Dim x As New ClsTensionOnGrossArea(Me, Load, New ClsWorstCase_Collection)
-        Return x
+        Return New ClsTensionOnGrossArea(Me, Load, New ClsWorstCase_Collection)
     End Function
     Public Function BearingStress(Load As ClsPtLoad) As ClsBearingStress
         Return New ClsBearingStress(Me, Load, New ClsWorstCase_Collection)
