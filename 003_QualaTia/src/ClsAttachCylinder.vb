@@ -246,19 +246,19 @@ Public Class ClsAttachCylinder
         ' Keys are prefix + "AttachCyl." + property name, so renaming a property through NameOf
         ' changes the file key.
         prefix &= "AttachCyl."
-        IsRepad.All.LineIO(prefix & NameOf(IsRepad), CBool(False))
-        Dcyl.Inches.LineIO(prefix & NameOf(Dcyl), CDbl(36)) ' Default 
-        Tcyl.Inches.LineIO(prefix & NameOf(Tcyl), CDbl(0.25)) ' Default 
-        Rt.Inches.LineIO(prefix & NameOf(Rt), CDbl(0.25)) ' Default 
+        IsRepad.All.LineIO(prefix & NameOf(IsRepad), False)
+        Dcyl.Inches.LineIO(prefix & NameOf(Dcyl), 36) ' Default 
+        Tcyl.Inches.LineIO(prefix & NameOf(Tcyl), 0.25) ' Default 
+        Rt.Inches.LineIO(prefix & NameOf(Rt), 0.25) ' Default 
         ' Only the width fields that match IsRoundAttachment are read or written. The other set
         ' keeps whatever value it already holds.
         If IsRoundAttachment Then
-            RadialWidth.Inches.LineIO(prefix & NameOf(RadialWidth), CDbl(3)) ' Default 
+            RadialWidth.Inches.LineIO(prefix & NameOf(RadialWidth), 3) ' Default 
         Else
-            Rw.Inches.LineIO(prefix & NameOf(Rw), CDbl(12)) ' Default 
-            Rl.Inches.LineIO(prefix & NameOf(Rl), CDbl(12)) ' Default 
+            Rw.Inches.LineIO(prefix & NameOf(Rw), 12) ' Default 
+            Rl.Inches.LineIO(prefix & NameOf(Rl), 12) ' Default 
         End If
-        Rwld.Inches.LineIO(prefix & NameOf(Rwld), CDbl(0.25)) ' Default 
+        Rwld.Inches.LineIO(prefix & NameOf(Rwld), 0.25) ' Default 
 
     End Sub
 
