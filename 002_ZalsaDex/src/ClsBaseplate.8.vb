@@ -1,7 +1,0 @@
-Imports ZalsaDex.PublicUnits
-
-Partial Public Class ClsBaseplate
-    Inherits ClsSupportBase
-    Implements IUserInput, IStackWeight, IWindArea, IInputEcho
-
-End Class
