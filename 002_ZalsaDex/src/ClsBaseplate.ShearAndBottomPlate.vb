@@ -38,7 +38,7 @@ Partial Public Class ClsBaseplate
         ' the end. Example: 8 bolts gives 4.
         Dim NboltHalf As New Units.Dimensionless(Me, Html.SubscriptDouble("N", "b", "max"), $"Max Num of Bolts Desired to Resist Shear: 0.5•{Nbs}", Nothing, PublicConst.Sign.Signed, "ShearResistance") With {.SetDefaultValue = Dimensionless.From.Places2(Nbolt.All / 2)}
         ' Vpt is shared evenly by every bolt.
-        Dim Pt As New Units.Force(Me, Html.Subscript("PT", "bolt"), $"Pretension Load in Each Bolt: {Aroot}•{FboltUlt}•PT", Nothing, PublicConst.Sign.Signed, "ShearResistance") With {.SetDefaultValue = Force.From.Kips(Vpt / (1000 * Nbolt.All))}
+        Dim PtBolt As New Units.Force(Me, Html.Subscript("PT", "bolt"), $"Pretension Load in Each Bolt: {Aroot}•{FboltUlt}•PT", Nothing, PublicConst.Sign.Signed, "ShearResistance") With {.SetDefaultValue = Force.From.Kips(Vpt / (1000 * Nbolt.All))}
         Dim PtBoltPercent As New Units.Dimensionless(Me, $"PT", $"Pretension of Bolt as % of Ultimate Tensile", Nothing, PublicConst.Sign.Signed, "ShearResistance") With {.SetDefaultValue = Dimensionless.From.Places3(AnchorBoltPretension.Percentage)}
 
         pre.AddLine("Shear Resistance:", Nothing, Nothing, 12, General.HTMLFontStyle.Bold)
@@ -50,9 +50,9 @@ Partial Public Class ClsBaseplate
         If SupportType = "Concrete Foundation" And AnchorBoltPretension.BoltSteelSleeves AndAlso AnchorBoltPretension.Percentage > 0 Then
             pre.Add(Aroot)
             pre.Add("Sleeve", "Are Steel Sleeves being Embedded in Concrete", ValretroFunctions.Boolean_To_YesNo(AnchorBoltPretension.BoltSteelSleeves), "ENGLISH", PublicUnits.Unit.String)
-            pre.Add({PtBoltPercent, Pt, Vpt})
+            pre.Add({PtBoltPercent, PtBolt, Vpt})
         ElseIf SupportType = "Steel Beams" Or SupportType = "Rigid Steel Base" Then
-            pre.Add({Aroot, PtBoltPercent, Pt, Vpt})
+            pre.Add({Aroot, PtBoltPercent, PtBolt, Vpt})
         Else 'Steel Stub Beam
             'Pretension does not exist
         End If
