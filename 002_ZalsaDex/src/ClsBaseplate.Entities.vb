@@ -20,19 +20,18 @@ Partial Public Class ClsBaseplate
         ' Pad 1 in and Level 0.5 in put the baseplate bottom 0.125 ft above BaseDist.
         RetList.Add(DrawFlange(OD.Feet, ID.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, Tb.Feet, 0, BaseDist + (Pad_Thk + Level_Thk) / 12, 0, StraddleCenterlines), "Baseplate")
 
-        Dim ReturnList As EntityList = RetList
         ' The level plate is drawn only together with a pad. A nonzero Level_Thk alone still
         ' raises the baseplate but draws nothing beneath it.
         If Pad_Thk > 0 Then
-            ReturnList.Add(DrawFlange(OD.Feet, ID.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, Pad_Thk / 12, 0, BaseDist + Level_Thk / 12, 0, StraddleCenterlines), "Dampers & Strakes")
-            ReturnList.Add(DrawFlange(OD.Feet, ID.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, Level_Thk / 12, 0, BaseDist, 0, StraddleCenterlines), "Baseplate")
+            RetList.Add(DrawFlange(OD.Feet, ID.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, Pad_Thk / 12, 0, BaseDist + Level_Thk / 12, 0, StraddleCenterlines), "Dampers & Strakes")
+            RetList.Add(DrawFlange(OD.Feet, ID.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, Level_Thk / 12, 0, BaseDist, 0, StraddleCenterlines), "Baseplate")
         End If
 
         ' The continuous top plate uses the stack diameter as its inner bore and is placed so that
         ' its top face is Hg above the top of the pads.
-        If BaseplateType = "Chair Continuous Plate" And TT.Inches.Value > 0 Then ReturnList.Add(DrawFlange(OD.Feet, Dstk.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, TT.Feet, 0, BaseDist + (Hg.Inches.Value + Pad_Thk + Level_Thk - TT.Inches.Value) / 12, 0, StraddleCenterlines), "Baseplate")
+        If BaseplateType = "Chair Continuous Plate" And TT.Inches.Value > 0 Then RetList.Add(DrawFlange(OD.Feet, Dstk.Feet, Dbc.Feet, CInt(Nbolt.All.Value), Dbh.Feet, TT.Feet, 0, BaseDist + (Hg.Inches.Value + Pad_Thk + Level_Thk - TT.Inches.Value) / 12, 0, StraddleCenterlines), "Baseplate")
 
-        Return ReturnList
+        Return RetList
     End Function
 
     Public Function EntityGussetsForChair(BoltAngle As Double, StackRad As Double,
