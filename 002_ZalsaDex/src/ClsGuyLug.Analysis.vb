@@ -93,7 +93,7 @@ Partial Public Class ClsGuyLug
             'Check for thermal difference
             Dim elem As ClsRisElem = FEA.RisElems.FindElem(GuySet.ElevAct(count))
             ' Example: Fy = 36 ksi gives Ft = 21.6 ksi for ASD and 32.4 ksi otherwise.
-            Dim Fu As New Units.Stress(Me, Symbol:=Html.Subscript("F", "t"), Description:=$"Allow Tensile Stress: {If(ASD, "0.6", "0.9")}•{Fy}",
+            Dim Ft As New Units.Stress(Me, Symbol:=Html.Subscript("F", "t"), Description:=$"Allow Tensile Stress: {If(ASD, "0.6", "0.9")}•{Fy}",
                                            Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.6, 0.9) * Fy.KSI)}
             Dim Fv As New Units.Stress(Me, Symbol:=Html.Subscript("F", "v"), Description:=$"Allow Shear Stress: {If(ASD, "0.4", "0.6")}•{Fy}",
                                            Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.4, 0.6) * Fy.KSI)}
@@ -106,7 +106,7 @@ Partial Public Class ClsGuyLug
                                            Sign:=Sign.Signed, parameter:="Analysis") With {.SetDefaultValue = Units.Stress.From.KSI(If(ASD, 0.3, 0.45) * Me.Fuw.KSI)}
 
             GuyLugText.AddLine($"Material Properties: ({Material} @ {Temperature.SendStrToForm(Temp, GlobalVars.UnitsGlobal, True)})", FontStyle:=HTMLFontStyle.Bold)
-            GuyLugText.AddEntries2Col({Fy, Me.Fuw, Fu, Fv, Fb, Fbr, Fw})
+            GuyLugText.AddEntries2Col({Fy, Me.Fuw, Ft, Fv, Fb, Fbr, Fw})
             ' A material defaulted from the stack always matches here, so the warning only
             ' appears for an explicitly chosen different material.
             If Not FEA.RisElems.GetMaterial(Elevation) = Material Then
@@ -118,7 +118,7 @@ Partial Public Class ClsGuyLug
             If GuyLugType = "Single" Then
                 ' The argument order differs. Analysis_Single gets (Hh, Hv, …) and
                 ' Analysis_Double gets (Hv, Hh, …).
-                GuyLugText.Add(Analysis_Single(Hh, Hv, Fv, Fu, Fw, elem, Fb))
+                GuyLugText.Add(Analysis_Single(Hh, Hv, Fv, Ft, Fw, elem, Fb))
             ElseIf GuyLugType = "Double" Then
                 GuyLugText.Add(Analysis_Double(Hv, Hh, Fb, Fw, elem))
             End If
