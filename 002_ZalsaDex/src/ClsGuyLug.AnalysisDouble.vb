@@ -9,7 +9,7 @@ Partial Public Class ClsGuyLug
 
     Public Function Analysis_Double(ByVal Hv As Units.Force, ByVal Hh As Units.Force, ByVal Fb As Units.Stress, ByVal Fw As Units.Stress, ByVal RisElem As ClsRisElem) As ClsOutput_Collection
         Dim Output As New ClsOutput_Collection
-        Dim Repad_Ax As Double
+        Dim RiserOD As Double
         ' Net lug height between the two stiffener plates. Example: H = 12 in and Ts = 0.5 in give
         ' 11 in. With Bt = 1 in, Sz is 1•11²/6 = 20.17 in³.
         Dim Hlug As New Units.Length(Me, Html.Subscript("H", "lug"), "Height of Lug") : Hlug.SetDefaultValue = Units.Length.From.Inches(LugHt_H.Inches - 2 * Ts.Inches)
@@ -104,7 +104,7 @@ Partial Public Class ClsGuyLug
             End If
         End If
         'Ring
-        Repad_Ax = RisElem.OD
+        RiserOD = RisElem.OD
         ' Radial load on one stiffener is half the horizontal load plus the moment taken as a
         ' couple across H − Ts. That is the distance between the two stiffener centerlines placed
         ' at ±(H/2 − Ts/2) below. Example: Hh = 20 kips, Mz = 70 kip-in, H = 12 in and Ts = 0.5 in
@@ -132,7 +132,7 @@ Partial Public Class ClsGuyLug
         Output.Add(RingCol.Sect_Prop_Table(False, True))
         ' Spreads the stiffener load around the circumference in inches. Example: OD = 10 ft gives
         ' π•120 = 377 in, so 16.09 kips becomes 0.0427 kip/in.
-        Dim w As New Units.UniformForce(Me, "W", "Equiv uniform load: F/(π•OD)") : w.SetDefaultValue = Units.UniformForce.From.KipPerInch(Freact.Kips / (Math.PI * 12 * Repad_Ax)) : w.SetDefaultKipPerInch_KNPerMillimeter = True
+        Dim w As New Units.UniformForce(Me, "W", "Equiv uniform load: F/(π•OD)") : w.SetDefaultValue = Units.UniformForce.From.KipPerInch(Freact.Kips / (Math.PI * 12 * RiserOD)) : w.SetDefaultKipPerInch_KNPerMillimeter = True
         Dim ar As New Units.Dimensionless(Me, "α", Html.Superscript("Hoop deformation factor: I/A•R", "2")) : ar.SetDefaultValue = Units.Dimensionless.From.Places3(Iring.InchesToFourth / (Aring.SquareInches * R.Inches ^ 2))
         ' K2 is built from α already rounded to three places, so both ring moments carry that
         ' rounding.
