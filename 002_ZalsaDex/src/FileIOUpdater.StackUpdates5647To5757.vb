@@ -334,14 +334,14 @@ Partial Public Class FileIOUpdater
         ValretroFileIO.LineIO("R0_STRUCFLG_Count", StructCount, 0)
         For i As Integer = 0 To StructCount - 1
             Dim StructTWKey As String = String.Format("R0_STRUCFLG_{0}_TW", i)
-            Dim StructTWOutside As String = String.Format("{0}INSIDE", StructTWKey)
-            Dim StructTWINside As String = String.Format("{0}OUTSIDE", StructTWKey)
+            Dim StructTWInside As String = String.Format("{0}INSIDE", StructTWKey)
+            Dim StructTWOutside As String = String.Format("{0}OUTSIDE", StructTWKey)
             ' If the INSIDE key already exists, this file was converted earlier, and the loop
             ' stops at that flange.
-            If ValretroFileIO.FileIODictionary.ContainsKey(StructTWOutside) Then Exit For
-            ReplaceKeys(StructTWKey, StructTWOutside, True)
+            If ValretroFileIO.FileIODictionary.ContainsKey(StructTWInside) Then Exit For
+            ReplaceKeys(StructTWKey, StructTWInside, True)
             ' Both the INSIDE and OUTSIDE keys end up holding the old TW value.
-            ValretroFileIO.FileIODictionary.Add(StructTWINside, ValretroFileIO.FileIODictionary(StructTWOutside))
+            ValretroFileIO.FileIODictionary.Add(StructTWOutside, ValretroFileIO.FileIODictionary(StructTWInside))
         Next
     End Sub
 
