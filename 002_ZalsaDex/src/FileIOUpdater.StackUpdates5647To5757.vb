@@ -96,9 +96,9 @@ Partial Public Class FileIOUpdater
                 Dim ODKey2 As String = newKey.Replace("Specification", "OD")
                 ' OD is the pipe OD plus the ring on both sides, and the bolt circle sits midway
                 ' across the ring. Example: dia 12.75, width 3 gives OD 18.75 and BCD 15.75.
-                ValretroFileIO.FileIODictionary.Add(ODKey2, Convert.ToDouble(dia + width * 2))
+                ValretroFileIO.FileIODictionary.Add(ODKey2, dia + width * 2)
                 Dim BCDKey As String = newKey.Replace("Specification", "BCD")
-                ValretroFileIO.FileIODictionary.Add(BCDKey, Convert.ToDouble(dia + width))
+                ValretroFileIO.FileIODictionary.Add(BCDKey, dia + width)
                 Dim tkey2 As String = newKey.Replace("Specification", "T")
                 ValretroFileIO.FileIODictionary.Add(tkey2, Thk)
                 Dim WeldSizeKey As String = newKey.Replace("Specification", "WeldSize")
@@ -315,12 +315,11 @@ Partial Public Class FileIOUpdater
 
         'now take Load Type line of Oper to Operating as that was a change that happened
         Dim NewKeys As New List(Of String)
-        Dim oldKeys As New List(Of String)
         ' Matching keys are collected first and changed afterwards, so the dictionary is not
         ' modified while its keys are being enumerated.
         For Each key In ValretroFileIO.FileIODictionary.Keys
             Dim o = ValretroFileIO.FileIODictionary(key)
-            If key.ToLower.Contains("type") AndAlso TypeOf (o) Is String AndAlso CStr(o).ToLower = "oper" Then NewKeys.Add(key)
+            If key.ToLower.Contains("type") AndAlso TypeOf (o) Is String AndAlso o.ToLower = "oper" Then NewKeys.Add(key)
         Next
 
         For Each key In NewKeys

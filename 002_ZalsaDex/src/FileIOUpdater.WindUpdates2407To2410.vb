@@ -179,7 +179,7 @@ Partial Public Class FileIOUpdater
         Dim dict As New Dictionary(Of String, String)
         For Each entry As KeyValuePair(Of String, String) In FileIODictionary.Where(Function(keyValuePair) Regex.Match(keyValuePair.Key, "^Building\.(.+)\.Overhangs\.(.+)\.OHType$").Success)
 
-            Dim Value As String = CStr(entry.Value)
+            Dim Value As String = entry.Value
             ' Only "SOFIT" in any case becomes "Soffit". For example, "sofit" becomes Soffit,
             ' "0" becomes None, and "soffit" also becomes None because it is not in the valid
             ' set.
