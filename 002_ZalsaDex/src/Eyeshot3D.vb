@@ -329,7 +329,6 @@ Public Module Print
     ''' </summary>
     Private Function GetEyeShotBMP(vpd As Design, view As viewType, width As Single, height As Single) As System.Drawing.Bitmap
 
-        Dim N = Now
         SetModel(vpd, view, False, width, height)
         ' SetModel is called before scaling, so the viewport is sized from the unscaled box. Only
         ' the bitmap is oversampled. Example: a 200 x 150 box renders a 800 x 600 bitmap.

@@ -152,7 +152,6 @@ Partial Public Class FileIOUpdater
         ReplaceKeys("^R0_Steel_Weight", "R0_TLD_Steel_Weight", True)
         ReplaceKeys("^R0_Fluid_Weight", "R0_TLD_Fluid_Weight", True)
 
-        Dim Dummy2 = ValretroFileIO.FileIODictionary
 
     End Sub
 

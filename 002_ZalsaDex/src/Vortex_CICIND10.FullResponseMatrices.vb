@@ -13,8 +13,7 @@ Partial Public Class Vortex_CICIND10
         ' When Fn equals Full_Fs the exponent is 0 and the factor is 1; it falls off as the ratio
         ' moves away from 1.
         Dim Exponential = -0.5 * ((1 - (Fn / Full_Fs(jj, kk))) / Full_Bz(jj, 0)) ^ 2
-        Dim Output = (Num / Den) * Math.Exp(Exponential)
-        Return Output
+        Return (Num / Den) * Math.Exp(Exponential)
     End Function
 
 
@@ -83,8 +82,7 @@ Partial Public Class Vortex_CICIND10
     Private Function KpnCalc(kk As Integer) As Double
         ' Uses the same guard as Full_C1n, so a zero or negative value in Full_Karn gives a factor
         ' of 0.
-        Dim Output = If(Full_Karn(0, kk) <= 0, 0, 2 ^ 0.5 * (1 + 1.2 * Math.Atan(0.75 * (Scn / (4 * Math.PI * Full_Karn(0, kk))) ^ 4)))
-        Return Output
+        Return If(Full_Karn(0, kk) <= 0, 0, 2 ^ 0.5 * (1 + 1.2 * Math.Atan(0.75 * (Scn / (4 * Math.PI * Full_Karn(0, kk))) ^ 4)))
     End Function
 
     Public ReadOnly Property Full_Yn As DenseMatrix
@@ -104,8 +102,7 @@ Partial Public Class Vortex_CICIND10
         Dim Upn As Double = If(Un_list.Count > jj, Un_list(jj), 0)
         Dim C1n = Full_C1n(0, kk)
         Dim C2n = Full_C2n(0, kk)
-        Dim Output = Upn * Full_Kpn(0, kk) * D1() * (C1n + (C1n ^ 2 + C2n) ^ 0.5) ^ 0.5
-        Return Output
+        Return Upn * Full_Kpn(0, kk) * D1() * (C1n + (C1n ^ 2 + C2n) ^ 0.5) ^ 0.5
     End Function
 
     Private _FullYnMaxVal As Double = -1
@@ -184,8 +181,7 @@ Partial Public Class Vortex_CICIND10
         ' Every column of a row gets the same force, taken from the column holding the largest
         ' amplitude. For example, Fn = 0.5 and mass 100 with amplitude 0.02 give π² · 100 · 0.02 ≈
         ' 19.7.
-        Dim Output = (2 * Math.PI * Fn) ^ 2 * MM_list(jj) * Full_Yn(jj, FullYnMaxCol)
-        Return Output
+        Return (2 * Math.PI * Fn) ^ 2 * MM_list(jj) * Full_Yn(jj, FullYnMaxCol)
 
     End Function
 
