@@ -137,7 +137,7 @@ Partial Public Class FileIOUpdater
         If ValretroFileIO.FileIODictionary("Units") = "METRIC" Then
             For x As Double = 0 To CDbl(ValretroFileIO.FileIODictionary("R0_Jacket_NUM")) - 1
                 Dim key = $"R0_Jacket_{x}_WT"
-                ValretroFileIO.FileIODictionary(key) = CStr(CDbl(ValretroFileIO.FileIODictionary(key)) * 2.20462)
+                ValretroFileIO.FileIODictionary(key) = CStr(CDbl(ValretroFileIO.FileIODictionary(key)) * PublicUnits.lb_per_kg)
             Next
         End If
 

@@ -134,10 +134,10 @@ Partial Public Class Vortex_CICIND10
         Dim Vel_MiPhr_Imperial As New List(Of Double)
         Vel_Descriptions.Add($"{Html.Subscript("V", "b")}:     Basic Wind speed (10 min mean @ 10 m above grade)")
         ' The value read here is in mph. 22/15 converts mph to ft/s (60 mph = 88 ft/s), and
-        ' 0.304801 converts ft/s to m/s.
+        ' m_per_ft (0.304801) converts ft/s to m/s.
         Dim ValFps As Double = Wind.Vb.Mph
         Vel_FtPers_Imperial.Add(ValFps * 22 / 15)
-        Vel_FtPers_Metric.Add(ValFps * (22 / 15) * 0.304801)
+        Vel_FtPers_Metric.Add(ValFps * (22 / 15) * PublicUnits.m_per_ft)
         Vel_MiPhr_Imperial.Add(ValFps)
         Dim VelVal As Double
         If Full Then
@@ -145,26 +145,26 @@ Partial Public Class Vortex_CICIND10
             Vel_Descriptions.Add($"{Html.Subscript("V", "ct")}:     Speed @ top to produce {Vcr} at {Zcr}: {Vcr}/k(Zcr)")
             VelVal = Wind.Calc_Vb(Vcr) * PublicUnits.Unit.Velocity.Mph_mPers.English_Per_Metric
             Vel_FtPers_Imperial.Add(VelVal * 22 / 15)
-            Vel_FtPers_Metric.Add(VelVal * (22 / 15) * 0.304801)
+            Vel_FtPers_Metric.Add(VelVal * (22 / 15) * PublicUnits.m_per_ft)
             Vel_MiPhr_Imperial.Add(VelVal)
         End If
 
         Vel_Descriptions.Add($"{Html.Subscript("V", "top")}:   Wind Speed at Top of Stack: k(z)•{Html.Subscript("K", "t")}•{Html.Subscript("V", "b")} [Eqn 7.1]")
         VelVal = Wind.V(H) * PublicUnits.Unit.Velocity.Mph_mPers.English_Per_Metric
         Vel_FtPers_Imperial.Add(VelVal * 22 / 15)
-        Vel_FtPers_Metric.Add(VelVal * (22 / 15) * 0.304801)
+        Vel_FtPers_Metric.Add(VelVal * (22 / 15) * PublicUnits.m_per_ft)
         Vel_MiPhr_Imperial.Add(VelVal)
 
         Vel_Descriptions.Add($"{Html.Subscript("V", "upr")}: Limit to Ignore Vortex Shedding: 1.25•{Html.Subscript("V", "top")} [Eqn 7.27]")
         VelVal = Vlimit * PublicUnits.Unit.Velocity.Mph_mPers.English_Per_Metric
         Vel_FtPers_Imperial.Add(VelVal * 22 / 15)
-        Vel_FtPers_Metric.Add(VelVal * (22 / 15) * 0.304801)
+        Vel_FtPers_Metric.Add(VelVal * (22 / 15) * PublicUnits.m_per_ft)
         Vel_MiPhr_Imperial.Add(VelVal)
 
         Vel_Descriptions.Add($"{Vcr}:     Critical Wind Speed: {Fn}•{D1()}/{St} [Eqn 7.25]")
         VelVal = Vcr * PublicUnits.Unit.Velocity.Mph_mPers.English_Per_Metric
         Vel_FtPers_Imperial.Add(VelVal * 22 / 15)
-        Vel_FtPers_Metric.Add(VelVal * (22 / 15) * 0.304801)
+        Vel_FtPers_Metric.Add(VelVal * (22 / 15) * PublicUnits.m_per_ft)
         Vel_MiPhr_Imperial.Add(VelVal)
         Dim td As New Reports.Add.ClsTableData(Me, 0, "", "Wind Velocities", "", False, False, True)
         td.Cols.AddCol("Wind Velocity", "", PublicUnits.Unit.String, 0, 0, Vel_Descriptions, "ENGLISH", "ENGLISH")
@@ -249,7 +249,7 @@ Partial Public Class Vortex_CICIND10
             ThisAnalysis.Output = Op
             ' D1 and H are in metres and are scaled to feet for the limit. Example: 30 m gives
             ' 98.4 ft.
-            Dim tipDeflMax As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * 3.280829131138021, H * 3.280829131138021) 'must be in feet
+            Dim tipDeflMax As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * PublicUnits.ft_per_m, H * PublicUnits.ft_per_m) 'must be in feet
             ' When no analysis is needed, zero deflection is recorded against the allowable limit.
             DynMode.SetResults(Bs, Units.Length.From.Feet(0.0), tipDeflMax, "PASS", Units.Velocity.From.MeterPerSec(Vcr), Nothing, Nothing, Mred * PublicUnits.Unit.Weight.Lb_Kg.Places0.English_Per_Metric, "PASS")
             Return ThisAnalysis
@@ -282,7 +282,7 @@ Partial Public Class Vortex_CICIND10
             .Notes.Add(z, un, Yn, MM, Fn_z, Fn_Tot_z)
             Op.Add(.Output(Nothing, True))
         End With
-        Dim tipDefl As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * 3.280829131138021, H * 3.280829131138021) 'must be in feet
+        Dim tipDefl As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * PublicUnits.ft_per_m, H * PublicUnits.ft_per_m) 'must be in feet
         ' Ymax is in metres and is compared in metres. A deflection equal to the limit passes.
         Dim ChimAllow As String = If(Ymax > tipDefl.Meters, "FAIL", "Pass")
         DynMode.SetResults(Bs, Units.Length.From.Meters(Ymax), tipDefl, AnalysisPass, Units.Velocity.From.MeterPerSec(Vcr), Nothing, Units.Force.From.Pounds(Fn_tot), Fat_Nn, ChimAllow)

@@ -81,7 +81,7 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
 
         ' D1 and H are scaled by the same factor as in VortexAnalysisRequired, so every path
         ' compares against one tip deflection limit.
-        Dim MaxTipDefl_Vortex As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * 3.280829131138021, H * 3.280829131138021)
+        Dim MaxTipDefl_Vortex As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * PublicUnits.ft_per_m, H * PublicUnits.ft_per_m)
 
         Output.Add({Blank(), H, Fn, F1, D1})
 
@@ -258,7 +258,7 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
     End Function
 
     Private Function VortexAnalysisRequired(Output As ClsOutput_Collection) As Boolean
-        Dim MaxTipDefl_Vortex As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * 3.280829131138021, H * 3.280829131138021)	'1.25" for CICIND, it is 3/4" for all AISC and EuroNorms
+        Dim MaxTipDefl_Vortex As Units.Length = Codes.Deflection.MaxTipDefl_Vortex(D1 * PublicUnits.ft_per_m, H * PublicUnits.ft_per_m)	'1.25" for CICIND, it is 3/4" for all AISC and EuroNorms
 
         If DampCriteria.Vortex_Device = "Helical Strakes" Then
             'I used to want to at least deal, by for now we will just run a static analysis here and

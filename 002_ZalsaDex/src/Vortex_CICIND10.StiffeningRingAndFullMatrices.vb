@@ -253,7 +253,7 @@ Partial Public Class Vortex_CICIND10
                 L_Unity_I.Add(I_unity)
 
                 ' m/s to mph. The list holds the wind speed at the element elevation.
-                L_Stiff_Ring_Shell_Height.Add(V(Elev_m) * 2.23693)
+                L_Stiff_Ring_Shell_Height.Add(V(Elev_m) * PublicUnits.mph_per_mps)
                 ' Pa to psf.
                 L_Stiff_Ring_Po.Add(Oval_Po(Elev_m) * 0.0208854)
 
