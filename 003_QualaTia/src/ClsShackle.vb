@@ -171,9 +171,7 @@ Public Class ClsShackle
                                Else
                                    Dim ReducedLoads As New List(Of Double)
                                    For Each Ld In x.Loads
-                                       Dim Reduction As Double = x.GetSideLoadReduction(Ld).Places3.Value
-                                       If x.Shackle_Model.In({"G-213/S-213", "G-215/S-215"}) And Reduction > 0 Then Reduction = 100
-                                       ReducedLoads.Add(x.FWLL.Pounds * (1 - Reduction / 100))
+                                       ReducedLoads.Add(x.FWLL.Pounds * (1 - x.ModelSideLoadReduction(Ld) / 100))
                                    Next
                                    ' The worst (smallest) reduced limit over all load cases
                                    ' governs. For example, with FWLL = 26448 lb and reductions of
@@ -216,6 +214,13 @@ Public Class ClsShackle
         Return SideLoadReduction(BrgStress.Fshr.Pounds, BrgStress.Fw.Pounds)
     End Function
 
+    Private Function ModelSideLoadReduction(Load As ClsPtLoad) As Double
+        Dim SideLoadReduction As Double = GetSideLoadReduction(Load).Places3.Value
+        'If Shackle_Model contains type "G-213/S-213", or "G-215/S-215", then the shackle can not handle any sideload, so SideLoadReduction factor is forced to 100 percent
+        If Shackle_Model.In({"G-213/S-213", "G-215/S-215"}) And SideLoadReduction > 0 Then SideLoadReduction = 100
+        Return SideLoadReduction
+    End Function
+
     ''' <summary>
     ''' The Maximum Resultant Load acting on teh shackle.  The resultant is calculated for each load case, and then compared to the capacity of the shackle considering any side load reduction that may be applicable.  The resultant which produces the highest ratio of (Max Resultant Load / Reduced Working Load Limit) is the resultant force that is displayed.
     ''' </summary>
@@ -229,9 +234,7 @@ Public Class ClsShackle
                                If x.Loads.HasItems Then
                                    For Each Ld In x.Loads
                                        ResultantLoadPounds.Add(Ld.Fres.Pounds)
-                                       Dim SideLoadReduction As Double = x.GetSideLoadReduction(Ld).Places3.Value
-                                       'If Shackle_Model contains type "G-213/S-213", or "G-215/S-215", then the shackle can not handle any sideload, so SideLoadReduction factor is forced to 100 percent
-                                       If x.Shackle_Model.In({"G-213/S-213", "G-215/S-215"}) And SideLoadReduction > 0 Then SideLoadReduction = 100
+                                       Dim SideLoadReduction As Double = x.ModelSideLoadReduction(Ld)
                                        ' Dividing by this limit turns a 100 percent reduction into
                                        ' a zero limit, so any nonzero resultant gets an infinite
                                        ' ratio and governs the maximum.
