@@ -599,13 +599,11 @@ Imports ZalsaDex.Templates
             Create_LiftSys()
 
         Catch ex As Exception
-            ValidationClass.DisableGlobalValidation = False
             Throw
         Finally
             FileClose(FileNum)
+            ValidationClass.DisableGlobalValidation = False
         End Try
-
-        ValidationClass.DisableGlobalValidation = False
 
         ' Full validation after reading runs only outside batch processing.
         If ValretroFileIO.ReadOrWrite = "READ" AndAlso BatchTools.IsBatchProcess = False Then

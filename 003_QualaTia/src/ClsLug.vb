@@ -898,8 +898,8 @@ Public Class ClsLug
             Throw
         Finally
             FileClose(FileNumber)
+            ValidationClass.DisableGlobalValidation = False
         End Try
-        ValidationClass.DisableGlobalValidation = False
     End Sub
 
     Public Overrides Sub FileIO(prefix As String)
