@@ -123,7 +123,6 @@ Public Class ClsConfig_Stub
 
         Dim PTempEnd As New Point3D(Dcyl.Inches / 2 + Lt.Inches, 0, 0)
         If Dk.Inches > 0 AndAlso Tko.Inches > 0 Then
-            PTempEnd = New Point3D(Dcyl.Inches / 2 + Lt.Inches, 0, 0)
             Dim LugCircle As New Entities.Circle(Plane.YZ, PTempEnd, Dk.Inches / 2)
             Dim LugComp As New CompositeCurve(LugCircle)
             Dim LugSolid As Entities.Solid = New Region(LugComp).ExtrudeAsSolid(New Vector3D(-Tko.Inches, 0, 0), 0.01)

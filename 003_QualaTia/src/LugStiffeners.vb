@@ -266,7 +266,7 @@ Public Module LugStiffeners
             ' loaded.
             ValretroFileIO.LineIO(prefix & "StiffenerType", StiffType, LugStiffenerTypes.None)
             ValretroFileIO.LineIO(prefix & "Material", Material, "A-36")
-            If LugStiffenerTypes.StiffeningRing.In(StiffenerTypeList) OrElse LugStiffenerTypes.StiffeningRings.In(StiffenerTypeList) OrElse LugStiffenerTypes.PartialStiffeners.In(StiffenerTypeList) Then
+            If LugStiffenerTypes.StiffeningRings.In(StiffenerTypeList) OrElse LugStiffenerTypes.PartialStiffeners.In(StiffenerTypeList) Then
                 Ds.Inches.LineIO(prefix & "Ds", 3)
                 Ts.Inches.LineIO(prefix & "Ts", 0.5)
             End If
