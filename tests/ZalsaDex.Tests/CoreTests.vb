@@ -1,8 +1,9 @@
 Option Strict Off
 
 ''' <summary>
-''' The library's WPF-free jobs: the project-file lines (ValretroFileIO), unit conversion
-''' (ClsUnit with an explicit unit system) and the settings store.
+''' The library's WPF-free jobs: the project-file lines (ValretroFileIO), the check output, unit
+''' conversion (ClsUnit with an explicit unit system), the settings store, the AISC allowable axial
+''' stress and the report layout helpers.
 ''' </summary>
 Public Class CoreTests
 
