@@ -360,16 +360,7 @@ Public Class EQ_NBCC15
         If Ratio <= 5.0 Then
             Val = 1.0
         ElseIf Ratio >= 65.0 Then
-            Dim TaParam As Parameter = Ta()
-            If TaParam <= 0.5 Then
-                Val = 1.0
-            ElseIf TaParam >= 2.0 Then
-                Val = 2.25
-            ElseIf TaParam <= 1.0 Then
-                Val = ValretroFunctions.Interpolate_LinLin(0.5, Ta(), 1.0, 1.0, 1.55)
-            Else
-                Val = ValretroFunctions.Interpolate_LinLin(1.0, Ta(), 2.0, 1.55, 2.25)
-            End If
+            Val = Mv65()
         Else    ' Between 5 and 65
             ' Between the table ratios 5, 20, 40 and 65 the factor is interpolated linearly on
             ' ratio, with each column first taken at Ta. Example: ratio 30 with Ta of 2 s or more

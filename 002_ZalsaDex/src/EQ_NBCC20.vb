@@ -374,19 +374,7 @@ PublicUnits.Unit.String, Title, "National Building Code of Canada 2020", "TitleU
             x = 1
         Else
             If _Test >= 70 Then
-
-                Select Case Ta()
-                    Case Is <= 0.5
-                        x = 1
-                    Case Is >= 2
-                        x = 2.3
-                    Case Is <= 1
-                        x = Interpolate_LinLin(0.5, Ta(), 1, 1, 1.37, True)
-                    Case Else
-                        ' These are the same values that Mv70 returns.
-                        x = Interpolate_LinLin(1, Ta(), 2, 1.37, 2.3, True)
-                End Select
-
+                x = Mv70()
             Else
                 If _Test <= 20 Then   'Use =20
                     x = Interpolate_LinLin(5, _Test, 20, Mv05, Mv20, True)
