@@ -84,12 +84,8 @@ Public Module FileExtensions
                 Process.Start(FileName)
             Else
                 ' Non-.txt files are copied to a uniquely named .txt file in the temp folder so
-                ' they open in the .txt handler. An existing file with that name is deleted first
-                ' because File.Copy fails if the target exists.
+                ' they open in the .txt handler.
                 Dim CopyFile As String = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(FileName) & "_" & Guid.NewGuid().ToString("N") & ".txt")
-                If File.Exists(CopyFile) Then
-                    File.Delete(CopyFile)
-                End If
                 File.Copy(FileName, CopyFile)
                 OpenCopyDeleteOnExit(CopyFile)
             End If

@@ -7,15 +7,9 @@ Partial Public Class UCStructureUserInputAndDG
     Private ReadOnly Property UCUserInputs As UCUserInput
     Private Property UserInput As IUserInput
     Private Property UserInputDG As IUserInputs
-    Private Property UserInputClone As IUserInput
-    Private Property UserInputDGClone As IUserInputs
 
     Public Sub New(ByRef _userInput As IUserInput, ByRef _userInputDG As IUserInputs, Optional ShowControls As Boolean = True, Optional DescCol0 As String = "Parameters", Optional DescCol1 As String = "Description", Optional DescCol2 As String = "Value", Optional DescCol3 As String = "Units", Optional VisibleCol0 As Boolean = True, Optional VisibleCol1 As Boolean = True, Optional VisibleCol2 As Boolean = True, Optional VisibleCol3 As Boolean = False)
         InitializeComponent()
-        ' Snapshots are taken before either control is built, so they hold the values as passed
-        ' in.
-        UserInputDGClone = _userInputDG.Clone()
-        UserInputClone = _userInput.Clone()
         UserInputDG = _userInputDG
         UserInput = _userInput
         Me._UCUserInputsDG = New UCUserInputDG(UserInputDG, False, ShowControls, False)

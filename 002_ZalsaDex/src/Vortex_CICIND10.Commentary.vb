@@ -60,14 +60,6 @@ Partial Public Class Vortex_CICIND10 : Inherits VortexBase : Implements IVortexS
         ' final row, and the call to DynMode.SetResults reads it back through .Last.
         LoadsList_50y_TotKips.Add(LoadsList_50y_TotKips.Sum)
 
-        ' The no-intersection early return reports PASS directly. The full
-        ' analysis recomputes Pass from the deflection limit.
-        If DampCriteria.Vortex_Device = "Helical Strakes" Or Vcr > Vlimit Then
-            Pass = "PASS" 'There is no fatigue unless underneath strakes, (but increase welds there for fatigue)
-        Else
-            Pass = "FAIL"
-        End If
-
         RunSummary.Header.AddBlank()
         RunSummary.Header.AddHdr(TOCLevel, $"Vortex Shedding Analysis {DynMode.Description()}",
                                  $"CICIND Commentary 3 Vortex Shedding Analysis {DynMode.Description()}", "Ref CICIND 2010 'Model Code for Steel Chimneys' Commentary 3",
