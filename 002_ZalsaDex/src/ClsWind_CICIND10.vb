@@ -321,7 +321,7 @@ Imports System.Windows.Controls
 
     Private Function BB() As Parameter    'GOOD
         Dim _Value As Double = 1 / (1 + 0.9 * (((Davg() + H) / L(Zs())) ^ 0.63))
-        Return New Parameter(Html.Superscript("B", "2"), $"Background Factor: 1/(1+0.9•({Davg()}+{H}/{L(Zs())}){Html.Superscript("", "0.63")}) [Eqn 7.17]", 1 / (1 + 0.9 * (((Davg() + H) / L(Zs())) ^ 0.63)), "METRIC", PublicUnits.Unit.None.Places3)
+        Return New Parameter(Html.Superscript("B", "2"), $"Background Factor: 1/(1+0.9•({Davg()}+{H}/{L(Zs())}){Html.Superscript("", "0.63")}) [Eqn 7.17]", _Value, "METRIC", PublicUnits.Unit.None.Places3)
     End Function
 
     Public Overrides Property DynMode As ClsDynMode           'GOOD

@@ -64,12 +64,8 @@ Partial Public Class Stiffener
           .DisableValidation = OldDisableValidation
         End With
         Rect_Collection = StrucShapeSimple.RectangleCol(Me)
-        With Me
-          Dim OldDisableValidation As Boolean = .DisableValidation
-          .DisableValidation = True
-          .CAValue = OldCA
-          .DisableValidation = OldDisableValidation
-        End With
+        ' The field is written directly, so putting the stored value back runs no validation.
+        _caValue = OldCA
         Rect_Collection.Analyze()
         Return Rect_Collection
       Case "Custom"

@@ -178,12 +178,11 @@ Public Class TextBoxValidator
                                 Forms.SendKeys.SendWait("{RIGHT}")
                             ElseIf txt.SelectionStart = 0 And (inputType = NumericInputType.ScientificNoSignInput) Then
                                 e.Handled = True
-                            ElseIf txt.SelectionStart = 0 Then
-                                e.Handled = False
-                                If textAfterCursor = "+" Then Forms.SendKeys.SendWait("{DELETE}")
-                            ElseIf textAfterCursor = "+" And txt.SelectionStart > 0 Then
+                            ElseIf textAfterCursor = "+" Then
                                 e.Handled = False
                                 Forms.SendKeys.SendWait("{DELETE}")
+                            ElseIf txt.SelectionStart = 0 Then
+                                e.Handled = False
                             ElseIf textBeforeCursor = "E" OrElse textBeforeCursor = "e" Then
                                 e.Handled = False
                             Else

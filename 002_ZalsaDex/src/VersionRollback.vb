@@ -69,7 +69,7 @@ Public Class VersionRollback
         Catch ex As UnauthorizedAccessException
         End Try
         Directory.CreateDirectory(subDirectory)
-        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), $"{subDirectory}{fileName}")
+        Return Path.Combine(subDirectory, fileName)
     End Function
 
     Private Sub RollBack_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)

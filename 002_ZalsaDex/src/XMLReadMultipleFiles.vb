@@ -62,8 +62,9 @@ Public Class XMLReadMultipleFiles
         If Datatable_Temp IsNot Nothing Then
 
             ' search for result
+            Dim LookupAsText As Boolean = Not IsNumeric(ColumnLookupValue) OrElse TypeOf ColumnLookupValue Is String
             For Each datarow_Temp As DataRow In Datatable_Temp.Rows
-                If Not IsNumeric(ColumnLookupValue) OrElse TypeOf ColumnLookupValue Is String Then
+                If LookupAsText Then
                     If ColumnLookupValue IsNot Nothing AndAlso ColumnLookupValue.ToString.ToLower = datarow_Temp(ColumnLookupName).ToString.ToLower Then
                         Return datarow_Temp
                     End If
