@@ -285,7 +285,7 @@ Partial Public Class WPFOutput
     End Sub
     Private Sub TreeView2_SelectedItemChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles TreeView2.SelectedItemChanged
         Dim tvm = DirectCast(TreeView2.SelectedItem, TreeViewModel)
-        Dim id = tvm.ReportItem.JScriptID.Replace("""", "")
+        Dim id = tvm.ReportItem.JScriptID.Replace("'", "").Replace("""", "")
         If tvm.IsChecked Then
             ' These scripts rely on the page providing jQuery as $. The attribute selector matches
             ' the id literally, and [0] fails in the page when no element has that id.
