@@ -522,19 +522,12 @@ Imports System.Windows.Media
             Dim A1 As Double
 
             '---------------------------------------CALCULATE-------------------------------------------------------
-            If Zone1_Ht < 0 Then
-                A2 = [AS] - AHd
-                A1 = Cross_Sect_Area - A2
-                ' Distance from the center to the centroid of a circular segment of angle Q,
-                ' 4r•sin³(Q/2)/(3(Q - sin Q)).
-                XcP = (4 * Xc_C / 3) * (Math.Sin(Q / 2) ^ 3) / (Q - Math.Sin(Q))
-                XcB = (-XcP * A2) / A1
-            Else
-                A2 = [AS] - AHd
-                A1 = Cross_Sect_Area - A2
-                XcP = (4 * Xc_C / 3) * (Math.Sin(Q / 2) ^ 3) / (Q - Math.Sin(Q))
-                XcB = (-XcP * A2) / A1
-            End If
+            A2 = [AS] - AHd
+            A1 = Cross_Sect_Area - A2
+            ' Distance from the center to the centroid of a circular segment of angle Q,
+            ' 4r•sin³(Q/2)/(3(Q - sin Q)).
+            XcP = (4 * Xc_C / 3) * (Math.Sin(Q / 2) ^ 3) / (Q - Math.Sin(Q))
+            XcB = (-XcP * A2) / A1
 
             Output.Add($"{Html.Subscript("A", "xy1")}", $"Zone 1 Area of Roof in Horizontal XY plane", A1, "ENGLISH", Unit.Area.Ft_m_2place)
             Output.Add($"{Html.Subscript("A", "xy2")}", $"Zone 2 Area of Roof in Horizontal XY plane", A2, "ENGLISH", Unit.Area.Ft_m_2place)

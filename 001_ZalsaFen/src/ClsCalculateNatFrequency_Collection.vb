@@ -82,15 +82,10 @@ Imports ZalsaDex
         ' The count goes before the sets so reading knows how many sets follow.
         ValretroFileIO.LineIO(currentAccessString, NumItems, 0)
 
-        If ValretroFileIO.ReadOrWrite = "READ" Or (ValretroFileIO.ReadOrWrite = "WRITE" And LiftExtraction.Extract = False) Then
-            For i As Integer = 0 To NumItems - 1
-                OldNew.Add(True)
-            Next
-        Else
-            For i As Integer = 0 To Me.Count - 1
-                OldNew.Add(True)
-            Next
-        End If
+        ' On write NumItems is still Me.Count, so every set read or written is marked.
+        For i As Integer = 0 To NumItems - 1
+            OldNew.Add(True)
+        Next
 
         ' This is a subobject and it is persistant, so it gets it's own special name
         Dim NumNewItems As Integer = -1

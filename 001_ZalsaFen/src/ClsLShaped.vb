@@ -697,9 +697,6 @@ Public Class ClsLShaped
                 Col.AddTrap("Soffit_+Y", 17, 30, 8, 7, SoffVector)
                 Col.AddTrap("Soffit_+X", 17, 28, 8, 9, SoffVector)
             End If
-        End If
-
-        If Not Overhang_Walls.OverhangType.In({"", "None"}) Then
             If RoofType1 = "Gabled" And Overhang_End1.OverhangType <> "None" Then
                 Col.AddTrap("OH_END1_-Y", 29, 12, 21, 22)
                 Col.AddTrap("OH_END1_+Y", 12, 30, 22, 23)

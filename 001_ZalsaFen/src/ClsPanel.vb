@@ -387,40 +387,11 @@ Public Class ClsPanel
     ''' Averages the three corners of a "Triangle" and the four trapezoid corners otherwise.
     ''' </summary>
     Public Function MidPoint() As Point3D
-        Dim pMidPoint As New Point3D
-        Dim XList As New List(Of Double)
-        Dim YList As New List(Of Double)
-        Dim ZList As New List(Of Double)
-
-        If Shape = "Triangle" Then
-            Return New Point3D With {
-                .X = Enumerable.Average(X_List),
-                .Y = Enumerable.Average(Y_List),
-                .Z = Enumerable.Average(Z_List)
-            }
-        End If
-
-        XList.Add(PtLwrLeft.X)
-        XList.Add(PtLwrRight.X)
-        XList.Add(PtUprLeft.X)
-        XList.Add(PtUprRight.X)
-
-        YList.Add(PtLwrLeft.Y)
-        YList.Add(PtLwrRight.Y)
-        YList.Add(PtUprLeft.Y)
-        YList.Add(PtUprRight.Y)
-
-        ZList.Add(PtLwrLeft.Z)
-        ZList.Add(PtLwrRight.Z)
-        ZList.Add(PtUprLeft.Z)
-        ZList.Add(PtUprRight.Z)
-
         Return New Point3D With {
-            .X = XList.Sum() / XList.Count,
-            .Y = YList.Sum() / YList.Count,
-            .Z = ZList.Sum() / ZList.Count
+            .X = Enumerable.Average(X_List),
+            .Y = Enumerable.Average(Y_List),
+            .Z = Enumerable.Average(Z_List)
         }
-
     End Function
 
 
