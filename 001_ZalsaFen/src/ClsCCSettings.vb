@@ -755,7 +755,7 @@ Public Class ClsCCSettings
 
 #Region "ModelBuild"
 
-    Public Async Sub ModelBuild(Eyeshot3D As UCEyeshot3D, Optional UpdateTextArrowSliders As Boolean = True) Implements IModelBuild.ModelBuild
+    Public Sub ModelBuild(Eyeshot3D As UCEyeshot3D, Optional UpdateTextArrowSliders As Boolean = True) Implements IModelBuild.ModelBuild
         If Eyeshot3D.VPDesign.IsLoaded Then
             Try
                 Dim Layers = MainMenuGlobal.ASCE?.Standard?.CCAnalysis?.List_Zones(MainMenuGlobal.ASCE.Standard)?.Filtered(Function(x) (x.Contains("_OH") = False))

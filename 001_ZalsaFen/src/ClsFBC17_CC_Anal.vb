@@ -22,20 +22,6 @@ Public Class ClsFBC17_CC_Anal
 			.SlopeCriteria = New ClsValueCriteriaCollection From {New ClsValueCriteria("<", 45)}
 		End With
 
-		' Criteria for signs, walls and rooftop equipment, which this method does not cover. It has the same height limits but no slope
-		' or roof-type limit.
-		Dim CriteriaOther = New ClsMethodCriteria
-		With CriteriaOther
-			.Description = "FBC 17 Section 1609 Other Structure Criteria"
-			.ValidStructureTypes = {"Solid Sign",
-								   "Freestanding Wall",
-								   "Rooftop Equipment"}
-			.RigidStructureOnly = True
-			.MustBeSimpleDiaphragm = True
-			.ChannelingAllowed = False
-			.HtCriteria = New ClsValueCriteriaCollection From {New ClsValueCriteria("<=", 75), New ClsValueCriteria("<= Least Horizontal Dimension", 0)}
-		End With
-
 		Dim CriteriaCol = New ClsMethodCriteriaCollection From {CriteriaBuilding}
 		' Meeting the building criteria set is enough to offer the method.
 		CriteriaCol.AllCriteriaMustBeMet = False

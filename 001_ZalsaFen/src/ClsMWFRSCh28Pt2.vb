@@ -204,9 +204,6 @@ Imports ZalsaDex
             jSlope_l = 7
             Slopeul = 45
             jSlope_u = 7
-        Else
-            SimpError = 1
-            ValretroBox.Show($"Slope(roof slope = {PublicUnits.Unit.Angular.Degrees.Places2.SendStrToForm(Building.Slope_Deg)} degrees) is outside of the range(0=<Theta<=45) for a Simplified Analysis per {Ref.Ch28.Pt2.Ref} in {Ref.Standard}.  The Analysis will not be able to complete the calculations until Theta is decreased(<= 45 degrees).", "Slope is Outside of Range")
         End If
 
         Ps30_Slopell.Clear()
