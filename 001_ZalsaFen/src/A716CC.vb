@@ -1153,8 +1153,8 @@ Public Class A716CC
         End With
     End Function
 
-    Private Shared Function IsSteppedHiZone1() As Boolean
-        IsSteppedHiZone1 = 2 * a < Xroof() AndAlso 2 * a < W1()
+    Private Shared Function IsSteppedHiZone1(W As Double) As Boolean
+        IsSteppedHiZone1 = 2 * a < Xroof() AndAlso 2 * a < W
     End Function
 
     Private Shared Function IsSteppedLowZone1() As Boolean
@@ -1169,7 +1169,7 @@ Public Class A716CC
     Private Shared Function SteppedHiZone1(RoofCenter As Point2D, W As Double) As ClsZoneGeometryCollection
         With New ClsZoneGeometryCollection
             With .Self
-                If 2 * a < Xroof() AndAlso 2 * a < W Then
+                If IsSteppedHiZone1(W) Then
                     .Add("1", Xroof() - 2 * a, W - 2 * a, RoofCenter, ReferencePointTypes.Center)
                 End If
             End With

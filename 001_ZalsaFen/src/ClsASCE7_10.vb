@@ -66,8 +66,9 @@ Public Class ClsASCE7_10 : Inherits ASCE7StandardsBase
         Dim e = If(useQh OrElse elev <= 0, Ht(), elev) '[ft]
         Dim KzP = Kz(useQh, specialExposureBCriteria, e, "")
         ' q = constant × Kz × Kzt × Kd × V² × LF, so doubling V quadruples the pressure.
-        Dim q As Double = Calc_Const() * KzP * Kzt(e) * Kd(True, "") * V ^ 2 * LF()
-        Dim desc As String = $"{PublicUnits.Unit.None.Places5.SendStrToForm(Calc_Const().Value, False, False)}•{KzP}•{Kzt(e)}•{Kd(True, "")}•V{Html.Superscript("2")}•LF{Ref.Ch26.Qz.Subscript}"
+        Dim KztP = Kzt(e)
+        Dim q As Double = Calc_Const() * KzP * KztP * Kd(True, "") * V ^ 2 * LF()
+        Dim desc As String = $"{PublicUnits.Unit.None.Places5.SendStrToForm(Calc_Const().Value, False, False)}•{KzP}•{KztP}•{Kd(True, "")}•V{Html.Superscript("2")}•LF{Ref.Ch26.Qz.Subscript}"
         Return New Parameter(q, var, desc, PublicUnits.Unit.WindPress.Psf_KPa)
     End Function
     Public Overrides Function CalcTransverseFrame(Wind_Direction As String) As ClsOutput_Collection

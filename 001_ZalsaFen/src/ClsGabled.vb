@@ -116,6 +116,8 @@ Public Class ClsGabled
     ''' </summary>
     Public Overrides Function Panels() As ClsPanel_Collection
         Dim RetVal As New ClsPanel_Collection
+        ' The walls are built first because PanelsWall clamps RidgeOffset, which the overhang
+        ' panels read.
         Dim Walls As ClsPanel_Collection = PanelsWall()
         RetVal.AddRange(PanelsOverhang)
         RetVal.AddRange(Walls)

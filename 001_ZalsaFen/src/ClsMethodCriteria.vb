@@ -97,31 +97,28 @@ Public Class ClsMethodCriteria
             ' The first collection that lists the roof type decides the result through its own
             ' slope check, so the list order matters. A roof type that no collection lists fails,
             ' and an empty list passes.
-            For i = 0 To RoofCriteria.Count - 1
-                If RoofCriteria(i).RoofTypes.Contains(ActiveBuilding?.RoofType) Then Return RoofCriteria(i).ValidSlope
-            Next i
-            Return False
+            Dim Matching = MatchingRoofCriteria()
+            Return Matching IsNot Nothing AndAlso Matching.ValidSlope
         End Get
     End Property
+
+    Private Function MatchingRoofCriteria() As ClsRoofCriteriaCollection
+        Return RoofCriteria.FirstOrDefault(Function(item) item.RoofTypes.Contains(ActiveBuilding?.RoofType))
+    End Function
 
 
     Public ReadOnly Property ResultRoofCriteria() As List(Of String)
         Get
             Dim ResultRoofTypes As New List(Of String)
             Dim ResultRoofSlope As String = ""
-            Dim SlopeFound As Boolean = False
             Dim result As New List(Of String)
             If RoofCriteria.Count > 0 Then
                 For Each item In RoofCriteria
                     ResultRoofTypes.AddRange(item.RoofTypes)
-                    ' The slope line comes from the first collection that lists the roof type, as
-                    ' in ValidRoofCriteria. It stays "" when no collection lists
-                    ' it.
-                    If Not SlopeFound AndAlso item.RoofTypes.Contains(ActiveBuilding?.RoofType) Then
-                        ResultRoofSlope = item.Result
-                        SlopeFound = True
-                    End If
                 Next
+                ' The slope line comes from the first collection that lists the roof type, as in
+                ' ValidRoofCriteria. It stays "" when no collection lists it.
+                ResultRoofSlope = If(MatchingRoofCriteria()?.Result, "")
                 Dim validresult As Boolean
                 ' This line is green or red only on whether the roof type is listed. The slope
                 ' result is reported on its own line.
