@@ -765,12 +765,10 @@ Public Class ClsEQ_IBC12
         'Used to calculate the height assuming an element goes from the midpoint of one element to the midpoint of the next element
 
         Heights = New List(Of Double)
-        Dim Elvs As List(Of Double) = Elevations()
-        For i = 0 To Elvs.Count - 1
-            ' Each height is the midpoint between the start elevations of consecutive members.
-            ' Starts at 0, 10 and 20 ft give 5 and 15 ft for the first two members. The top
-            ' member, with no member above it, uses its own midpoint: start + L/2.
-            Heights.Add(If(i < Elvs.Count - 1, (Elvs(i) + Elvs(i + 1)) / 2, Elvs(i) + CDbl(FEA.Members(i).L.Feet) / 2))
+        ' Each height is the member's own midpoint, halfway between its end joints. Members run
+        ' from the top down, so three 10 ft members under a 30 ft top give 25, 15 and 5 ft.
+        For Each Memb In FEA.Members.Where(AddressOf IsValidMemberType)
+            Heights.Add(Memb.MidPoint(FEA.Joints).Y / 12)
         Next
 
     End Function
