@@ -199,9 +199,15 @@ Partial Public Class ClsDampPad
             ' Each mode is handled on its own. A failure in one mode is caught below, and that
             ' mode is left out of the summary table.
             For N As Integer = 0 To .NumOfModes - 1
-                Dim Orig_Override = .DampFreqCol(N).OverrideDamping.Value
-                Dim Orig_Damping = .DampFreqCol(N).Damping
+                Dim Orig_Override As Boolean
+                Dim Orig_Damping As Double
+                Dim OrigRead As Boolean = False
                 Try
+                    ' Read inside the Try, so a mode with no damping entry is skipped like any
+                    ' other failing mode.
+                    Orig_Override = .DampFreqCol(N).OverrideDamping.Value
+                    Orig_Damping = .DampFreqCol(N).Damping
+                    OrigRead = True
                     Dim Te_list As New List(Of Double)
                     For Each FEA In FEA_Collection
                         Dim mode = FEA.DynModes(N)
@@ -437,8 +443,10 @@ Partial Public Class ClsDampPad
                     M_Damp.Add(Damp)
                 Catch ex As Exception
                     'This mode had a problem
-                    .DampFreqCol(N).OverrideDamping.Value = Orig_Override
-                    .DampFreqCol(N).Damping = Orig_Damping
+                    If OrigRead Then
+                        .DampFreqCol(N).OverrideDamping.Value = Orig_Override
+                        .DampFreqCol(N).Damping = Orig_Damping
+                    End If
                     output.AddLine("Damping pad estimate could not be completed for mode " & (N + 1).ToString() & ": " & ex.Message)
                 End Try
             Next
