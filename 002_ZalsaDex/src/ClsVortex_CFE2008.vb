@@ -355,7 +355,7 @@ Imports System.Windows.Media
         If DynMode Is Nothing Then Return Nothing
 
         ' Arrangement is overwritten for each entry because Calc_S branches on it. The caller's
-        ' value is kept in CurrentTempArrangement for the summary output and restored after the loop.
+        ' value is kept in CurrentTempArrangement for the summary output, which restores it.
         StackArrangements = New StackArrangementCollection(Arrangement, DynMode)
         Dim CurrentTempArrangement As String = Arrangement
         For Each StackArrtmp In StackArrangements
@@ -372,7 +372,6 @@ Imports System.Windows.Media
                 .AlongLoads = AlongLoads.Clone
             End With
         Next
-        Arrangement = CurrentTempArrangement
         Output.Add(StackArrangementsOutput(CurrentTempArrangement))
         Return Output
     End Function

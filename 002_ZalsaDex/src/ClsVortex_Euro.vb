@@ -915,7 +915,6 @@ Imports System.Windows.Media
                 .AlongLoads = AlongLoads.Clone
             End With
         Next
-        Arrangement = csa
         Return StackArrangementsOutput(csa)
 
     End Function

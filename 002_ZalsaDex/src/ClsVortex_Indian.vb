@@ -81,8 +81,8 @@ Imports System.Windows.Media
         Else
             StackArrangements = New StackArrangementCollection(Me.Arrangement, DynMode)
             Dim PrimaryArrangement = Me.Arrangement
-            ' Each pass overwrites Arrangement on this object. After the loop it is restored to
-            ' the primary one, which is also passed to the report explicitly.
+            ' Each pass overwrites Arrangement on this object. After the loop the report
+            ' (StackArrangementsOutput) restores the primary one.
             For Each SA In StackArrangements
                 Me.Arrangement = SA.Arrangement : Me.DynMode = SA.DynMode
                 Dim SAOutput = Me.Vortex
@@ -97,7 +97,6 @@ Imports System.Windows.Media
                     .AlongLoads = AlongLoads.Clone
                 End With
             Next
-            Me.Arrangement = PrimaryArrangement
             Output.Add(StackArrangementsOutput(PrimaryArrangement))
             Return Output
         End If

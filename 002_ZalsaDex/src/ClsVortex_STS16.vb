@@ -1167,7 +1167,6 @@ Public Class ClsVortex_STS16
         ' After all arrangements, the shared DynMode is replaced by the clone from the
         ' governing arrangement.
         DynMode = StackArrangements.FindWorstCase.DynMode
-        Arrangement = CurrentArrangement
 
         _Output.Add(StackArrangementsOutput(CurrentArrangement))
 
