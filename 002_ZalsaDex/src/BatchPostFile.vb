@@ -125,10 +125,10 @@ Public Class BatchPostFile
     End Sub
     ''' <summary>
     ''' This returns True only when the list has at least one row and the dialog is confirmed. An
-    ''' empty list opens no dialog. Callers recompute only on True.
+    ''' empty or missing list opens no dialog. Callers recompute only on True.
     ''' </summary>
     Private Function ShowExcluded(ByVal userInputClass As IUserInput, ByVal userInputDGClass As IUserInputs, ByVal windowTitle As String) As Boolean
-        If userInputDGClass.Count > 0 Then
+        If userInputDGClass IsNot Nothing AndAlso userInputDGClass.Count > 0 Then
             If WPFUserInputAndDG.Edit(userInputClass, userInputDGClass, windowTitle, 500, 450, True, "Parameters", "Description", "Value", "Units", True, True, True, True) Then
                 ' This Validate call refreshes the quantity captions after an edit.
                 Validate()
@@ -169,8 +169,7 @@ Public Class BatchPostFile
     Private Sub ExcludedDuplicatesClick()
 
         ' Only the duplicate check is recomputed. Inputs and outputs stay as they are.
-        If ExcludedDuplicates Is Nothing Then Exit Sub
-        If ShowExcluded(ExcludedDuplicates, ExcludedDuplicates.ExcludedCol, "Excluded Keywords for Input Duplicates") Then BatchPost?.RefreshDuplicates()
+        If ShowExcluded(ExcludedDuplicates, ExcludedDuplicates?.ExcludedCol, "Excluded Keywords for Input Duplicates") Then BatchPost?.RefreshDuplicates()
 
     End Sub
     Public Property ExcludedUniques As BatchPostExcluded
@@ -201,8 +200,7 @@ Public Class BatchPostFile
     Private Sub ExcludedUniquesClick()
 
         ' The result is ignored, so editing unique-key exclusions triggers no recomputation here.
-        If ExcludedUniques Is Nothing Then Exit Sub
-        ShowExcluded(ExcludedUniques, ExcludedUniques.ExcludedCol, "Excluded Keywords for Input Uniques")
+        ShowExcluded(ExcludedUniques, ExcludedUniques?.ExcludedCol, "Excluded Keywords for Input Uniques")
 
     End Sub
     Public Property ExcludedInputs As BatchPostExcluded
@@ -233,8 +231,7 @@ Public Class BatchPostFile
     End Property
     Private Sub ExcludedInputsClick()
 
-        If ExcludedInputs Is Nothing Then Exit Sub
-        If ShowExcluded(ExcludedInputs, ExcludedInputs.ExcludedCol, "Excluded Keywords for Input Value Comparisons") Then BatchPost?.RefreshInputs()
+        If ShowExcluded(ExcludedInputs, ExcludedInputs?.ExcludedCol, "Excluded Keywords for Input Value Comparisons") Then BatchPost?.RefreshInputs()
 
     End Sub
     Public Property ExcludedOutputs As BatchPostExcluded
@@ -264,8 +261,7 @@ Public Class BatchPostFile
     Private Sub ExcludedOutputsClick()
 
         ' Confirming this dialog recomputes only the output comparisons.
-        If ExcludedOutputs Is Nothing Then Exit Sub
-        If ShowExcluded(ExcludedOutputs, ExcludedOutputs.ExcludedCol, "Excluded Keywords for Input Value Comparisons") Then BatchPost?.RefreshOutputs()
+        If ShowExcluded(ExcludedOutputs, ExcludedOutputs?.ExcludedCol, "Excluded Keywords for Input Value Comparisons") Then BatchPost?.RefreshOutputs()
 
     End Sub
     Public ReadOnly Property RefreshAllText As String

@@ -291,7 +291,7 @@ Public Class ClsGuyHardware
             ' Turnbuckle data is used for rope-clip deadman ends or a turnbuckle adjuster.
             ' Otherwise take-up data is used.
             If DMTermination = "Rope Clips" OrElse Adj = "Turnbuckle" Then
-                Return If(Turnbuckle IsNot Nothing, Turnbuckle.OO_Pin_Dia, 0)
+                Return If(Turnbuckle?.OO_Pin_Dia, 0)
             Else
                 Return TakeUp.D_Pin_Dia
             End If

@@ -140,7 +140,7 @@ Public Class ClsStress_BS4076
                         ' kPa, shown as 137.5 MPa.
                         .Allow = 0.5 * Fyield * .A * .B         'Tension Allowable Not Critical on Circular VesselsThis Is the Longitudinal Tension Only
                     End With    'Assign Array value at that element
-                    Elevs.Add(Element + RefElevs.Elev_Adj * 0.304801)
+                    Elevs.Add(Element + RefElevs.Elev_Adj * PublicUnits.m_per_ft)
                     HtRatios.Add(Hseff / NewAllowable.D)
                     DTRatios.Add(NewAllowable.D / NewAllowable.T)
                     dA.Add(NewAllowable.A)
