@@ -61,33 +61,33 @@ Public Class A710_CC_Ch30Pt3
         '//// Enclosed and Partially Enclosed Buildings ////
 
         'Start by setting all Hts to 90 ft
-        Dim HtCrit__160ft As New ClsValueCriteriaCollection
+        Dim HtCrit__90ft As New ClsValueCriteriaCollection
         ' This one collection object is shared by every figure below, so changing its contents
         ' changes the height limit for all of them at once; give a figure its own collection if it
         ' needs a different limit.
-        HtCrit__160ft.Add(New ClsValueCriteria("<=", 90))
-        Fig30_4_2a.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_2b.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_2b_Hipped27to45.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_2c.Criteria.HtCriteria = HtCrit__160ft
+        HtCrit__90ft.Add(New ClsValueCriteria("<=", 90))
+        Fig30_4_2a.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_2b.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_2b_Hipped27to45.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_2c.Criteria.HtCriteria = HtCrit__90ft
 
-        Fig30_4_2a_OH.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_2b_OH.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_2b_Hipped27to45_OH.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_2c_OH.Criteria.HtCriteria = HtCrit__160ft
+        Fig30_4_2a_OH.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_2b_OH.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_2b_Hipped27to45_OH.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_2c_OH.Criteria.HtCriteria = HtCrit__90ft
 
-        Fig30_4_5B.Criteria.HtCriteria = HtCrit__160ft
-        Fig30_4_7.Criteria.HtCriteria = HtCrit__160ft
+        Fig30_4_5B.Criteria.HtCriteria = HtCrit__90ft
+        Fig30_4_7.Criteria.HtCriteria = HtCrit__90ft
 
-        Fig27_3_3_LessThan7Deg.Criteria.HtCriteria = HtCrit__160ft
-        Fig27_3_3_7to27Deg.Criteria.HtCriteria = HtCrit__160ft
-        Fig27_3_3_27to45Deg.Criteria.HtCriteria = HtCrit__160ft
-        Fig27_3_3_45to90Deg.Criteria.HtCriteria = HtCrit__160ft
+        Fig27_3_3_LessThan7Deg.Criteria.HtCriteria = HtCrit__90ft
+        Fig27_3_3_7to27Deg.Criteria.HtCriteria = HtCrit__90ft
+        Fig27_3_3_27to45Deg.Criteria.HtCriteria = HtCrit__90ft
+        Fig27_3_3_45to90Deg.Criteria.HtCriteria = HtCrit__90ft
 
-        Fig27_3_3_LessThan7Deg_OH.Criteria.HtCriteria = HtCrit__160ft
-        Fig27_3_3_7to27Deg_OH.Criteria.HtCriteria = HtCrit__160ft
-        Fig27_3_3_27to45Deg_OH.Criteria.HtCriteria = HtCrit__160ft
-        Fig27_3_3_45to90Deg_OH.Criteria.HtCriteria = HtCrit__160ft
+        Fig27_3_3_LessThan7Deg_OH.Criteria.HtCriteria = HtCrit__90ft
+        Fig27_3_3_7to27Deg_OH.Criteria.HtCriteria = HtCrit__90ft
+        Fig27_3_3_27to45Deg_OH.Criteria.HtCriteria = HtCrit__90ft
+        Fig27_3_3_45to90Deg_OH.Criteria.HtCriteria = HtCrit__90ft
 
         'Enclosed
         Figures.Add(Fig30_4_2a)
