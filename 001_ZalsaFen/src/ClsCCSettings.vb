@@ -355,9 +355,9 @@ Public Class ClsCCSettings
     Private Function ConvertToOutput(Result As String) As ClsOutput_Collection
         Dim WriteData As New ClsOutput_Collection
         If Result.ToLower.Contains("|green") Then
-            WriteData.AddLine(Microsoft.VisualBasic.Strings.Replace(Result, "|Green", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Text), Colors.Green, HorizontalAlignment.Left)
+            WriteData.AddLine(Replace(Result, "|Green", "", Compare:=CompareMethod.Text), Colors.Green, HorizontalAlignment.Left)
         ElseIf Result.ToLower.Contains("|red") Then
-            WriteData.AddLine(Microsoft.VisualBasic.Strings.Replace(Result, "|Red", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Text), Colors.Red, HorizontalAlignment.Left)
+            WriteData.AddLine(Replace(Result, "|Red", "", Compare:=CompareMethod.Text), Colors.Red, HorizontalAlignment.Left)
         ElseIf Result.IsBlank Then
             WriteData.AddBlank()
         Else

@@ -114,7 +114,7 @@ Partial Public Class WPFTopoMenu
     End Sub
 
     Private Sub BtnSave_Click(sender As Object, e As EventArgs) Handles BtnSave.Click
-        Dim Saved As ClsTopographic = Topographic.Clone
+        Dim Original As ClsTopographic = Topographic.Clone
         Try
             ' All buttons share one group, so at most one of these blocks runs. If none is
             ' checked, the type fields keep their loaded values.
@@ -197,7 +197,7 @@ Partial Public Class WPFTopoMenu
             Close()
 
         Catch ex As Exception
-            Topographic = Saved
+            Topographic = Original
             ValretroBox.Show("Exception" & ex.Message, CStr(0), MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
         End Try
 

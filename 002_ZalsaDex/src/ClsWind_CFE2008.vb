@@ -221,7 +221,7 @@
         If H() > 50 Then
             Output?.AddLine("Per Para 5.3.2, since h > 50 m the structure is Class C")
             Return "C"
-        ElseIf H() > 20 And H() <= 50 Then
+        ElseIf H() > 20 Then
             Output?.AddLine("Per Para 5.3.2, since 20 m < h <= 50 m the structure is Class B")
             Return "B"
         Else

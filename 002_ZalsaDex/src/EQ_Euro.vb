@@ -468,7 +468,7 @@ Public Class EQ_Euro : Inherits EQBase : Implements ISeismicStandard
 		'  (Rectangular displacement) T>Td
 		Dim NumRect As Integer = 3
 		' The last segment runs from Td to 10 s in three steps. For example, Td = 2 gives dx = 8/3
-		' and points 2, 4.667, 7.333 and 10. A positive step requires Td < 10.
+		' and points 2, 4.667, 7.333 and 10.
 		Dim dx As Double = (10.0 - Td) / NumRect
 		For i As Integer = 0 To NumRect
 			x = Td + i * dx
