@@ -73,7 +73,7 @@ Imports ZalsaDex.XMLResources
             Return New Units.WindPress
         End If
         Dim Ptable = Me.Ptable(PressureSubscript, Zone, Area, IsUplift, IsParapet)
-        Dim RF As Units.Dimensionless = ReductionFactor(PressureSubscript, Zone, Area, Not IsUplift)
+        Dim RF As Units.Dimensionless = ReductionFactor(PressureSubscript, Zone, Area, IsUplift)
         ' Parapets take Kzt, EAF and the tabulated pressure at parapet height rather than building
         ' height.
         Dim Kzt As Parameter = ASCE?.Standard?.Kzt(Ht(IsParapet:=IsParapet))
