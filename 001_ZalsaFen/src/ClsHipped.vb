@@ -219,7 +219,7 @@ Public Class ClsHipped
     Private Function PanelsOverhang() As ClsPanel_Collection
         Dim Collection As New ClsPanel_Collection
 
-        Collection.AddRange(Overhangs.PosX.CreatePanels(New Point3D(-L.Feet / 2 - OverhangNegX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
+        Collection.AddRange(Overhangs.NegX.CreatePanels(New Point3D(-L.Feet / 2 - OverhangNegX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
                                                         New Point3D(-L.Feet / 2, W.Feet / 2, OverhangHtWallPosY),
                                                         New Point3D(-L.Feet / 2 - OverhangNegX.Width, -W.Feet / 2 - OverhangPosY.Width, OverhangHtEdgeNegY),
                                                         New Point3D(-L.Feet / 2, -W.Feet / 2, OverhangHtWallNegY), "Overhang", "7", True, "OH_-X"))
@@ -229,13 +229,13 @@ Public Class ClsHipped
                                                         New Point3D(L.Feet / 2 + OverhangPosX.Width, -W.Feet / 2 - OverhangPosY.Width, OverhangHtEdgeNegY),
                                                         New Point3D(L.Feet / 2, -W.Feet / 2, OverhangHtWallNegY), "Overhang", "8", True, "OH_+X"))
 
-        Collection.AddRange(Overhangs.NegY.CreatePanels(New Point3D(-L.Feet / 2 - OverhangPosX.Width, -W.Feet / 2 - OverhangNegY.Width, OverhangHtEdgeNegY),
+        Collection.AddRange(Overhangs.NegY.CreatePanels(New Point3D(-L.Feet / 2 - OverhangNegX.Width, -W.Feet / 2 - OverhangNegY.Width, OverhangHtEdgeNegY),
                                                         New Point3D(L.Feet / 2 + OverhangPosX.Width, -W.Feet / 2 - OverhangNegY.Width, OverhangHtEdgeNegY),
                                                         New Point3D(-L.Feet / 2, -W.Feet / 2, OverhangHtWallNegY),
                                                         New Point3D(L.Feet / 2, -W.Feet / 2, OverhangHtWallNegY), "Overhang", "5", True, "OH_-Y"))
 
         Collection.AddRange(Overhangs.PosY.CreatePanels(New Point3D(L.Feet / 2 + OverhangPosX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
-                                                        New Point3D(-L.Feet / 2 - OverhangPosX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
+                                                        New Point3D(-L.Feet / 2 - OverhangNegX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
                                                         New Point3D(L.Feet / 2, W.Feet / 2, OverhangHtWallPosY),
                                                         New Point3D(-L.Feet / 2, W.Feet / 2, OverhangHtWallPosY), "Overhang", "6", True, "OH_+Y"))
         Return Collection
