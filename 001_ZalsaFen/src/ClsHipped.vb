@@ -221,12 +221,12 @@ Public Class ClsHipped
 
         Collection.AddRange(Overhangs.NegX.CreatePanels(New Point3D(-L.Feet / 2 - OverhangNegX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
                                                         New Point3D(-L.Feet / 2, W.Feet / 2, OverhangHtWallPosY),
-                                                        New Point3D(-L.Feet / 2 - OverhangNegX.Width, -W.Feet / 2 - OverhangPosY.Width, OverhangHtEdgeNegY),
+                                                        New Point3D(-L.Feet / 2 - OverhangNegX.Width, -W.Feet / 2 - OverhangNegY.Width, OverhangHtEdgeNegY),
                                                         New Point3D(-L.Feet / 2, -W.Feet / 2, OverhangHtWallNegY), "Overhang", "7", True, "OH_-X"))
 
         Collection.AddRange(Overhangs.PosX.CreatePanels(New Point3D(L.Feet / 2 + OverhangPosX.Width, W.Feet / 2 + OverhangPosY.Width, OverhangHtEdgePosY),
                                                         New Point3D(L.Feet / 2, W.Feet / 2, OverhangHtWallPosY),
-                                                        New Point3D(L.Feet / 2 + OverhangPosX.Width, -W.Feet / 2 - OverhangPosY.Width, OverhangHtEdgeNegY),
+                                                        New Point3D(L.Feet / 2 + OverhangPosX.Width, -W.Feet / 2 - OverhangNegY.Width, OverhangHtEdgeNegY),
                                                         New Point3D(L.Feet / 2, -W.Feet / 2, OverhangHtWallNegY), "Overhang", "8", True, "OH_+X"))
 
         Collection.AddRange(Overhangs.NegY.CreatePanels(New Point3D(-L.Feet / 2 - OverhangNegX.Width, -W.Feet / 2 - OverhangNegY.Width, OverhangHtEdgeNegY),
