@@ -1185,10 +1185,9 @@ Cp_Roof_ParRidge_HL05.Cp(Distance).Max, Cp_Roof_ParRidge_HL10.Cp(Distance).Max, 
 #Region "Elevation List"
     Private Sub UpdateElevModifiedList()
         If Not ASCE.Standard.UseTornadoLoads Then 'Currently Tornado List does not have range and Elevation list has range
-            ' From here Elevations is the same list object that backs Elev_List, so adding 0
-            ' also adds it to that list. The next getter sort keeps 0 at the end because it is
-            ' the lowest value.
-            Elevations = Elev_List
+            ' Elevations is a copy of Elev_List, so adding 0 here and clearing it in ListClear
+            ' leave the stored list unchanged. 0 stays at the end because it is the lowest value.
+            Elevations = New List(Of Double)(Elev_List)
             If Not Elevations.Contains(0) Then Elevations.Add(0)
         Else
             Elevations.Clear()
