@@ -201,7 +201,7 @@ Public Class ClsMethodCriteria
     End Property
 
 
-    Public Property ChannelingAllowed As Boolean
+    Public Property ChannelingAllowed As Boolean = True
     Private ReadOnly Property IsChanneling() As Boolean
         Get
             Return ((MainMenuGlobal.ASCE IsNot Nothing AndAlso ActiveBuilding IsNot Nothing) AndAlso CBool(MainMenuGlobal.ASCE.Settings.IsChanneling))
@@ -210,15 +210,15 @@ Public Class ClsMethodCriteria
     Public ReadOnly Property ValidNoChanneling As Boolean
         Get
             If ChannelingAllowed Then
-                Return IsChanneling
-            Else
                 Return True
+            Else
+                Return Not IsChanneling
             End If
         End Get
     End Property
     Public ReadOnly Property ResultChanneling As String
         Get
-            Return BooleanResult(ChannelingAllowed, "Channeling", IsChanneling, ValidNoChanneling)
+            Return BooleanResult(Not ChannelingAllowed, "Channeling", IsChanneling, ValidNoChanneling)
         End Get
     End Property
 
