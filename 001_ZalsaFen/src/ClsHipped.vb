@@ -179,8 +179,8 @@ Public Class ClsHipped
             ' The footprint is centred on the origin, with L along X and W along Y.
             .Add(New ClsWall(New Point2D(-L.Feet / 2, -W.Feet / 2), Vector2D.AxisX, L.Feet, EHtNegY.Feet, EHtNegY.Feet, 0, 0))
             .Add(New ClsWall(New Point2D(-L.Feet / 2, W.Feet / 2), Vector2D.AxisX, L.Feet, EHtPosY.Feet, EHtPosY.Feet, 0, 0))
-            .Add(New ClsWall(New Point2D(-L.Feet / 2, -W.Feet / 2), Vector2D.AxisY, W.Feet, EHtNegY.Feet, EHtNegY.Feet, 0, 0))
-            .Add(New ClsWall(New Point2D(L.Feet / 2, -W.Feet / 2), Vector2D.AxisY, W.Feet, EHtPosY.Feet, EHtPosY.Feet, 0, 0))
+            .Add(New ClsWall(New Point2D(-L.Feet / 2, -W.Feet / 2), Vector2D.AxisY, W.Feet, EHtNegY.Feet, EHtPosY.Feet, 0, 0))
+            .Add(New ClsWall(New Point2D(L.Feet / 2, -W.Feet / 2), Vector2D.AxisY, W.Feet, EHtNegY.Feet, EHtPosY.Feet, 0, 0))
         End With
 
         Return WallDefCol.Panels("Wall")
