@@ -562,7 +562,7 @@ Imports System.Math
                 .Desc = Description,
                 .Wind_Direction = WindDirection,
                 .PressType = WindPressTyp.PressType,
-                .Force = If(Math.Abs(Press) > 0.001, Press * Area * PressureVector(PressType), New Vector3D(0, 0, 0)),
+                .Force = If(Math.Abs(Press) > 0.001, Press * Area * PressureVector(WindPressTyp.PressType), New Vector3D(0, 0, 0)),
                 .MomentArm = New Vector3D(PtCenter, Point3D.Origin)
             }
             _WindVectors.Add(WindVector)
