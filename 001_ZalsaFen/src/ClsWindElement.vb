@@ -525,10 +525,10 @@ Imports System.Math
         ' gets the same loads until Initialize clears the cache.
         If _JointLoads Is Nothing Then
             _JointLoads = New ClsJoint_Load_Collection
-            ' This is the load per surface node: pressure × projected area ÷ (TotNumNodes/2 − 1).
-            ' For a 3 × 4 grid, 12/2 − 1 = 5, so 20 psf over 100 sq ft gives 400 per joint. Each
-            ' dimension is at least 2, so the divisor is at least 1.
-            Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / (TotNumNodes() / 2 - 1)
+            ' This is the load per surface node: pressure × projected area ÷ TotNumNodes, the
+            ' number of surface nodes loaded below. For a 3 × 4 grid, 20 psf over 100 sq ft gives
+            ' 2000/12 ≈ 166.7 per joint. Each dimension is at least 2, so the divisor is at least 4.
+            Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / TotNumNodes()
             ' When the first row is excluded, the first NumNodeWid*2 entries (the bottom row's
             ' pairs) get zero pressure but keep ActualLoad.
             Dim NodeWidCounter As Integer = If(InclFirstRow, 0, NumNodeWid() * 2)
