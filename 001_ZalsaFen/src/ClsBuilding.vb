@@ -261,8 +261,8 @@ Public Class ClsBuilding
 
 #Region "Partially Open Volume Function"
 
-    Property Vi As New Units.Length(Me, "Vi", "Unpartitioned Internal Volume", "The total unpartitioned volume of the building.") With {
-            .SetDefaultFeetMeters = True
+    Property Vi As New Units.Volume(Me, "Vi", "Unpartitioned Internal Volume", "The total unpartitioned volume of the building.") With {
+            .SetDefaultImperial = "Cubic Feet", .SetDefaultMetric = "Cubic Meters"
             }
     Property Aog As New Units.Area(Me, "Aog", "Total Opening Area", "The total area of openings in the building envelope (Walls and Roof)") With {
             .SetDefaultFeetMeters = True
@@ -274,15 +274,15 @@ Public Class ClsBuilding
             ' Ri is reduced only for partially enclosed buildings where both inputs are positive.
             ' A zero volume or zero opening area leaves Ri at 1, so the division below never sees
             ' a zero denominator.
-            If BuildingType = "Partially Enclosed" AndAlso Vi.Feet > 0 AndAlso Aog.SquareFeet > 0 Then
+            If BuildingType = "Partially Enclosed" AndAlso Vi.CubicFeet > 0 AndAlso Aog.SquareFeet > 0 Then
                 Dim GammaI = 22800 * Aog.SquareFeet
-                Dim Rvi = Vi.Feet / GammaI
+                Dim Rvi = Vi.CubicFeet / GammaI
                 Dim RviP1 = 1 + Rvi
                 Dim Ri1 = 1 / RviP1 ^ 0.5
                 ' Ri = 0.5·(1 + 1/√(1 + Vi/(22800·Aog))), capped at 1. For example, Vi = 228000
                 ' and Aog = 10 give Vi/(22800·10) = 1, so Ri = 0.5·(1 + 1/√2) ≈ 0.854. For
                 ' positive inputs the root term is below 1, so the result lies between 0.5 and 1.
-                RiTemp = 1 / 2 * (1 + 1 / (1 + Vi.Feet / (22800 * Aog.SquareFeet)) ^ 0.5)
+                RiTemp = 1 / 2 * (1 + 1 / (1 + Vi.CubicFeet / (22800 * Aog.SquareFeet)) ^ 0.5)
             End If
             If RiTemp > 1 Then RiTemp = 1
             Return RiTemp
@@ -497,8 +497,8 @@ Public Class ClsBuilding
 
         LShaped.FileIO(prefix & $"{NameOf(LShaped)}.")
 
-        ' Vi and Aog are stored in feet and square feet whatever the display units are.
-        Vi.Feet.LineIO(prefix & NameOf(Vi))
+        ' Vi and Aog are stored in cubic feet and square feet whatever the display units are.
+        Vi.CubicFeet.LineIO(prefix & NameOf(Vi))
         Aog.SquareFeet.LineIO(prefix & NameOf(Aog))
 
     End Sub
@@ -526,14 +526,14 @@ Public Class ClsBuilding
     Function RiFunction(Optional Output As ClsOutput_Collection = Nothing) As Double
 
         If BuildingType = "Partially Enclosed" Then
-            If Vi.Feet > 0 And Aog.SquareFeet > 0 Then
+            If Vi.CubicFeet > 0 And Aog.SquareFeet > 0 Then
                 Dim GammaI = 22800 * Aog.SquareFeet
-                Dim Rvi = Vi.Feet / GammaI
+                Dim Rvi = Vi.CubicFeet / GammaI
                 Dim RviP1 = 1 + Rvi
                 Dim Ri1 = 1 / RviP1 ^ 0.5
                 ' This is the same expression as the Ri property, with the same cap. Keep the two
                 ' in step so the UI value and the written report agree.
-                Dim Riform = 1 / 2 * (1 + 1 / (1 + Vi.Feet / (22800 * Aog.SquareFeet)) ^ 0.5)
+                Dim Riform = 1 / 2 * (1 + 1 / (1 + Vi.CubicFeet / (22800 * Aog.SquareFeet)) ^ 0.5)
                 If Riform > 1 Then Riform = 1
                 Output?.Add($"Ri", $"Reduction Factor: 0.5*(1 + 1/(1+Vi/(22.8*Aog))^0.5) < 1", Riform, "ENGLISH", PublicUnits.Unit.None.Places3)
                 Return Riform

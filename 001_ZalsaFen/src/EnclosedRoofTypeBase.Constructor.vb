@@ -192,10 +192,10 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 
         ' The lambdas ignore x and read and write ASCE.Standard.Building. Vi is not held on this
         ' roof instance, and a write here goes to that object.
-        Vi = New Length(Me, NameOf(Vi), "Unpartitioned Internal Volume", "The total unpartitioned volume of the building.", parameter:=NameOf(Vi)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility,
-                                                                                                 .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) ASCE.Standard.Building.Vi.Inches,
-                                                                                                 .BaseOverrideSet = Sub(x As EnclosedRoofTypeBase, value As Double) ASCE.Standard.Building.Vi.Inches.Value = value,
-                                                                                                 .SetDefaultFeetMeters = True}
+        Vi = New Volume(Me, NameOf(Vi), "Unpartitioned Internal Volume", "The total unpartitioned volume of the building.", parameter:=NameOf(Vi)) With {.SetVisibility = Function(x As EnclosedRoofTypeBase) x.PartiallyEnclosedVisibility,
+                                                                                                 .BaseOverrideGet = Function(x As EnclosedRoofTypeBase) ASCE.Standard.Building.Vi.CubicInches,
+                                                                                                 .BaseOverrideSet = Sub(x As EnclosedRoofTypeBase, value As Double) ASCE.Standard.Building.Vi.CubicInches.Value = value,
+                                                                                                 .SetDefaultImperial = "Cubic Feet", .SetDefaultMetric = "Cubic Meters"}
 
         ' Like Vi, Aog lives on ASCE.Standard.Building rather than on this roof. It is shown only
         ' when PartiallyEnclosedVisibility is True.

@@ -438,17 +438,17 @@ Partial Public MustInherit Class EnclosedRoofTypeBase
 		End Get
 	End Property
 
-	Public Property Vi As Units.Length
+	Public Property Vi As Units.Volume
 
 	Public Property Aog As Units.Area
 
 	Public ReadOnly Property Ri As Double	' Area reduction factor, assumed = to 1 if Enclosed or Unenclosed
 		Get
 			Dim KaTemp As Double
-			If MainMenuGlobal.ASCE.Standard.Building.BuildingType = "Partially Enclosed" AndAlso Vi.Feet > 0 AndAlso Aog.SquareFeet > 0 Then ' Check for Partially Enclosed and set intial values to 1.0
+			If MainMenuGlobal.ASCE.Standard.Building.BuildingType = "Partially Enclosed" AndAlso Vi.CubicFeet > 0 AndAlso Aog.SquareFeet > 0 Then ' Check for Partially Enclosed and set intial values to 1.0
 				' Example: Vi = 22800 and Aog = 1 give 0.5*(1 + 1/Sqrt(2)) = 0.854. With both
 				' inputs positive the result lies between 0.5 and 1.
-				KaTemp = 0.5 * (1 + 1 / (1 + Vi.Feet / (22800 * Aog.SquareFeet)) ^ 0.5)
+				KaTemp = 0.5 * (1 + 1 / (1 + Vi.CubicFeet / (22800 * Aog.SquareFeet)) ^ 0.5)
 			Else
 				KaTemp = 1.0
 			End If
