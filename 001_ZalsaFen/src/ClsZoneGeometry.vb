@@ -306,9 +306,9 @@ Public Class ClsZoneGeometry
     Public Function SplitGeometryByLine(Line As ZalsaDex.Line2D) As ClsZoneGeometryCollection
         Dim SplitZoneGeometries As New ClsZoneGeometryCollection
 
-        Dim SplitCurve = SplitCurveByLine(Line)
+        Dim SplitCurve = SplitCurveByLine(Line, OuterCurve)
         If InnerCurve IsNot Nothing Then
-            Dim SplitInnerCurve = If(InnerCurve Is Nothing, Nothing, SplitCurveByLine(Line))
+            Dim SplitInnerCurve = If(InnerCurve Is Nothing, Nothing, SplitCurveByLine(Line, InnerCurve))
             ' With a hole, a piece is kept only when both its outer part and its inner part exist.
             ' Pieces are added with SplitAlongXAxis False.
             If SplitCurve.Item1 IsNot Nothing AndAlso SplitInnerCurve.Item1 IsNot Nothing Then SplitZoneGeometries.Add(Zone, SplitCurve.Item1, SplitInnerCurve.Item1, False)
@@ -320,8 +320,7 @@ Public Class ClsZoneGeometry
         Return SplitZoneGeometries
     End Function
 
-    Private Function SplitCurveByLine(line As ZalsaDex.Line2D) As (List(Of Point2D), List(Of Point2D))
-        Dim points = Me.OuterCurve
+    Private Function SplitCurveByLine(line As ZalsaDex.Line2D, points As List(Of Point2D)) As (List(Of Point2D), List(Of Point2D))
         Dim p1 = line.StartPoint
         Dim p2 = line.EndPoint
         Dim intersectionPoints As New List(Of Point2D)
