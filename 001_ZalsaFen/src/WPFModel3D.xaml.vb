@@ -229,7 +229,7 @@ Public Class WPFModel3D
     ''' changes. Hidden, unlike Collapsed, keeps the button's space in the panel.
     ''' </summary>
     Private Function IsPressure2() As Visibility
-        If Model3d.WindElems.Any(Function(trap) trap.WindDirection = WindDirection AndAlso
+        If Model3d.WindElems?.Any(Function(trap) trap.WindDirection = WindDirection AndAlso
                                                  trap.WindPressTypes.GetPressure("-GCPi").IsNotZero) Then
             Return Visibility.Visible
         Else
