@@ -165,7 +165,7 @@ Partial Public Class ClsBaseplate
             Fg.ValueMeets(">", From.Inches(0), "", True, False, 0.01)
             If Fg.Inches < Math.Max(CDbl(Hg), CDbl(From.Inches(MinGHdue2ODStk))) Then
                 Fg.ValueMeets("<=", Hg, $"The flat spot on the gusset ({Fg.DisplayUnit}) can not be bigger than the gusset height ({Hg.DisplayUnit}), it's physically impossible.", False, False, 0.01)
-                Fg.ValueMeets("<=", From.Inches(MinGHdue2ODStk), $"The flat spot on the gusset ({Fg.DisplayUnit}) can not be smaller than the radial distance on the baseplate ({From.Inches(MinGHdue2ODStk).DisplayUnit}), it's physically impossible.", False, False, 0.01)
+                Fg.ValueMeets("<=", From.Inches(MinGHdue2ODStk), $"The flat spot on the gusset ({Fg.DisplayUnit}) can not be bigger than the radial distance on the baseplate ({From.Inches(MinGHdue2ODStk).DisplayUnit}), it's physically impossible.", False, False, 0.01)
             Else
                 ' Reached only when the flat spot is at least both the gusset height and the
                 ' radial plate distance.
