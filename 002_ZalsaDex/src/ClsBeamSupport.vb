@@ -25,7 +25,7 @@ Public Class ClsBeamSupport
 
 
     Sub SetAll(_BeamGrid As String, _Length As Double, _Width As Double,
-               _Spacing As Double, _Fixity As Double,
+               _Spacing As Double, _Fixity As String,
                _Beams_Stiff As Stiffener, _Beams_Vstiff As Stiffener)
         BeamGrid = _BeamGrid
         Length = _Length
