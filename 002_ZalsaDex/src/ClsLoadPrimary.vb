@@ -180,6 +180,8 @@ Public Class ClsLoadPrimary
         Output.AddLine("* All loads are converted to Joint loads to match what is done by ValretroStack", Nothing, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
 
         Dim RISFEA = New ClsRisFEA
+        ' Moments in Forces are lb•in; the block is read under UNITS POUND INCH or NEWTON MMS.
+        Dim MomentUnit As New ClsUnit(UnitTypes.Moment, "lb•in", "N•mm", PublicUnits.lb_per_N * PublicUnits.in_per_mm, "#,###,##0.", "#,###,##0.", False)
 
         For i = 0 To Joints.Count - 1
 
@@ -225,15 +227,15 @@ Public Class ClsLoadPrimary
                 HasNonZeroLoad = True
             End If
             If MX.IsNotZero Then
-                NewLine += "  Mx " & Unit.Force.Lb_N.SendStrToForm(MX, False, False)
+                NewLine += "  Mx " & MomentUnit.SendStrToForm(MX, False, False)
                 HasNonZeroLoad = True
             End If
             If MY.IsNotZero Then
-                NewLine += "  My " & Unit.Force.Lb_N.SendStrToForm(MY, False, False)
+                NewLine += "  My " & MomentUnit.SendStrToForm(MY, False, False)
                 HasNonZeroLoad = True
             End If
             If MZ.IsNotZero Then
-                NewLine += "  Mz " & Unit.Force.Lb_N.SendStrToForm(MZ, False, False)
+                NewLine += "  Mz " & MomentUnit.SendStrToForm(MZ, False, False)
                 HasNonZeroLoad = True
             End If
 
