@@ -105,7 +105,7 @@ Imports System.Windows.Media
             If IsHot Then AllowablesHot.Clear() Else AllowablesCold.Clear()
 
             ' Any Method other than exactly "Allowable Stress" takes the limit-state path.
-            If Method = "Allowable Stress" Then OutC.Add(Allow_Stress_ASD(TOCLevel)) Else OutC.Add(Allow_Stress_Limit(TOCLevel))
+            If Method = "Allowable Stress" Then OutC.Add(Allow_Stress_ASD(TOCLevel, IsHot)) Else OutC.Add(Allow_Stress_Limit(TOCLevel, IsHot))
         Next
 
         Return OutC.With
@@ -119,7 +119,7 @@ Imports System.Windows.Media
         If Method = "Allowable Stress" Then Return Actual_Stress_ASD(TOCLevel) Else Return Actual_Stress_Limit(TOCLevel)
     End Function
 
-    Public Function Allow_Stress_Limit(TOCLevel As Integer) As ClsOutput_Collection
+    Public Function Allow_Stress_Limit(TOCLevel As Integer, IsHot As Boolean) As ClsOutput_Collection
         Dim OutC As New ClsOutput_Collection
         OutC.AddHdr(TOCLevel, $"{RiserName}ISO13705 Limit Stress {IsHot.ToString_IsHot}",
                     $"{RiserName}Limit-State Stress Summary per ISO1 3705  (API-560) - ISO Limit-State Method {IsHot.ToString_IsHot}", "Ref ISO 13705 (API-560) 'Fired Heaters for General Refinery Service'", "NEUTRAL", HorizontalAlignment.Center, Nothing, 12, General.HTMLFontStyle.Bold)
@@ -398,7 +398,7 @@ Imports System.Windows.Media
             Return .Output(Nothing, True)
         End With
     End Function
-    Public Function Allow_Stress_ASD(TOCLevel As Integer) As ClsOutput_Collection
+    Public Function Allow_Stress_ASD(TOCLevel As Integer, IsHot As Boolean) As ClsOutput_Collection
         Dim OutC As New ClsOutput_Collection
         OutC.AddHdr(TOCLevel, $"{RiserName}ISO13705 Allowable Stress {IsHot.ToString_IsHot}",
                     $"{RiserName}Allowable Stress Summary per ISO1 3705  (API-560) - API Allowable-Stress Method {IsHot.ToString_IsHot}", "Ref ISO 13705 (API-560) 'Fired Heaters for General Refinery Service'", "NEUTRAL", HorizontalAlignment.Center, Nothing, 12, General.HTMLFontStyle.Bold)
