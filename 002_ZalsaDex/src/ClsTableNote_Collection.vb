@@ -33,7 +33,15 @@ Public Class ClsTableNote_Collection
         Dim RTB As New RichTextBox
         RTB_Norm_Line(RTB, "Notes:")
         For Each ENote In Me
-            RTB_Norm_Line(RTB, $"   {ENote.Description}")
+            ' Parameter notes carry their text in Entry1 and Entry2, as the HTML and PDF rows show.
+            Select Case ENote.OutputType
+                Case "ParamDesc1Col"
+                    RTB_Norm_Line(RTB, $"   {ENote.Entry1.Header} = {ENote.Entry1.Description}")
+                Case "ParamDesc2Col"
+                    RTB_Norm_Line(RTB, $"   {ENote.Entry1.Header} = {ENote.Entry1.Description}   {ENote.Entry2.Header}{If(ENote.Entry2.Header.IsBlank And ENote.Entry2.Description.IsBlank, "", " = ")}{ENote.Entry2.Description}")
+                Case Else
+                    RTB_Norm_Line(RTB, $"   {ENote.Description}")
+            End Select
         Next
         RTBAppend(richTextBox1, RTB)
     End Sub
