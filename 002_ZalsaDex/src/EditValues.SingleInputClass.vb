@@ -92,8 +92,9 @@ Partial Public Class EditValues
 
         Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
             Get
-                ' Create the result.
-                Return {New UIEntry(Me, NameOf(SingleItem), UiType, UnitType, HeaderText, ToolTip, "UIEntries") With {.Description = Description}}
+                ' Create the result. The enable binding is resolved through SourceBase on this
+                ' class, so SourceBase is the path to this entry, "UserInput[0]".
+                Return {New UIEntry(Me, NameOf(SingleItem), UiType, UnitType, HeaderText, ToolTip, $"{NameOf(UserInput)}[0]") With {.Description = Description, .SetEnable = Function(x As SingleInputClass) x.EnableEdit}}
             End Get
         End Property
 
