@@ -163,11 +163,11 @@ Partial Public Class ClsBaseplate
         'gusset flat spot size
         If BaseplateType = "Single Baseplate with Gussets" Then
             Fg.ValueMeets(">", From.Inches(0), "", True, False, 0.01)
-            If Fg.Inches < Math.Max(CDbl(Hg), CDbl(From.Inches(MinGHdue2ODStk))) Then
+            If Fg.Inches > Math.Min(CDbl(Hg), CDbl(From.Inches(MinGHdue2ODStk))) Then
                 Fg.ValueMeets("<=", Hg, $"The flat spot on the gusset ({Fg.DisplayUnit}) can not be bigger than the gusset height ({Hg.DisplayUnit}), it's physically impossible.", False, False, 0.01)
                 Fg.ValueMeets("<=", From.Inches(MinGHdue2ODStk), $"The flat spot on the gusset ({Fg.DisplayUnit}) can not be bigger than the radial distance on the baseplate ({From.Inches(MinGHdue2ODStk).DisplayUnit}), it's physically impossible.", False, False, 0.01)
             Else
-                ' Reached only when the flat spot is at least both the gusset height and the
+                ' Reached only when the flat spot is at most both the gusset height and the
                 ' radial plate distance.
                 Fg.Inches.ValueMeets("<=", 2, $"Typically the flat spot on gusset ({Fg.DisplayUnit}) would be ≤ {From.Inches(2)}", False, True, 0.01)
             End If
