@@ -57,10 +57,11 @@ Public Module ValretroFileIO
                             Dim FindVariable As String = .Variable
                             Dim FindValue As Object = .Value
                             If UCase(FindVariable) = UCase(Variable) Then
-                                ' A matched line is not copied to the temp file. LineIO runs in write
-                                ' mode and adds its new text to FileIOWriterList instead. ReadOrWrite
-                                ' stays "WRITE" after this method returns.
+                                ' A matched line is replaced by the new one. LineIO runs in write mode
+                                ' and adds its text to FileIOWriterList, from where it is moved to the
+                                ' temp file. ReadOrWrite stays "WRITE" after this method returns.
                                 LineIO(FindVariable, FindValue, FindValue)
+                                SW.WriteLine(FileIOWriterList.Last) : FileIOWriterList.RemoveAt(FileIOWriterList.Count - 1)
                                 FindReplaceFound = True
                             End If
                         End With

@@ -67,6 +67,17 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub FindReplace_UpdateFileIOWritesTheNewValueInPlace()
+        Dim file = TempFile("findreplace.stk")
+        IO.File.WriteAllLines(file, {"""Height"",10", """Name"",""A"""})
+        Dim updates As New ValretroFileIO.ClsFileFindReplace_Collection
+        updates.Add("Height", 12.5)
+        updates.UpdateFileIO(file)
+
+        Assert.Equal({"""Height"",12.5", """Name"",""A"""}, IO.File.ReadAllLines(file))
+    End Sub
+
+    <Fact>
     Public Sub OldStk_TmdStepRenamesKeysByPattern()
         ' The 5615 step renames keys with regular expressions, moving a trailing index forward.
         FileIOUpdater.StackListUpdate()
