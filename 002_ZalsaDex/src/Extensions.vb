@@ -81,9 +81,8 @@ Public Module Extensions
     Private indent As Object = 0
     ''' <summary>
     ''' Deep copy through a BinaryFormatter round trip, so every object reachable from
-    ''' originalObject must be serializable. Returns Nothing for Nothing or a non-serializable
-    ''' top-level type. On any other failure it returns a fresh default instance, which needs a
-    ''' public parameterless constructor.
+    ''' originalObject must be serializable. Returns Nothing for Nothing, a non-serializable
+    ''' top-level type or any other failure, such as a non-serializable member deeper in the graph.
     ''' </summary>
     <Extension()>
     Public Function DeepCloneObject(ByVal originalObject As Object) As Object
@@ -126,9 +125,9 @@ Public Module Extensions
             If Valretro_ApplicationInfo.ShowValretroMasterUser Then
                 DeepCloneObjectLogging(True, originalObject)
             End If
-            ' Fallback result: a blank instance of the same type, not a copy. Callers cannot tell
-            ' this apart from a successful clone by type.
-            Return Activator.CreateInstance(originalObject.GetType)
+            ' No copy could be made, so Nothing is returned, as for a non-serializable top-level
+            ' type.
+            Return Nothing
         End Try
     End Function
     ''' <summary>
