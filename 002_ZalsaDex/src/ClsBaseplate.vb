@@ -302,7 +302,7 @@ Imports ZalsaDex.Units
         _StandardChairE1 = New List(Of Double) From {0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5, 0.5}
         _StandardChairG1 = New List(Of Double) From {4, 4, 4, 4, 4.125, 4.25, 4.375, 4.5, 4.75, 5, 5.75, 6.25, 6.75, 7.25}
         _StandardChairH1 = New List(Of Double) From {2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.25, 2.375, 2.5, 2.75, 3, 3, 3.5}
-        _StandardChairJ1 = New List(Of Double) From {4, 4, 4, 4, 4, 4.5, 4.5, 4.5, 4.5, 5, 5, 5.5, 5.5, 6, 6}
+        _StandardChairJ1 = New List(Of Double) From {4, 4, 4, 4, 4, 4.5, 4.5, 4.5, 4.5, 5, 5, 5.5, 6, 6}
         _StandardChairK1 = New List(Of Double) From {3.5, 3.5, 3.5, 3.5, 3.5, 4, 4, 4, 4, 4.5, 4.5, 5, 5.5, 5.5}
         _StandardChairL1 = New List(Of Double) From {0.625, 0.625, 0.625, 0.75, 0.75, 0.75, 0.75, 0.75, 0.75, 0.75, 1, 1, 1, 1}
 
