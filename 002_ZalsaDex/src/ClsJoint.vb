@@ -258,10 +258,9 @@ End Class
 
     End Function
 
-    ''' <summary>Return reference to item joint number.</summary>
+    ''' <summary>Return reference to item joint number.  If joint does not exist, Nothing is returned.</summary>
     Public Function FindInst(ByVal JointNum As Integer) As ClsJoint
-        ' An unknown joint number therefore yields the item at index 0.
-        Return Me(FindJointNumIndex(JointNum))
+        Return FirstOrDefault(Function(x) x.Num = JointNum)
     End Function
 
     ''' <summary>Return JointNum at specified X,Y,Z point.  If search criteria not matched, 0 is returned.</summary>
