@@ -31,7 +31,7 @@ Public Class ClsBeamSupport
         Length = _Length
         Width = _Width
         Spacing = _Spacing
-        Fixity = CStr(_Fixity)
+        Fixity = _Fixity
 
         Beam_B1 = _Beams_Stiff
         Beam_B2 = _Beams_Vstiff
