@@ -547,10 +547,10 @@ Imports System.Windows.Media
             Dim Dc As New Parameter(sld.ColumnWidth.Feet, Subscript("D", "c"), "Width Of Column", Unit.Length.Ft_m_3places)
             ' Column height is the clear height below the sign, h - s.
             Dim hc As New Parameter(sld.H.Feet - sld.S.Feet, Subscript("h", "c"), $"Height of Column: h - s", Unit.Length.Ft_m_3places)
-            Dim ParameterFR As New Parameter(sld.H.Feet / Dc, $"{hc}/{Dc}", $"Ratio: {hc} / {Dc}", Unit.None.Places3)
+            Dim ParameterFR As New Parameter(hc / Dc, $"{hc}/{Dc}", $"Ratio: {hc} / {Dc}", Unit.None.Places3)
             Dim z As New Parameter(hc.Value, "z", $"Height to top of columns: {hc}", Unit.Length.Ft_m_3places)
             Dim qz = ASCE.Standard.Qz(False, z, False)
-            Dim Dq As New Parameter(Dc * ParameterQh.Value ^ 0.5, Subscript("Dq", "z"), $"Parameter for Shape Fac: {Dc}*{qz.Superscript("0.5")}", Unit.None.Places3)
+            Dim Dq As New Parameter(Dc * qz.Value ^ 0.5, Subscript("Dq", "z"), $"Parameter for Shape Fac: {Dc}*{qz.Superscript("0.5")}", Unit.None.Places3)
             Dim Chimney As New ClsChimney(z, 0, Dc, sld.ColumnShape)
             Dim Cf As New Parameter(Chimney.Cf, Subscript("C", "fc"), $"Shape Factor of Column {Ref.Ch29.Chimney.Ref}", Unit.None.Places3)
             Dim Ac As New Parameter(Dc * hc, Subscript("A", "c"), $"Area of a Column: {hc}•{Dc}", Unit.Area.Ft_m_2place)
