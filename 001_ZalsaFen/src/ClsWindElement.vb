@@ -315,8 +315,8 @@ Imports System.Math
                 Dim PtHt2 As Point3D = Interpolate_Pt3D(PtLwrRight, If(NumSides = 3, PtUpr, PtUprRight), i / (NumNodeHt() - 1)) 'using PtLwrRight
 
                 Dim NumWidNds = If(NumSides = 3, NumNodeWid() - i, NumNodeWid())
-                For j As Integer = 0 To NumNodeWid() - 1 'Create the Node Points for the Ht Length between the 2 points   (1 to Bot  2 to Top)
-                    Dim Pt0 As Point3D = Interpolate_Pt3D(PtHt1, PtHt2, j / (NumWidNds - 1))
+                For j As Integer = 0 To NumWidNds - 1 'Create the Node Points for the Ht Length between the 2 points   (1 to Bot  2 to Top)
+                    Dim Pt0 As Point3D = Interpolate_Pt3D(PtHt1, PtHt2, j / Max(NumWidNds - 1, 1))
                     _NodePts.Add(New Point3D(Pt0.X, Pt0.Y, Pt0.Z)) 'Pt on the Outer edge of the Panel
 
                     Dim Pt2 As New Point3D(Pt0.X + Thk * VectorPos.X, Pt0.Y + Thk * VectorPos.Y, Pt0.Z + Thk * VectorPos.Z) 'Pt on the Inner edge of the Panel (in the normal direction (to create a line to the Pt on the outer edge)
@@ -526,7 +526,8 @@ Imports System.Math
         If _JointLoads Is Nothing Then
             _JointLoads = New ClsJoint_Load_Collection
             ' This is the load per surface node: pressure × projected area ÷ TotNumNodes, the
-            ' number of surface nodes loaded below. For a 3 × 4 grid, 20 psf over 100 sq ft gives
+            ' number of nodes in the full grid (a triangle's rows shrink toward the apex, so it
+            ' loads fewer nodes than that). For a 3 × 4 grid, 20 psf over 100 sq ft gives
             ' 2000/12 ≈ 166.7 per joint. Each dimension is at least 2, so the divisor is at least 4.
             Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / TotNumNodes()
             ' When the first row is excluded, the first NumNodeWid*2 entries (the bottom row's
