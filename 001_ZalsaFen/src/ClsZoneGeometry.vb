@@ -86,6 +86,7 @@ Public Class ClsZoneGeometry
                    Optional SplitAlongXAxis As Boolean = True)
 
         Zone = _zone
+        Me.SplitAlongXAxis = SplitAlongXAxis
         Dim OuterCenterPoint = RectangleCenterPoint(OuterRectangleX, OuterRectangleY, OuterReferencePoint, ReferencePointType)
         Dim InnerCenterPoint = RectangleCenterPoint(InnerRectangleX, InnerRectangleY, InnerReferencePoint, ReferencePointType)
 
