@@ -525,11 +525,11 @@ Imports System.Math
         ' gets the same loads until Initialize clears the cache.
         If _JointLoads Is Nothing Then
             _JointLoads = New ClsJoint_Load_Collection
-            ' This is the load per surface node: pressure × projected area ÷ TotNumNodes, the
-            ' number of nodes in the full grid (a triangle's rows shrink toward the apex, so it
-            ' loads fewer nodes than that). For a 3 × 4 grid, 20 psf over 100 sq ft gives
-            ' 2000/12 ≈ 166.7 per joint. Each dimension is at least 2, so the divisor is at least 4.
-            Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / TotNumNodes()
+            ' This is the load per surface node: pressure × projected area ÷ the number of surface
+            ' nodes loaded below (half of NodePts; a triangle's rows shrink toward the apex, so it
+            ' has fewer than TotNumNodes). For a 3 × 4 grid, 20 psf over 100 sq ft gives
+            ' 2000/12 ≈ 166.7 per joint.
+            Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / (NodePts(Nothing).Count / 2)
             ' When the first row is excluded, the first NumNodeWid*2 entries (the bottom row's
             ' pairs) get zero pressure but keep ActualLoad.
             Dim NodeWidCounter As Integer = If(InclFirstRow, 0, NumNodeWid() * 2)
