@@ -153,12 +153,11 @@ Imports System.ComponentModel
                                                }
 
     Protected Overrides Function K2(Optional Elev As Double = 0.0, Optional OverrideTerrain As Integer = -1, Optional OverridesStrucClass As String = Nothing) As Parameter
-        ' A non-negative override is written into Terrain itself, so it still applies to later
-        ' calls that pass no override.
-        If OverrideTerrain > -1 Then Terrain = CStr(OverrideTerrain)
+        ' A non-negative override applies to this call only; the stored Terrain is left as it is.
+        Dim TerrainPtr As Integer = If(OverrideTerrain > -1, OverrideTerrain, CInt(Terrain))
         ' CInt needs Terrain to hold a whole number, and the Dictionary indexer throws
         ' KeyNotFoundException for any category other than 1 to 4.
-        Dim L As List(Of (Elev As Double, Val As Double)) = K2Data(CInt(Terrain))
+        Dim L As List(Of (Elev As Double, Val As Double)) = K2Data(TerrainPtr)
         Dim FirstBound = L.First : Dim LastBound = L.Last
         Dim Val As Double
         ' Heights below the first row take the first row's factor, and heights above the last row
