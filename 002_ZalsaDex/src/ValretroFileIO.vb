@@ -400,9 +400,9 @@ Public Module ValretroFileIO
                     VarVal = ReadVarVal
                 End If
             ' On comma-decimal cultures, dots become commas so the copy-back conversion parses
-            ' "12.5" as 12.5. This replacement also applies to string values.
+            ' "12.5" as 12.5. String values are left as read.
             Case ","
-                ReadVarVal = ReadVarVal.Replace(".", ",")
+                If Not TypeOf DefaultVal Is String Then ReadVarVal = ReadVarVal.Replace(".", ",")
                 VarVal = ReadVarVal
             ' On any other separator, VarVal is left unchanged, so the caller keeps its current
             ' value.

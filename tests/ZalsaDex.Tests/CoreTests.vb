@@ -56,6 +56,24 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub LineIO_CommaCultureKeepsDotsInTextButReadsDecimals()
+        Dim before = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            ValretroFileIO.ReadOrWrite = "READ"
+            ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {{"File", "C:\Jobs\stack.1.stk"}, {"Height", "12.5"}}
+            Dim file As String = Nothing
+            Dim height As Double
+            ValretroFileIO.LineIO("File", file, "")
+            ValretroFileIO.LineIO("Height", height, 0.0)
+            Assert.Equal("C:\Jobs\stack.1.stk", file)
+            Assert.Equal(12.5, height)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = before
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FileIOListUpdater_ReplacesTheKeyIgnoringCaseAndQuotesText()
         Dim file = TempFile("update.stk")
         ValretroFileIO.FileIOList = New List(Of String) From {"""Height"",12.5", """NAME"",""Old""", """Other"",1"}
