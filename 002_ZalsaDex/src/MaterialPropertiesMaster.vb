@@ -369,11 +369,14 @@ Public Class MaterialPropertiesMaster
             If SelectedMaterial.HasAnythingChanged = True Then
                 If ValretroBox.Show("Changes to the Material Database were Made, confirm that you intend to permanently keep these changes.", "Save Changes?", MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
                     ' The grid's rows are the latest edits of the selected material, so they
-                    ' replace its master rows before the whole database is written.
-                    DictionaryMaster(SelectedMaterial.Specification).MaterialProperties.Clear()
-                    For Each row In SelectedMaterial.MaterialProperties
-                        DictionaryMaster(SelectedMaterial.Specification).MaterialProperties.Add(row)
-                    Next
+                    ' replace its master rows before the whole database is written. The
+                    ' placeholder shown for an empty database is no key and has no rows to keep.
+                    If SelectedMaterial.Spec IsNot Nothing Then
+                        DictionaryMaster(SelectedMaterial.Specification).MaterialProperties.Clear()
+                        For Each row In SelectedMaterial.MaterialProperties
+                            DictionaryMaster(SelectedMaterial.Specification).MaterialProperties.Add(row)
+                        Next
+                    End If
                     SelectedMaterial.SaveXML()
                 Else
                     Restore()
