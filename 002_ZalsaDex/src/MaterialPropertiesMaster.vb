@@ -1000,7 +1000,8 @@ Public Class MaterialPropertiesMaster
     ''' <returns></returns>
     Public Property DeleteMatlUI As UIButton
     Private Sub DeleteMatlClick()
-        If ProceedToNextOperation() = False Then Exit Sub
+        ' The placeholder shown for an empty database is no material, so there is nothing to delete.
+        If ProceedToNextOperation() = False OrElse Spec Is Nothing Then Exit Sub
         Dim WarningMessage = If(Valretro_ApplicationInfo.IsValretroMasterUser AndAlso DictionaryMaster(Specification)?.Database = "Valretro", "WARNING!! You are Deleting a Material from the Valretro Database!!", "")
         If ValretroBox.Show($"Are you sure you want to delete the material '{Specification}'? Clicking 'Yes' will permanently delete it from the {Database} database. {WarningMessage}", "Delete Material?",
                       MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
