@@ -136,9 +136,11 @@ Namespace Reports.Add
                 If Len(AllDesc(i)) > MaxLen Then
                     Dim Sections As List(Of String) = Split_Into_List(AllDesc(i), MaxLen, " "c)
                     AllDesc(i) = Sections(0)
+                    Cols(0).Row(i) = Sections(0)
                     For j = 1 To Sections.Count - 1
                         Dim NewIndex = i + j
                         If HasItems(AllDesc) Then AllDesc.Insert(NewIndex, Sections(j))
+                        Cols(0).Row.Insert(NewIndex, Sections(j))
                         For c = 1 To Cols.Count - 1
                             If HasItems(Cols(c).Row) Then Cols(c).Row.Insert(NewIndex, "")
                         Next
