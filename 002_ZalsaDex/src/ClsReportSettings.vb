@@ -117,7 +117,7 @@ Public Class ClsReportSettings : Inherits WPFNotificationsBase : Implements IUse
 
     Public ReadOnly Property UserInput As IEnumerable(Of IEntry) Implements IUserInput.UserInput
         Get
-            Return {ReportHeaderUI, ReportFooterUI}
+            Return {ReportHeaderUI, ReportFooterUI, MarginTop, MarginBottom}
         End Get
     End Property
 
