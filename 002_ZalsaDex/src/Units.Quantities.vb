@@ -2393,9 +2393,11 @@ Partial Public Class Units
                     If OverrideValue.GetType IsNot GetType(Double) Then Return ColorNorm
                 End If
                 Dim val As Double = If(OverrideValue Is Nothing, Value, Convert.ToDouble(OverrideValue))
-                ' The colour follows Result, so a ResultOverride text also sets the colour.
-                If Result.IsPass Then Return System.Windows.Media.Colors.Green
-                If Result.IsFail Then Return System.Windows.Media.Colors.Red
+                ' The colour follows Result, so a ResultOverride text also sets the colour. An
+                ' override value is rated by a copy that holds it, with the same rules and cutoffs.
+                Dim Rated As String = If(OverrideValue Is Nothing, Result, (New Unity With {.UnityType = UnityType, .ResultPassCutoff = ResultPassCutoff, .ResultWarningCutoff = ResultWarningCutoff, .ResultOverride = ResultOverride, .NativeValue = val}).Result)
+                If Rated.IsPass Then Return System.Windows.Media.Colors.Green
+                If Rated.IsFail Then Return System.Windows.Media.Colors.Red
                 Return ColorNorm
             End Get
         End Property
