@@ -534,10 +534,6 @@ Partial Public Class WPFOutput
                                            Me.SaveExcel(sfd.FileName)
                                        End Sub)
 
-                        'Save done, restore status
-                        SavingText.Visibility = Visibility.Hidden
-                        MasterGrid.Visibility = Windows.Visibility.Visible
-
                     Catch ex As Exception
                         ValretroLog.ValretroLogAppend($"Error Save Excel: {ex.Message}{Constants.vbNewLine}{ex}", False)
                         If ex.Message.Contains("because it is being used by another process.") Then
@@ -551,6 +547,9 @@ Partial Public Class WPFOutput
 
                         End If
                     End Try
+                    'Save done or failed, restore status
+                    SavingText.Visibility = Visibility.Hidden
+                    MasterGrid.Visibility = Windows.Visibility.Visible
                     'Restore the cursor
                     Mouse.OverrideCursor = Nothing
                 End If
@@ -584,10 +583,6 @@ Partial Public Class WPFOutput
                                            Me.SavePDF(sfd.FileName)
                                        End Sub)
 
-                        'Save done, restore status
-                        SavingText.Visibility = Visibility.Hidden
-                        MasterGrid.Visibility = Windows.Visibility.Visible
-
                     Catch ex As Exception
                         ValretroLog.ValretroLogAppend($"Error Save PDF: {ex.Message}", False)
                         If ex.Message.Contains("because it is being used by another process.") Then
@@ -596,6 +591,9 @@ Partial Public Class WPFOutput
                             ValretroBox.Show("Error Saving File.  Please Restart and Try Again.", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
                         End If
                     End Try
+                    'Save done or failed, restore status
+                    SavingText.Visibility = Visibility.Hidden
+                    MasterGrid.Visibility = Windows.Visibility.Visible
                     'Restore the cursor
                     Mouse.OverrideCursor = Nothing
                 End If
@@ -629,10 +627,6 @@ Partial Public Class WPFOutput
                                            Me.SaveWord(sfd.FileName)
                                        End Sub)
 
-                        'Save done, restore status
-                        SavingText.Visibility = Visibility.Hidden
-                        MasterGrid.Visibility = Windows.Visibility.Visible
-
                     Catch ex As Exception
                         ValretroLog.ValretroLogAppend($"Error Save Word: {ex.Message}", False)
                         If ex.Message.Contains("because it is being used by another process.") Then
@@ -641,6 +635,9 @@ Partial Public Class WPFOutput
                             ValretroBox.Show("Error Saving File.  Please Restart and Try Again.", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
                         End If
                     End Try
+                    'Save done or failed, restore status
+                    SavingText.Visibility = Visibility.Hidden
+                    MasterGrid.Visibility = Windows.Visibility.Visible
                     'Restore the cursor
                     Mouse.OverrideCursor = Nothing
                 End If
@@ -677,10 +674,6 @@ Partial Public Class WPFOutput
                                            Me.SaveHTML(sfd.FileName)
                                        End Sub)
 
-                        'Save done, restore status
-                        SavingText.Visibility = Visibility.Hidden
-                        MasterGrid.Visibility = Windows.Visibility.Visible
-
                     Catch ex As Exception
                         ValretroLog.ValretroLogAppend($"Error Save HTML: {ex.Message}", False)
                         If ex.Message.Contains("because it is being used by another process.") Then
@@ -689,6 +682,9 @@ Partial Public Class WPFOutput
                             ValretroBox.Show("Error Saving File.  Please Restart and Try Again.", "", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel")
                         End If
                     End Try
+                    'Save done or failed, restore status
+                    SavingText.Visibility = Visibility.Hidden
+                    MasterGrid.Visibility = Windows.Visibility.Visible
                     'Restore the cursor
                     Mouse.OverrideCursor = Nothing
                 End If
