@@ -233,6 +233,7 @@ Public Class Wind_Euro
         {
             .Title = Title,
             .BSWind = BSWind?.Clone(),
+            .Orography = Orography?.Clone(),
             .NA = NA,
             .BSTerrain = BSTerrain
         }
