@@ -834,6 +834,8 @@ Public Class ClsMembAISC
                 Mn = F3()
             Case "F4"
                 Mn = F4()
+            Case "F5"
+                Mn = F5()
             Case "F6"
                 Mn = F6()
             Case "F9"
@@ -868,6 +870,7 @@ Public Class ClsMembAISC
     ''' F2 =  I-Sections Bending about MajorAxis
     ''' F3 =  I-Sections Bending about MajorAxis
     ''' F4 =  I-Sections Bending about MajorAxis
+    ''' F5 =  I-Sections with Slender Webs Bending about MajorAxis
     ''' F6 =  Doubly Symmetric Bending about Minor Axis
     ''' F9 =  Tees and Double Angles
     ''' F10 = Single Angles if bending about centroidal principal axes
@@ -1259,6 +1262,60 @@ Public Class ClsMembAISC
             MomentFormat(MnResult)
             OutputPre?.Add(MnResult)
             Return MnResult
+        Catch ex As Exception
+            Return Units.Moment.From.KipInch(0)
+        End Try
+    End Function
+    ''' <summary>
+    ''' F5 I-Shapes with Slender Webs Bent About Major Axis. The sections here are symmetric about
+    ''' that axis, so Sxc = Sxt = Sx and tension flange yielding [F5-10] does not govern. Cb is 1,
+    ''' as in F2. Each critical stress is at most Fy, and Fy stands for a limit state that does not
+    ''' apply, so Mn = Rpg•Min(Fy, LTB, FLB)•Sx is the least of F5-1, F5-2 and F5-7.
+    ''' </summary>
+    Private Function F5() As Moment
+        Try
+            Dim FlangeClass As String = FlangeClassification(True).Value
+            Dim hc As New Length(Me, Html.Subscript("h", "c"), $"Height of Web: {D}-2•{Tf}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Length.From.Inches(D.Inches - 2 * Tf.Inches)}
+            Dim aw As New Dimensionless(Me, Html.Subscript("a", "w"), $"{hc}•{Tw}/({Bf}•{Tf}) ≤ 10 {Equation("F4-12")}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Dimensionless.From.Places3(Math.Min(10, hc.Inches * Tw.Inches / (Bf.Inches * Tf.Inches)))}
+            Dim Rpg As New Dimensionless(Me, Html.Subscript("R", "pg"), $"1-{aw}/(1200+300•{aw})•({hc}/{Tw}-5.7•({E}/{Fy}){"".SquareRoot}) ≤ 1 {Equation("F5-6")}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Dimensionless.From.Places3(Math.Min(1, 1 - aw.Value / (1200 + 300 * aw.Value) * (hc.Inches / Tw.Inches - 5.7 * (E.PSI / Fy.PSI) ^ 0.5)))}
+            Dim rt As New Length(Me, Html.Subscript("r", "t"), $"{Bf}/(12•(1+{aw}/6)){"".SquareRoot} {Equation("F4-11")}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Length.From.Inches(Bf.Inches / (12 * (1 + aw.Value / 6)) ^ 0.5)}
+            Dim Lp As New Length(Me, Html.Subscript("L", "p"), $"1.1•{rt}•({E}/{Fy}){"".SquareRoot} {Equation("F4-7")}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Length.From.Inches(1.1 * rt.Inches * (E.PSI / Fy.PSI) ^ 0.5)}
+            Dim Lr As New Length(Me, Html.Subscript("L", "r"), $"π•{rt}•({E}/(0.7•{Fy})){"".SquareRoot} {Equation("F5-5")}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Length.From.Inches(Math.PI * rt.Inches * (E.PSI / (0.7 * Fy.PSI)) ^ 0.5)}
+            Dim FcrLtb As New Stress(Me, Html.Subscript("F", "cr,ltb"), "", Nothing, Sign.Signed, "F5")
+            If Lb.Inches <= Lp.Inches Then
+                FcrLtb.PSI.Value = Fy.PSI
+                FcrLtb.Description = $"Since {Lb}≤{Lp}: LTB N/A"
+            ElseIf Lb.Inches <= Lr.Inches Then
+                FcrLtb.PSI.Value = Fy.PSI - 0.3 * Fy.PSI * (Lb.Inches - Lp.Inches) / (Lr.Inches - Lp.Inches)
+                FcrLtb.Description = $"{Fy}-0.3•{Fy}•({Lb}-{Lp})/({Lr}-{Lp}) {Equation("F5-3")}"
+            Else
+                FcrLtb.PSI.Value = 9.869604401089358 * E.PSI / (Lb.Inches / rt.Inches) ^ 2
+                FcrLtb.Description = $"π{Html.Superscript("2")}•{E}/({Lb}/{rt}){Html.Superscript("2")} {Equation("F5-4")}"
+            End If
+            Dim FcrFlb As New Stress(Me, Html.Subscript("F", "cr,flb"), "", Nothing, Sign.Signed, "F5")
+            Dim FlbEntries As New Entries
+            If FlangeClass = "Compact" Then
+                FcrFlb.PSI.Value = Fy.PSI
+                FcrFlb.Description = "Compact Flange: FLB N/A"
+            ElseIf FlangeClass = "Noncompact" Then
+                FcrFlb.PSI.Value = Fy.PSI - 0.3 * Fy.PSI * (FLambda.Value - FLambdaP.Value) / (FLambdaR.Value - FLambdaP.Value)
+                FcrFlb.Description = $"{Fy}-0.3•{Fy}•({FLambda}-{FLambdaP})/({FLambdaR}-{FLambdaP}) {Equation("F5-8")}"
+                FlbEntries.Add(FLambdaP, FLambda, FLambdaR)
+            Else
+                ' kc is 4/√(h/Tw) held within 0.35 to 0.76, as in F3.
+                Dim Kc As New Dimensionless(Me, Html.Subscript("K", "c"), $"0.35 ≤ 4/({hc}/{Tw}){"".SquareRoot} ≤ 0.76", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Dimensionless.From.Places3(Math.Max(0.35, Math.Min(4 / (hc.Inches / Tw.Inches) ^ 0.5, 0.76)))}
+                FcrFlb.PSI.Value = 0.9 * E.PSI * Kc.Value / FLambda.Value ^ 2
+                FcrFlb.Description = $"0.9•{E}•{Kc}/{FLambda}{Html.Superscript("2")} {Equation("F5-9")}"
+                FlbEntries.Add(FLambda, Kc)
+            End If
+            Dim OutputPre As New ClsOutput_Collection
+            OutputPre.AddLine($"{TitlePrefix}: Nominal Strong Flexural Strength per AISC 360 Sec F5:", Colors.Blue, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
+            OutputPre.AddLine("LTB = Lateral Torsional Buckling, FLB = Flange Local Buckling, N/A = Not Applicable", Colors.Goldenrod, HorizontalAlignment.Left, 12, General.HTMLFontStyle.Regular)
+            Dim MnEntries As New Entries From {hc, aw, Rpg, rt, Lp, Lr, FcrLtb}
+            MnEntries.AddRange(FlbEntries)
+            MnEntries.Add(FcrFlb)
+            Dim Mn = KipInch2Column(New Moment(Me, Html.Subscript("M", "n"), $"{Rpg}•Min({Fy}, {FcrLtb}, {FcrFlb})•{Sx} {Equation("F5-1")}, {Equation("F5-2")}, {Equation("F5-7")}", Nothing, Sign.Signed, "F5") With {.SetDefaultValue = Moment.From.KipInch(Rpg.Value * Math.Min(CDbl(Fy.KSI), Math.Min(CDbl(FcrLtb.KSI), CDbl(FcrFlb.KSI))) * Sx.CubicInches), .OutputPre = OutputPre, .EntriesPre = MnEntries, .TwoColumns = True})
+            Return Mn
         Catch ex As Exception
             Return Units.Moment.From.KipInch(0)
         End Try
