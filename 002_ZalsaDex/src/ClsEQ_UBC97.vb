@@ -315,7 +315,10 @@ Imports ZalsaDex.BaseClasses
             Case "C", "SC" : SiteType = 3
             Case "D", "SD" : SiteType = 4
             Case "E", "SE" : SiteType = 5
-            Case "F", "SF" : SiteType = 6
+            Case "F", "SF"
+                ' Soil type F has no row in the tables above; its coefficients need a site study.
+                Output.AddLine("Soil Profile Type SF requires a site-specific evaluation {Tables 16-Q and 16-R}; the seismic coefficients Ca and Cv are not defined here.", Windows.Media.Colors.Red, Windows.HorizontalAlignment.Center)
+                Return Output
         End Select
 
         Dim T, Vb, Ft, Wtot, FxMax, FxMin As Double
