@@ -231,10 +231,11 @@ Partial Public Class ClsOrientation
 
     Public Overrides Sub FileIO(Prefix As String)
 
-        ' Only the child angle is read or written here. The key carries the liner number, e.g.
-        ' prefix "Nz_" and number 3 give "Nz_Orientation_3", so numbers must be unique within a
-        ' collection.
+        ' Only the child angle and projection are read or written here. The keys carry the liner
+        ' number, e.g. prefix "Nz_" and number 3 give "Nz_Orientation_3", so numbers must be
+        ' unique within a collection.
         ChildOrientation.Degrees.LineIO($"{Prefix}Orientation_{ParentNumber.Value}", 0)
+        ChildProjection.Inches.LineIO($"{Prefix}Projection_{ParentNumber.Value}", 0)
 
     End Sub
 
