@@ -1291,10 +1291,10 @@ Partial Public Class ClsWind_BS6399
             Sc = Interpolate_LinLin(Hb, zsl_m, Ha, Sc_a, Sc_b, True)
             'Terrain in Town---------------------------------------------------------------------------------------------------
         Else
-            ' This writes through the Dist_To_Sea property, so it runs Validate and the raised
-            ' value stays on the object. It is saved by FileIO, copied by Clone, and read by
-            ' Calc_Table22, Calc_Table23 and Calc_Ca on this run and on later runs. The town rows
-            ' below begin at 2, so any smaller distance would fall outside their first range.
+            ' The town rows below begin at 2, so a smaller distance is raised to 2 in this local
+            ' copy; the user's Dist_To_Sea, which is saved and read by the other tables, is left as
+            ' entered.
+            Dim Dist_To_Sea As Double = Me.Dist_To_Sea
             If Dist_To_Sea < 2 Then Dist_To_Sea = 2          'Force dist_to_sea to 2 since the site is in town.
             If zsl_m <= 2 Then   '[Row 1]
                 If Dist_To_Sea >= 2 And Dist_To_Sea <= 10 Then
