@@ -207,10 +207,9 @@ Imports ZalsaDex.Units
     End Function
 
     Public Function SectProp(Incl_Shell As Boolean) As ClsRectangle_Collection
-        ' An existing collection is returned as it is, whatever Incl_Shell says.
-        If Rectangles.Count = 0 Then
-            RectangleCol(Incl_Shell)
-        End If
+        ' The collection is rebuilt on each call, because WeightValue, Entities and the ring
+        ' table rebuild it with or without the shell strips.
+        RectangleCol(Incl_Shell)
         Return Rectangles
     End Function
 
