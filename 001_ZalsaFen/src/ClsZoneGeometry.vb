@@ -261,11 +261,11 @@ Public Class ClsZoneGeometry
             Return New Region(OuterPath)
         Else
             Dim Section3D As New List(Of Point3D)
+            Dim PanelAbove = Panels.PanelAbove(OuterCurve)
             If InnerCurve IsNot Nothing Then Section3D.AddRange(InnerCurve.Select(Function(Curve)
-                                                                                      ' Inner points do not go through FindZ, so OverrideZ
-                                                                                      ' and HEAVE do not apply to the hole. FlattenRoof
-                                                                                      ' puts them at Z 0.
-                                                                                      Return New Point3D(Curve.X, Curve.Y, If(FlattenRoof, 0, Panels.FindRoofZ(Curve)))
+                                                                                      ' Inner points go through FindZ with the outline's
+                                                                                      ' panel, so the hole lies in the outline's plane.
+                                                                                      Return New Point3D(Curve.X, Curve.Y, FindZ(Curve, PanelAbove, Panels))
                                                                                   End Function))
             Dim RegionInner = New LinearPath(Section3D.Select(Function(p) New Point3D(p.X, p.Y, p.Z)).ToArray())
             Return New Region(OuterPath, RegionInner)
