@@ -402,7 +402,7 @@ Imports System.Math
                         'Walls that are Perpendicular to the Ridge (evenly surrounding the ridge)
                         SetArrayXY(Xarr, Yarr, "X", "Z")
                         WindwardPts = Sort_by_YXZ(Me.List_Pts)
-                    Case "Parallel to Ridge", "Longitudinal", "Wind Dir 90 Deg"
+                    Case "Parallel to Ridge", "Longitudinal", "Wind Dir 90 Deg", "Wind Dir +X", "Wind Dir -X"
                         'Walls that are Parallel to the Ridge (evenly on each side of the ridge)
                         SetArrayXY(Xarr, Yarr, "Y", "Z")
                         WindwardPts = Sort_by_XYZ(Me.List_Pts)
