@@ -443,16 +443,17 @@ Imports ZalsaDex
 	''' <param name="Lines">List of lines used to split geometry</param>
 	''' <returns></returns>
 	Public Function SplitGeometryByLines(Lines As List(Of Line2D)) As ClsZoneGeometryCollection
-		' Each line is applied to the original zone, not to pieces cut by an earlier line, and all
-		' results are collected. Zones "4" and "5" pass through unchanged, and Add sets their
-		' Parent to NewList.
+		' Each line is applied to the pieces cut by the earlier lines, and the last pieces are
+		' collected. Zones "4" and "5" pass through unchanged, and Add sets their Parent to NewList.
 		Dim NewList As New ClsZoneGeometryCollection
 		For Each _ClsZoneGeometry In Me
 			If _ClsZoneGeometry.Zone.NotIn("4", "5") Then
+				Dim Pieces As New List(Of ClsZoneGeometry) From {_ClsZoneGeometry}
 				For Each _Line2D In Lines
 					Dim Index = IndexOf(_ClsZoneGeometry)
-					NewList.AddRange(_ClsZoneGeometry.SplitGeometryByLine(_Line2D))
+					Pieces = Pieces.SelectMany(Function(Piece) Piece.SplitGeometryByLine(_Line2D)).ToList
 				Next
+				NewList.AddRange(Pieces)
 			Else
 				NewList.Add(_ClsZoneGeometry)
 			End If
