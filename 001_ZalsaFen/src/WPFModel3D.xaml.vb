@@ -355,17 +355,17 @@ Public Class WPFModel3D
         Dim rw = PrintPreview.SelectedPaperSize.PrintableSize.Width / 9
         PaperSettings.AddText(FixPage, "Description", Left, Top, rw * 3, 12, HorizontalAlignment.Left, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, False)
-        PaperSettings.AddText(FixPage, "Fx (Kips)", Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
+        PaperSettings.AddText(FixPage, "Fx " & PublicUnits.Unit.Force.Kip_KN.UnitParenthesis, Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, False)
-        PaperSettings.AddText(FixPage, "Fy (Kips)", Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
+        PaperSettings.AddText(FixPage, "Fy " & PublicUnits.Unit.Force.Kip_KN.UnitParenthesis, Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, False)
-        PaperSettings.AddText(FixPage, "Fz (Kips)", Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
+        PaperSettings.AddText(FixPage, "Fz " & PublicUnits.Unit.Force.Kip_KN.UnitParenthesis, Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, False)
-        PaperSettings.AddText(FixPage, "Mx (Kip-ft)", Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
+        PaperSettings.AddText(FixPage, "Mx " & PublicUnits.Unit.Moment.Kft_KNm.UnitParenthesis, Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, False)
-        PaperSettings.AddText(FixPage, "My (Kip-ft)", Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
+        PaperSettings.AddText(FixPage, "My " & PublicUnits.Unit.Moment.Kft_KNm.UnitParenthesis, Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, False)
-        PaperSettings.AddText(FixPage, "Mz (Kip-ft)", Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
+        PaperSettings.AddText(FixPage, "Mz " & PublicUnits.Unit.Moment.Kft_KNm.UnitParenthesis, Left, Top, rw, 12, HorizontalAlignment.Right, Nothing,
                               FontWeights.Bold, Nothing, TextDecorations.Underline, True, True)
 
         Left = PaperSize.LeftMargin
