@@ -471,7 +471,7 @@ Public Class WPFModel3D
             WindDirection = "Wind Dir 180 Deg"
         Else
             WindDirection = If(
-                MwfrsType.In({"Ch 28", "Ch 28 Pt 1", "Ch 28 Pt 2"}),
+                MwfrsType.In({"Ch 28", "Ch 28 Pt 1", "Ch 28 Pt 2", "Analytical Low-Rise"}),
                 "Transverse Torsional", "Normal to Eave"
             )
 
@@ -491,7 +491,7 @@ Public Class WPFModel3D
             WindDirection = "Wind Dir +Y"
         Else
             WindDirection = If(
-                MwfrsType.In({"Ch 28", "Ch 28 Pt 1", "Ch 28 Pt 2"}),
+                MwfrsType.In({"Ch 28", "Ch 28 Pt 1", "Ch 28 Pt 2", "Analytical Low-Rise"}),
                 "Longitudinal Torsional", "Parallel to Ridge -X"
             )
         End If
