@@ -25,7 +25,7 @@ Public Class A722_MWFRSCh28Pt1
                                   Html.Subscript("q", "p"))
         Dim Kd = ASCE.Standard.Kd(True, "")
         Dim GCpi = ASCE.Standard.GCpi(NegativeGCPi, False)
-        If GCPiOverride IsNot Nothing Then GCpi.Value = Convert.ToDouble(GCPiOverride)
+        If GCPiOverride IsNot Nothing Then GCpi.Value = Convert.ToDouble(GCPiOverride) * If(NegativeGCPi, -1, 1)
 
         Dim Name = If(IsParapet, Html.Subscript("p", "p"), "p")
 

@@ -1197,9 +1197,8 @@ Public Class ClsMWFRSCh28Pt1
     ''' <summary>
     ''' Net pressure for one surface. Walls and roof use qh·(GCpf − GCpi). Parapets use qz·GCpn,
     ''' with qz taken at building height plus parapet height and no internal term. NegativeGCPi
-    ''' flips the sign of GCpi. A GCPiOverride replaces the value after that flip, so the flag has
-    ''' no effect when an override is given. Example: qh = 25 psf, GCpf = 0.56 and GCpi = 0.18 give
-    ''' 9.5 psf, or 18.5 psf with −GCpi.
+    ''' flips the sign of GCpi. A GCPiOverride replaces the value, and NegativeGCPi flips its sign
+    ''' too. Example: qh = 25 psf, GCpf = 0.56 and GCpi = 0.18 give 9.5 psf, or 18.5 psf with −GCpi.
     ''' </summary>
     Public Overridable Function P(ByVal GCp As Double, ByVal IsParapet As Boolean, ByVal NegativeGCPi As Boolean, Optional GCPiOverride As Object = Nothing) As Parameter
 
@@ -1210,7 +1209,7 @@ Public Class ClsMWFRSCh28Pt1
             GCPi_OC.Value *= -1
         End If
         If GCPiOverride IsNot Nothing Then
-            GCPi_OC.Value = Convert.ToDouble(GCPiOverride)
+            GCPi_OC.Value = Convert.ToDouble(GCPiOverride) * If(NegativeGCPi, -1, 1)
         End If
 
         Dim Letter As String = If(IsParapet, Html.Subscript("p", "p"), "p")
