@@ -249,7 +249,7 @@ Imports System.Math
                 Return New Vector3D(1, 0, 0)
             Case "Wind Dir -Y", "Normal to Eave", "Wind Dir 180 Deg", "B"
                 Return New Vector3D(0, -1, 0)
-            Case "Wind Dir -X", "C"
+            Case "Wind Dir -X", "Parallel to Ridge -X", "C"
                 Return New Vector3D(-1, 0, 0)
             Case "Wind Dir +Y", "Normal to Ridge", "Transverse", "Transverse Torsional", "Wind Dir 0 Deg", "D"
                 Return New Vector3D(0, 1, 0)
@@ -402,7 +402,7 @@ Imports System.Math
                         'Walls that are Perpendicular to the Ridge (evenly surrounding the ridge)
                         SetArrayXY(Xarr, Yarr, "X", "Z")
                         WindwardPts = Sort_by_YXZ(Me.List_Pts)
-                    Case "Parallel to Ridge", "Longitudinal", "Wind Dir 90 Deg", "Wind Dir +X", "Wind Dir -X"
+                    Case "Parallel to Ridge", "Longitudinal", "Wind Dir 90 Deg", "Wind Dir +X", "Wind Dir -X", "Parallel to Ridge -X"
                         'Walls that are Parallel to the Ridge (evenly on each side of the ridge)
                         SetArrayXY(Xarr, Yarr, "Y", "Z")
                         WindwardPts = Sort_by_XYZ(Me.List_Pts)
