@@ -162,7 +162,7 @@ Partial Public Class ClsWind_BS6399
     ''' </summary>
     Public Overrides ReadOnly Property Basis() As ClsWindConversion
         Get
-            Return New ClsWindConversion("BS 6399 Pt 2", Vb * 2.23693, 3600.0, 50, True)
+            Return New ClsWindConversion("BS 6399 Pt 2", Vb, 3600.0, 50, True)
         End Get
     End Property
 

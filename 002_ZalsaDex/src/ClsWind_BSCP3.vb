@@ -257,7 +257,7 @@ Public Class ClsWind_BSCP3
         Select Case OrigWindCode
             Case Is = "Code_Wind_BS6399"
                 Dim BS6399 As ClsWind_BS6399 = Codes.Wind_BS6399
-                V = Me.Basis.Vortex_Convert_Wind_Speed(BS6399.Basis, Me.Basis, "ENGLISH", "METRIC", Output, 0, "Vortex Shedding Wind Conversion") * PublicUnits.Unit.Velocity.Mph_mPers.Metric_Per_English
+                V = Me.Basis.Vortex_Convert_Wind_Speed(BS6399.Basis, Me.Basis, "ENGLISH", "METRIC", Output, 0, "Vortex Shedding Wind Conversion")
                 ' Any BS 6399 terrain other than "A" maps to Terrain 3.
                 If BS6399.Terrain = "A" Then
                     Terrain = 1
