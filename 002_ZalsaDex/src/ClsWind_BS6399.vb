@@ -420,9 +420,8 @@ Partial Public Class ClsWind_BS6399
         Press_BS6399.Add("Sh", "Topographic Increment (per Table 25)", Sh, PublicUnits.Unit.None.Places3)
 
         ' This gt feeds only Sg and, through Sg, Ct and DynFac. The loop below overwrites the
-        ' variable. Sa goes through a ByRef Single parameter here and comes back rounded to single
-        ' precision, and Calc_Vs has already used it by this point.
-        Dim gt As Double = Calc_gt(H(), Sa)
+        ' variable. The diagonal a is taken as the stack height, as the report line says.
+        Dim gt As Double = Calc_gt(H(), H())
         Press_BS6399.Add("gt", "Gust peak factor (a = Stack Ht)", gt, PublicUnits.Unit.None.Places3)
 
         Dim Sg As Double
@@ -1822,7 +1821,7 @@ Partial Public Class ClsWind_BS6399
         End If
     End Sub
     ''' <summary>
-    ''' Both parameters are ByRef Single. A Double variable passed in, such as aa_m or Sa, goes
+    ''' Both parameters are ByRef Single. A Double variable passed in, such as aa_m, goes
     ''' through a Single temporary and is copied back, so after the call the caller's variable holds
     ''' a single-precision rounded value. The arguments are never assigned inside, so nothing else
     ''' changes.
