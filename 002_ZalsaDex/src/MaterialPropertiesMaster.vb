@@ -366,6 +366,9 @@ Public Class MaterialPropertiesMaster
         ' Edit returns False on cancel. Restore then swaps the backed-up dictionaries back in, and
         ' nothing is written.
         If WPFUserInputAndDG.Edit(SelectedMaterial, SelectedMaterial.MaterialProperties, "Material Properties Database", 500, 500, True, "Parameters", "Description", "Value", "Units", True, True, True, True) Then
+            ' Edits still open under Override go through the same gate as switching material, so
+            ' a changed material the user keeps sets HasAnythingChanged before the check below.
+            If SelectedMaterial.OverrideValue Then SelectedMaterial.ProceedToNextOperation()
             If SelectedMaterial.HasAnythingChanged = True Then
                 If ValretroBox.Show("Changes to the Material Database were Made, confirm that you intend to permanently keep these changes.", "Save Changes?", MessageBoxButton.YesNo, MessageBoxImage.None, MessageBoxResult.None, "Yes", "No", "Cancel") = MessageBoxResult.Yes Then
                     ' The grid's rows are the latest edits of the selected material, so they
