@@ -980,10 +980,12 @@ Namespace Reports.Add
             '#### This adds all of the information in the data set to the cells
             '### Sets the starting text position the top left coner of the table
             LColumnGridText = 2
+            ' Short columns are padded first, as the text and HTML output do, so every column has
+            ' LRowCount rows here.
+            Verify_Rows_Per_Col()
             '### loops through the calculated number of rows
             Dim LRowCount = MaxRowCount()
             Dim LJustify As XLAlignmentHorizontalValues
-            ' Every column must have LRowCount rows here; rows are not padded before Excel output.
             For LR = 0 To LRowCount - 1
                 For j = 0 To Cols.Count - 1
                     '# breaks out the table column
