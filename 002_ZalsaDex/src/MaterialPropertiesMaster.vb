@@ -534,7 +534,7 @@ Public Class MaterialPropertiesMaster
 
     Public ReadOnly Property ProductFormList As IEnumerable(Of String)
         Get
-            Return {"All", "Plate", "Pipe", "Forging", "Bolts", "Structural"}
+            Return {"All", "Plate", "Pipe", "Forging", "Bolting", "Structural"}
         End Get
     End Property
 
