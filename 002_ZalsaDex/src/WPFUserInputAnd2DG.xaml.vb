@@ -64,6 +64,8 @@ Public Class WPFUserInputAnd2DG
         Me.Width = MinWidth
         ' Blocks until the window is closed.
         Me.ShowDialog()
+        ' Each table's own Save button closes the window, so either one counts as saved.
+        Saved = UserInputsDG.Saved OrElse UserInputsDG1.Saved
     End Sub
 
     ''' <summary>
