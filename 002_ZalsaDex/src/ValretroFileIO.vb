@@ -357,7 +357,7 @@ Public Module ValretroFileIO
         If ReadOrWrite = "READ" Then
             LineIORead(VarName, VarVal, DefaultVal)
         Else
-            LineIOWrite(VarName, VarVal)
+            LineIOWrite(VarName, VarVal, DefaultVal)
         End If
     End Sub
 
@@ -413,11 +413,12 @@ Public Module ValretroFileIO
     End Sub
 
 
-    Public Sub LineIOWrite(ByVal VarName As String, ByRef VarVal As Object)
+    Public Sub LineIOWrite(ByVal VarName As String, ByRef VarVal As Object, Optional ByVal DefaultVal As Object = Nothing)
 
         If VarVal Is Nothing Then
-            ' TypeOf Nothing Is String is always False, so a Nothing value is written as 0.
-            VarVal = If(TypeOf VarVal Is String, CObj(" "), CObj(0))
+            ' A Nothing value carries no type, so the default tells a string (written as empty
+            ' text, as "" is) from a number (written as 0).
+            VarVal = If(TypeOf DefaultVal Is String, CObj(""), CObj(0))
         End If
 
         'If Vartype is string do Replace code and add additional quotes due to potential commas

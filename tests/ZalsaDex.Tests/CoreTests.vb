@@ -32,6 +32,26 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub LineIO_UnsetTextIsWrittenAsEmptyTextAndReadsBackEmpty()
+        Dim file = TempFile("unset.stk")
+        ValretroFileIO.FileIOWriterList.Clear()
+        ValretroFileIO.ReadOrWrite = "WRITE"
+        Dim note As String = Nothing
+        ValretroFileIO.LineIO("Note", note, "")
+        ValretroFileIO.FileIOWriter(file)
+        Dim line = IO.File.ReadAllLines(file).Single()
+        Assert.Equal("""Note"",""""", line)
+
+        ' Read back the way ReadFile fills the dictionary: split at the first comma, quotes removed.
+        Dim parts = line.Split({","c}, 2)
+        ValretroFileIO.ReadOrWrite = "READ"
+        ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {{parts(0).Replace("""", ""), parts(1).Replace("""", "")}}
+        Dim readNote As String = "x"
+        ValretroFileIO.LineIO("Note", readNote, "")
+        Assert.Equal("", readNote)
+    End Sub
+
+    <Fact>
     Public Sub LineIO_ReadsStoredValuesAndFallsBackToDefaults()
         ValretroFileIO.ReadOrWrite = "READ"
         ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {
