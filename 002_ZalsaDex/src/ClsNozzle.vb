@@ -1535,7 +1535,7 @@ Public Class ClsNozzle
         Dim Vol_Tube_Above_CL As Double
         Dim COG_Tube_Above_CL As Double
         ' Zero when the nozzle is not tilted.
-        Vol_Tube_Above_CL = If(Tilt.Degrees <> 0, 0.7853981633974483 * ((Dact_u / 12) ^ 2 - (Dact_u / 12 - ThkUsed / 12) ^ 2) * (1.0 * Dact_a / 12) * Dens, 0)
+        Vol_Tube_Above_CL = If(Tilt.Degrees <> 0, 0.7853981633974483 * ((Dact_u / 12) ^ 2 - (Dact_u / 12 - 2 * ThkUsed / 12) ^ 2) * (1.0 * Dact_a / 12) * Dens, 0)
         COG_Tube_Above_CL = ELbot + 2 / 3 * Dact_u * Cos(Tilt.Radians, False) * (1 / 12) + 1 / 3 * Dact_a * Sin(Tilt.Radians, False) * (1 / 12)
 
         'Penetration punched below CL of stack by r_stack_cos(90-theta)=r_cos90costheta + rstack_sin90sintheta = 0 +
