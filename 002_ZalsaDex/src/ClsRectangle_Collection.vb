@@ -168,12 +168,13 @@ Public Class ClsRectangle_Collection
 #Region "Modification Functions"
 
     ''' <summary>
-    ''' Only centroids are negated, and no analysis is rerun; the Comb_ values stay as before until
-    ''' Analyze is called.
+    ''' The centroids and rotation angles are negated, and no analysis is rerun; the Comb_ values
+    ''' stay as before until Analyze is called.
     ''' </summary>
     Public Sub Mirror_About_Xaxis()
         ForEach(Sub(rectangle)
                     rectangle.Yc *= -1
+                    rectangle.Angle_Deg *= -1
                 End Sub)
     End Sub
     Public Sub Mirror_About_Yaxis()
