@@ -412,13 +412,18 @@ Imports ZalsaDex.Extensions
     End Function
 #Region "FileIO"
     Sub FileIO(prefix As String) Implements IFileIO.FileIO
-        ' Each key is prefix plus the field name. Angle_Deg and the material values are not
-        ' written.
+        ' Each key is prefix plus the field name, in English units.
         LineIO(prefix & "Desc", Desc, "")
         LineIO(prefix & "Dx", Dx, 0)
         LineIO(prefix & "Dy", Dy, 0)
         LineIO(prefix & "Xc", Xc, 0)
         LineIO(prefix & "Yc", Yc, 0)
+        LineIO(prefix & "Angle_Deg", Angle_Deg, 0)
+        LineIO(prefix & "Lb", LbValue, 0)
+        LineIO(prefix & "Fy", FyValue, 0)
+        LineIO(prefix & "Fu", FuValue, 0)
+        LineIO(prefix & "E", EValue, 0)
+        LineIO(prefix & "Nd", NdValue, 0)
     End Sub
 #End Region
 #End Region

@@ -52,6 +52,26 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub Rectangle_FileIOKeepsTheRotationAndMaterialValues()
+        ValretroFileIO.FileIOWriterList.Clear()
+        ValretroFileIO.ReadOrWrite = "WRITE"
+        Dim bar As New ClsRectangle("Bar", 2, 6, 1, 3, 10, 36, 58, 29000, 2, "ENGLISH", 30)
+        bar.FileIO("R_")
+
+        ' Read back the way ReadFile fills the dictionary: split at the first comma, quotes removed.
+        ValretroFileIO.FileIODictionary = ValretroFileIO.FileIOWriterList.Select(Function(l) l.Split({","c}, 2)).ToDictionary(Function(p) p(0).Replace("""", ""), Function(p) p(1).Replace("""", ""))
+        ValretroFileIO.ReadOrWrite = "READ"
+        Dim reread As New ClsRectangle
+        reread.FileIO("R_")
+
+        Assert.Equal(30.0, reread.Angle_Deg)
+        For Each field In {"LbValue", "FyValue", "FuValue", "EValue", "NdValue"}
+            Dim prop = GetType(ClsRectangle).GetProperty(field, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Assert.Equal(prop.GetValue(bar), prop.GetValue(reread))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub LineIO_ReadsStoredValuesAndFallsBackToDefaults()
         ValretroFileIO.ReadOrWrite = "READ"
         ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {
