@@ -525,11 +525,19 @@ Public Class ClsStress_AISC360_16
         Dim UR As New List(Of Double)
         Dim Result As New List(Of String)
         For I = 0 To ActStress.Count - 1
+            ' Row I is riser element I; the extra last row, at the bottom of the last element,
+            ' takes that element's section and allowables, as Actual_Stress_Lift does.
+            Dim RisElemI As ClsRisElem = RisElems(Math.Min(I, RisElems.Count - 1))
+            Dim AllowI As ClsAllow_AISC360_16 = Allowables(Math.Min(I, Allowables.Count - 1))
             With ActStress(I)
                 ElBot.Add(.ElBot)
                 Shear.Add(.Shear / 1000)
                 Moment.Add(.Mr / 12000)
                 Vert.Add(.Pr / 1000)
+                fa.Add(.Pr / RisElemI.Area(IsCorroded) / 1000)
+                fb.Add(.Mr / RisElemI.SecMod(IsCorroded) / 1000)
+                Scl.Add(AllowI.Fa_allow / 1000)
+                Sbl.Add(AllowI.Fb_allow / 1000)
                 UR.Add(.UR)
                 Result.Add(.Result)
             End With
