@@ -122,8 +122,9 @@ Public Class ClsWind_BSCP3
 
     Public Overrides ReadOnly Property Basis() As ClsWindConversion
         Get
-            ' The 3 and 50 match the 3 second gust and 50 year return stated for V.
-            Return New ClsWindConversion("BS CP 3 Ch V Pt II", V_m_per_s, 3, 50, True)
+            ' The 3 and 50 match the 3 second gust and 50 year return stated for V. The speed is
+            ' in mph, as every reader of the basis takes it.
+            Return New ClsWindConversion("BS CP 3 Ch V Pt II", V, 3, 50, True)
         End Get
     End Property
 
