@@ -529,13 +529,14 @@ Imports System.Math
             ' nodes loaded below (half of NodePts; a triangle's rows shrink toward the apex, so it
             ' has fewer than TotNumNodes). For a 3 × 4 grid, 20 psf over 100 sq ft gives
             ' 2000/12 ≈ 166.7 per joint.
-            Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / (NodePts(Nothing).Count / 2)
+            Dim NodeCount As Integer = NodePts(Nothing).Count
+            Dim WallArea As Double = Pressure(PressType) * WindArea(PressType) / (NodeCount / 2)
             ' When the first row is excluded, the first NumNodeWid*2 entries (the bottom row's
             ' pairs) get zero pressure but keep ActualLoad.
             Dim NodeWidCounter As Integer = If(InclFirstRow, 0, NumNodeWid() * 2)
             ' NodePts stores outer/inner pairs, so stepping by 2 visits only the outer surface
             ' points. Jt is the index of that point in NodePts.
-            For i As Integer = 0 To If(NumSides = 3, NodePts(Nothing).Count - 2, NodePts(Nothing).Count - 1) Step 2 'Skip 2 since it's only 1 wall 
+            For i As Integer = 0 To If(NumSides = 3, NodeCount - 2, NodeCount - 1) Step 2 'Skip 2 since it's only 1 wall 
                 Dim JointLoad As New ClsJoint_Load With {
                         .Jt = i,
                         .ActualLoad = WallArea,
