@@ -13,6 +13,14 @@ Public Class CoreTests
         Return Path.Combine(folder, name)
     End Function
 
+    ''' <summary>
+    ''' Fills FileIODictionary from written lines as ValretroFileIO.ReadFile does (split at the
+    ''' first comma, quotes removed), without ReadFile's file upgrade, which needs WPF.
+    ''' </summary>
+    Private Shared Sub ReadBack(lines As IEnumerable(Of String))
+        ValretroFileIO.FileIODictionary = lines.Select(Function(l) l.Split({","c}, 2)).ToDictionary(Function(p) p(0).Replace("""", ""), Function(p) p(1).Replace("""", ""))
+    End Sub
+
 #Region "Project file lines"
 
     <Fact>
@@ -42,10 +50,8 @@ Public Class CoreTests
         Dim line = IO.File.ReadAllLines(file).Single()
         Assert.Equal("""Note"",""""", line)
 
-        ' Read back the way ReadFile fills the dictionary: split at the first comma, quotes removed.
-        Dim parts = line.Split({","c}, 2)
+        ReadBack({line})
         ValretroFileIO.ReadOrWrite = "READ"
-        ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {{parts(0).Replace("""", ""), parts(1).Replace("""", "")}}
         Dim readNote As String = "x"
         ValretroFileIO.LineIO("Note", readNote, "")
         Assert.Equal("", readNote)
@@ -58,8 +64,7 @@ Public Class CoreTests
         Dim bar As New ClsRectangle("Bar", 2, 6, 1, 3, 10, 36, 58, 29000, 2, "ENGLISH", 30)
         bar.FileIO("R_")
 
-        ' Read back the way ReadFile fills the dictionary: split at the first comma, quotes removed.
-        ValretroFileIO.FileIODictionary = ValretroFileIO.FileIOWriterList.Select(Function(l) l.Split({","c}, 2)).ToDictionary(Function(p) p(0).Replace("""", ""), Function(p) p(1).Replace("""", ""))
+        ReadBack(ValretroFileIO.FileIOWriterList)
         ValretroFileIO.ReadOrWrite = "READ"
         Dim reread As New ClsRectangle
         reread.FileIO("R_")
