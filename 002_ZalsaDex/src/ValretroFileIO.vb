@@ -388,8 +388,8 @@ Public Module ValretroFileIO
 
         Select Case Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
             Case "."
-                ' Only under a "." decimal culture, empty text falls back to the default for
-                ' non-string targets. A string target gets "".
+                ' Empty text falls back to the default for non-string targets, as under a ","
+                ' decimal culture. A string target gets "".
                 If ReadVarVal = "" Then 'Allow blank Strings to be passed
                     If TypeOf DefaultVal Is String Then
                         VarVal = ReadVarVal
@@ -400,10 +400,11 @@ Public Module ValretroFileIO
                     VarVal = ReadVarVal
                 End If
             ' On comma-decimal cultures, dots become commas so the copy-back conversion parses
-            ' "12.5" as 12.5. String values are left as read.
+            ' "12.5" as 12.5. String values are left as read; empty text falls back to the
+            ' default for non-string targets, as under ".".
             Case ","
                 If Not TypeOf DefaultVal Is String Then ReadVarVal = ReadVarVal.Replace(".", ",")
-                VarVal = ReadVarVal
+                VarVal = If(ReadVarVal = "" AndAlso Not TypeOf DefaultVal Is String, DefaultVal, ReadVarVal)
             ' On any other separator, VarVal is left unchanged, so the caller keeps its current
             ' value.
             Case Else

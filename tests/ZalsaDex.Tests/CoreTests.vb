@@ -106,13 +106,15 @@ Public Class CoreTests
         Try
             Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             ValretroFileIO.ReadOrWrite = "READ"
-            ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {{"File", "C:\Jobs\stack.1.stk"}, {"Height", "12.5"}}
+            ValretroFileIO.FileIODictionary = New Dictionary(Of String, String) From {{"File", "C:\Jobs\stack.1.stk"}, {"Height", "12.5"}, {"Blank", ""}}
             Dim file As String = Nothing
-            Dim height As Double
+            Dim height As Double, blank As Double
             ValretroFileIO.LineIO("File", file, "")
             ValretroFileIO.LineIO("Height", height, 0.0)
+            ValretroFileIO.LineIO("Blank", blank, 3.0)
             Assert.Equal("C:\Jobs\stack.1.stk", file)
             Assert.Equal(12.5, height)
+            Assert.Equal(3.0, blank)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = before
         End Try
